@@ -1,0 +1,658 @@
+Partial Friend Class mdiCancelBook
+    Inherits GGlobal.AbstractMDIForm
+
+#Region "Windows Form Designer generated code "
+    'Form overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
+        If Disposing Then
+            If Not components Is Nothing Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(Disposing)
+    End Sub
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+    Public ToolTip1 As System.Windows.Forms.ToolTip
+    Public WithEvents CmdSaveTo As System.Windows.Forms.Button
+    Public WithEvents cmdGraphic As System.Windows.Forms.Button
+    Public WithEvents cmdReport As System.Windows.Forms.Button
+    Public WithEvents cmdPeriod As System.Windows.Forms.Button
+    Public WithEvents picSale As System.Windows.Forms.PictureBox
+    Public WithEvents mskDateDeb As GXMask.GMask
+    Public WithEvents mskDateEnd As GXMask.GMask
+    Public WithEvents GcmbCalendar As GXCombo.GCombo
+    Public WithEvents lblCalendar As System.Windows.Forms.Label
+    Public WithEvents lblDeb As System.Windows.Forms.Label
+    Public WithEvents lblEnd As System.Windows.Forms.Label
+    Public WithEvents fraDate As System.Windows.Forms.GroupBox
+    Public WithEvents cmdClose As System.Windows.Forms.Button
+    Public WithEvents CmdSave As System.Windows.Forms.Button
+    Public WithEvents chkDetail As System.Windows.Forms.CheckBox
+    Public WithEvents chkDetailGroup As System.Windows.Forms.CheckBox
+    Public WithEvents _SSTab1_TabPage0 As System.Windows.Forms.TabPage
+    Public WithEvents lblexp As System.Windows.Forms.Label
+    Public WithEvents lstExp As GXCombo.GCombo
+    Public WithEvents cmdDelete As System.Windows.Forms.Button
+    Public WithEvents cmdNew As System.Windows.Forms.Button
+    Public WithEvents cmdEdit As System.Windows.Forms.Button
+    Public WithEvents _SSTab1_TabPage1 As System.Windows.Forms.TabPage
+    Public WithEvents SSTab1 As System.Windows.Forms.TabControl
+    Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
+    Public WithEvents lstGrp1 As GXEList.GEList
+    Public WithEvents lstGrp3 As GXEList.GEList
+    Public WithEvents lstGrp2 As GXEList.GEList
+    Friend WithEvents TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents PanelB2B As System.Windows.Forms.Panel
+    Friend WithEvents List As C1.Win.C1TrueDBGrid.C1TrueDBGrid
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer.
+    'Do not modify it using the code editor.
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(mdiCancelBook))
+        Me.ToolTip1 = New System.Windows.Forms.ToolTip(Me.components)
+        Me.CmdSaveTo = New System.Windows.Forms.Button
+        Me.cmdGraphic = New System.Windows.Forms.Button
+        Me.cmdReport = New System.Windows.Forms.Button
+        Me.fraDate = New System.Windows.Forms.GroupBox
+        Me.cmdPeriod = New System.Windows.Forms.Button
+        Me.picSale = New System.Windows.Forms.PictureBox
+        Me.mskDateDeb = New GXMask.GMask
+        Me.mskDateEnd = New GXMask.GMask
+        Me.GcmbCalendar = New GXCombo.GCombo
+        Me.lblCalendar = New System.Windows.Forms.Label
+        Me.lblDeb = New System.Windows.Forms.Label
+        Me.lblEnd = New System.Windows.Forms.Label
+        Me.cmdClose = New System.Windows.Forms.Button
+        Me.CmdSave = New System.Windows.Forms.Button
+        Me.SSTab1 = New System.Windows.Forms.TabControl
+        Me._SSTab1_TabPage0 = New System.Windows.Forms.TabPage
+        Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel
+        Me.lstGrp1 = New GXEList.GEList
+        Me.lstGrp3 = New GXEList.GEList
+        Me.lstGrp2 = New GXEList.GEList
+        Me.chkDetail = New System.Windows.Forms.CheckBox
+        Me.chkDetailGroup = New System.Windows.Forms.CheckBox
+        Me._SSTab1_TabPage1 = New System.Windows.Forms.TabPage
+        Me.TableLayoutPanel2 = New System.Windows.Forms.TableLayoutPanel
+        Me.PanelB2B = New System.Windows.Forms.Panel
+        Me.lstExp = New GXCombo.GCombo
+        Me.lblexp = New System.Windows.Forms.Label
+        Me.cmdDelete = New System.Windows.Forms.Button
+        Me.List = New C1.Win.C1TrueDBGrid.C1TrueDBGrid
+        Me.cmdNew = New System.Windows.Forms.Button
+        Me.cmdEdit = New System.Windows.Forms.Button
+        Me.fraDate.SuspendLayout()
+        CType(Me.picSale, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.mskDateDeb, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.mskDateEnd, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.GcmbCalendar, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SSTab1.SuspendLayout()
+        Me._SSTab1_TabPage0.SuspendLayout()
+        Me.TableLayoutPanel1.SuspendLayout()
+        CType(Me.lstGrp1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.lstGrp3, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.lstGrp2, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me._SSTab1_TabPage1.SuspendLayout()
+        Me.TableLayoutPanel2.SuspendLayout()
+        Me.PanelB2B.SuspendLayout()
+        CType(Me.lstExp, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.List, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'CmdSaveTo
+        '
+        Me.CmdSaveTo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.CmdSaveTo.BackColor = System.Drawing.SystemColors.Control
+        Me.CmdSaveTo.Cursor = System.Windows.Forms.Cursors.Default
+        Me.CmdSaveTo.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CmdSaveTo.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.CmdSaveTo.Location = New System.Drawing.Point(515, 395)
+        Me.CmdSaveTo.Name = "CmdSaveTo"
+        Me.CmdSaveTo.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.CmdSaveTo.Size = New System.Drawing.Size(145, 27)
+        Me.CmdSaveTo.TabIndex = 5
+        Me.CmdSaveTo.Text = "Enregistrer sous"
+        Me.CmdSaveTo.UseVisualStyleBackColor = True
+        '
+        'cmdGraphic
+        '
+        Me.cmdGraphic.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cmdGraphic.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdGraphic.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdGraphic.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdGraphic.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdGraphic.Location = New System.Drawing.Point(323, 395)
+        Me.cmdGraphic.Name = "cmdGraphic"
+        Me.cmdGraphic.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdGraphic.Size = New System.Drawing.Size(90, 27)
+        Me.cmdGraphic.TabIndex = 3
+        Me.cmdGraphic.Text = "Graphique"
+        Me.cmdGraphic.UseVisualStyleBackColor = True
+        '
+        'cmdReport
+        '
+        Me.cmdReport.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cmdReport.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdReport.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdReport.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdReport.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdReport.Location = New System.Drawing.Point(237, 395)
+        Me.cmdReport.Name = "cmdReport"
+        Me.cmdReport.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdReport.Size = New System.Drawing.Size(80, 27)
+        Me.cmdReport.TabIndex = 2
+        Me.cmdReport.Text = "Exécuter"
+        Me.cmdReport.UseVisualStyleBackColor = True
+        '
+        'fraDate
+        '
+        Me.fraDate.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.fraDate.BackColor = System.Drawing.SystemColors.Control
+        Me.fraDate.Controls.Add(Me.cmdPeriod)
+        Me.fraDate.Controls.Add(Me.picSale)
+        Me.fraDate.Controls.Add(Me.mskDateDeb)
+        Me.fraDate.Controls.Add(Me.mskDateEnd)
+        Me.fraDate.Controls.Add(Me.GcmbCalendar)
+        Me.fraDate.Controls.Add(Me.lblCalendar)
+        Me.fraDate.Controls.Add(Me.lblDeb)
+        Me.fraDate.Controls.Add(Me.lblEnd)
+        Me.fraDate.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.fraDate.Location = New System.Drawing.Point(8, 0)
+        Me.fraDate.Name = "fraDate"
+        Me.fraDate.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.fraDate.Size = New System.Drawing.Size(738, 64)
+        Me.fraDate.TabIndex = 0
+        Me.fraDate.TabStop = False
+        Me.fraDate.Text = "Dates d'application"
+        Me.fraDate.UseCompatibleTextRendering = True
+        '
+        'cmdPeriod
+        '
+        Me.cmdPeriod.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdPeriod.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdPeriod.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdPeriod.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdPeriod.Image = CType(resources.GetObject("cmdPeriod.Image"), System.Drawing.Image)
+        Me.cmdPeriod.Location = New System.Drawing.Point(13, 25)
+        Me.cmdPeriod.Name = "cmdPeriod"
+        Me.cmdPeriod.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdPeriod.Size = New System.Drawing.Size(26, 26)
+        Me.cmdPeriod.TabIndex = 0
+        Me.cmdPeriod.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.cmdPeriod.UseVisualStyleBackColor = True
+        '
+        'picSale
+        '
+        Me.picSale.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.picSale.BackColor = System.Drawing.SystemColors.Control
+        Me.picSale.Cursor = System.Windows.Forms.Cursors.Default
+        Me.picSale.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.picSale.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.picSale.Image = CType(resources.GetObject("picSale.Image"), System.Drawing.Image)
+        Me.picSale.Location = New System.Drawing.Point(697, 22)
+        Me.picSale.Name = "picSale"
+        Me.picSale.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.picSale.Size = New System.Drawing.Size(32, 32)
+        Me.picSale.SizeMode = System.Windows.Forms.PictureBoxSizeMode.AutoSize
+        Me.picSale.TabIndex = 8
+        Me.picSale.TabStop = False
+        '
+        'mskDateDeb
+        '
+        Me.mskDateDeb.BackColor = System.Drawing.SystemColors.Window
+        Me.mskDateDeb.BorderStyle = CType(1, Short)
+        Me.mskDateDeb.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.mskDateDeb.FontBold = False
+        Me.mskDateDeb.FontSize = 10
+        Me.mskDateDeb.GEnabled = True
+        Me.mskDateDeb.Location = New System.Drawing.Point(105, 27)
+        Me.mskDateDeb.Mask = "##/##/####"
+        Me.mskDateDeb.MaxLength = 0
+        Me.mskDateDeb.Name = "mskDateDeb"
+        Me.mskDateDeb.PasswordChar = Nothing
+        Me.mskDateDeb.PromptInclude = True
+        Me.mskDateDeb.Size = New System.Drawing.Size(109, 23)
+        Me.mskDateDeb.TabIndex = 2
+        Me.mskDateDeb.UpperLower = True
+        '
+        'mskDateEnd
+        '
+        Me.mskDateEnd.BackColor = System.Drawing.SystemColors.Window
+        Me.mskDateEnd.BorderStyle = CType(1, Short)
+        Me.mskDateEnd.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.mskDateEnd.FontBold = False
+        Me.mskDateEnd.FontSize = 10
+        Me.mskDateEnd.GEnabled = True
+        Me.mskDateEnd.Location = New System.Drawing.Point(266, 27)
+        Me.mskDateEnd.Mask = "##/##/####"
+        Me.mskDateEnd.MaxLength = 0
+        Me.mskDateEnd.Name = "mskDateEnd"
+        Me.mskDateEnd.PasswordChar = Nothing
+        Me.mskDateEnd.PromptInclude = True
+        Me.mskDateEnd.Size = New System.Drawing.Size(109, 23)
+        Me.mskDateEnd.TabIndex = 4
+        Me.mskDateEnd.UpperLower = True
+        '
+        'GcmbCalendar
+        '
+        Me.GcmbCalendar.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.GcmbCalendar.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
+        Me.GcmbCalendar.BoundColumn = Nothing
+        Me.GcmbCalendar.BoundText = ""
+        Me.GcmbCalendar.DSN = Nothing
+        Me.GcmbCalendar.FontSize = 10
+        Me.GcmbCalendar.ForeColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.GcmbCalendar.GEnabled = True
+        Me.GcmbCalendar.ListField = Nothing
+        Me.GcmbCalendar.Location = New System.Drawing.Point(481, 26)
+        Me.GcmbCalendar.Mask = Nothing
+        Me.GcmbCalendar.MaxLength = 0
+        Me.GcmbCalendar.Name = "GcmbCalendar"
+        Me.GcmbCalendar.SelectedIndex = -1
+        Me.GcmbCalendar.Size = New System.Drawing.Size(200, 24)
+        Me.GcmbCalendar.SQL = Nothing
+        Me.GcmbCalendar.TabIndex = 6
+        Me.GcmbCalendar.Tabul = True
+        Me.GcmbCalendar.TextProportion = 0.25
+        Me.GcmbCalendar.UpperLower = False
+        Me.GcmbCalendar.VisibleText = True
+        '
+        'lblCalendar
+        '
+        Me.lblCalendar.BackColor = System.Drawing.SystemColors.Control
+        Me.lblCalendar.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblCalendar.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblCalendar.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.lblCalendar.Location = New System.Drawing.Point(392, 30)
+        Me.lblCalendar.Name = "lblCalendar"
+        Me.lblCalendar.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblCalendar.Size = New System.Drawing.Size(83, 17)
+        Me.lblCalendar.TabIndex = 5
+        Me.lblCalendar.Text = "lblCalendar :"
+        '
+        'lblDeb
+        '
+        Me.lblDeb.BackColor = System.Drawing.SystemColors.Control
+        Me.lblDeb.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblDeb.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblDeb.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.lblDeb.Location = New System.Drawing.Point(51, 30)
+        Me.lblDeb.Name = "lblDeb"
+        Me.lblDeb.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblDeb.Size = New System.Drawing.Size(45, 17)
+        Me.lblDeb.TabIndex = 1
+        Me.lblDeb.Text = "Début :"
+        '
+        'lblEnd
+        '
+        Me.lblEnd.AutoSize = True
+        Me.lblEnd.BackColor = System.Drawing.SystemColors.Control
+        Me.lblEnd.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblEnd.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblEnd.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.lblEnd.Location = New System.Drawing.Point(226, 30)
+        Me.lblEnd.Name = "lblEnd"
+        Me.lblEnd.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblEnd.Size = New System.Drawing.Size(34, 16)
+        Me.lblEnd.TabIndex = 3
+        Me.lblEnd.Text = "Fin :"
+        '
+        'cmdClose
+        '
+        Me.cmdClose.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cmdClose.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdClose.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdClose.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.cmdClose.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdClose.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdClose.Location = New System.Drawing.Point(666, 395)
+        Me.cmdClose.Name = "cmdClose"
+        Me.cmdClose.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdClose.Size = New System.Drawing.Size(80, 27)
+        Me.cmdClose.TabIndex = 6
+        Me.cmdClose.Text = "Fermer"
+        Me.cmdClose.UseVisualStyleBackColor = True
+        '
+        'CmdSave
+        '
+        Me.CmdSave.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.CmdSave.BackColor = System.Drawing.SystemColors.Control
+        Me.CmdSave.Cursor = System.Windows.Forms.Cursors.Default
+        Me.CmdSave.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CmdSave.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.CmdSave.Location = New System.Drawing.Point(419, 395)
+        Me.CmdSave.Name = "CmdSave"
+        Me.CmdSave.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.CmdSave.Size = New System.Drawing.Size(90, 27)
+        Me.CmdSave.TabIndex = 4
+        Me.CmdSave.Text = "Enregister"
+        Me.CmdSave.UseVisualStyleBackColor = True
+        '
+        'SSTab1
+        '
+        Me.SSTab1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.SSTab1.Controls.Add(Me._SSTab1_TabPage0)
+        Me.SSTab1.Controls.Add(Me._SSTab1_TabPage1)
+        Me.SSTab1.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.SSTab1.ItemSize = New System.Drawing.Size(42, 18)
+        Me.SSTab1.Location = New System.Drawing.Point(6, 73)
+        Me.SSTab1.Name = "SSTab1"
+        Me.SSTab1.SelectedIndex = 0
+        Me.SSTab1.Size = New System.Drawing.Size(738, 317)
+        Me.SSTab1.TabIndex = 1
+        '
+        '_SSTab1_TabPage0
+        '
+        Me._SSTab1_TabPage0.Controls.Add(Me.TableLayoutPanel1)
+        Me._SSTab1_TabPage0.Controls.Add(Me.chkDetail)
+        Me._SSTab1_TabPage0.Controls.Add(Me.chkDetailGroup)
+        Me._SSTab1_TabPage0.Location = New System.Drawing.Point(4, 22)
+        Me._SSTab1_TabPage0.Name = "_SSTab1_TabPage0"
+        Me._SSTab1_TabPage0.Size = New System.Drawing.Size(730, 291)
+        Me._SSTab1_TabPage0.TabIndex = 0
+        Me._SSTab1_TabPage0.Text = "&Critères de sélection"
+        '
+        'TableLayoutPanel1
+        '
+        Me.TableLayoutPanel1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.TableLayoutPanel1.ColumnCount = 3
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 33.33333!))
+        Me.TableLayoutPanel1.Controls.Add(Me.lstGrp1, 0, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.lstGrp3, 2, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.lstGrp2, 1, 0)
+        Me.TableLayoutPanel1.Location = New System.Drawing.Point(2, 28)
+        Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
+        Me.TableLayoutPanel1.RowCount = 1
+        Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel1.Size = New System.Drawing.Size(727, 234)
+        Me.TableLayoutPanel1.TabIndex = 23
+        '
+        'lstGrp1
+        '
+        Me.lstGrp1.BoundText = ""
+        Me.lstGrp1.DatabaseName = Nothing
+        Me.lstGrp1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.lstGrp1.Domain = "0"
+        Me.lstGrp1.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lstGrp1.FontSize = 10
+        Me.lstGrp1.GEnabled = True
+        Me.lstGrp1.Language = Nothing
+        Me.lstGrp1.Location = New System.Drawing.Point(3, 3)
+        Me.lstGrp1.Name = "lstGrp1"
+        Me.lstGrp1.Size = New System.Drawing.Size(236, 228)
+        Me.lstGrp1.Sorted = True
+        Me.lstGrp1.TabIndex = 0
+        '
+        'lstGrp3
+        '
+        Me.lstGrp3.BoundText = ""
+        Me.lstGrp3.DatabaseName = Nothing
+        Me.lstGrp3.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.lstGrp3.Domain = "0"
+        Me.lstGrp3.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lstGrp3.FontSize = 10
+        Me.lstGrp3.GEnabled = True
+        Me.lstGrp3.Language = Nothing
+        Me.lstGrp3.Location = New System.Drawing.Point(487, 3)
+        Me.lstGrp3.Name = "lstGrp3"
+        Me.lstGrp3.Size = New System.Drawing.Size(237, 228)
+        Me.lstGrp3.Sorted = True
+        Me.lstGrp3.TabIndex = 2
+        '
+        'lstGrp2
+        '
+        Me.lstGrp2.BoundText = ""
+        Me.lstGrp2.DatabaseName = Nothing
+        Me.lstGrp2.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.lstGrp2.Domain = "0"
+        Me.lstGrp2.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lstGrp2.FontSize = 10
+        Me.lstGrp2.GEnabled = True
+        Me.lstGrp2.Language = Nothing
+        Me.lstGrp2.Location = New System.Drawing.Point(245, 3)
+        Me.lstGrp2.Name = "lstGrp2"
+        Me.lstGrp2.Size = New System.Drawing.Size(236, 228)
+        Me.lstGrp2.Sorted = True
+        Me.lstGrp2.TabIndex = 1
+        '
+        'chkDetail
+        '
+        Me.chkDetail.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.chkDetail.BackColor = System.Drawing.SystemColors.Control
+        Me.chkDetail.Cursor = System.Windows.Forms.Cursors.Default
+        Me.chkDetail.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.chkDetail.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.chkDetail.Location = New System.Drawing.Point(5, 266)
+        Me.chkDetail.Name = "chkDetail"
+        Me.chkDetail.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.chkDetail.Size = New System.Drawing.Size(339, 21)
+        Me.chkDetail.TabIndex = 22
+        Me.chkDetail.Text = "chkDetail"
+        Me.chkDetail.UseVisualStyleBackColor = False
+        '
+        'chkDetailGroup
+        '
+        Me.chkDetailGroup.BackColor = System.Drawing.SystemColors.Control
+        Me.chkDetailGroup.Checked = True
+        Me.chkDetailGroup.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.chkDetailGroup.Cursor = System.Windows.Forms.Cursors.Default
+        Me.chkDetailGroup.Enabled = False
+        Me.chkDetailGroup.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.chkDetailGroup.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.chkDetailGroup.Location = New System.Drawing.Point(5, 4)
+        Me.chkDetailGroup.Name = "chkDetailGroup"
+        Me.chkDetailGroup.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.chkDetailGroup.Size = New System.Drawing.Size(313, 20)
+        Me.chkDetailGroup.TabIndex = 0
+        Me.chkDetailGroup.Text = "chkDetailGroup"
+        Me.chkDetailGroup.UseVisualStyleBackColor = False
+        '
+        '_SSTab1_TabPage1
+        '
+        Me._SSTab1_TabPage1.Controls.Add(Me.TableLayoutPanel2)
+        Me._SSTab1_TabPage1.Location = New System.Drawing.Point(4, 22)
+        Me._SSTab1_TabPage1.Name = "_SSTab1_TabPage1"
+        Me._SSTab1_TabPage1.Size = New System.Drawing.Size(730, 291)
+        Me._SSTab1_TabPage1.TabIndex = 1
+        Me._SSTab1_TabPage1.Text = "Critères de re&groupement"
+        '
+        'TableLayoutPanel2
+        '
+        Me.TableLayoutPanel2.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.TableLayoutPanel2.ColumnCount = 2
+        Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 125.0!))
+        Me.TableLayoutPanel2.Controls.Add(Me.PanelB2B, 0, 0)
+        Me.TableLayoutPanel2.Controls.Add(Me.cmdDelete, 1, 3)
+        Me.TableLayoutPanel2.Controls.Add(Me.List, 0, 1)
+        Me.TableLayoutPanel2.Controls.Add(Me.cmdNew, 1, 2)
+        Me.TableLayoutPanel2.Controls.Add(Me.cmdEdit, 1, 1)
+        Me.TableLayoutPanel2.Location = New System.Drawing.Point(3, 3)
+        Me.TableLayoutPanel2.Name = "TableLayoutPanel2"
+        Me.TableLayoutPanel2.RowCount = 4
+        Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 35.0!))
+        Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 33.0!))
+        Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel2.Size = New System.Drawing.Size(724, 285)
+        Me.TableLayoutPanel2.TabIndex = 6
+        '
+        'PanelB2B
+        '
+        Me.PanelB2B.Controls.Add(Me.lstExp)
+        Me.PanelB2B.Controls.Add(Me.lblexp)
+        Me.PanelB2B.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.PanelB2B.Location = New System.Drawing.Point(3, 3)
+        Me.PanelB2B.Name = "PanelB2B"
+        Me.PanelB2B.Size = New System.Drawing.Size(593, 29)
+        Me.PanelB2B.TabIndex = 0
+        '
+        'lstExp
+        '
+        Me.lstExp.Anchor = CType((System.Windows.Forms.AnchorStyles.Left Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.lstExp.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
+        Me.lstExp.BoundColumn = Nothing
+        Me.lstExp.BoundText = ""
+        Me.lstExp.DSN = Nothing
+        Me.lstExp.FontSize = 10
+        Me.lstExp.ForeColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.lstExp.GEnabled = True
+        Me.lstExp.ListField = Nothing
+        Me.lstExp.Location = New System.Drawing.Point(133, 2)
+        Me.lstExp.Mask = Nothing
+        Me.lstExp.MaxLength = 0
+        Me.lstExp.Name = "lstExp"
+        Me.lstExp.SelectedIndex = -1
+        Me.lstExp.Size = New System.Drawing.Size(457, 24)
+        Me.lstExp.SQL = Nothing
+        Me.lstExp.TabIndex = 1
+        Me.lstExp.Tabul = True
+        Me.lstExp.TextProportion = 0.16
+        Me.lstExp.UpperLower = True
+        Me.lstExp.VisibleText = False
+        '
+        'lblexp
+        '
+        Me.lblexp.AutoSize = True
+        Me.lblexp.BackColor = System.Drawing.SystemColors.Control
+        Me.lblexp.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblexp.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblexp.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.lblexp.Location = New System.Drawing.Point(4, 6)
+        Me.lblexp.Name = "lblexp"
+        Me.lblexp.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblexp.Size = New System.Drawing.Size(121, 16)
+        Me.lblexp.TabIndex = 0
+        Me.lblexp.Text = "Pour le compte de :"
+        '
+        'cmdDelete
+        '
+        Me.cmdDelete.Anchor = System.Windows.Forms.AnchorStyles.Top
+        Me.cmdDelete.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdDelete.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdDelete.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdDelete.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdDelete.Location = New System.Drawing.Point(602, 179)
+        Me.cmdDelete.Name = "cmdDelete"
+        Me.cmdDelete.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdDelete.Size = New System.Drawing.Size(118, 27)
+        Me.cmdDelete.TabIndex = 5
+        Me.cmdDelete.Text = "cmdDelete"
+        Me.cmdDelete.UseVisualStyleBackColor = True
+        '
+        'List
+        '
+        Me.List.AllowColMove = False
+        Me.List.AllowColSelect = False
+        Me.List.AllowSort = False
+        Me.List.AllowUpdate = False
+        Me.List.CaptionHeight = 17
+        Me.List.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.List.ExtendRightColumn = True
+        Me.List.FetchRowStyles = True
+        Me.List.Font = New System.Drawing.Font("Courier New", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.List.GroupByCaption = "Drag a column header here to group by that column"
+        Me.List.Images.Add(CType(resources.GetObject("List.Images"), System.Drawing.Image))
+        Me.List.Location = New System.Drawing.Point(3, 38)
+        Me.List.MultiSelect = C1.Win.C1TrueDBGrid.MultiSelectEnum.None
+        Me.List.Name = "List"
+        Me.List.PreviewInfo.Location = New System.Drawing.Point(0, 0)
+        Me.List.PreviewInfo.Size = New System.Drawing.Size(0, 0)
+        Me.List.PreviewInfo.ZoomFactor = 75
+        Me.List.PrintInfo.PageSettings = CType(resources.GetObject("List.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
+        Me.List.RowHeight = 15
+        Me.TableLayoutPanel2.SetRowSpan(Me.List, 3)
+        Me.List.Size = New System.Drawing.Size(593, 244)
+        Me.List.TabIndex = 2
+        Me.List.Text = "C1TrueDBGrid1"
+        Me.List.PropBag = resources.GetString("List.PropBag")
+        '
+        'cmdNew
+        '
+        Me.cmdNew.Anchor = System.Windows.Forms.AnchorStyles.Top
+        Me.cmdNew.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdNew.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdNew.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdNew.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdNew.Location = New System.Drawing.Point(602, 146)
+        Me.cmdNew.Name = "cmdNew"
+        Me.cmdNew.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdNew.Size = New System.Drawing.Size(118, 27)
+        Me.cmdNew.TabIndex = 4
+        Me.cmdNew.Text = "cmdNew"
+        Me.cmdNew.UseVisualStyleBackColor = True
+        '
+        'cmdEdit
+        '
+        Me.cmdEdit.Anchor = System.Windows.Forms.AnchorStyles.Bottom
+        Me.cmdEdit.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdEdit.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdEdit.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdEdit.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdEdit.Location = New System.Drawing.Point(602, 113)
+        Me.cmdEdit.Name = "cmdEdit"
+        Me.cmdEdit.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdEdit.Size = New System.Drawing.Size(118, 27)
+        Me.cmdEdit.TabIndex = 3
+        Me.cmdEdit.Text = "cmdEdit"
+        Me.cmdEdit.UseVisualStyleBackColor = True
+        '
+        'mdiCancelBook
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(6, 16)
+        Me.BackColor = System.Drawing.SystemColors.Control
+        Me.CancelButton = Me.cmdClose
+        Me.ClientSize = New System.Drawing.Size(754, 432)
+        Me.Controls.Add(Me.CmdSaveTo)
+        Me.Controls.Add(Me.cmdGraphic)
+        Me.Controls.Add(Me.cmdReport)
+        Me.Controls.Add(Me.fraDate)
+        Me.Controls.Add(Me.cmdClose)
+        Me.Controls.Add(Me.CmdSave)
+        Me.Controls.Add(Me.SSTab1)
+        Me.Cursor = System.Windows.Forms.Cursors.Default
+        Me.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Location = New System.Drawing.Point(3, 22)
+        Me.MinimumSize = New System.Drawing.Size(762, 466)
+        Me.Name = "mdiCancelBook"
+        Me.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.ShowInTaskbar = False
+        Me.SizeGripStyle = System.Windows.Forms.SizeGripStyle.Show
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "mdiCancelBook"
+        Me.fraDate.ResumeLayout(False)
+        Me.fraDate.PerformLayout()
+        CType(Me.picSale, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.mskDateDeb, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.mskDateEnd, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.GcmbCalendar, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.SSTab1.ResumeLayout(False)
+        Me._SSTab1_TabPage0.ResumeLayout(False)
+        Me.TableLayoutPanel1.ResumeLayout(False)
+        CType(Me.lstGrp1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.lstGrp3, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.lstGrp2, System.ComponentModel.ISupportInitialize).EndInit()
+        Me._SSTab1_TabPage1.ResumeLayout(False)
+        Me.TableLayoutPanel2.ResumeLayout(False)
+        Me.PanelB2B.ResumeLayout(False)
+        Me.PanelB2B.PerformLayout()
+        CType(Me.lstExp, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.List, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+#End Region
+End Class

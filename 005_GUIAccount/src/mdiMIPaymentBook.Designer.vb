@@ -1,0 +1,650 @@
+Partial Class mdiMIPaymentBook
+#Region "Windows Form Designer generated code "
+	Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
+		If Disposing Then
+			If Not components Is Nothing Then
+				components.Dispose()
+			End If
+		End If
+		MyBase.Dispose(Disposing)
+	End Sub
+	'Required by the Visual Basic Form Designer
+	Private components As System.ComponentModel.IContainer
+	Public ToolTip1 As System.Windows.Forms.ToolTip
+
+	<System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(mdiMIPaymentBook))
+        Me.ToolTip1 = New System.Windows.Forms.ToolTip(components)
+        Me.CmdSaveTo = New System.Windows.Forms.Button
+        Me.cmdSave = New System.Windows.Forms.Button
+        Me.cmdClose = New System.Windows.Forms.Button
+        Me.fraDate = New System.Windows.Forms.GroupBox
+        Me.cmdPeriod = New System.Windows.Forms.Button
+        Me.picMIPaymentBook = New System.Windows.Forms.PictureBox
+        Me.mskDateDeb = New GXMask.GMask
+        Me.mskDateEnd = New GXMask.GMask
+        Me.GcmbCalendar = New GXCombo.GCombo
+        Me.lblCalendar = New System.Windows.Forms.Label
+        Me.lblEnd = New System.Windows.Forms.Label
+        Me.lblDeb = New System.Windows.Forms.Label
+        Me.cmdReport = New System.Windows.Forms.Button
+        Me.SSTab = New System.Windows.Forms.TabControl
+        Me._SSTab_TabPage0 = New System.Windows.Forms.TabPage
+        Me.TableLayoutPanel1 = New System.Windows.Forms.TableLayoutPanel
+        Me.cmdEditInfo = New System.Windows.Forms.Button
+        Me.ListInfo = New C1.Win.C1TrueDBGrid.C1TrueDBGrid
+        Me.cmdNewInfo = New System.Windows.Forms.Button
+        Me.cmdDeleteInfo = New System.Windows.Forms.Button
+        Me._SSTab_TabPage1 = New System.Windows.Forms.TabPage
+        Me.TableLayoutPanel2 = New System.Windows.Forms.TableLayoutPanel
+        Me.lstGrp1 = New GXEList.GEList
+        Me.lstGrp2 = New GXEList.GEList
+        Me.chkDetail = New System.Windows.Forms.CheckBox
+        Me._SSTab_TabPage2 = New System.Windows.Forms.TabPage
+        Me.TableLayoutPanel3 = New System.Windows.Forms.TableLayoutPanel
+        Me.List = New C1.Win.C1TrueDBGrid.C1TrueDBGrid
+        Me.cmdDelete = New System.Windows.Forms.Button
+        Me.cmdNew = New System.Windows.Forms.Button
+        Me.cmdEdit = New System.Windows.Forms.Button
+        Me.fraDate.SuspendLayout()
+        CType(Me.picMIPaymentBook, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.mskDateDeb, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.mskDateEnd, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.GcmbCalendar, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SSTab.SuspendLayout()
+        Me._SSTab_TabPage0.SuspendLayout()
+        Me.TableLayoutPanel1.SuspendLayout()
+        CType(Me.ListInfo, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me._SSTab_TabPage1.SuspendLayout()
+        Me.TableLayoutPanel2.SuspendLayout()
+        CType(Me.lstGrp1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.lstGrp2, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me._SSTab_TabPage2.SuspendLayout()
+        Me.TableLayoutPanel3.SuspendLayout()
+        CType(Me.List, System.ComponentModel.ISupportInitialize).BeginInit()
+        Me.SuspendLayout()
+        '
+        'CmdSaveTo
+        '
+        Me.CmdSaveTo.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.CmdSaveTo.BackColor = System.Drawing.SystemColors.Control
+        Me.CmdSaveTo.Cursor = System.Windows.Forms.Cursors.Default
+        Me.CmdSaveTo.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.CmdSaveTo.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.CmdSaveTo.Location = New System.Drawing.Point(507, 393)
+        Me.CmdSaveTo.Name = "CmdSaveTo"
+        Me.CmdSaveTo.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.CmdSaveTo.Size = New System.Drawing.Size(153, 27)
+        Me.CmdSaveTo.TabIndex = 4
+        Me.CmdSaveTo.Text = "Enregistrer sous"
+        Me.CmdSaveTo.UseVisualStyleBackColor = True
+        '
+        'cmdSave
+        '
+        Me.cmdSave.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cmdSave.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdSave.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdSave.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdSave.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdSave.Location = New System.Drawing.Point(366, 393)
+        Me.cmdSave.Name = "cmdSave"
+        Me.cmdSave.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdSave.Size = New System.Drawing.Size(135, 27)
+        Me.cmdSave.TabIndex = 3
+        Me.cmdSave.Text = "cmdSave"
+        Me.cmdSave.UseVisualStyleBackColor = True
+        '
+        'cmdClose
+        '
+        Me.cmdClose.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cmdClose.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdClose.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdClose.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.cmdClose.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdClose.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdClose.Location = New System.Drawing.Point(666, 393)
+        Me.cmdClose.Name = "cmdClose"
+        Me.cmdClose.RightToLeft = System.Windows.Forms.RightToLeft.Yes
+        Me.cmdClose.Size = New System.Drawing.Size(80, 27)
+        Me.cmdClose.TabIndex = 5
+        Me.cmdClose.Text = "cmdClose"
+        Me.cmdClose.UseVisualStyleBackColor = True
+        '
+        'fraDate
+        '
+        Me.fraDate.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.fraDate.BackColor = System.Drawing.SystemColors.Control
+        Me.fraDate.Controls.Add(Me.cmdPeriod)
+        Me.fraDate.Controls.Add(Me.picMIPaymentBook)
+        Me.fraDate.Controls.Add(Me.mskDateDeb)
+        Me.fraDate.Controls.Add(Me.mskDateEnd)
+        Me.fraDate.Controls.Add(Me.GcmbCalendar)
+        Me.fraDate.Controls.Add(Me.lblCalendar)
+        Me.fraDate.Controls.Add(Me.lblEnd)
+        Me.fraDate.Controls.Add(Me.lblDeb)
+        Me.fraDate.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.fraDate.Location = New System.Drawing.Point(8, 0)
+        Me.fraDate.Name = "fraDate"
+        Me.fraDate.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.fraDate.Size = New System.Drawing.Size(738, 64)
+        Me.fraDate.TabIndex = 0
+        Me.fraDate.TabStop = False
+        Me.fraDate.Text = "Dates d'application"
+        Me.fraDate.UseCompatibleTextRendering = True
+        '
+        'cmdPeriod
+        '
+        Me.cmdPeriod.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdPeriod.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdPeriod.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdPeriod.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdPeriod.Image = CType(resources.GetObject("cmdPeriod.Image"), System.Drawing.Image)
+        Me.cmdPeriod.Location = New System.Drawing.Point(15, 23)
+        Me.cmdPeriod.Name = "cmdPeriod"
+        Me.cmdPeriod.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdPeriod.Size = New System.Drawing.Size(26, 26)
+        Me.cmdPeriod.TabIndex = 0
+        Me.cmdPeriod.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.cmdPeriod.UseVisualStyleBackColor = True
+        '
+        'picMIPaymentBook
+        '
+        Me.picMIPaymentBook.Anchor = CType((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.picMIPaymentBook.BackColor = System.Drawing.SystemColors.Control
+        Me.picMIPaymentBook.Cursor = System.Windows.Forms.Cursors.Default
+        Me.picMIPaymentBook.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.picMIPaymentBook.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.picMIPaymentBook.Image = CType(resources.GetObject("picMIPaymentBook.Image"), System.Drawing.Image)
+        Me.picMIPaymentBook.Location = New System.Drawing.Point(698, 20)
+        Me.picMIPaymentBook.Name = "picMIPaymentBook"
+        Me.picMIPaymentBook.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.picMIPaymentBook.Size = New System.Drawing.Size(32, 32)
+        Me.picMIPaymentBook.SizeMode = System.Windows.Forms.PictureBoxSizeMode.AutoSize
+        Me.picMIPaymentBook.TabIndex = 7
+        Me.picMIPaymentBook.TabStop = False
+        '
+        'mskDateDeb
+        '
+        Me.mskDateDeb.BackColor = System.Drawing.SystemColors.Window
+        Me.mskDateDeb.BorderStyle = CType(1, Short)
+        Me.mskDateDeb.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.mskDateDeb.FontBold = False
+        Me.mskDateDeb.FontSize = CType(10, Short)
+        Me.mskDateDeb.GEnabled = True
+        Me.mskDateDeb.Location = New System.Drawing.Point(104, 25)
+        Me.mskDateDeb.Mask = "##/##/####"
+        Me.mskDateDeb.MaxLength = CType(0, Short)
+        Me.mskDateDeb.Name = "mskDateDeb"
+        Me.mskDateDeb.PasswordChar = Nothing
+        Me.mskDateDeb.PromptInclude = True
+        Me.mskDateDeb.Size = New System.Drawing.Size(109, 23)
+        Me.mskDateDeb.TabIndex = 2
+        Me.mskDateDeb.UpperLower = True
+        '
+        'mskDateEnd
+        '
+        Me.mskDateEnd.BackColor = System.Drawing.SystemColors.Window
+        Me.mskDateEnd.BorderStyle = CType(1, Short)
+        Me.mskDateEnd.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.mskDateEnd.FontBold = False
+        Me.mskDateEnd.FontSize = CType(10, Short)
+        Me.mskDateEnd.GEnabled = True
+        Me.mskDateEnd.Location = New System.Drawing.Point(254, 25)
+        Me.mskDateEnd.Mask = "##/##/####"
+        Me.mskDateEnd.MaxLength = CType(0, Short)
+        Me.mskDateEnd.Name = "mskDateEnd"
+        Me.mskDateEnd.PasswordChar = Nothing
+        Me.mskDateEnd.PromptInclude = True
+        Me.mskDateEnd.Size = New System.Drawing.Size(109, 23)
+        Me.mskDateEnd.TabIndex = 4
+        Me.mskDateEnd.UpperLower = True
+        '
+        'GcmbCalendar
+        '
+        Me.GcmbCalendar.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.GcmbCalendar.BackColor = System.Drawing.Color.FromArgb(CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer), CType(CType(255, Byte), Integer))
+        Me.GcmbCalendar.BoundColumn = Nothing
+        Me.GcmbCalendar.BoundText = ""
+        Me.GcmbCalendar.DSN = Nothing
+        Me.GcmbCalendar.FontSize = CType(10, Short)
+        Me.GcmbCalendar.ForeColor = System.Drawing.Color.FromArgb(CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer), CType(CType(0, Byte), Integer))
+        Me.GcmbCalendar.GEnabled = True
+        Me.GcmbCalendar.ListField = Nothing
+        Me.GcmbCalendar.Location = New System.Drawing.Point(465, 24)
+        Me.GcmbCalendar.Mask = Nothing
+        Me.GcmbCalendar.MaxLength = CType(0, Short)
+        Me.GcmbCalendar.Name = "GcmbCalendar"
+        Me.GcmbCalendar.SelectedIndex = -1
+        Me.GcmbCalendar.Size = New System.Drawing.Size(220, 24)
+        Me.GcmbCalendar.SQL = Nothing
+        Me.GcmbCalendar.TabIndex = 6
+        Me.GcmbCalendar.Tabul = True
+        Me.GcmbCalendar.TextProportion = 0.25
+        Me.GcmbCalendar.UpperLower = False
+        Me.GcmbCalendar.VisibleText = True
+        '
+        'lblCalendar
+        '
+        Me.lblCalendar.BackColor = System.Drawing.SystemColors.Control
+        Me.lblCalendar.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblCalendar.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblCalendar.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.lblCalendar.Location = New System.Drawing.Point(376, 28)
+        Me.lblCalendar.Name = "lblCalendar"
+        Me.lblCalendar.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblCalendar.Size = New System.Drawing.Size(83, 17)
+        Me.lblCalendar.TabIndex = 5
+        Me.lblCalendar.Text = "lblCalendar :"
+        '
+        'lblEnd
+        '
+        Me.lblEnd.AutoSize = True
+        Me.lblEnd.BackColor = System.Drawing.SystemColors.Control
+        Me.lblEnd.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblEnd.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblEnd.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.lblEnd.Location = New System.Drawing.Point(222, 28)
+        Me.lblEnd.Name = "lblEnd"
+        Me.lblEnd.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblEnd.Size = New System.Drawing.Size(34, 16)
+        Me.lblEnd.TabIndex = 3
+        Me.lblEnd.Text = "Fin :"
+        '
+        'lblDeb
+        '
+        Me.lblDeb.BackColor = System.Drawing.SystemColors.Control
+        Me.lblDeb.Cursor = System.Windows.Forms.Cursors.Default
+        Me.lblDeb.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lblDeb.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.lblDeb.Location = New System.Drawing.Point(52, 28)
+        Me.lblDeb.Name = "lblDeb"
+        Me.lblDeb.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.lblDeb.Size = New System.Drawing.Size(45, 17)
+        Me.lblDeb.TabIndex = 1
+        Me.lblDeb.Text = "Début :"
+        '
+        'cmdReport
+        '
+        Me.cmdReport.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.cmdReport.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdReport.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdReport.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdReport.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdReport.Location = New System.Drawing.Point(280, 393)
+        Me.cmdReport.Name = "cmdReport"
+        Me.cmdReport.RightToLeft = System.Windows.Forms.RightToLeft.Yes
+        Me.cmdReport.Size = New System.Drawing.Size(80, 27)
+        Me.cmdReport.TabIndex = 2
+        Me.cmdReport.Text = "cmdReport"
+        Me.cmdReport.UseVisualStyleBackColor = True
+        '
+        'SSTab
+        '
+        Me.SSTab.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.SSTab.Controls.Add(Me._SSTab_TabPage0)
+        Me.SSTab.Controls.Add(Me._SSTab_TabPage1)
+        Me.SSTab.Controls.Add(Me._SSTab_TabPage2)
+        Me.SSTab.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.SSTab.ItemSize = New System.Drawing.Size(42, 18)
+        Me.SSTab.Location = New System.Drawing.Point(6, 73)
+        Me.SSTab.Name = "SSTab"
+        Me.SSTab.SelectedIndex = 0
+        Me.SSTab.Size = New System.Drawing.Size(741, 310)
+        Me.SSTab.TabIndex = 2
+        '
+        '_SSTab_TabPage0
+        '
+        Me._SSTab_TabPage0.Controls.Add(Me.TableLayoutPanel1)
+        Me._SSTab_TabPage0.Location = New System.Drawing.Point(4, 22)
+        Me._SSTab_TabPage0.Name = "_SSTab_TabPage0"
+        Me._SSTab_TabPage0.Size = New System.Drawing.Size(733, 284)
+        Me._SSTab_TabPage0.TabIndex = 0
+        Me._SSTab_TabPage0.Text = "Analyse"
+        '
+        'TableLayoutPanel1
+        '
+        Me.TableLayoutPanel1.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.TableLayoutPanel1.ColumnCount = 2
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel1.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 125.0!))
+        Me.TableLayoutPanel1.Controls.Add(Me.cmdEditInfo, 1, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.ListInfo, 0, 0)
+        Me.TableLayoutPanel1.Controls.Add(Me.cmdNewInfo, 1, 1)
+        Me.TableLayoutPanel1.Controls.Add(Me.cmdDeleteInfo, 1, 2)
+        Me.TableLayoutPanel1.Location = New System.Drawing.Point(4, 3)
+        Me.TableLayoutPanel1.Name = "TableLayoutPanel1"
+        Me.TableLayoutPanel1.RowCount = 3
+        Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 33.0!))
+        Me.TableLayoutPanel1.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel1.Size = New System.Drawing.Size(725, 278)
+        Me.TableLayoutPanel1.TabIndex = 4
+        '
+        'cmdEditInfo
+        '
+        Me.cmdEditInfo.Anchor = System.Windows.Forms.AnchorStyles.Bottom
+        Me.cmdEditInfo.Location = New System.Drawing.Point(603, 94)
+        Me.cmdEditInfo.Name = "cmdEditInfo"
+        Me.cmdEditInfo.Size = New System.Drawing.Size(119, 25)
+        Me.cmdEditInfo.TabIndex = 3
+        Me.cmdEditInfo.Text = "cmdEditInfo"
+        Me.cmdEditInfo.UseVisualStyleBackColor = True
+        '
+        'ListInfo
+        '
+        Me.ListInfo.AllowColMove = False
+        Me.ListInfo.AllowColSelect = False
+        Me.ListInfo.AllowSort = False
+        Me.ListInfo.AllowUpdate = False
+        Me.ListInfo.CaptionHeight = 17
+        Me.ListInfo.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.ListInfo.ExtendRightColumn = True
+        Me.ListInfo.FetchRowStyles = True
+        Me.ListInfo.Font = New System.Drawing.Font("Courier New", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ListInfo.GroupByCaption = "Drag a column header here to group by that column"
+        Me.ListInfo.Images.Add(CType(resources.GetObject("ListInfo.Images"), System.Drawing.Image))
+        Me.ListInfo.Location = New System.Drawing.Point(3, 3)
+        Me.ListInfo.MultiSelect = C1.Win.C1TrueDBGrid.MultiSelectEnum.None
+        Me.ListInfo.Name = "ListInfo"
+        Me.ListInfo.PreviewInfo.Location = New System.Drawing.Point(0, 0)
+        Me.ListInfo.PreviewInfo.Size = New System.Drawing.Size(0, 0)
+        Me.ListInfo.PreviewInfo.ZoomFactor = 75
+        Me.ListInfo.PrintInfo.PageSettings = CType(resources.GetObject("ListInfo.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
+        Me.ListInfo.RowHeight = 18
+        Me.TableLayoutPanel1.SetRowSpan(Me.ListInfo, 3)
+        Me.ListInfo.Size = New System.Drawing.Size(594, 272)
+        Me.ListInfo.TabIndex = 0
+        Me.ListInfo.Text = "C1TrueDBGrid1"
+        Me.ListInfo.PropBag = resources.GetString("ListInfo.PropBag")
+        '
+        'cmdNewInfo
+        '
+        Me.cmdNewInfo.Anchor = System.Windows.Forms.AnchorStyles.Top
+        Me.cmdNewInfo.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdNewInfo.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdNewInfo.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdNewInfo.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdNewInfo.Location = New System.Drawing.Point(603, 125)
+        Me.cmdNewInfo.Name = "cmdNewInfo"
+        Me.cmdNewInfo.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdNewInfo.Size = New System.Drawing.Size(119, 27)
+        Me.cmdNewInfo.TabIndex = 1
+        Me.cmdNewInfo.Text = "cmdNewInfo"
+        Me.cmdNewInfo.UseVisualStyleBackColor = True
+        '
+        'cmdDeleteInfo
+        '
+        Me.cmdDeleteInfo.Anchor = System.Windows.Forms.AnchorStyles.Top
+        Me.cmdDeleteInfo.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdDeleteInfo.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdDeleteInfo.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdDeleteInfo.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdDeleteInfo.Location = New System.Drawing.Point(603, 158)
+        Me.cmdDeleteInfo.Name = "cmdDeleteInfo"
+        Me.cmdDeleteInfo.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdDeleteInfo.Size = New System.Drawing.Size(119, 27)
+        Me.cmdDeleteInfo.TabIndex = 2
+        Me.cmdDeleteInfo.Text = "cmdDeleteInfo"
+        Me.cmdDeleteInfo.UseVisualStyleBackColor = True
+        '
+        '_SSTab_TabPage1
+        '
+        Me._SSTab_TabPage1.Controls.Add(Me.TableLayoutPanel2)
+        Me._SSTab_TabPage1.Controls.Add(Me.chkDetail)
+        Me._SSTab_TabPage1.Location = New System.Drawing.Point(4, 22)
+        Me._SSTab_TabPage1.Name = "_SSTab_TabPage1"
+        Me._SSTab_TabPage1.Size = New System.Drawing.Size(733, 284)
+        Me._SSTab_TabPage1.TabIndex = 1
+        Me._SSTab_TabPage1.Text = "Regroupement"
+        '
+        'TableLayoutPanel2
+        '
+        Me.TableLayoutPanel2.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.TableLayoutPanel2.ColumnCount = 2
+        Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel2.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel2.Controls.Add(Me.lstGrp1, 0, 0)
+        Me.TableLayoutPanel2.Controls.Add(Me.lstGrp2, 1, 0)
+        Me.TableLayoutPanel2.Location = New System.Drawing.Point(3, 7)
+        Me.TableLayoutPanel2.Name = "TableLayoutPanel2"
+        Me.TableLayoutPanel2.RowCount = 1
+        Me.TableLayoutPanel2.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel2.Size = New System.Drawing.Size(727, 250)
+        Me.TableLayoutPanel2.TabIndex = 3
+        '
+        'lstGrp1
+        '
+        Me.lstGrp1.BoundText = ""
+        Me.lstGrp1.DatabaseName = Nothing
+        Me.lstGrp1.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.lstGrp1.Domain = "0"
+        Me.lstGrp1.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lstGrp1.FontSize = 10
+        Me.lstGrp1.GEnabled = True
+        Me.lstGrp1.Language = Nothing
+        Me.lstGrp1.Location = New System.Drawing.Point(3, 3)
+        Me.lstGrp1.Name = "lstGrp1"
+        Me.lstGrp1.Size = New System.Drawing.Size(357, 244)
+        Me.lstGrp1.Sorted = True
+        Me.lstGrp1.TabIndex = 0
+        '
+        'lstGrp2
+        '
+        Me.lstGrp2.BoundText = ""
+        Me.lstGrp2.DatabaseName = Nothing
+        Me.lstGrp2.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.lstGrp2.Domain = "0"
+        Me.lstGrp2.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.lstGrp2.FontSize = 10
+        Me.lstGrp2.GEnabled = True
+        Me.lstGrp2.Language = Nothing
+        Me.lstGrp2.Location = New System.Drawing.Point(366, 3)
+        Me.lstGrp2.Name = "lstGrp2"
+        Me.lstGrp2.Size = New System.Drawing.Size(358, 244)
+        Me.lstGrp2.Sorted = True
+        Me.lstGrp2.TabIndex = 1
+        '
+        'chkDetail
+        '
+        Me.chkDetail.Anchor = CType((System.Windows.Forms.AnchorStyles.Bottom Or System.Windows.Forms.AnchorStyles.Left), System.Windows.Forms.AnchorStyles)
+        Me.chkDetail.BackColor = System.Drawing.SystemColors.Control
+        Me.chkDetail.Checked = True
+        Me.chkDetail.CheckState = System.Windows.Forms.CheckState.Checked
+        Me.chkDetail.Cursor = System.Windows.Forms.Cursors.Default
+        Me.chkDetail.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.chkDetail.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.chkDetail.Location = New System.Drawing.Point(6, 258)
+        Me.chkDetail.Name = "chkDetail"
+        Me.chkDetail.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.chkDetail.Size = New System.Drawing.Size(320, 23)
+        Me.chkDetail.TabIndex = 0
+        Me.chkDetail.Text = "Report with detail :"
+        Me.chkDetail.UseVisualStyleBackColor = False
+        '
+        '_SSTab_TabPage2
+        '
+        Me._SSTab_TabPage2.Controls.Add(Me.TableLayoutPanel3)
+        Me._SSTab_TabPage2.Location = New System.Drawing.Point(4, 22)
+        Me._SSTab_TabPage2.Name = "_SSTab_TabPage2"
+        Me._SSTab_TabPage2.Size = New System.Drawing.Size(733, 284)
+        Me._SSTab_TabPage2.TabIndex = 2
+        Me._SSTab_TabPage2.Text = "Sélection"
+        '
+        'TableLayoutPanel3
+        '
+        Me.TableLayoutPanel3.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) _
+                    Or System.Windows.Forms.AnchorStyles.Left) _
+                    Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.TableLayoutPanel3.ColumnCount = 2
+        Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 100.0!))
+        Me.TableLayoutPanel3.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Absolute, 125.0!))
+        Me.TableLayoutPanel3.Controls.Add(Me.List, 0, 0)
+        Me.TableLayoutPanel3.Controls.Add(Me.cmdDelete, 1, 2)
+        Me.TableLayoutPanel3.Controls.Add(Me.cmdNew, 1, 1)
+        Me.TableLayoutPanel3.Controls.Add(Me.cmdEdit, 1, 0)
+        Me.TableLayoutPanel3.Location = New System.Drawing.Point(4, 3)
+        Me.TableLayoutPanel3.Name = "TableLayoutPanel3"
+        Me.TableLayoutPanel3.RowCount = 3
+        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Absolute, 33.0!))
+        Me.TableLayoutPanel3.RowStyles.Add(New System.Windows.Forms.RowStyle(System.Windows.Forms.SizeType.Percent, 50.0!))
+        Me.TableLayoutPanel3.Size = New System.Drawing.Size(725, 278)
+        Me.TableLayoutPanel3.TabIndex = 4
+        '
+        'List
+        '
+        Me.List.AllowColMove = False
+        Me.List.AllowColSelect = False
+        Me.List.AllowSort = False
+        Me.List.AllowUpdate = False
+        Me.List.CaptionHeight = 17
+        Me.List.Dock = System.Windows.Forms.DockStyle.Fill
+        Me.List.ExtendRightColumn = True
+        Me.List.FetchRowStyles = True
+        Me.List.Font = New System.Drawing.Font("Courier New", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.List.GroupByCaption = "Drag a column header here to group by that column"
+        Me.List.Images.Add(CType(resources.GetObject("List.Images"), System.Drawing.Image))
+        Me.List.Location = New System.Drawing.Point(3, 3)
+        Me.List.MultiSelect = C1.Win.C1TrueDBGrid.MultiSelectEnum.None
+        Me.List.Name = "List"
+        Me.List.PreviewInfo.Location = New System.Drawing.Point(0, 0)
+        Me.List.PreviewInfo.Size = New System.Drawing.Size(0, 0)
+        Me.List.PreviewInfo.ZoomFactor = 75
+        Me.List.PrintInfo.PageSettings = CType(resources.GetObject("List.PrintInfo.PageSettings"), System.Drawing.Printing.PageSettings)
+        Me.List.RowHeight = 18
+        Me.TableLayoutPanel3.SetRowSpan(Me.List, 3)
+        Me.List.Size = New System.Drawing.Size(594, 272)
+        Me.List.TabIndex = 0
+        Me.List.Text = "C1TrueDBGrid1"
+        Me.List.PropBag = resources.GetString("List.PropBag")
+        '
+        'cmdDelete
+        '
+        Me.cmdDelete.Anchor = System.Windows.Forms.AnchorStyles.Top
+        Me.cmdDelete.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdDelete.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdDelete.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdDelete.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdDelete.Location = New System.Drawing.Point(603, 158)
+        Me.cmdDelete.Name = "cmdDelete"
+        Me.cmdDelete.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdDelete.Size = New System.Drawing.Size(119, 27)
+        Me.cmdDelete.TabIndex = 3
+        Me.cmdDelete.Text = "cmdDelete"
+        Me.cmdDelete.UseVisualStyleBackColor = True
+        '
+        'cmdNew
+        '
+        Me.cmdNew.Anchor = System.Windows.Forms.AnchorStyles.Top
+        Me.cmdNew.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdNew.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdNew.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdNew.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdNew.Location = New System.Drawing.Point(603, 125)
+        Me.cmdNew.Name = "cmdNew"
+        Me.cmdNew.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdNew.Size = New System.Drawing.Size(119, 27)
+        Me.cmdNew.TabIndex = 2
+        Me.cmdNew.Text = "cmdNew"
+        Me.cmdNew.UseVisualStyleBackColor = True
+        '
+        'cmdEdit
+        '
+        Me.cmdEdit.Anchor = System.Windows.Forms.AnchorStyles.Bottom
+        Me.cmdEdit.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdEdit.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdEdit.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdEdit.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdEdit.Location = New System.Drawing.Point(603, 92)
+        Me.cmdEdit.Name = "cmdEdit"
+        Me.cmdEdit.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdEdit.Size = New System.Drawing.Size(119, 27)
+        Me.cmdEdit.TabIndex = 1
+        Me.cmdEdit.Text = "cmdEdit"
+        Me.cmdEdit.UseVisualStyleBackColor = True
+        '
+        'mdiMIPaymentBook
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(6, 16)
+        Me.BackColor = System.Drawing.SystemColors.Control
+        Me.CancelButton = Me.cmdClose
+        Me.ClientSize = New System.Drawing.Size(754, 439)
+        Me.Controls.Add(Me.CmdSaveTo)
+        Me.Controls.Add(Me.cmdSave)
+        Me.Controls.Add(Me.cmdClose)
+        Me.Controls.Add(Me.fraDate)
+        Me.Controls.Add(Me.cmdReport)
+        Me.Controls.Add(Me.SSTab)
+        Me.Cursor = System.Windows.Forms.Cursors.Default
+        Me.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.Icon = CType(resources.GetObject("$this.Icon"), System.Drawing.Icon)
+        Me.Location = New System.Drawing.Point(129, 187)
+        Me.MinimumSize = New System.Drawing.Size(762, 466)
+        Me.Name = "mdiMIPaymentBook"
+        Me.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.ShowInTaskbar = False
+        Me.SizeGripStyle = System.Windows.Forms.SizeGripStyle.Show
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "mdiMIPaymentBook"
+        Me.fraDate.ResumeLayout(False)
+        Me.fraDate.PerformLayout()
+        CType(Me.picMIPaymentBook, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.mskDateDeb, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.mskDateEnd, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.GcmbCalendar, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.SSTab.ResumeLayout(False)
+        Me._SSTab_TabPage0.ResumeLayout(False)
+        Me.TableLayoutPanel1.ResumeLayout(False)
+        CType(Me.ListInfo, System.ComponentModel.ISupportInitialize).EndInit()
+        Me._SSTab_TabPage1.ResumeLayout(False)
+        Me.TableLayoutPanel2.ResumeLayout(False)
+        CType(Me.lstGrp1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.lstGrp2, System.ComponentModel.ISupportInitialize).EndInit()
+        Me._SSTab_TabPage2.ResumeLayout(False)
+        Me.TableLayoutPanel3.ResumeLayout(False)
+        CType(Me.List, System.ComponentModel.ISupportInitialize).EndInit()
+        Me.ResumeLayout(False)
+
+    End Sub
+	Public WithEvents CmdSaveTo As System.Windows.Forms.Button
+	Public WithEvents cmdSave As System.Windows.Forms.Button
+	Public WithEvents cmdClose As System.Windows.Forms.Button
+	Public WithEvents cmdPeriod As System.Windows.Forms.Button
+	Public WithEvents picMIPaymentBook As System.Windows.Forms.PictureBox
+	Public WithEvents mskDateDeb As GXMask.GMask
+	Public WithEvents mskDateEnd As GXMask.GMask
+	Public WithEvents GcmbCalendar As GXCombo.GCombo
+	Public WithEvents lblCalendar As System.Windows.Forms.Label
+	Public WithEvents lblEnd As System.Windows.Forms.Label
+	Public WithEvents lblDeb As System.Windows.Forms.Label
+	Public WithEvents fraDate As System.Windows.Forms.GroupBox
+	Public WithEvents cmdReport As System.Windows.Forms.Button
+	Public WithEvents cmdNewInfo As System.Windows.Forms.Button
+	Public WithEvents cmdDeleteInfo As System.Windows.Forms.Button
+	Public WithEvents _SSTab_TabPage0 As System.Windows.Forms.TabPage
+	Public WithEvents chkDetail As System.Windows.Forms.CheckBox
+	Public WithEvents lstGrp2 As GXEList.GEList
+	Public WithEvents lstGrp1 As GXEList.GEList
+	Public WithEvents _SSTab_TabPage1 As System.Windows.Forms.TabPage
+	Public WithEvents cmdEdit As System.Windows.Forms.Button
+	Public WithEvents cmdNew As System.Windows.Forms.Button
+	Public WithEvents cmdDelete As System.Windows.Forms.Button
+	Public WithEvents _SSTab_TabPage2 As System.Windows.Forms.TabPage
+	Public WithEvents SSTab As System.Windows.Forms.TabControl
+	Friend WithEvents ListInfo As C1.Win.C1TrueDBGrid.C1TrueDBGrid
+	Friend WithEvents cmdEditInfo As System.Windows.Forms.Button
+    Friend WithEvents TableLayoutPanel1 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents TableLayoutPanel2 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents TableLayoutPanel3 As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents List As C1.Win.C1TrueDBGrid.C1TrueDBGrid
+#End Region 
+End Class
