@@ -3,10 +3,11 @@
 # and creates each database from its script: db/<name>.sql makes the database <name>.
 # db/common.sql goes into template1 first, so that every database has it (the text + operator).
 # Usage: db/up.sh [--fresh]   (--fresh drops and recreates the databases)
+# PGPORT (default 5432) picks the port; db/odbc.ini names no port, so the programs follow PGPORT too.
 set -euo pipefail
 here=$(cd "$(dirname "$0")" && pwd)
-data=${GDB_DATA:-/tmp/gproject-pgdata}
-port=${GDB_PORT:-5432}
+port=${PGPORT:-5432}
+data=${GDB_DATA:-/tmp/gproject-pgdata-$port}
 bin=$(ls -d /usr/lib/postgresql/*/bin | sort -V | tail -n 1)
 as_pg() { if [ "$(id -u)" = 0 ]; then runuser -u postgres -- "$@"; else "$@"; fi; }
 if [ ! -s "$data/PG_VERSION" ]; then
