@@ -1,0 +1,5 @@
+''' <summary>
+''' A drive of the machine.
+''' </summary>
+Public Class GDrive
+End Class
