@@ -1,0 +1,29 @@
+''' <summary>
+''' A product type (product category) of tickets.
+''' </summary>
+Public Class GProductType
+    Inherits GDataObject
+
+    Public Code As New GBString
+    Public CompanyCode As New GBString
+    Public Label As New GBString
+    Public ExternalRef As New GBString
+    Public SortOrder As Integer
+
+    Public Sub New()
+        MyBase.New("ProductType", "CompanyCode,Code")
+    End Sub
+
+    Public Shared Function FindByExternalRef(ByVal Ref As GBString) As GGenericCollection(Of GProductType)
+        Return ByExternalRef(Of GProductType)(Ref)
+    End Function
+
+    Public Shared Function MakeItemListWithoutCode(ByVal Company As GCompany, ByVal WithEmpty As Boolean) As GItemList
+        Return ItemList(Of GProductType)(WithEmpty, "Label", "CompanyCode=?", Company.Code.Value)
+    End Function
+
+    ''' <summary>The label in a language (else the own label) of the company's item Code; False when there is no such item.</summary>
+    Public Shared Function FindBestLabel(ByVal Company As GBString, ByVal Code As GBString, ByVal Language As GDeclaration.EListLanguage, ByRef Label As GLabelView) As Boolean
+        Return LabelOf(Of GProductType)(Language, Label, Company.Value, Code.Value)
+    End Function
+End Class
