@@ -1,29 +1,23 @@
 ''' <summary>
 ''' Hands out the library's one GGData object: every GDGlobal gives the same GD, so each part
 ''' (and each library) that makes its own GDGlobal shares one connection and one configuration.
+''' GD is shared, so a file that imports GData.GDGlobal reads it as GD.
 ''' </summary>
 Public Class GDGlobal
     Private Shared ReadOnly mGD As New GGData
 
-    Public ReadOnly Property GD() As GGData
-        Get
-            Return mGD
-        End Get
-    End Property
-
-    ''' <summary>The same object, for the library's own code.</summary>
-    Friend Shared ReadOnly Property Instance() As GGData
+    Public Shared ReadOnly Property GD() As GGData
         Get
             Return mGD
         End Get
     End Property
 End Class
 
-Friend Module GDShared
-    ''' <summary>The library's GGData, as the callers' GD.</summary>
-    Friend ReadOnly Property GD() As GGData
+''' <summary>The same GD for the files that import GData.GDataGlobal (or GData), and for the library's own code.</summary>
+Public Module GDataGlobal
+    Public ReadOnly Property GD() As GGData
         Get
-            Return GDGlobal.Instance
+            Return GDGlobal.GD
         End Get
     End Property
 End Module
