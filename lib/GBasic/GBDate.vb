@@ -93,6 +93,10 @@ Public Class GBDate
         If v Is Nothing Then SetDateNull() Else Value = CDate(v)
     End Sub
 
+    Public Function IsEgalTo(ByVal d As GBDate) As Boolean
+        Return Value = d.Value
+    End Function
+
     Public Function IsInfTo(ByVal d As GBDate) As Boolean
         Return Value < d.Value
     End Function

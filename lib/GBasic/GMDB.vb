@@ -105,18 +105,12 @@ Public Class GMDB
     End Function
 
     ''' <summary>
-    ''' Runs a statement that returns no rows.
+    ''' Runs a statement that returns no rows. Each "?" of the SQL takes the next of Values
+    ''' (Nothing is NULL).
     ''' </summary>
-    Public Function ExecuteQuery(ByVal SQL As String) As Boolean
-        Return ExecuteQuery(SQL, Nothing)
-    End Function
-
-    ''' <summary>
-    ''' Runs a statement with "?" parameters, given in order.
-    ''' </summary>
-    Public Function ExecuteQuery(ByVal SQL As String, ByVal Parameters As Object()) As Boolean
+    Public Function ExecuteQuery(ByVal SQL As String, ByVal ParamArray Values As Object()) As Boolean
         Try
-            Using cmd As OdbcCommand = Command(SQL, Parameters)
+            Using cmd As OdbcCommand = Command(SQL, Values)
                 cmd.ExecuteNonQuery()
             End Using
             Return True
@@ -128,10 +122,10 @@ Public Class GMDB
 
     ''' <summary>
     ''' Runs a query; RS holds its rows and Number their count. True when the query ran, whether
-    ''' or not it found rows.
+    ''' or not it found rows. Each "?" of the SQL takes the next of Values.
     ''' </summary>
-    Public Function ExecuteQueryWithResult(ByVal SQL As String, ByRef RS As GMDBResultSet, ByRef Number As Integer) As Boolean
-        Dim table As DataTable = Query(SQL, Nothing)
+    Public Function ExecuteQueryWithResult(ByVal SQL As String, ByRef RS As GMDBResultSet, ByRef Number As Integer, ByVal ParamArray Values As Object()) As Boolean
+        Dim table As DataTable = Query(SQL, Values)
         If table Is Nothing Then Return False
         RS = New GMDBResultSet(table)
         Number = table.Rows.Count
@@ -171,7 +165,7 @@ Public Class GMDB
 
     Private Sub Fail(ByVal ex As Exception, ByVal Method As String, ByVal SQL As String)
         Trace.Print(GBasicCS.TraceLevel.Error, "{0} [{1}] {2} : {3}", Method, mDSN, ex.Message, SQL)
-        GBGlobal.GB.Error.InitWithString(ex.Message, GDeclaration.EErrorLevel.ELError, "GMDB", Method, SQL, mDSN, 0, String.Empty)
+        GBGlobal.GB.Error.InitWithString(ex.Message, GDeclaration.EErrorLevel.ELError, "GMDB", Method, SQL, ex.Message, 0, mDSN)
     End Sub
 
     ''' <summary>
