@@ -10,6 +10,7 @@
 
 Public Class C1TrueDBGrid
     Inherits Control
+    Implements ISupportInitialize
 
     Private WithEvents View As New DataGridView
     Private ReadOnly mColumns As C1DataColumnCollection
@@ -522,6 +523,12 @@ Public Class C1TrueDBGrid
         OnClick(e)
     End Sub
 #End Region
+
+    Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+    End Sub
+
+    Public Sub EndInit() Implements ISupportInitialize.EndInit
+    End Sub
 End Class
 
 ''' <summary>The bookmarks of the rows selected in the grid.</summary>
