@@ -1,6 +1,5 @@
 Imports GDta
 Imports GDta.GDTAPersist
-Imports GBasic
 
 Imports GWSDTACommon
 
