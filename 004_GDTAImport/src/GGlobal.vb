@@ -30,11 +30,11 @@ Module GGlobal
     ''' "_default" gives an empty part, so the parse fails and False is returned.
     ''' </summary>
     Public Function TryGetG7Lang(lang As GACDTA.InventoryService.LanguageCodeEnum,
-                                 ByRef g7Lang As GDeclaration.EListLanguage) As Boolean
+                                 ByRef g7Lang As GData.GDeclaration.EListLanguage) As Boolean
         Dim items() As String
         items = lang.ToString.Split("_"c)
         Try
-            g7Lang = [Enum].Parse(GetType(GDeclaration.EListLanguage), items(0), True)
+            g7Lang = [Enum].Parse(GetType(GData.GDeclaration.EListLanguage), items(0), True)
             Return True
         Catch
             Return False
@@ -80,7 +80,7 @@ Module GGlobal
         ' This pass runs only when no contractor-language text was found.
         For Each tmpLoc As GACDTA.InventoryService.LocalizedText In LocTxt
             If Not String.IsNullOrEmpty(tmpLoc.Text) Then
-                Dim tmpLang As GDeclaration.EListLanguage
+                Dim tmpLang As GData.GDeclaration.EListLanguage
                 If TryGetG7Lang(tmpLoc.LanguageCode, tmpLang) AndAlso tmpLang = MyGdata.GD.DefaultLanguage Then
                     GetText = tmpLoc.Text : Exit Function
                 End If

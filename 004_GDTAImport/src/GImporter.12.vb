@@ -46,7 +46,7 @@ Partial Public Class GImporter
         If Not CheckPackage(ContCat, cat, PackageProd, True) Then
           ' Raise error
           Errmess = "Package rejected by conformity check :  " & GetLocText(Prod.Name)
-          GGlobal.GDTAI.Error.InitWithString(Errmess, GDeclaration.EErrorLevel.EL_Warning, Me.GetType.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
+          GGlobal.GDTAI.Error.InitWithString(Errmess, GBasic.GDeclaration.EErrorLevel.EL_Warning, Me.GetType.Name, System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
           RaiseErrorEvent()
           GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, Errmess)
           RaiseEvent MessageEvent(Errmess)
@@ -58,7 +58,7 @@ Partial Public Class GImporter
         pId = New GBasic.GBString(GBasic.GGBasic.FormatId(New GBasic.GBString(ContCat.CatalogId), New GBasic.GBString(Prod.Id)))
       Else
         Errmess = GGlobal.MMessage.FindMessage(4, 57) & " (" & Prod.GetType.FullName & ") : " & GetLocText(Prod.Name)
-        GGlobal.GDTAI.Error.InitWithString(Errmess, GDeclaration.EErrorLevel.EL_Warning, Me.GetType.Name, _
+        GGlobal.GDTAI.Error.InitWithString(Errmess, GBasic.GDeclaration.EErrorLevel.EL_Warning, Me.GetType.Name, _
           System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
         RaiseErrorEvent()
         GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, Errmess)
@@ -77,7 +77,7 @@ Partial Public Class GImporter
       ' code needs exactly one product type.
       If Mytypesproduct.Count <> 1 Then
         ' Raise error
-        GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 4), GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+        GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 4), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                          System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
         GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message)
         RaiseErrorEvent()
@@ -124,7 +124,7 @@ Partial Public Class GImporter
             MyTicket = New DTicket
             If Mytypescustomer.Count = 0 Then
               ' Raise error
-              GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 5), GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+              GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 5), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                                System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
               GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message)
               RaiseErrorEvent()
@@ -164,7 +164,7 @@ Partial Public Class GImporter
       End If
       If Mytypescustomer.Count = 0 Then
         ' Raise error
-        GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 5), GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+        GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 5), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                          System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
         GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message)
         RaiseErrorEvent()
@@ -240,7 +240,7 @@ Partial Public Class GImporter
     End If
     If ListOfValidities Is Nothing Then
       ' Raise error
-      GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 55), GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+      GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 55), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                        System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
       GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message & " (" & GetLocText(Prod.Name) & ")")
       RaiseErrorEvent()
@@ -248,7 +248,7 @@ Partial Public Class GImporter
       Return New GGenericCollection(Of DTicket)
     ElseIf ListOfValidities.Count <> 1 Then
       ' Raise error
-      GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 6), GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+      GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 6), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                        System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
       GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message)
       RaiseErrorEvent()
@@ -318,7 +318,7 @@ Partial Public Class GImporter
           End If
           If ListOfPriceGroups.Count = 0 Then
             ' Raise error
-            GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 7), GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+            GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 7), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                            System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
             GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message)
             RaiseErrorEvent()
@@ -350,7 +350,7 @@ Partial Public Class GImporter
       End If
       If ListOfPriceGroups.Count = 0 Then
         ' Raise error
-        GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 7), GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+        GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 7), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                        System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
         GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message)
         RaiseErrorEvent()
@@ -545,7 +545,7 @@ Partial Public Class GImporter
   Private Function CheckCatalog(ContractorId As String, Cat As GACDTA.InventoryService.Catalog) As Boolean
 
     If Cat Is Nothing Then
-      GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 9), GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+      GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 9), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                                          System.Reflection.MethodInfo.GetCurrentMethod.Name, "", "", 0, "")
       GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.MMessage.FindMessage(4, 9))
       RaiseErrorEvent()

@@ -3,15 +3,6 @@ Imports GACDTA.InventoryService
 
 Partial Public Class GImporter
 
-#Region "Types"
-    ''' <summary>
-    ''' Handlers receive the total count and the current position, e.g. 30 of 120 is a quarter done.
-    ''' </summary>
-    Public Delegate Sub ProgressEventEventHandler(ByVal TotalObjects As Integer, ByVal CurrentObject As Integer)
-    Public Delegate Sub ErrorEventEventHandler(ByVal err As GBasic.GError)
-    Public Delegate Sub MessageEventEventHandler(ByVal message As String)
-
-#End Region
 
 #Region "Constants"
 

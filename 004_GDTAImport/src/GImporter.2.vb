@@ -68,14 +68,14 @@ Partial Public Class GImporter
                 Return False
             End If
             If gcol.Count = 0 Then      'Not in database
-                If Not GCodeGenerator.GetNextGroupCode(GDTAI.Company, GDeclaration.EGroupTypeCode.PRODUCT, grp.Code.Value) Then
+                If Not GCodeGenerator.GetNextGroupCode(GDTAI.Company, GData.GDeclaration.EGroupTypeCode.PRODUCT, grp.Code.Value) Then
                     GGlobal.Trace.Print(TraceLevel.Error, GDTAI.Error.message.Message)
                     Call RaiseErrorEvent()
                     Return False
                 End If
                 grp.CompanyCode.Value = GDTAI.Company.Code.Value
                 grp.ExternalRef.Value = catid.Value
-                grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GDeclaration.EGroupTypeCode.PRODUCT)
+                grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.PRODUCT)
                 grp.Label.Value = MMessage.FindMessage(4, 2)
                 ' With more than one contractor the contractor name is appended, so the main
                 ' groups of different catalogues can be told apart.
@@ -101,10 +101,10 @@ Partial Public Class GImporter
             Return False
         End If
         If gcol.Count = 0 Then      'Not in database
-            If GCodeGenerator.GetNextGroupCode(GDTAI.Company, GDeclaration.EGroupTypeCode.ENTRYCARD, grp.Code.Value) Then
+            If GCodeGenerator.GetNextGroupCode(GDTAI.Company, GData.GDeclaration.EGroupTypeCode.ENTRYCARD, grp.Code.Value) Then
                 grp.CompanyCode.Value = GDTAI.Company.Code.Value
                 grp.ExternalRef.Value = catid.Value
-                grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GDeclaration.EGroupTypeCode.ENTRYCARD)
+                grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.ENTRYCARD)
                 grp.Label.Value = MMessage.FindMessage(4, 54)
                 outbuf = grp.AddNew()
                 GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(4, 24) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
@@ -123,10 +123,10 @@ Partial Public Class GImporter
             Return False
         End If
         If gcol.Count = 0 Then      'Not in database
-            If GCodeGenerator.GetNextGroupCode(GDTAI.Company, GDeclaration.EGroupTypeCode.ENTRYCARD, grp.Code.Value) Then
+            If GCodeGenerator.GetNextGroupCode(GDTAI.Company, GData.GDeclaration.EGroupTypeCode.ENTRYCARD, grp.Code.Value) Then
                 grp.CompanyCode.Value = GDTAI.Company.Code.Value
                 grp.ExternalRef.Value = catid.Value
-                grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GDeclaration.EGroupTypeCode.ENTRYCARD)
+                grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.ENTRYCARD)
                 grp.Label.Value = MMessage.FindMessage(4, 53)
                 outbuf = grp.AddNew()
                 GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(4, 24) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
@@ -145,10 +145,10 @@ Partial Public Class GImporter
             Return False
         End If
         If gcol.Count = 0 Then      'Not in database
-            If GCodeGenerator.GetNextGroupCode(GDTAI.Company, GDeclaration.EGroupTypeCode.ENTRYCARD, grp.Code.Value) Then
+            If GCodeGenerator.GetNextGroupCode(GDTAI.Company, GData.GDeclaration.EGroupTypeCode.ENTRYCARD, grp.Code.Value) Then
                 grp.CompanyCode.Value = GDTAI.Company.Code.Value
                 grp.ExternalRef.Value = catid.Value
-                grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GDeclaration.EGroupTypeCode.ENTRYCARD)
+                grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.ENTRYCARD)
                 grp.Label.Value = MMessage.FindMessage(4, 52)
                 outbuf = grp.AddNew()
                 GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(4, 24) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
@@ -167,10 +167,10 @@ Partial Public Class GImporter
             Return False
         End If
         If gcol.Count = 0 Then      'Not in database
-            If GCodeGenerator.GetNextGroupCode(GDTAI.Company, GDeclaration.EGroupTypeCode.ENTRYCARD, grp.Code.Value) Then
+            If GCodeGenerator.GetNextGroupCode(GDTAI.Company, GData.GDeclaration.EGroupTypeCode.ENTRYCARD, grp.Code.Value) Then
                 grp.CompanyCode.Value = GDTAI.Company.Code.Value
                 grp.ExternalRef.Value = catid.Value
-                grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GDeclaration.EGroupTypeCode.ENTRYCARD)
+                grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.ENTRYCARD)
                 grp.Label.Value = MMessage.FindMessage(4, 61)
                 outbuf = grp.AddNew()
                 GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(4, 24) & " " & grp.Label.Value & " ==> " & outbuf.ToString)

@@ -33,7 +33,7 @@ Partial Public Class GImporter
             Dim dp As New GDataPresentation
             ' The presentation record must be found before any category is written. It is kept so
             ' the price category sort mode can be switched below.
-            If Not dp.Find(GDTAI.Company.Code.Value, GDeclaration.EDataType.Price_Category) Then
+            If Not dp.Find(GDTAI.Company.Code.Value, GData.GDeclaration.EDataType.Price_Category) Then
                 Trace.Print(GBasicCS.TraceLevel.Error, MyGdata.GD.Error.message.Message)
                 RaiseErrorEvent()
                 Return False
@@ -54,10 +54,10 @@ Partial Public Class GImporter
                     ' More than one group with this reference matches neither branch, so no group
                     ' is created or updated for it.
                     If gg.Count = 0 Then
-                        If GCodeGenerator.GetNextGroupCode(GDTAI.Company, GDeclaration.EGroupTypeCode.Price_Group, NewGroup.Code.Value) Then
+                        If GCodeGenerator.GetNextGroupCode(GDTAI.Company, GData.GDeclaration.EGroupTypeCode.Price_Group, NewGroup.Code.Value) Then
                             NewGroup.CompanyCode.Value = GDTAI.Company.Code.Value
                             NewGroup.ExternalRef.Value = exref.Value
-                            NewGroup.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GDeclaration.EGroupTypeCode.Price_Group)
+                            NewGroup.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.Price_Group)
                             If WithPriceCategories Then
                                 NewGroup.Label.Value = GetLocText(Categ.Name)
                                 If NumberOfContractors > 1 Then
@@ -124,8 +124,8 @@ Partial Public Class GImporter
                         ' ordering, saved at once with Update(True), and is done only once because
                         ' of the check.
                         If Categ.SortOrderSpecified AndAlso Categ.SortOrder < Int32.MaxValue Then
-                            If dp.SortOrder <> GDeclaration.ESortOrder.SortKey Then
-                                dp.SortOrder = GDeclaration.ESortOrder.SortKey
+                            If dp.SortOrder <> GData.GDeclaration.ESortOrder.SortKey Then
+                                dp.SortOrder = GData.GDeclaration.ESortOrder.SortKey
                                 dp.Update(True)
                             End If
                             PriGroup.SortOrder = Categ.SortOrder
@@ -157,8 +157,8 @@ Partial Public Class GImporter
                         ' sort order.
                         PriGroup.SortOrder = 0
                         If Categ.SortOrderSpecified AndAlso Categ.SortOrder < Int32.MaxValue Then
-                            If dp.SortOrder <> GDeclaration.ESortOrder.SortKey Then
-                                dp.SortOrder = GDeclaration.ESortOrder.SortKey
+                            If dp.SortOrder <> GData.GDeclaration.ESortOrder.SortKey Then
+                                dp.SortOrder = GData.GDeclaration.ESortOrder.SortKey
                                 dp.Update(True)
                             End If
                             PriGroup.SortOrder = Categ.SortOrder
@@ -325,8 +325,8 @@ Partial Public Class GImporter
 
                     ' Without a usable sort order a new product type keeps its default SortOrder.
                     If Categ.SortOrderSpecified AndAlso Categ.SortOrder < Int32.MaxValue Then
-                        If dt.SortOrder <> GDeclaration.ESortOrder.SortKey Then
-                            dt.SortOrder = GDeclaration.ESortOrder.SortKey
+                        If dt.SortOrder <> GData.GDeclaration.ESortOrder.SortKey Then
+                            dt.SortOrder = GData.GDeclaration.ESortOrder.SortKey
                             dt.Update(True)
                         End If
                         PrType.SortOrder = Categ.SortOrder
@@ -344,8 +344,8 @@ Partial Public Class GImporter
                     ' Unlike price groups and customer types, an existing product type keeps its
                     ' stored sort order when the category gives none.
                     If Categ.SortOrderSpecified AndAlso Categ.SortOrder < Int32.MaxValue Then
-                        If dt.SortOrder <> GDeclaration.ESortOrder.SortKey Then
-                            dt.SortOrder = GDeclaration.ESortOrder.SortKey
+                        If dt.SortOrder <> GData.GDeclaration.ESortOrder.SortKey Then
+                            dt.SortOrder = GData.GDeclaration.ESortOrder.SortKey
                             dt.Update(True)
                         End If
                         PrType.SortOrder = Categ.SortOrder
@@ -468,7 +468,7 @@ Partial Public Class GImporter
         Dim exref As GBasic.GBString
         If Cat.ConsumerCategories IsNot Nothing AndAlso Cat.ConsumerCategories.Length > 0 Then
             Dim dt As New GDataPresentation
-            If Not dt.Find(GDTAI.Company.Code.Value, GDeclaration.EDataType.Consumer_Category) Then
+            If Not dt.Find(GDTAI.Company.Code.Value, GData.GDeclaration.EDataType.Consumer_Category) Then
                 Trace.Print(GBasicCS.TraceLevel.Error, MyGdata.GD.Error.message.Message)
                 RaiseErrorEvent()
                 Return False
@@ -509,8 +509,8 @@ Partial Public Class GImporter
                     End If
                     CusType.SortOrder = 0
                     If Categ.SortOrderSpecified AndAlso Categ.SortOrder < Int32.MaxValue Then
-                        If dt.SortOrder <> GDeclaration.ESortOrder.SortKey Then
-                            dt.SortOrder = GDeclaration.ESortOrder.SortKey
+                        If dt.SortOrder <> GData.GDeclaration.ESortOrder.SortKey Then
+                            dt.SortOrder = GData.GDeclaration.ESortOrder.SortKey
                             dt.Update(True)
                         End If
                         CusType.SortOrder = Categ.SortOrder
@@ -528,8 +528,8 @@ Partial Public Class GImporter
                     End If
                     CusType.SortOrder = 0
                     If Categ.SortOrderSpecified AndAlso Categ.SortOrder < Int32.MaxValue Then
-                        If dt.SortOrder <> GDeclaration.ESortOrder.SortKey Then
-                            dt.SortOrder = GDeclaration.ESortOrder.SortKey
+                        If dt.SortOrder <> GData.GDeclaration.ESortOrder.SortKey Then
+                            dt.SortOrder = GData.GDeclaration.ESortOrder.SortKey
                             dt.Update(True)
                         End If
                         CusType.SortOrder = Categ.SortOrder

@@ -135,14 +135,14 @@ Partial Public Class GImporter
 
 
                                 If PlaceHolder = TextPlaceHolderEnum.Id Then
-                                    tf.TicketInfoType = GDeclaration.ETicketInfoType.AddProdCode
+                                    tf.TicketInfoType = GData.GDeclaration.ETicketInfoType.AddProdCode
                                 Else
-                                    tf.TicketInfoType = GDeclaration.ETicketInfoType.AddProdDescription
+                                    tf.TicketInfoType = GData.GDeclaration.ETicketInfoType.AddProdDescription
                                 End If
 
 
                             Else
-                                tf.TicketInfoType = GDeclaration.ETicketInfoType.FixedText
+                                tf.TicketInfoType = GData.GDeclaration.ETicketInfoType.FixedText
                                 tf.Info.Value = FText
 
                                 TakenSize = GiveWidth(tf, tf.Info.Value)
@@ -352,7 +352,7 @@ Partial Public Class GImporter
                     pic.XPos = Convert.ToInt16(pf.XDim - pif.Location.Y - pif.Size.Y)
 
                     pic.CompanyCode.Value = GGlobal.GDTAI.Company.Code.Value
-                    pic.Format_Renamed = GDeclaration.EPictureFormat.Bitmap
+                    pic.Format_Renamed = GData.GDeclaration.EPictureFormat.Bitmap
                     pic.InfoCode.Value = ""
 
                     pic.InternalRef = GGlobal.MyGbasic.GB.InternalRef()
@@ -491,7 +491,7 @@ Partial Public Class GImporter
         ' Every link is visited, so a later Photo overwrites an earlier one.
         While found
 
-            If mi.MIType = GDeclaration.EMoreInfoType.Photo Then
+            If mi.MIType = GData.GDeclaration.EMoreInfoType.Photo Then
                 sFound = mi.Code.Value
             End If
 
@@ -656,7 +656,7 @@ Partial Public Class GImporter
         ' italic.
         If tf.BackColor = 0 Then tf.Style += 1  'Revers Video
 
-        tf.ULCase = GDeclaration.EFieldULCase.NoChange
+        tf.ULCase = GData.GDeclaration.EFieldULCase.NoChange
 
         tf.FrameWidth = Convert.ToDouble(Math.Round(pit.Size.X, 1))
         tf.FrameHeight = Convert.ToDouble(Math.Round(pit.Size.Y, 1))

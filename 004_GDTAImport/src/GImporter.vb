@@ -14,6 +14,9 @@ Partial Public Class GImporter
 	Public Delegate Sub ErrorEventEventHandler(ByVal GE As GBasic.GError)
 	Public Event ErrorEvent As ErrorEventEventHandler
 
+	''' <summary>
+	''' Handlers receive the total count and the current position, e.g. 30 of 120 is a quarter done.
+	''' </summary>
 	Public Delegate Sub ProgressEventEventHandler(ByVal Total As Integer, ByVal Current As Integer)
 	Public Event ProgressEvent As ProgressEventEventHandler
 

@@ -1,0 +1,13 @@
+''' <summary>
+''' A ticket medium kind, as a value that a support type holds.
+''' </summary>
+Public Class MediaKind
+    Public Property Value As MediaKindEnum
+
+    Public Sub New()
+    End Sub
+
+    Public Sub New(ByVal value As MediaKindEnum)
+        Me.Value = value
+    End Sub
+End Class
