@@ -6,6 +6,7 @@
 '   <Catalogs><Catalog><Id>..</Id><Version>..</Version>...</Catalog></Catalogs>
 '   <PriceLists><PriceList><Id>..</Id>...</PriceList></PriceLists>
 '   <TicketMediaProductAssignments CatalogId="..">...</TicketMediaProductAssignments>
+'   <PointsOfSale><PointOfSale><Name>..</Name></PointOfSale></PointsOfSale>  (sales configuration)
 ' The file is read at each call, so a file replaced by a newer catalogue version is seen at once.
 
 ''' <summary>
@@ -69,6 +70,10 @@ Public Class InventoryServer
 
     Public Function GetPriceList(ByVal priceListId As String) As XmlElement
         Return Find("/Inventory/PriceLists/PriceList[Id=" & Quote(priceListId) & "]")
+    End Function
+
+    Public Function GetPointOfSale(ByVal name As String) As XmlElement
+        Return Find("/Inventory/PointsOfSale/PointOfSale[Name=" & Quote(name) & "]")
     End Function
 
     Public Function GetTicketMediaProductAssignments(ByVal catalogId As String) As XmlElement

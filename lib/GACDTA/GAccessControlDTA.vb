@@ -1,0 +1,51 @@
+''' <summary>
+''' The DTA access control: the sale point sells the products of contractors' catalogues and
+''' asks their services (inventory, sales configuration) at the configured address.
+''' </summary>
+Public Class GAccessControlDTA
+    Inherits GSDControl.GAccessControl
+
+    ''' <summary>
+    ''' The company-wide ticket groups that the importer files each product into.
+    ''' </summary>
+    Public Const Merchandize_Group As String = "DTA_Merchandize"
+    Public Const PaperTicket_Group As String = "DTA_PaperTicket"
+    Public Const Controlled_Group As String = "DTA_Controlled"
+    Public Const Package_Group As String = "DTA_Package"
+
+    ''' <summary>
+    ''' The DTA connection settings; Nothing when none are stored.
+    ''' </summary>
+    Public Function FindConfig() As GCConfig
+        Return GCConfig.Read()
+    End Function
+
+    ''' <summary>
+    ''' The client of the inventory service at the configured address.
+    ''' </summary>
+    Public Shared Function GetInventoryService() As InventoryService.SkidataInventoryServicev16
+        Dim cfg As GCConfig = GCConfig.Read()
+        Return New InventoryService.SkidataInventoryServicev16(If(cfg Is Nothing, String.Empty, cfg.BaseServiceURL))
+    End Function
+
+    ''' <summary>
+    ''' The external reference of the more-info that stands for a catalogue's attribute.
+    ''' </summary>
+    Public Shared Function CreateExternalRefForMoreInfo(ByVal CatalogId As String, ByVal AttributeTypeId As String, ByVal Key As String) As GBasic.GBString
+        Dim typeRef As New GBasic.GBString(GBasic.GGBasic.FormatId(New GBasic.GBString(CatalogId), New GBasic.GBString(AttributeTypeId)))
+        Return New GBasic.GBString(GBasic.GGBasic.FormatId(typeRef, New GBasic.GBString(Key)))
+    End Function
+
+    ''' <summary>
+    ''' The point of sale of that name at the sales configuration service; Nothing when it
+    ''' knows none.
+    ''' </summary>
+    Public Shared Function GetPointOfSaleByName(ByVal Name As String) As SalesConfigurationService.PointOfSale
+        If String.IsNullOrEmpty(Name) Then Return Nothing
+        Dim cfg As GCConfig = GCConfig.Read()
+        If cfg Is Nothing Then Return Nothing
+        Dim answer As Xml.XmlElement = New DTAInventory.InventoryServer(cfg.BaseServiceURL).GetPointOfSale(Name)
+        If answer Is Nothing Then Return Nothing
+        Return CType(New XmlSerializer(GetType(SalesConfigurationService.PointOfSale)).Deserialize(New Xml.XmlNodeReader(answer)), SalesConfigurationService.PointOfSale)
+    End Function
+End Class
