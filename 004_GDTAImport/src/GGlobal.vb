@@ -15,7 +15,7 @@ Module GGlobal
     Friend Config As GConfig
 
     Friend SizeFactor As Double
-    Public ContractorLanguage As GACDTA.InventoryService.LanguageCodeEnum = GACDTA.InventoryService.LanguageCodeEnum._default
+    Public Property ContractorLanguage As GACDTA.InventoryService.LanguageCodeEnum = GACDTA.InventoryService.LanguageCodeEnum._default
 
     Friend catalogInfoList As List(Of ContractorCatalogue)
 

@@ -32,6 +32,22 @@ Public Module GACDTAGlobal
             Return GCConfig.Read()
         End Function
 
+        ''' <summary>
+        ''' The ticket imported for a catalogue's product and consumer category (any category when
+        ''' none is given); Nothing when there is none.
+        ''' </summary>
+        Public Shared Function GetProductFromCatalog(ByVal CatalogId As String, ByVal ProductId As String, ByVal ConsumerCategoryId As String, Optional ByVal PriceGroupCode As String = Nothing) As GData.GTicket
+            Dim tickets As GBasic.GGenericCollection(Of GData.GTicket) = GData.GTicket.FindByExternalRef(New GBasic.GBString(GBasic.GGBasic.FormatId(New GBasic.GBString(CatalogId), New GBasic.GBString(ProductId))))
+            If tickets Is Nothing Then Return Nothing
+            Dim consumerRef As String = GBasic.GGBasic.FormatId(New GBasic.GBString(CatalogId), New GBasic.GBString(ConsumerCategoryId))
+            For Each tick As GData.GTicket In tickets
+                If String.IsNullOrEmpty(ConsumerCategoryId) Then Return tick
+                Dim ct As New GData.GCustomerType
+                If ct.Find(tick.CustomerType_CompanyCode, tick.CustomerType_Code) AndAlso ct.ExternalRef.Value = consumerRef Then Return tick
+            Next
+            Return Nothing
+        End Function
+
     End Class
 
 End Module
