@@ -11,6 +11,14 @@ CREATE TABLE Account (
   BankName varchar(255), BankBIC varchar(255), BankAddress1 varchar(255), BankAddress2 varchar(255),
   BankPostCode varchar(255), BankTown varchar(255), BankCountry varchar(255),
   PRIMARY KEY (CompanyCode, Code));
+-- GBarCodeField
+CREATE TABLE BarCodeField (
+  CompanyCode varchar(255), PrintingFormat_Code varchar(255), InternalRef double precision,
+  Label varchar(255), Info text, InfoCode integer NOT NULL DEFAULT 0, Format integer NOT NULL DEFAULT 0,
+  Style integer NOT NULL DEFAULT 0, WritingDirection integer NOT NULL DEFAULT 0,
+  XPos smallint NOT NULL DEFAULT 0, YPos smallint NOT NULL DEFAULT 0, XDim smallint NOT NULL DEFAULT 0,
+  YDim smallint NOT NULL DEFAULT 0,
+  PRIMARY KEY (CompanyCode, PrintingFormat_Code, InternalRef));
 -- GCalendar
 CREATE TABLE Calendar (
   Code varchar(255), CompanyCode varchar(255), Type integer NOT NULL DEFAULT 0, Label varchar(255),
@@ -179,11 +187,24 @@ CREATE TABLE ParamTicket (
 CREATE TABLE PaymentType (
   Code varchar(255), CompanyCode varchar(255), Label varchar(255),
   PRIMARY KEY (CompanyCode, Code));
+-- GPeriod
+CREATE TABLE Period (
+  CompanyCode varchar(255), Calendar_Code varchar(255), Calendar_Type integer NOT NULL DEFAULT 0,
+  PeriodType_Code varchar(255), StartDate timestamp, EndDate timestamp,
+  PRIMARY KEY (CompanyCode, Calendar_Code, Calendar_Type, StartDate));
 -- GPeriodType
 CREATE TABLE PeriodType (
   Code varchar(255), CompanyCode varchar(255), Calendar_Code varchar(255),
   Calendar_Type integer NOT NULL DEFAULT 0, Label varchar(255), ExternalRef varchar(255),
   PRIMARY KEY (CompanyCode, Calendar_Code, Calendar_Type, Code));
+-- GPictureField
+CREATE TABLE PictureField (
+  CompanyCode varchar(255), PrintingFormat_Code varchar(255), InternalRef double precision,
+  Label varchar(255), InfoCode varchar(255), Format integer NOT NULL DEFAULT 0,
+  MoreInfo_Code varchar(255), MoreInfo_CompanyCode varchar(255), XPos smallint NOT NULL DEFAULT 0,
+  YPos smallint NOT NULL DEFAULT 0, ZoomX smallint NOT NULL DEFAULT 0,
+  ZoomY smallint NOT NULL DEFAULT 0,
+  PRIMARY KEY (CompanyCode, PrintingFormat_Code, InternalRef));
 -- GPrice
 CREATE TABLE Price (
   PriceGroup_Code varchar(255), PriceGroup_CompanyCode varchar(255), Ticket_Code varchar(255),
@@ -205,7 +226,7 @@ CREATE TABLE PrintingFormat (
   Code varchar(255), CompanyCode varchar(255), Label varchar(255), ExternalRef varchar(255),
   Support_Code varchar(255), Support_CompanyCode varchar(255),
   PrinterType_Code integer NOT NULL DEFAULT 0, OPOSUsage integer NOT NULL DEFAULT 0,
-  XDim integer NOT NULL DEFAULT 0, YDim integer NOT NULL DEFAULT 0,
+  XDim smallint NOT NULL DEFAULT 0, YDim smallint NOT NULL DEFAULT 0,
   PRIMARY KEY (CompanyCode, Code));
 -- GProductType
 CREATE TABLE ProductType (
@@ -217,13 +238,34 @@ CREATE TABLE Support (
   Code varchar(255), CompanyCode varchar(255), Label varchar(255), ExternalRef varchar(255),
   Duplicate boolean NOT NULL DEFAULT false, SupportType_Code varchar(255),
   SupportType_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_CompanyCode varchar(255),
-  Ticket_MinUnit integer NOT NULL DEFAULT 0, MediaKind integer NOT NULL DEFAULT 0,
+  Ticket_MinUnit integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (CompanyCode, Code));
+-- GSupportType
+CREATE TABLE SupportType (
+  Code varchar(255), CompanyCode varchar(255), Label varchar(255), Kind integer NOT NULL DEFAULT 0,
   PRIMARY KEY (CompanyCode, Code));
 -- GTax
 CREATE TABLE Tax (
   Code varchar(255), CompanyCode varchar(255), Label varchar(255), FiscalId varchar(255),
   ExternalRef varchar(255),
   PRIMARY KEY (CompanyCode, Code));
+-- GTextField
+CREATE TABLE TextField (
+  CompanyCode varchar(255), PrintingFormat_Code varchar(255), InternalRef double precision,
+  Label varchar(255), Info text, InfoCode integer NOT NULL DEFAULT 0,
+  InfoType integer NOT NULL DEFAULT 0, TicketInfoType integer NOT NULL DEFAULT 0,
+  DisplayFormat integer NOT NULL DEFAULT 0, Ticket_Code varchar(255), Ticket_CompanyCode varchar(255),
+  Ticket_MinUnit integer NOT NULL DEFAULT 0, MoreInfo_Code varchar(255),
+  MoreInfo_CompanyCode varchar(255), Advert_Code varchar(255), Advert_CompanyCode varchar(255),
+  XPos smallint NOT NULL DEFAULT 0, YPos smallint NOT NULL DEFAULT 0, XDim smallint NOT NULL DEFAULT 0,
+  YDim smallint NOT NULL DEFAULT 0, FrameWidth double precision, FrameHeight double precision,
+  Alignment integer NOT NULL DEFAULT 0, LineAlignment integer NOT NULL DEFAULT 0,
+  WritingDirection integer NOT NULL DEFAULT 0, Font varchar(255), Style integer NOT NULL DEFAULT 0,
+  TextColor integer NOT NULL DEFAULT 0, BackColor integer NOT NULL DEFAULT 0,
+  ULCase integer NOT NULL DEFAULT 0, FirstChar smallint NOT NULL DEFAULT 0,
+  NumberOfChar smallint NOT NULL DEFAULT 0, AutoIncr integer NOT NULL DEFAULT 0,
+  Editable boolean NOT NULL DEFAULT false,
+  PRIMARY KEY (CompanyCode, PrintingFormat_Code, InternalRef));
 -- GTicket
 CREATE TABLE Ticket (
   Code varchar(255), CompanyCode varchar(255), MinUnit smallint NOT NULL DEFAULT 0,
@@ -295,3 +337,20 @@ CREATE TABLE TaxPeriod (CompanyCode varchar(255), Tax_Code varchar(255), StartDa
 -- Labels of the data objects in other languages (Kind = the object's table, ObjectKey = its key but the company).
 CREATE TABLE LocalizedLabel (Kind varchar(255), CompanyCode varchar(255), ObjectKey varchar(255),
   Language integer NOT NULL, Label varchar(255) DEFAULT '', PRIMARY KEY (Kind, CompanyCode, ObjectKey, Language));
+-- What is linked to a ticket, for its own settings (PriceGroup_* null) or in a price group
+-- (GTicket/GParamTicket.LinkTicket, LinkSupport, LinkMoreInfo, LinkPrintingFormat); Id keeps the order.
+CREATE TABLE LinkTicket (Id serial PRIMARY KEY, PriceGroup_CompanyCode varchar(255), PriceGroup_Code varchar(255),
+  Ticket_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_MinUnit smallint NOT NULL DEFAULT 0,
+  Link_CompanyCode varchar(255), Link_Code varchar(255), Link_MinUnit smallint NOT NULL DEFAULT 0, LinkType integer NOT NULL DEFAULT 0,
+  OnMainTicket boolean NOT NULL DEFAULT false, FreeLink boolean NOT NULL DEFAULT false, BindToUnitUsage boolean NOT NULL DEFAULT false,
+  Quantity smallint NOT NULL DEFAULT 1, PrintPhoto boolean NOT NULL DEFAULT false, Control boolean NOT NULL DEFAULT false);
+CREATE TABLE TicketSupport (Id serial PRIMARY KEY, PriceGroup_CompanyCode varchar(255), PriceGroup_Code varchar(255),
+  Ticket_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_MinUnit smallint NOT NULL DEFAULT 0,
+  SupportType integer NOT NULL DEFAULT 0, Support_CompanyCode varchar(255), Support_Code varchar(255));
+CREATE TABLE TicketMoreInfo (Id serial PRIMARY KEY, PriceGroup_CompanyCode varchar(255), PriceGroup_Code varchar(255),
+  Ticket_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_MinUnit smallint NOT NULL DEFAULT 0,
+  MoreInfo_CompanyCode varchar(255), MoreInfo_Code varchar(255), Prompt boolean NOT NULL DEFAULT false, Control boolean NOT NULL DEFAULT false,
+  StartDate timestamp, EndDate timestamp, Usage smallint NOT NULL DEFAULT 0, Position smallint NOT NULL DEFAULT 0, Mips boolean NOT NULL DEFAULT false);
+CREATE TABLE TicketPrintingFormat (Id serial PRIMARY KEY, PriceGroup_CompanyCode varchar(255), PriceGroup_Code varchar(255),
+  Ticket_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_MinUnit smallint NOT NULL DEFAULT 0,
+  PFType integer NOT NULL DEFAULT 0, PrintingFormat_CompanyCode varchar(255), PrintingFormat_Code varchar(255));

@@ -18,4 +18,9 @@ Public Class GCalendar
     Public Shared Function FindByExternalRef(ByVal Ref As GBString) As GGenericCollection(Of GCalendar)
         Return ByExternalRef(Of GCalendar)(Ref)
     End Function
+
+    ''' <summary>The period type of the calendar that a date falls in.</summary>
+    Public Function FindPeriodType(ByVal AtDate As GBDate, ByRef PeriodType As GPeriodType) As Boolean
+        Return GPeriod.FindPeriodType(CompanyCode.Value, Code.Value, CInt([CType]), AtDate.Value, PeriodType)
+    End Function
 End Class

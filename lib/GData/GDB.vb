@@ -77,7 +77,7 @@ Friend Module GDB
 
     Friend Function IsMappable(ByVal T As Type) As Boolean
         Return T Is GetType(GBString) OrElse T Is GetType(GBDate) OrElse T Is GetType(GBDouble) OrElse
-            T Is GetType(GBBoolean) OrElse T Is GetType(GBLong) OrElse T.IsEnum OrElse T.IsPrimitive OrElse
+            T Is GetType(GBBoolean) OrElse T Is GetType(GBLong) OrElse T Is GetType(GDevice.MediaKind) OrElse T.IsEnum OrElse T.IsPrimitive OrElse
             T Is GetType(String) OrElse T Is GetType(Date) OrElse T Is GetType(Decimal)
     End Function
 
@@ -98,6 +98,7 @@ Friend Module GDB
         End If
         If TypeOf V Is GBBoolean Then Return CType(V, GBBoolean).Value
         If TypeOf V Is GBLong Then Return CInt(CType(V, GBLong).Value)
+        If TypeOf V Is GDevice.MediaKind Then Return CInt(CType(V, GDevice.MediaKind).Value)
         If V.GetType().IsEnum Then Return CInt(V)
         If TypeOf V Is Short OrElse TypeOf V Is Byte Then Return CInt(V)
         Return V
@@ -126,6 +127,9 @@ Friend Module GDB
             Dim L As GBLong = If(CType(Current, GBLong), New GBLong)
             L.Value = If(IsNull, 0, CInt(V))
             Return L
+        ElseIf T Is GetType(GDevice.MediaKind) Then
+            If IsNull Then Return Nothing
+            Return New GDevice.MediaKind(CType(CInt(V), GDevice.GDeclaration.MediaKindEnum))
         ElseIf T.IsEnum Then
             Return [Enum].ToObject(T, If(IsNull, 0, CInt(V)))
         ElseIf T Is GetType(String) Then

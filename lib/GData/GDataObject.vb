@@ -82,8 +82,9 @@ Public MustInherit Class GDataObject
         Return Array.ConvertAll(Keys, Function(K) KeyValue(K))
     End Function
 
-    ''' <summary>Inserts this object as a new row; False (and GD.Error) when the row exists or the insert fails.</summary>
-    Public Overridable Function AddNew() As Boolean
+    ''' <summary>Inserts this object as a new row; False (and GD.Error) when the row exists or the insert fails.
+    ''' ShowError (as for each write here) is taken for the callers that pass it: the error is kept in GD.Error either way.</summary>
+    Public Overridable Function AddNew(Optional ByVal ShowError As Boolean = True) As Boolean
         Dim Fields As List(Of FieldInfo) = MappedFields()
         Dim Cols As New List(Of String), Marks As New List(Of String), Values As New List(Of Object)
         For Each F As FieldInfo In Fields
@@ -93,7 +94,7 @@ Public MustInherit Class GDataObject
     End Function
 
     ''' <summary>Writes every column of this object to its row; False when no row has its key.</summary>
-    Public Overridable Function Update() As Boolean
+    Public Overridable Function Update(Optional ByVal ShowError As Boolean = True) As Boolean
         Dim Sets As New List(Of String), Values As New List(Of Object)
         For Each F As FieldInfo In MappedFields()
             If Array.FindIndex(Keys, Function(K) String.Compare(K, ColumnOf(F.Name), True) = 0) < 0 Then
@@ -107,7 +108,7 @@ Public MustInherit Class GDataObject
     End Function
 
     ''' <summary>Deletes the row of this object.</summary>
-    Public Overridable Function Delete() As Boolean
+    Public Overridable Function Delete(Optional ByVal ShowError As Boolean = True) As Boolean
         Return GDB.Execute("DELETE FROM " & Table & " WHERE " & KeyCondition(), KeyValues()) >= 0
     End Function
 

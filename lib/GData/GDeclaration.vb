@@ -10,6 +10,7 @@ Public Module GDeclaration
         ctValidity = 1
         Price_Category_Calendar = 2
         ETCombined = 3
+        ETermPayment = 4
     End Enum
 
     ''' <summary>The data kinds whose presentation (GDataPresentation) and messages are kept per company.</summary>
@@ -163,6 +164,11 @@ Public Module GDeclaration
     End Enum
 
     Public Enum EAutomatDisplayMode
+        Normal = 0
+    End Enum
+
+    ''' <summary>The automat display mode as the automat's configuration hands it out (same numbers).</summary>
+    Public Enum EAutDisplayMode
         Normal = 0
     End Enum
 

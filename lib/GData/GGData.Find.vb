@@ -144,9 +144,9 @@ Partial Public Class GGData
 
     ''' <summary>The price of a ticket of a price group, for a period type and a currency.</summary>
     Public Function FindPrice(ByVal PGCompany As GBString, ByVal PGCode As GBString, ByVal TicketCompany As GBString, ByVal TicketCode As GBString, ByVal TicketMinUnit As Short,
-                              ByVal PTCompany As GBString, ByVal CalendarCode As GBString, ByVal CalendarType As GBLong, ByVal PTCode As GBString,
+                              ByVal PTCompany As GBString, ByVal CalendarCode As GBString, ByVal CalendarType As GDeclaration.ECalendarType, ByVal PTCode As GBString,
                               ByVal CurrencyCompany As GBString, ByVal CurrencyCode As GBString, ByRef Price As GPrice) As Boolean
-        Return Load(Price, PGCompany.Value, PGCode.Value, TicketCompany.Value, TicketCode.Value, TicketMinUnit, PTCompany.Value, CalendarCode.Value, CalendarType.Value, PTCode.Value, CurrencyCompany.Value, CurrencyCode.Value)
+        Return Load(Price, PGCompany.Value, PGCode.Value, TicketCompany.Value, TicketCode.Value, TicketMinUnit, PTCompany.Value, CalendarCode.Value, CInt(CalendarType), PTCode.Value, CurrencyCompany.Value, CurrencyCode.Value)
     End Function
 
     Public Function FindSupport(ByVal Company As GBString, ByVal Code As GBString, ByRef Support As GSupport) As Boolean

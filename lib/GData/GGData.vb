@@ -73,9 +73,21 @@ Partial Public Class GGData
     Public Function Init() As Boolean
         MMessage.Init(MessageSource)
         If Not ConnectDB() Then Return False
-        If Not GDConfig.LoadKey(1) Then Return False
+        Return ReadConfig()
+    End Function
+
+    ''' <summary>
+    ''' Reads the configuration row, the currencies and the single company's code. An empty
+    ''' database (no configuration yet, see InitSkibadgeDTA) keeps the season of GBasic's settings.
+    ''' </summary>
+    Private Function ReadConfig() As Boolean
+        GDConfig = New GDConfig
+        If Not GDConfig.LoadKey(1) Then
+            If GDB.Rows("SELECT Id FROM Config") Is Nothing Then Return False
+            GDConfig.StartDate.Value = GBGlobal.GB.SeasonStartDate
+            GDConfig.EndDate.Value = GBGlobal.GB.SeasonEndDate
+        End If
         MainCurrency = FindConfigCurrency(GDConfig.MainCurrency_CompanyCode, GDConfig.MainCurrency_Code)
-        If MainCurrency Is Nothing Then Return False
         SecondCurrency = Nothing
         If GDConfig.SecondCurrency_Code.Value <> "" Then SecondCurrency = FindConfigCurrency(GDConfig.MainCurrency_CompanyCode, GDConfig.SecondCurrency_Code)
         If NumberOfCompany() = 1 Then CompanyCode.Value = CStr(GDB.Scalar("SELECT Code FROM Company")).Trim()
@@ -84,7 +96,7 @@ Partial Public Class GGData
 
     Private Function FindConfigCurrency(ByVal CompanyCode As GBString, ByVal Code As GBString) As GCurrency
         Dim Currency As New GCurrency
-        If Currency.LoadKey(CompanyCode.Value, Code.Value) Then Return Currency
+        If Code.Value <> "" AndAlso Currency.LoadKey(CompanyCode.Value, Code.Value) Then Return Currency
         Return Nothing
     End Function
 

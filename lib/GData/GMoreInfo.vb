@@ -33,4 +33,18 @@ Public Class GMoreInfo
     Public Shared Function FindByExternalRef(ByVal Ref As GBString) As GGenericCollection(Of GMoreInfo)
         Return ByExternalRef(Of GMoreInfo)(Ref)
     End Function
+
+    ''' <summary>
+    ''' A value as a more-info holds it (DefaultValue, MinValue, MaxValue): numbers in invariant
+    ''' form, booleans as 1/0, dates as yyyy-MM-dd (with HH:mm:ss for eMIDateTime).
+    ''' </summary>
+    Public Shared Function GetStringValue(ByVal Value As Object, Optional ByVal MIType As GDeclaration.EMoreInfoType = GDeclaration.EMoreInfoType.eMIString) As String
+        If Value Is Nothing Then Return ""
+        If TypeOf Value Is Boolean Then Return If(CBool(Value), "1", "0")
+        If TypeOf Value Is Date Then
+            If MIType = GDeclaration.EMoreInfoType.eMIDateTime Then Return New GBDate(CDate(Value)).DateTimeFormatString()
+            Return New GBDate(CDate(Value)).DateFormatString()
+        End If
+        Return Convert.ToString(Value, Globalization.CultureInfo.InvariantCulture)
+    End Function
 End Class

@@ -8,7 +8,7 @@ Public Class GPeriodType
     Public Code As New GBString
     Public CompanyCode As New GBString
     Public Calendar_Code As New GBString
-    Public Calendar_Type As New GBLong
+    Public Calendar_Type As GDeclaration.ECalendarType
     Public Label As New GBString
     Public ExternalRef As New GBString
 

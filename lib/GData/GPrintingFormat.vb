@@ -11,10 +11,10 @@ Public Class GPrintingFormat
     Public ExternalRef As New GBString
     Public Support_Code As New GBString
     Public Support_CompanyCode As New GBString
-    Public PrinterType_Code As Integer
+    Public PrinterType_Code As GDevice.GDeclaration.EPrinterType
     Public OPOSUsage As GDeclaration.EOPOSUsage
-    Public XDim As Integer
-    Public YDim As Integer
+    Public XDim As Short
+    Public YDim As Short
 
     Public Sub New()
         MyBase.New("PrintingFormat", "CompanyCode,Code")
@@ -22,5 +22,26 @@ Public Class GPrintingFormat
 
     Public Shared Function FindByExternalRef(ByVal Ref As GBString) As GGenericCollection(Of GPrintingFormat)
         Return ByExternalRef(Of GPrintingFormat)(Ref)
+    End Function
+
+    Private Function DeleteFields(ByVal Table As String) As Boolean
+        Return GDB.Execute("DELETE FROM " & Table & " WHERE CompanyCode=? AND PrintingFormat_Code=?", CompanyCode.Value, Code.Value) >= 0
+    End Function
+
+    Public Function DeleteAllTextField() As Boolean
+        Return DeleteFields("TextField")
+    End Function
+
+    Public Function DeleteAllBarCodeField() As Boolean
+        Return DeleteFields("BarCodeField")
+    End Function
+
+    Public Function DeleteAllPictureField() As Boolean
+        Return DeleteFields("PictureField")
+    End Function
+
+    ''' <summary>The formats of this database have no background pictures: nothing to delete.</summary>
+    Public Function DeleteAllBackground() As Boolean
+        Return True
     End Function
 End Class

@@ -15,7 +15,6 @@ Public Class GSupport
     Public Ticket_Code As New GBString
     Public Ticket_CompanyCode As New GBString
     Public Ticket_MinUnit As New GBLong
-    Public MediaKind As New GBLong
 
     Public Sub New()
         MyBase.New("Support", "CompanyCode,Code")
@@ -24,4 +23,13 @@ Public Class GSupport
     Public Shared Function FindByExternalRef(ByVal Ref As GBString) As GGenericCollection(Of GSupport)
         Return ByExternalRef(Of GSupport)(Ref)
     End Function
+
+    ''' <summary>The kind of medium the support is: its support type's kind (Nothing when it has no type).</summary>
+    Public ReadOnly Property MediaKind() As GDevice.MediaKind
+        Get
+            Dim SupportType As New GSupportType
+            If SupportType_Code.Value = "" OrElse Not SupportType.LoadKey(SupportType_CompanyCode.Value, SupportType_Code.Value) Then Return Nothing
+            Return SupportType.Kind
+        End Get
+    End Property
 End Class
