@@ -16,7 +16,7 @@ Public Class GPeriod
         MyBase.New("Period", "CompanyCode,Calendar_Code,Calendar_Type,StartDate")
     End Sub
 
-    ''' <summary>The period type of a calendar that a date falls in (its period holding the date).</summary>
+    ''' <summary>The period type of a calendar that a date falls in (its period holding the date); its key only when the type has no row of its own.</summary>
     Friend Shared Function FindPeriodType(ByVal CompanyCode As String, ByVal CalendarCode As String, ByVal CalendarType As Integer, ByVal AtDate As Date, ByRef PeriodType As GPeriodType) As Boolean
         Dim Code As Object = GDB.Scalar("SELECT PeriodType_Code FROM Period WHERE CompanyCode=? AND Calendar_Code=? AND Calendar_Type=? AND StartDate<=? AND EndDate>=? ORDER BY StartDate DESC",
                                         CompanyCode, CalendarCode, CalendarType, AtDate, AtDate)
@@ -25,6 +25,12 @@ Public Class GPeriod
             Return False
         End If
         If PeriodType Is Nothing Then PeriodType = New GPeriodType
-        Return PeriodType.LoadKey(CompanyCode, CalendarCode, CalendarType, CStr(Code))
+        If Not PeriodType.LoadKey(CompanyCode, CalendarCode, CalendarType, CStr(Code)) Then
+            PeriodType.CompanyCode.Value = CompanyCode
+            PeriodType.Calendar_Code.Value = CalendarCode
+            PeriodType.Calendar_Type = CType(CalendarType, GDeclaration.ECalendarType)
+            PeriodType.Code.Value = CStr(Code)
+        End If
+        Return True
     End Function
 End Class
