@@ -12,6 +12,11 @@ Public Class GBString
         Me.Value = value
     End Sub
 
+    ''' <summary>A text stands for a GBString of that value.</summary>
+    Public Shared Widening Operator CType(ByVal s As String) As GBString
+        Return New GBString(s)
+    End Operator
+
     Public Property Value() As String
         Get
             Return mValue

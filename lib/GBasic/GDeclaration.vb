@@ -1,8 +1,9 @@
 ''' <summary>
 ''' Enums shared by the libraries. Where the callers spell one member under several names, each
-''' name is kept and the names of one member share its value.
+''' name is kept and the names of one member share its value. A module, so that a file that
+''' imports GBasic names them without GDeclaration too (EErrorLevel.ELError).
 ''' </summary>
-Public Class GDeclaration
+Public Module GDeclaration
 
     ''' <summary>
     ''' Kind of database behind a GMDB. Every database here is PostgreSQL reached through ODBC.
@@ -17,6 +18,8 @@ Public Class GDeclaration
         ENoError = 0
 
         ErrorInformation = 1
+        Info = 1
+        ERR_LOG = 1
         EErrInfo = 1
         ERRORLEVEL_LOWEST = 1
         LowError = 1
@@ -45,12 +48,13 @@ Public Class GDeclaration
         elFatalError = 5
     End Enum
 
+    ''' <summary>Type of an exported value; the values are those of the export's own data types.</summary>
     Public Enum EDataType
         EDTAlpha = 0
         EDTNumeric = 1
         EDTDate = 2
-        EDTBoolean = 3
-        EDTSign = 4
+        EDTSign = 3
+        EDTBoolean = 5
     End Enum
 
     Public Enum ERoundDoubleMode
@@ -58,4 +62,4 @@ Public Class GDeclaration
         rmDown = 1
         rmTruncate = 2
     End Enum
-End Class
+End Module

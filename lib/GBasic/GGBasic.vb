@@ -154,6 +154,23 @@ Public Class GGBasic
         Dim p As Integer = If(ExternalId, "").IndexOf(IdSeparator)
         Return New GBString(If(p < 0, ExternalId, ExternalId.Substring(p + IdSeparator.Length)))
     End Function
+
+    ''' <summary>
+    ''' The number First followed by Second and the Luhn check digit of the two.
+    ''' </summary>
+    Public Shared Function LuhnCheck(ByVal First As String, ByVal Second As String) As String
+        Dim digits As String = First.Trim() & Second.Trim()
+        Dim sum As Integer = 0
+        Dim twice As Boolean = True
+        For i As Integer = digits.Length - 1 To 0 Step -1
+            If Not Char.IsDigit(digits(i)) Then Continue For
+            Dim d As Integer = AscW(digits(i)) - AscW("0"c)
+            If twice Then d *= 2 : If d > 9 Then d -= 9
+            sum += d
+            twice = Not twice
+        Next
+        Return digits & CStr((10 - sum Mod 10) Mod 10)
+    End Function
 #End Region
 
 #Region "Programs"

@@ -4,8 +4,14 @@
 ''' GMDB.DSNName). Texts are read once and kept.
 ''' </summary>
 Public Class GMMessage
+    ''' <summary>Domains of the message database named by section.</summary>
+    Public Enum ESection
+        ''' <summary>The list of stock control books.</summary>
+        ESectionStockControlBookList = 45
+    End Enum
+
     Private ReadOnly mDB As New GMDB
-    Private ReadOnly mCache As New Dictionary(Of Long, String)
+    Private ReadOnly mCache As New Dictionary(Of String, String)
     Private mList As List(Of GMessage)
     Private mListIndex As Integer
 
@@ -22,25 +28,35 @@ Public Class GMMessage
     End Function
 
     ''' <summary>
-    ''' The text of message Code in Domain; an empty text when there is none.
+    ''' The text of message Code in Domain, in the language of GB.Language; an empty text when
+    ''' there is none.
     ''' </summary>
     Public Function FindMessage(ByVal Domain As Integer, ByVal Code As Integer) As String
-        Dim key As Long = (CLng(Domain) << 32) Or (Code And &HFFFFFFFFL)
+        Return FindMessageWithLanguage(Domain, Code, GBGlobal.GB.Language)
+    End Function
+
+    ''' <summary>
+    ''' The text of message Code in Domain in Language (a language code, GD.GetLanguageString),
+    ''' or the default text (no language) when that language has none.
+    ''' </summary>
+    Public Function FindMessageWithLanguage(ByVal Domain As Integer, ByVal Code As Integer, ByVal Language As String) As String
+        Language = If(Language, String.Empty)
+        Dim key As String = Domain & "|" & Code & "|" & Language
         Dim text As String = Nothing
         If mCache.TryGetValue(key, text) Then Return text
-        Dim table As DataTable = mDB.Query("SELECT Message FROM Message WHERE Domain = ? AND Code = ?", New Object() {Domain, Code})
+        Dim table As DataTable = mDB.Query("SELECT Message FROM Message WHERE Domain = ? AND Code = ? AND Language IN (?, '') ORDER BY Language DESC", New Object() {Domain, Code, Language})
         text = String.Empty
-        If table IsNot Nothing AndAlso table.Rows.Count > 0 AndAlso Not IsDBNull(table.Rows(0)(0)) Then text = CStr(table.Rows(0)(0))
+        If table IsNot Nothing AndAlso table.Rows.Count > 0 Then text = CStr(table.Rows(0)(0))
         mCache(key) = text
         Return text
     End Function
 
     ''' <summary>
-    ''' The messages of Domain, in code order.
+    ''' The default texts of Domain, in code order.
     ''' </summary>
     Private Function ReadDomain(ByVal Domain As Integer) As List(Of GMessage)
         Dim list As New List(Of GMessage)
-        Dim table As DataTable = mDB.Query("SELECT Code, Message FROM Message WHERE Domain = ? ORDER BY Code", New Object() {Domain})
+        Dim table As DataTable = mDB.Query("SELECT Code, Message FROM Message WHERE Domain = ? AND Language = ? ORDER BY Code", New Object() {Domain, ""})
         If table IsNot Nothing Then
             For Each row As DataRow In table.Rows
                 list.Add(New GMessage With {.Domain = Domain, .Code = CInt(row(0)), .Message = If(IsDBNull(row(1)), String.Empty, CStr(row(1)))})

@@ -1,0 +1,7 @@
+''' <summary>
+''' Domains of the message database that hold the labels of the user's lists.
+''' </summary>
+Public Enum EDBUSERLabel
+    ''' <summary>The list of translations of the export program.</summary>
+    EUTranslation = 44
+End Enum
