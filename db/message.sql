@@ -1,6 +1,6 @@
 -- The message database: the texts that the programs show, by domain and code
 -- (GMMessage.FindMessage(domain, code)). Each program or library has its own texts, in a schema
--- of its own: its DSN in odbc.ini sets search_path to that schema (ConnSettings), so each reads
+-- of its own: its DSN in odbc.ini sets search_path to that schema, then public (ConnSettings), so each reads
 -- "Message" as its own table. Each owner's file makes its schema with message_source('<schema>')
 -- and inserts its texts into <schema>.Message. A text without Language is the default one; a text
 -- with a language code (GD.GetLanguageString) is that language's (FindMessageWithLanguage).

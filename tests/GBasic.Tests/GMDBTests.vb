@@ -35,6 +35,53 @@ Public Class GMDBTests
         rs.MoveNext()
         Assert.True(rs.EOF)
         rs.Close()
+
+        ' A null date is written as NULL and read back as a null date.
+        created.SetDateNull()
+        Assert.True(db.ExecuteQuery("UPDATE Report SET Created = " & created.DateTimeVBtoSQL(db.BaseType)))
+        Assert.True(db.ExecuteQueryWithResultNoNbr("SELECT Created FROM Report", rs))
+        readDate.SQLToVB(rs.rdoColumns("Created").Value)
+        Assert.True(readDate.DateIsNull)
+        db.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub NestedTransactionsCommitOnlyWhenEveryLevelSucceeded()
+        Dim db As GMDB = Open()
+        Assert.True(db.ExecuteQuery("CREATE TEMP TABLE T (Code varchar(10))"))
+        Dim rs As GMDBResultSet = Nothing, n As Integer
+
+        Assert.True(db.BeginTransaction())
+        Assert.True(db.ExecuteQuery("INSERT INTO T VALUES (?)", "A"))
+        Assert.True(db.BeginTransaction())
+        Assert.False(db.ExecuteQuery("INSERT INTO Missing VALUES (1)"))
+        Assert.Equal("GMDB", GBGlobal.GB.Error.Class)
+        Assert.True(db.EndTransaction(False))
+        Assert.True(db.EndTransaction(True))
+        Assert.True(db.ExecuteQueryWithResult("SELECT Code FROM T", rs, n))
+        Assert.Equal(0, n)
+
+        Assert.True(db.BeginTransaction())
+        Assert.True(db.ExecuteQuery("INSERT INTO T VALUES (?)", "B"))
+        Assert.True(db.EndTransaction(True))
+        Assert.True(db.ExecuteQueryWithResult("SELECT Code FROM T WHERE Code = ?", rs, n, "B"))
+        Assert.Equal(1, n)
+        db.Dispose()
+    End Sub
+
+    <Fact>
+    Public Sub SQLConverterExpressionsRunOnPostgreSQL()
+        Dim db As GMDB = Open()
+        Dim c As GSQLConverter = GBGlobal.GB.SQLConverter
+        Dim rs As GMDBResultSet = Nothing, n As Integer
+        Dim sql As String = "SELECT " & c.GFormatDate(db.BaseType, "CAST('2024-03-01 13:45:10' AS timestamp)", GBDate.StringFormatOfDate()) & " AS D, " &
+            c.GMid(db.BaseType, c.GTrim(db.BaseType, "'  ABCDEF  '"), c.GLen(db.BaseType, "'ABCDEF'") & "- 3", 2) & " AS M, " &
+            c.GCLng(db.BaseType, "'42'") & " + 1 AS L, " & c.GCStr(db.BaseType, "7") & " + 'x' AS S"
+        Assert.True(db.ExecuteQueryWithResult(sql, rs, n), GBGlobal.GB.Error.ToString())
+        Assert.Equal("01/03/2024", CStr(rs.rdoColumns("D").Value))
+        Assert.Equal("CD", CStr(rs.rdoColumns("M").Value))
+        Assert.Equal(43, CInt(rs.rdoColumns("L").Value))
+        Assert.Equal("7x", CStr(rs.rdoColumns("S").Value))
         db.Dispose()
     End Sub
 End Class
