@@ -27,7 +27,7 @@ Public Class B2CContact
     Public AdditionalLastName As String
     Public Gender As GenderTypeEnum
     <XmlIgnore()> Public GenderSpecified As Boolean
-    Public Nationality As String
+    Public Nationality As CountryCodeEnum
     Public AcceptsMailing As Boolean
     Public BirthDate As Date
     <XmlIgnore()> Public BirthDateSpecified As Boolean
@@ -60,7 +60,7 @@ Public Class Address
     Public City As String
     Public ZipCode As String
     Public RegionName As String
-    Public CountryCode As String
+    Public CountryCode As CountryCodeEnum
 End Class
 
 Public Class ContactAttribute

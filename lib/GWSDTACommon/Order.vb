@@ -70,5 +70,5 @@ End Class
 
 Public Class Price
     Public Amount As Decimal
-    Public CurrencyCode As String
+    Public CurrencyCode As CurrencyCodeEnum
 End Class
