@@ -1,0 +1,276 @@
+''' <summary>
+''' The sale database written as the sale automat writes it (GSL), and its shifts loaded into the
+''' accounting database as the accounting program loads them (GA), on the project's PostgreSQL
+''' (DSNs GSale, GAccount, GData of db/odbc.ini). Each run works under a company of its own.
+''' </summary>
+Public Class SaleAndAccountingTests
+    Private Shared ReadOnly GSL As GGSale = GSLGlobal.GSL
+    Private Shared ReadOnly GA As GGAccount = GAGlobal.GA
+    Private Shared ReadOnly Company As New GBString("S" & Now.ToString("HHmmssff"))
+    Private Shared ReadOnly Day As New GBDate(New Date(2024, 1, 5))
+
+    Shared Sub New()
+        Dim Main As New GMDB
+        Assert.True(Main.Init("GData"), GBGlobal.GB.Error.ToString())
+        Assert.True(Main.ExecuteQuery("INSERT INTO Company (Code, Name) VALUES (?, ?)", Company.Value, "Test"))
+        Assert.True(GSL.Init(), GBGlobal.GB.Error.ToString())
+        Assert.True(GA.Init(Company), GBGlobal.GB.Error.ToString())
+    End Sub
+
+    Private Shared Function Operation(ByVal Type As EOperation, ByVal Ref As Integer, ByVal Quantity As Integer, ByVal Amount As Double) As GSOperation
+        Dim Ope As New GSOperation
+        Ope.CompanyCode.Value = Company.Value
+        Ope.OperationType = Type
+        Ope.TransactionCode = 1
+        Ope.InternalRef = Ref
+        Ope.TicketCode.Value = "AD"
+        Ope.Quantity = Quantity
+        Ope.TicketPrice.Value = Amount / Math.Max(Quantity, 1)
+        Ope.Amount.Value = Amount
+        Ope.TaxRate.Value = 20
+        Ope.PaymentTypeCode.Value = If(Type = EOperation.PAYMENT, "CASH", "")
+        Return Ope
+    End Function
+
+    ''' <summary>
+    ''' Opens a shift of a desk and writes one sale transaction in it as WriteTransaction does: the
+    ''' transaction, a sale of two tickets with their serials, a voucher line, the cash payment
+    ''' with its receipt line; then signs and saves the shift.
+    ''' </summary>
+    Private Shared Sub WriteSale(ByVal Desk As String)
+        With GSL.SCashState
+            .CompanyCode.Value = Company.Value
+            .UserCode.Value = "U1"
+            .CashDeskModelCode.Value = "M1"
+            .CashDeskCode.Value = Desk
+        End With
+        Assert.False(GSL.IsExistCurrentSCashState(Company, GSL.SCashState.UserCode, GSL.SCashState.CashDeskModelCode, GSL.SCashState.CashDeskCode))
+        Assert.True(GSL.CreateCurrentSCashState(Company, GSL.SCashState.UserCode, GSL.SCashState.CashDeskModelCode, GSL.SCashState.CashDeskCode), GBGlobal.GB.Error.ToString())
+        Assert.True(GSL.SCashState.VerifySignature())
+
+        Assert.True(GSL.BeginTransaction())
+        Assert.True(Operation(EOperation.TRANSACTION, 1, 0, 0).AddNew())
+        Dim Sale As GSOperation = Operation(EOperation.OpeSale, 2, 2, 24)
+        Assert.True(Sale.AddNew())
+        For i As Integer = 1 To 2
+            Dim Serial As New GSSaleMoreInfo
+            Serial.Code.Value = "CTNUM"
+            Serial.Info.Value = "SN" & i
+            Serial.NumOrder = i
+            Serial.Quantity = 1
+            Assert.True(Sale.AddNewSSaleMoreInfo(Serial))
+        Next
+        Assert.True(Operation(EOperation.OpeVoucher, 3, 1, 6).AddNew())
+        Dim Payment As GSOperation = Operation(EOperation.PAYMENT, 4, 0, 24)
+        Assert.True(Payment.AddNew())
+        Dim Receipt As New GSPaymentMoreInfo
+        Receipt.Code.Value = "SBRE1"
+        Receipt.Info.Value = "Receipt"
+        Assert.True(Payment.AddNewSPaymentMoreInfo(Receipt))
+        GSL.SCashState.NumLastTicket = 2
+        Assert.True(GSL.SCashState.UpdateSignature() AndAlso GSL.SCashState.Update(False))
+        Assert.True(GSL.EndTransaction(True))
+    End Sub
+
+    Private Shared Function CloseAndList(ByVal Desk As String) As GCollectionGSCashState
+        GSL.SCashState.Status = ECashStateStatus.CLOSED
+        Assert.True(GSL.StopCashDesk(Day, True), GBGlobal.GB.Error.ToString())
+        Dim List As New GCollectionGSCashState
+        Dim FileName As String = Nothing
+        Dim SCS As New GSCashState
+        Dim Found As Boolean = GSL.FindFirstSCashStateWithDate(Company, Day, True, FileName, SCS)
+        While Found
+            If SCS.CashDeskCode.Value = Desk Then List.Add(SCS, SCS.InternalRef.Value)
+            SCS = New GSCashState
+            Found = GSL.FindNextSCashStateWithDate(Company, Day, True, FileName, SCS)
+        End While
+        GSL.DisconnectSCashState()
+        Return List
+    End Function
+
+    Private Shared Function Scalar(ByVal SQL As String) As Object
+        Dim RS As GMDBResultSet = Nothing
+        Assert.True(GA.ExecuteQueryWithResultNoNbr(SQL, RS), GBGlobal.GB.Error.ToString())
+        Return RS.rdoColumns(0).Value
+    End Function
+
+    <Fact>
+    Public Sub ASaleWrittenThroughGSLIsReadBackAndItsShiftClosesUnderItsDay()
+        WriteSale("D1")
+        Dim Ref As String = GSL.SCashState.InternalRef.Value
+
+        Dim Lines As List(Of GSOperation) = Nothing, Payments As List(Of GSOperation) = Nothing, Serials As List(Of GSSaleMoreInfo) = Nothing
+        Assert.True(GSL.SCashState.FindAllSOperationsFromTransactionEx(1, FindFirstSOperationFromTransactionModeEnum.EarlyFirst, Lines))
+        Assert.Equal({2.0, 3.0}, Lines.Select(Function(o) o.InternalRef))
+        Assert.Equal(24.0, Lines(0).Amount.Value)
+        Assert.Equal(EOperation.OpeSale, Lines(0).OperationType)
+        Assert.True(GSL.SCashState.FindAllPaymentOperationsFromTransaction(1, Payments))
+        Assert.Equal("CASH", Payments.Single().PaymentTypeCode.Value)
+        Assert.True(Lines(0).FindAllSSaleMoreInfos(Serials, False, New GBString("CTNUM"), 0))
+        Assert.Equal({"SN1", "SN2"}, Serials.Select(Function(m) m.Info.Value))
+        Dim Pending As GSOperation = Nothing
+        Assert.True(GSL.FindNextOperation(Pending))
+        Assert.Equal(EOperation.TRANSACTION, Pending.OperationType)
+
+        ' The automat's own queries on the connected shift (GAut.GetNumberOfPrintedTickets, GetNumberOfProducts).
+        Dim RS As DAO.Recordset = Nothing, N As Integer
+        Assert.True(GSL.ExecuteQueryWithResult("SELECT NumFirstTicket, NumLastTicket FROM SCashState", RS, N))
+        Assert.Equal(1, N)
+        Assert.True(GSL.ExecuteQueryWithResult("SELECT Sum(Quantity) as Qty FROM SOperation WHERE OperationType IN (" & CInt(EOperationType.IT_Sale) & "," & CInt(EOperationType.IT_Rebate) & ")", RS, N))
+        Assert.Equal(2, CInt(RS.Fields("Qty").Value))
+        Dim TurnOver, Term As Double
+        Assert.True(GSL.CalculateTurnOver(Nothing, Nothing, TurnOver, Term, False))
+        Assert.Equal(24.0, TurnOver)
+
+        ' Reopened as the automat does after a restart: the shift is still open and certified.
+        GSL.DisconnectSCashState()
+        Assert.True(GSL.IsExistCurrentSCashState(Company, GSL.SCashState.UserCode, GSL.SCashState.CashDeskModelCode, GSL.SCashState.CashDeskCode))
+        Assert.True(GSL.GetCurrentSCashState(Company, GSL.SCashState.UserCode, GSL.SCashState.CashDeskModelCode, GSL.SCashState.CashDeskCode))
+        Assert.Equal(Ref, GSL.SCashState.InternalRef.Value)
+        Assert.True(GSL.SCashState.VerifySignature())
+        Assert.True(GSL.ExistAnyCurrentSCashState(Company))
+
+        Dim Closed As GCollectionGSCashState = CloseAndList("D1")
+        Assert.Equal(1, Closed.Count)
+        Assert.Equal(Ref, Closed(1).InternalRef.Value)
+        Assert.Equal(1S, Closed(1).PositionNumber)
+        Assert.False(GSL.ExistAnyCurrentSCashState(Company))
+        Dim User As New GBString, Model As New GBString, Desk As New GBString, Code As New GBString, Position As Short
+        Assert.True(GSL.GetSCashState(Company, Day, Closed(1).UserCode, Closed(1).CashDeskModelCode, Closed(1).CashDeskCode, 1))
+        GSL.UnCodeFileName(GSL.SCashState.GetFileName(), Code, User, Model, Desk, Position)
+        Assert.Equal({Company.Value, "U1", "M1", "D1"}, {Code.Value, User.Value, Model.Value, Desk.Value})
+        Assert.Equal(1S, Position)
+        GSL.DisconnectSCashState()
+    End Sub
+
+    <Fact>
+    Public Sub AShiftLoadsIntoAccountingWithItsCountersAndUnloads()
+        WriteSale("D2")
+        Dim List As GCollectionGSCashState = CloseAndList("D2")
+        Dim Ref As String = List(1).InternalRef.Value
+        Dim Loaded, Failed, Sales, Payments, Orders As Integer
+
+        Assert.True(GA.LoadSCashStates(List, False, Loaded, Failed, Sales, Payments, Orders), GBGlobal.GB.Error.ToString())
+        Assert.Equal({1, 0, 1, 1, 1}, {Loaded, Failed, Sales, Payments, Orders})
+        Dim CS As New GCashState
+        Assert.True(GA.FindCashStateWithOutKey(Company, Day, New GBString("U1"), New GBString("M1"), New GBString("D2"), 1, CS))
+        Assert.Equal(Ref, CS.InternalRef.Value)
+        Assert.Equal(24.0, CDbl(Scalar("SELECT SUM(Amount) FROM SaleOperation WHERE CashState_InternalRef='" & Ref & "' AND TicketQuantity=2 AND RateTax=20 AND TaxAmount=4")))
+        Assert.Equal(24.0, CDbl(Scalar("SELECT SUM(Amount) FROM PaymentOperation WHERE CashState_InternalRef='" & Ref & "'")))
+        Assert.Equal(2, CInt(Scalar("SELECT COUNT(*) FROM SaleMoreInfo M, SaleOperation S WHERE S.CashState_InternalRef='" & Ref & "' AND M.SaleOperation_CashStateRef=S.CashState_InternalRef AND M.SaleOperation_InternalRef=S.InternalRef AND M.MoreInfoCode='CTNUM' AND S.CompanyCode=M.MoreInfoCompanyCode")))
+
+        ' Marked loaded on the sale side, so a second load of the same list fails.
+        Assert.True(GSL.GetSCashState(Company, Day, CS.UserCode, CS.CashDeskModelCode, CS.CashDeskCode, 1))
+        Assert.Equal(ECashStateStatus.EStatusLoaded, GSL.SCashState.Status And ECashStateStatus.EStatusLoaded)
+        Assert.False(GA.LoadSCashStates(List, False, Loaded, Failed, Sales, Payments, Orders))
+        Assert.Equal({0, 1}, {Loaded, Failed})
+
+        Dim CSList As New GCollectionGCashState
+        CSList.Add(CS, Ref)
+        Dim Unloaded As Integer
+        Assert.True(GA.UnLoadCashStates(CSList, Unloaded), GBGlobal.GB.Error.ToString())
+        Assert.Equal(1, Unloaded)
+        Assert.False(GA.FindCashState(Company, CS.InternalRef, New GCashState))
+        Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM SaleOperation WHERE CashState_InternalRef='" & Ref & "'")))
+        Assert.Equal(1, CloseAndListLoadable(Ref))
+    End Sub
+
+    ''' <summary>A shift of the desk written, closed and loaded into accounting: its accounting cash state.</summary>
+    Private Shared Function LoadShift(ByVal Desk As String) As GCashState
+        WriteSale(Desk)
+        Dim Loaded, Failed, Sales, Payments, Orders As Integer
+        Assert.True(GA.LoadSCashStates(CloseAndList(Desk), False, Loaded, Failed, Sales, Payments, Orders), GBGlobal.GB.Error.ToString())
+        Dim CS As New GCashState
+        Assert.True(GA.FindCashStateWithOutKey(Company, Day, New GBString("U1"), New GBString("M1"), New GBString(Desk), 1, CS))
+        Return CS
+    End Function
+
+    ''' <summary>The certification check of the accounting program (frmCertificationList) on one loaded shift.</summary>
+    Private Shared Function IsCertified(ByVal CS As GCashState) As Boolean
+        Dim RS As GMDBResultSet = Nothing
+        Assert.True(GA.ExecuteQueryWithResultNoNbr("SELECT CS.Signature, S.TicketQuantity, S.Amount, S.RateTax, S.OperationType FROM CashState as CS LEFT JOIN SaleOperation as S ON (CS.InternalRef = S.CashState_InternalRef) AND (CS.CompanyCode = S.CompanyCode) WHERE CS.InternalRef" & CS.InternalRef.VBtoSQLEgal & " ORDER BY S.InternalRef", RS))
+        Dim Signer As New SignCashState(CS.InternalRef.Value), Signature As String = CStr(RS.rdoColumns("Signature").Value)
+        While Not RS.EOF
+            Select Case CInt(RS.rdoColumns("OperationType").Value)
+                Case GsaleNS.EOperationType.EOPSale, GsaleNS.EOperationType.EOPSaleCancel, GsaleNS.EOperationType.EOPInflow, GsaleNS.EOperationType.EOPOutFlow
+                    Signer.AddOperation(CInt(RS.rdoColumns("TicketQuantity").Value), CDbl(RS.rdoColumns("Amount").Value), CDbl(RS.rdoColumns("RateTax").Value))
+            End Select
+            RS.MoveNext()
+        End While
+        Return HashSign.Verify(Signer.GetDataToSign(), Signature)
+    End Function
+
+    <Fact>
+    Public Sub ALoadedShiftIsCertifiedUntilAnAmountChangesAndItsIncidentIsKept()
+        Dim CS As GCashState = LoadShift("D3")
+        Assert.True(IsCertified(CS))
+        Dim Accounting As New GMDB
+        Assert.True(Accounting.Init("GAccount"))
+        Assert.True(Accounting.ExecuteQuery("UPDATE SaleOperation SET Amount=25 WHERE CashState_InternalRef=?", CS.InternalRef.Value))
+        Assert.False(IsCertified(CS))
+
+        Dim Incident As New GCashStateIncident
+        Incident.CompanyCode = Company
+        Incident.SCashState_InternalRef = CS.InternalRef
+        Incident.Label.Value = "Amount changed"
+        Assert.True(Incident.AddNew(True))
+        Dim Found As List(Of GCashStateIncident) = Nothing
+        Assert.True(GA.FindCertifiedCashStateIncidents(Company, New GBTimePeriod(Day, Day), Found))
+        Assert.Equal("Amount changed", Found.Single(Function(i) i.SCashState_InternalRef.Value = CS.InternalRef.Value).Label.Value)
+        Incident.Label.Value = "Checked"
+        Assert.True(Incident.Update(True))
+        Dim One As New GCashStateIncident
+        Assert.True(GA.FindCertifiedCashStateIncident(Company, CS.InternalRef, One))
+        Assert.Equal("Checked", One.Label.Value)
+        Assert.True(Incident.Delete(True))
+        Assert.False(GA.FindCertifiedCashStateIncident(Company, CS.InternalRef, One))
+    End Sub
+
+    <Fact>
+    Public Sub AValidatedDayShowsItsStateAndKeepsItsShiftsLoaded()
+        Dim CS As GCashState = LoadShift("D4")
+        Assert.True(GA.ValidateDay(Company, Day))
+        Assert.True(GA.FindCashState(Company, CS.InternalRef, CS))
+        Assert.Equal(CInt(GAccount.GDeclaration.ECashStateStatus.EVSCashValidate), CS.Status And GAccount.GDeclaration.ECashStateStatus.EVSCashValidate)
+        Dim CSList As New GCollectionGCashState, Unloaded As Integer
+        CSList.Add(CS, CS.InternalRef.Value)
+        Assert.False(GA.UnLoadCashStates(CSList, Unloaded))
+        Assert.Equal(0, Unloaded)
+
+        ' The month and the season, as the calendar's Validator reads them back.
+        Dim GD As GData.GGData = New GData.GDGlobal().GD
+        GD.GDConfig.StartDate.Value = New Date(2023, 12, 1)
+        GD.GDConfig.EndDate.Value = New Date(2024, 4, 30)
+        Assert.True(GA.ValidateMonth(Company, Day.StartOfMonth) AndAlso GA.ValidateSeason(Company))
+        Dim RS As GMDBResultSet = Nothing, N As Integer
+        Assert.True(GA.ExecuteQueryWithResult("SELECT ValidationType, StartDate FROM ValidationJournal WHERE CompanyCode" & Company.VBtoSQLEgal & " AND RowType=" & CInt(GAccount.GDeclaration.ERowType.RowValidation) & " ORDER BY ValidationType", RS, N))
+        Assert.Equal(2, N)
+        Assert.Equal(CInt(GAccount.GDeclaration.EValidationJournalType.EMonthValidation), CInt(RS.rdoColumns("ValidationType").Value))
+        Assert.Equal(Day.StartOfMonth.Value, CDate(RS.rdoColumns("StartDate").Value))
+    End Sub
+
+    <Fact>
+    Public Sub AMoreInfoValueIsReplacedAndPersonalDataOfAPeriodDeleted()
+        Dim CS As GCashState = LoadShift("D5")
+        Dim Serial As New GData.GMoreInfo
+        Serial.CompanyCode.Value = Company.Value
+        Serial.Code.Value = "CTNUM"
+        Dim Count As Func(Of String, Integer) = Function(Info) CInt(Scalar("SELECT COUNT(*) FROM SaleMoreInfo WHERE SaleOperation_CashStateRef" & CS.InternalRef.VBtoSQLEgal & " AND Info='" & Info & "'"))
+        Assert.True(GA.UpdateMoreInfo(Serial, New GBString("SN1"), New GBString("SNX"), True))
+        Assert.Equal({0, 1, 1}, {Count("SN1"), Count("SNX"), Count("SN2")})
+        Assert.True(GA.DeletePersonalMoreInfo(Company.Value, "CTNUM", New GBDate(Today.AddDays(-1)), New GBDate(Today.AddDays(1))))
+        Assert.Equal({0, 0}, {Count("SNX"), Count("SN2")})
+    End Sub
+
+    ''' <summary>The sale cash states of the day that may be loaded (not marked loaded) with this reference.</summary>
+    Private Shared Function CloseAndListLoadable(ByVal Ref As String) As Integer
+        Dim Count As Integer, FileName As String = Nothing, SCS As New GSCashState
+        Dim Found As Boolean = GSL.FindFirstSCashStateWithDate(Company, Day, True, FileName, SCS)
+        While Found
+            If SCS.InternalRef.Value = Ref AndAlso (SCS.Status And SCashStateStatus.Archived) = 0 Then Count += 1
+            Found = GSL.FindNextSCashStateWithDate(Company, Day, True, FileName, SCS)
+        End While
+        GSL.DisconnectSCashState()
+        Return Count
+    End Function
+End Class
