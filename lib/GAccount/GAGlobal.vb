@@ -1,10 +1,17 @@
 ''' <summary>
-''' Holder of the one GGAccount of the process: every caller reaches the same GA.
+''' Hands out the library's one GGAccount: every GAGlobal gives the same GA.
 ''' </summary>
 Public Class GAGlobal
     Private Shared ReadOnly mGA As New GGAccount
 
-    Public Shared ReadOnly Property GA() As GGAccount
+    Public ReadOnly Property GA() As GGAccount
+        Get
+            Return mGA
+        End Get
+    End Property
+
+    ''' <summary>The same object, for the library's own code.</summary>
+    Friend Shared ReadOnly Property Instance() As GGAccount
         Get
             Return mGA
         End Get

@@ -1,10 +1,17 @@
 ''' <summary>
-''' Holder of the one GGSale of the process: every caller reaches the same GSL.
+''' Hands out the library's one GGSale: every GSLGlobal gives the same GSL.
 ''' </summary>
 Public Class GSLGlobal
     Private Shared ReadOnly mGSL As New GGSale
 
-    Public Shared ReadOnly Property GSL() As GGSale
+    Public ReadOnly Property GSL() As GGSale
+        Get
+            Return mGSL
+        End Get
+    End Property
+
+    ''' <summary>The same object, for the libraries' own code.</summary>
+    Friend Shared ReadOnly Property Instance() As GGSale
         Get
             Return mGSL
         End Get

@@ -4,8 +4,8 @@
 ''' (DSNs GSale, GAccount, GData of db/odbc.ini). Each run works under a company of its own.
 ''' </summary>
 Public Class SaleAndAccountingTests
-    Private Shared ReadOnly GSL As GGSale = GSLGlobal.GSL
-    Private Shared ReadOnly GA As GGAccount = GAGlobal.GA
+    Private Shared ReadOnly GSL As GGSale = New GSLGlobal().GSL
+    Private Shared ReadOnly GA As GGAccount = New GAGlobal().GA
     Private Shared ReadOnly Company As New GBString("S" & Now.ToString("HHmmssff"))
     Private Shared ReadOnly Day As New GBDate(New Date(2024, 1, 5))
 
