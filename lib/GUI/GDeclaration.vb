@@ -153,3 +153,11 @@ Public Class Statusbar
         EState_Ready = 1
     End Enum
 End Class
+
+''' <summary>
+''' Calendar kinds (column Type of table Calendar) that the GUI windows list; the values follow
+''' GData.GDeclaration.ECalendarType (0 to 3).
+''' </summary>
+Public Enum ECalendarType
+    ETermPayment = 4
+End Enum

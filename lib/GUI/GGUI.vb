@@ -75,13 +75,14 @@ Public Class GGUI
     End Sub
 
     ''' <summary>
-    ''' Lets the user choose among Items (shown by label, Selected ones checked first). The chosen
-    ''' GItems, or Nothing when the dialog is cancelled.
+    ''' Lets the user choose among Items (shown by label; the Selected ones, or all with
+    ''' AllSelected, chosen at first). With MustChoose, OK needs a choice. The chosen GItems, or
+    ''' Nothing when the dialog is cancelled.
     ''' </summary>
-    Public Function AskItems(ByVal Items As GItemList, ByVal Selected As GItemList, ByVal Message As String, ByVal Title As String, ByVal Mode As SelectionMode, ByVal ShowCode As Boolean, ByVal AllSelected As Boolean, Optional ByVal Icon As Icon = Nothing) As Object()
+    Public Function AskItems(ByVal Items As GItemList, ByVal Selected As GItemList, ByVal Message As String, ByVal Title As String, ByVal Mode As SelectionMode, ByVal MustChoose As Boolean, ByVal AllSelected As Boolean, Optional ByVal Icon As Icon = Nothing) As Object()
         Dim List As New ListBox With {.SelectionMode = Mode, .IntegralHeight = False}
         For Each Item As GItem In Items
-            List.Items.Add(If(ShowCode, Item.Code & " " & Item.Label, Item.Label))
+            List.Items.Add(Item.Label)
             If AllSelected OrElse (Selected IsNot Nothing AndAlso Selected.Exists(Function(s) s.Code = Item.Code AndAlso s.Suffix = Item.Suffix)) Then
                 If Mode <> SelectionMode.None Then List.SetSelected(List.Items.Count - 1, True)
             End If
@@ -91,6 +92,11 @@ Public Class GGUI
         List.Dock = DockStyle.Fill
         Panel.Controls.Add(New Label With {.Text = Message, .Dock = DockStyle.Top, .Height = 36})
         Using Dlg As Form = MakeDialog(If(Title = String.Empty, Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EChooseItems), Title), Panel, True, Icon)
+            Dim OK As Control = Dlg.Controls.Find("OK", True)(0)
+            If MustChoose Then
+                OK.Enabled = List.SelectedIndices.Count > 0
+                AddHandler List.SelectedIndexChanged, Sub() OK.Enabled = List.SelectedIndices.Count > 0
+            End If
             If Dlg.ShowDialog() <> DialogResult.OK Then Return Nothing
         End Using
         Dim Chosen As New List(Of Object)
