@@ -381,17 +381,22 @@ Namespace DevExpress.XtraGrid
             End Set
         End Property
 
-        ''' <summary>The rows shown: a DataTable (or any source a DataGridView binds to).</summary>
+        ''' <summary>The rows shown: a DataTable, a column to each of its fields.</summary>
         Public Property DataSource() As Object
             Get
                 Return mDataSource
             End Get
             Set(ByVal value As Object)
                 mDataSource = value
+                Shown.AutoGenerateColumns = False
+                Shown.Columns.Clear()
+                If TypeOf value Is DataTable Then
+                    For Each dc As DataColumn In CType(value, DataTable).Columns
+                        Shown.Columns.Add(New DataGridViewTextBoxColumn With {.DataPropertyName = dc.ColumnName, .HeaderText = dc.ColumnName,
+                            .SortMode = DataGridViewColumnSortMode.Programmatic})
+                    Next
+                End If
                 Shown.DataSource = value
-                For Each c As DataGridViewColumn In Shown.Columns
-                    c.SortMode = DataGridViewColumnSortMode.Programmatic
-                Next
                 ApplySort()
             End Set
         End Property
