@@ -6,10 +6,10 @@ Imports GBasic
 ''' DataField.
 ''' </summary>
 Public Class GTDBGrid
-    Public List As Object
-    Public Req As String = String.Empty
-    Public MultipleSelect As Boolean
-    Public RowCount As Integer = -1
+    Public Property List() As Object
+    Public Property Req() As String = String.Empty
+    Public Property MultipleSelect() As Boolean
+    Public Property RowCount() As Integer = -1
 
     Private ReadOnly MDB As New GMDB
     Private FirstColRatio As Double
