@@ -16,7 +16,7 @@ Public Class C1TrueDBGrid
     Private ReadOnly mColumns As C1DataColumnCollection
     Private ReadOnly mSplits As SplitCollection
     Private ReadOnly mImages As New List(Of Image)
-    Private ReadOnly mSelectedRows As New SelectedRowCollection(Me)
+    Private ReadOnly mSelBookmarks As New SelectedRowCollection(Me)
     Private mSource As Object
     Private mList As IList
     Private mPos As Integer = -1
@@ -131,6 +131,9 @@ Public Class C1TrueDBGrid
     ''' <summary>True: FetchRowStyle is raised for each row shown.</summary>
     Public Property FetchRowStyles() As Boolean
 
+    ''' <summary>The look of the grid (kept; the grid is drawn by the DataGridView).</summary>
+    Public Property FlatStyle() As FlatModeEnum = FlatModeEnum.Standard
+
     Public Property AllowColSelect() As Boolean
     Public Property AllowSort() As Boolean
     Public Property AllowFilter() As Boolean
@@ -187,6 +190,7 @@ Public Class C1TrueDBGrid
 
     ''' <summary>Rebuilds the view's columns from Columns.</summary>
     Friend Sub ColumnsChanged()
+        View.RowCount = 0
         View.Columns.Clear()
         For Each col As C1DataColumn In mColumns
             Dim vc As New DataGridViewTextBoxColumn
@@ -194,7 +198,7 @@ Public Class C1TrueDBGrid
             View.Columns.Add(vc)
             ColumnChanged(col)
         Next
-        View.RowCount = RowCount
+        If View.Columns.Count > 0 Then View.RowCount = RowCount
     End Sub
 
     Friend Sub ColumnChanged(ByVal col As C1DataColumn)
@@ -324,9 +328,8 @@ Public Class C1TrueDBGrid
 
     ''' <summary>Shows again what the source holds (row count and cells).</summary>
     Public Overrides Sub Refresh()
-        View.RowCount = RowCount
-        If mPos >= RowCount Then mPos = RowCount - 1
-        ShowPosition()
+        If View.Columns.Count > 0 Then View.RowCount = RowCount
+        MoveTo(Math.Min(mPos, RowCount - 1))
         View.Invalidate()
         MyBase.Refresh()
     End Sub
@@ -350,8 +353,7 @@ Public Class C1TrueDBGrid
         End Get
         Set(ByVal value As Integer)
             If value < 0 OrElse value > RowCount Then Throw New IndexOutOfRangeException("Bookmark " & value)
-            mPos = value
-            ShowPosition()
+            MoveTo(value)
         End Set
     End Property
 
@@ -371,7 +373,7 @@ Public Class C1TrueDBGrid
             Return View.CurrentCell.ColumnIndex
         End Get
         Set(ByVal value As Integer)
-            If mPos >= 0 AndAlso mPos < RowCount Then View.CurrentCell = View(value, mPos)
+            If mPos >= 0 AndAlso mPos < RowCount AndAlso View.IsHandleCreated Then View.CurrentCell = View(value, mPos)
         End Set
     End Property
 
@@ -397,29 +399,34 @@ Public Class C1TrueDBGrid
 
     ''' <summary>Moves down one row; past the last row the grid stands after it.</summary>
     Public Sub MoveNext()
-        If mPos <= RowCount Then mPos += 1
-        ShowPosition()
+        If mPos <= RowCount Then MoveTo(mPos + 1)
     End Sub
 
     Public Sub MovePrevious()
-        If mPos >= 0 Then mPos -= 1
-        ShowPosition()
+        If mPos >= 0 Then MoveTo(mPos - 1)
     End Sub
 
     ''' <summary>Moves offset rows from the row of that bookmark (the current row if none); a row that isn't there raises an error, the grid then stands after the last row.</summary>
     Public Sub MoveRelative(ByVal offset As Integer, Optional ByVal bookmark As Object = Nothing)
         Dim target As Integer = If(bookmark Is Nothing, mPos, CInt(bookmark)) + offset
         If target < 0 OrElse target >= RowCount Then
-            mPos = RowCount
-            ShowPosition()
+            MoveTo(RowCount)
             Throw New IndexOutOfRangeException("No row at " & target)
         End If
         Me.Bookmark = target
     End Sub
 
+    ''' <summary>Makes Row the current row; RowColChange is raised when it changes.</summary>
+    Private Sub MoveTo(ByVal row As Integer)
+        Dim last As Integer = mPos
+        mPos = row
+        ShowPosition()
+        If last <> mPos Then RaiseEvent RowColChange(Me, New RowColChangeEventArgs(last, Col))
+    End Sub
+
+    ''' <summary>Shows the current row in the view (once the view is on screen).</summary>
     Private Sub ShowPosition()
-        Dim last As Integer = -1
-        If View.CurrentCell IsNot Nothing Then last = View.CurrentCell.RowIndex
+        If Not View.IsHandleCreated Then Exit Sub
         mMoving = True
         Try
             If mPos >= 0 AndAlso mPos < View.RowCount AndAlso View.Columns.Count > 0 Then
@@ -435,7 +442,6 @@ Public Class C1TrueDBGrid
         Finally
             mMoving = False
         End Try
-        If last <> mPos Then RaiseEvent RowColChange(Me, New RowColChangeEventArgs(last, Col))
     End Sub
 
     Private Function FirstVisibleColumn() As Integer
@@ -446,9 +452,9 @@ Public Class C1TrueDBGrid
     End Function
 
     ''' <summary>The bookmarks of the selected rows.</summary>
-    Public ReadOnly Property SelectedRows() As SelectedRowCollection
+    Public ReadOnly Property SelBookmarks() As SelectedRowCollection
         Get
-            Return mSelectedRows
+            Return mSelBookmarks
         End Get
     End Property
 
@@ -460,6 +466,10 @@ Public Class C1TrueDBGrid
 #End Region
 
 #Region "View events"
+    Private Sub View_HandleCreated(ByVal sender As Object, ByVal e As EventArgs) Handles View.HandleCreated
+        ShowPosition()
+    End Sub
+
     Private Sub View_CellValueNeeded(ByVal sender As Object, ByVal e As DataGridViewCellValueEventArgs) Handles View.CellValueNeeded
         If e.ColumnIndex < mColumns.Count Then e.Value = mColumns(e.ColumnIndex).CellText(e.RowIndex)
     End Sub

@@ -18,6 +18,13 @@ Public Enum MultiSelectEnum
     Extended
 End Enum
 
+Public Enum FlatModeEnum
+    Standard
+    Flat
+    Popup
+    System
+End Enum
+
 Public Enum RowSizingEnum
     None
     AllRows
