@@ -1,3 +1,4 @@
+Imports C1.Win.C1TrueDBGrid
 Imports GBasic
 
 ''' <summary>
@@ -6,7 +7,7 @@ Imports GBasic
 ''' DataField.
 ''' </summary>
 Public Class GTDBGrid
-    Public Property List() As Object
+    Public Property List() As C1TrueDBGrid
     Public Property Req() As String = String.Empty
     Public Property MultipleSelect() As Boolean
     Public Property RowCount() As Integer = -1
@@ -20,7 +21,7 @@ Public Class GTDBGrid
     ''' </summary>
     Public Function Init(ByVal DSN As String, Optional ByVal NbCol As Integer = 0, Optional ByVal FirstColRatio As Double = 0) As Boolean
         Me.FirstColRatio = FirstColRatio
-        If MultipleSelect Then List.MultiSelect = 2 Else List.MultiSelect = 0
+        List.MultiSelect = If(MultipleSelect, MultiSelectEnum.Extended, MultiSelectEnum.None)
         Return MDB.Init(DSN)
     End Function
 
@@ -39,14 +40,14 @@ Public Class GTDBGrid
     End Sub
 
     ''' <summary>The rows selected in the grid.</summary>
-    Public ReadOnly Property SelBookmarks() As Object
+    Public ReadOnly Property SelBookmarks() As SelectedRowCollection
         Get
             Return List.SelBookmarks
         End Get
     End Property
 
     ''' <summary>Gives Grid the flat look of the library's grids.</summary>
-    Public Shared Sub SetFlatStyle(ByVal Grid As Object)
-        Grid.FlatStyle = FlatStyle.Flat
+    Public Shared Sub SetFlatStyle(ByVal Grid As C1TrueDBGrid)
+        Grid.FlatStyle = FlatModeEnum.Flat
     End Sub
 End Class

@@ -92,7 +92,7 @@ Public Class GXArray
     ''' Binds Grid (a C1 TrueDBGrid) to the array: one row object per array row, one field per
     ''' column, named by its index.
     ''' </summary>
-    Public Sub BindToGrid(ByVal Grid As Object)
+    Public Sub BindToGrid(ByVal Grid As C1.Win.C1TrueDBGrid.C1TrueDBGrid)
         Grid.DataSource = Nothing
         Grid.DataSource = Me
     End Sub
