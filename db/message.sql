@@ -9,3 +9,7 @@ BEGIN
   EXECUTE format('CREATE SCHEMA IF NOT EXISTS %I', name);
   EXECUTE format('CREATE TABLE IF NOT EXISTS %I.Message (Domain integer NOT NULL, Code integer NOT NULL, Language varchar(10) NOT NULL DEFAULT '''', Message text NOT NULL, PRIMARY KEY (Domain, Code, Language))', name);
 END $$ LANGUAGE plpgsql;
+
+\ir message/gdata.sql
+\ir message/gdtaimport.sql
+\ir message/gui.sql

@@ -21,6 +21,11 @@ Public Class GGBasicTests
         Assert.True(col.ExistItem("K2"))
         Assert.Equal(String.Empty, col.FindItem("k9"))
         Assert.Throws(Of ArgumentException)(Sub() col.Add("D", "K1"))
+        ' A walk may remove what it walks over.
+        For Each s As String In col
+            If s = "B" Then col.Remove("k2")
+        Next
+        Assert.Equal(2, col.Count)
 
         ' A value that is filled and added again is kept once per Add.
         Dim units As New GCollectionGBDouble, unit As New GBDouble

@@ -1,0 +1,53 @@
+''' <summary>
+''' The DTA access-control library's shared state: its database (DSN "GACDTA") and its proxy
+''' over the sale data.
+''' </summary>
+Public Module GACDTAGlobal
+
+    Private mDB As GBasic.GMDB
+
+    ''' <summary>
+    ''' The GACDTA database, opened on first use.
+    ''' </summary>
+    Friend ReadOnly Property DB As GBasic.GMDB
+        Get
+            If mDB Is Nothing Then
+                Dim base As New GBasic.GMDB
+                If Not base.Init("GACDTA") Then Return Nothing
+                mDB = base
+            End If
+            Return mDB
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Reads of the DTA set-up and of the sale data as DTA sees it.
+    ''' </summary>
+    Public Class GDataProxy
+
+        ''' <summary>
+        ''' The DTA connection settings; Nothing when none are stored.
+        ''' </summary>
+        Public Shared Function GetConfig() As GCConfig
+            Return GCConfig.Read()
+        End Function
+
+        ''' <summary>
+        ''' The ticket imported for a catalogue's product and consumer category (any category when
+        ''' none is given); Nothing when there is none.
+        ''' </summary>
+        Public Shared Function GetProductFromCatalog(ByVal CatalogId As String, ByVal ProductId As String, ByVal ConsumerCategoryId As String, Optional ByVal PriceGroupCode As String = Nothing) As GData.GTicket
+            Dim tickets As GBasic.GGenericCollection(Of GData.GTicket) = GData.GTicket.FindByExternalRef(New GBasic.GBString(GBasic.GGBasic.FormatId(New GBasic.GBString(CatalogId), New GBasic.GBString(ProductId))))
+            If tickets Is Nothing Then Return Nothing
+            Dim consumerRef As String = GBasic.GGBasic.FormatId(New GBasic.GBString(CatalogId), New GBasic.GBString(ConsumerCategoryId))
+            For Each tick As GData.GTicket In tickets
+                If String.IsNullOrEmpty(ConsumerCategoryId) Then Return tick
+                Dim ct As New GData.GCustomerType
+                If ct.Find(tick.CustomerType_CompanyCode, tick.CustomerType_Code) AndAlso ct.ExternalRef.Value = consumerRef Then Return tick
+            Next
+            Return Nothing
+        End Function
+
+    End Class
+
+End Module
