@@ -15,15 +15,20 @@ Public Class GDongle
         Dim text As String = "No licence dongle was found for company " & CompanyCode & "."
         GBGlobal.GB.Error.InitWithString(text, GDeclaration.EErrorLevel.ELError, "GDongle", "CheckDongleMsgBox", CompanyCode, "", 0, "")
         If Not NoMessage AndAlso Not GBGlobal.GB.NoMsgBoxForError Then
-            Using f As New Form, l As New Label, t As New Timer
+            Using f As New Form, l As New Label, ok As New Button, t As New Timer
                 f.Text = "Licence"
                 f.FormBorderStyle = FormBorderStyle.FixedDialog
                 f.StartPosition = FormStartPosition.CenterScreen
-                f.ClientSize = New Drawing.Size(360, 80)
+                f.ClientSize = New Drawing.Size(360, 100)
                 l.Dock = DockStyle.Fill
                 l.TextAlign = Drawing.ContentAlignment.MiddleCenter
                 l.Text = text
+                ok.Text = "OK"
+                ok.Dock = DockStyle.Bottom
+                ok.DialogResult = DialogResult.OK
                 f.Controls.Add(l)
+                f.Controls.Add(ok)
+                f.AcceptButton = ok
                 If TimeOut > 0 Then
                     t.Interval = TimeOut * 1000
                     AddHandler t.Tick, Sub() f.Close()
