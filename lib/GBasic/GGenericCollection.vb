@@ -98,11 +98,14 @@ Public Class GGenericCollection(Of T)
         Return n - 1
     End Function
 
+    ''' <summary>
+    ''' Walks a copy of the items, so that a For Each may remove items of the collection it walks.
+    ''' </summary>
     Public Function GetEnumerator() As IEnumerator(Of T) Implements IEnumerable(Of T).GetEnumerator
-        Return mItems.GetEnumerator()
+        Return New List(Of T)(mItems).GetEnumerator()
     End Function
 
     Private Function GetEnumerator1() As IEnumerator Implements IEnumerable.GetEnumerator
-        Return mItems.GetEnumerator()
+        Return GetEnumerator()
     End Function
 End Class
