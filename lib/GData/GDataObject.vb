@@ -147,7 +147,7 @@ Public MustInherit Class GDataObject
     End Function
 
     ''' <summary>
-    ''' The objects of T that match Where as items: code and label (LabelField), in code order;
+    ''' The objects of T that match Where as items: code, company (suffix) and label (LabelField), in code order;
     ''' WithEmpty puts an empty item first. Nothing when the query fails.
     ''' </summary>
     Friend Shared Function ItemList(Of T As {GDataObject, New})(ByVal WithEmpty As Boolean, ByVal LabelField As String, ByVal Where As String, ByVal ParamArray Args() As Object) As GItemList
@@ -156,7 +156,7 @@ Public MustInherit Class GDataObject
         Dim Items As New GItemList(False, False)
         If WithEmpty Then Items.Add(New GItem("", "", ""))
         For Each Item As T In Found
-            Items.Add(New GItem(Item.FieldText("Code"), "", Item.FieldText(LabelField)))
+            Items.Add(New GItem(Item.FieldText("Code"), Item.FieldText("CompanyCode"), Item.FieldText(LabelField)))
         Next
         Return Items
     End Function

@@ -62,6 +62,14 @@ Partial Public Class GGData
         End Get
     End Property
 
+    ''' <summary>Keeps a copy of the error GBasic recorded (a failed query).</summary>
+    Private Sub TakeGBError()
+        With GBGlobal.GB.Error
+            [Error] = New GError
+            [Error].InitWithString(.message.Message, .Level, .Class, .Method, .Info, .System, .ErrNumber, .Description)
+        End With
+    End Sub
+
     Friend Sub SetError(ByVal ClassName As String, ByVal Method As String, ByVal Text As String)
         [Error].InitWithString(Text, GBasic.GDeclaration.EErrorLevel.ELError, ClassName, Method, "", "", 0, "")
     End Sub
@@ -103,7 +111,7 @@ Partial Public Class GGData
     ''' <summary>(Re)opens the connections to the main database.</summary>
     Public Function ConnectDB() As Boolean
         If Not mMDB.Init(mDSN) Then
-            [Error] = GBGlobal.GB.Error
+            TakeGBError()
             Return False
         End If
         Try
@@ -149,9 +157,10 @@ Partial Public Class GGData
         Return True
     End Function
 
-    Public Function ExecuteQueryWithResult(ByVal SQL As String, ByRef RS As GMDBResultSet, ByRef Number As Integer) As Boolean
-        If mMDB.ExecuteQueryWithResult(SQL, RS, Number) Then Return True
-        [Error] = GBGlobal.GB.Error
+    ''' <summary>Runs a query on the main database; each ? of SQL takes the next of Values.</summary>
+    Public Function ExecuteQueryWithResult(ByVal SQL As String, ByRef RS As GMDBResultSet, ByRef Number As Integer, ByVal ParamArray Values() As Object) As Boolean
+        If mMDB.ExecuteQueryWithResult(SQL, RS, Number, Values) Then Return True
+        TakeGBError()
         Return False
     End Function
 

@@ -32,4 +32,9 @@ Public Class GSupport
             Return SupportType.Kind
         End Get
     End Property
+
+    ''' <summary>The company's supports as items: code, company (suffix), label.</summary>
+    Public Shared Function MakeItemList(ByVal Company As GCompany, ByVal All As Boolean) As GItemList
+        Return ItemList(Of GSupport)(False, "Label", "CompanyCode=?", Company.Code.Value)
+    End Function
 End Class
