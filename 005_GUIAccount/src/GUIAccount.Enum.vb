@@ -99,6 +99,11 @@ Module GDeclaration
         ERTRecycledKeycardBook = 33
         ERTAnomaliesBook = 34
         ERTDTAOrderCheck = 35
+        ''' <summary>
+        ''' The card books store their models under ESaleJournal + the card type
+        ''' (GReport.GCardBook.ECBCardTypeConst), which gives the ERTCardBook* type the list queries.
+        ''' </summary>
+        ESaleJournal = 12
     End Enum
     ''' <summary>
     ''' Explicit values restart the count. 10, 22 and 31 are skipped, and ERCExternalref ends at 44.
@@ -263,5 +268,235 @@ Module GDeclaration
         EUIADDTAOrder
         EUIADCertificationList
         EUIADCashStateIncident
+    End Enum
+
+    ''' <summary>Message groups under the names some windows give them (values of EUIAccountDomain).</summary>
+    Public Enum ENamesMessageClass As Integer
+        ENMCLoadingDay = EUIAccountDomain.EUIADLoading
+    End Enum
+
+    Public Enum EFormID As Integer
+        EfrmAccountOptions = EUIAccountDomain.EUIADConfig
+    End Enum
+
+    ''' <summary>The months as the calendar control numbers them, from 1.</summary>
+    Public Enum EMonth As Integer
+        EMJanuary = 1
+        EMFebruary
+        EMMars
+        EMApril
+        EMMay
+        EMJune
+        EMJuly
+        EMAugust
+        EMSeptember
+        EMOctober
+        EMNovember
+        EMDecember
+    End Enum
+    ' The names below are the ones the windows give to the message groups, the current-row keys
+    ' and the status-bar states they use; each takes the value of the EUIAccountDomain group (or
+    ' the value) it stands for, as the sibling windows write it.
+    Public Enum EMessages As Integer
+        EClassReportMoreInfoBook = EUIAccountDomain.EUIADMoreInfoBook
+        EClassGRP = EUIAccountDomain.EUIADMoreInfoBookGrpCriteria
+        EClassEgalite = EUIAccountDomain.EUIADEgalCriteria
+    End Enum
+
+    Public Enum ENumMsg As Integer
+        enuCancelBook = EUIAccountDomain.EUIADCancelBook
+        enuReportCriteria = EUIAccountDomain.EUIADReportCriteria
+        enuEqual = EUIAccountDomain.EUIADEgalCriteria
+    End Enum
+
+    Public Enum EModule As Integer
+        ETerminalBook = EUIAccountDomain.EUIADTermBook
+        EModuleReport = EUIAccountDomain.EUIADReportCriteria
+        ETermBookCol = EUIAccountDomain.EUIADEgalCriteria
+    End Enum
+
+    Public Enum EModels As Integer
+        EReports = EUIAccountDomain.EUIADSkiBook
+        EReportCriteria = EUIAccountDomain.EUIADReportCriteria
+        EGuideContexte = EUIAccountDomain.EUIADEgalCriteria
+        ERefUnit = EUIAccountDomain.EUIADRefUnit
+    End Enum
+
+    Public Enum ERM As Integer
+        EReports = EModels.EReports
+    End Enum
+
+    Public Enum EGuideContexteNumMessage As Integer
+        EEqual = EEgalCriteria.EEgal
+        ENotEqual = EEgalCriteria.ENoEgal
+    End Enum
+
+    Public Enum EGEqualCriteria As Integer
+        EEgal = EEgalCriteria.EEgal
+        ENoEgal = EEgalCriteria.ENoEgal
+    End Enum
+
+    Public Enum EReportsNumMessage As Integer
+        EReportRefUnit = 0
+    End Enum
+
+    Public Enum eMsg As Integer
+        ECrowdsBook = EUIAccountDomain.EUIADCrowdsBookList
+    End Enum
+
+    Public Enum EMessageFile As Integer
+        EAnomaliesBook = EUIAccountDomain.EUIADAnomaliesBookList
+    End Enum
+
+    Public Enum AccountMsg As Integer
+        EFormTermBookList = EUIAccountDomain.EUIADTermBookList
+    End Enum
+
+    Public Const EUnitBookList As Integer = EUIAccountDomain.EUIADRefUnitBookList
+    Public Const ECancelBook As Integer = EUIAccountDomain.EUIADCancelBookList
+    Public Const EcCancelBookList As Integer = EUIAccountDomain.EUIADCancelBookList
+    Public Const EOL As String = vbCrLf
+
+    Public Class GLApplication
+        Public Enum EProMDI As Integer
+            ECFBLIST = EUIAccountDomain.EUIADFreeBookList
+        End Enum
+    End Class
+
+    Public Class ModCom
+        Public Enum EReferedMessage As Integer
+            EReportPrintedOnDesk = EUIAccountDomain.EUIADPrintedOnDeskBook
+        End Enum
+    End Class
+
+    Public Enum EMessageDbOLE As Integer
+        EstockState = EUIAccountDomain.EUIADStockStateBook
+    End Enum
+
+    Public Enum ETypeMessage As Integer
+        EMNormalLabel = EUIAccountDomain.EUIADTermPaymentList
+    End Enum
+
+    Public Enum EMessageLib As Integer
+        ELCriteriaCaption = EUIAccountDomain.EUIADfrmCriteria
+        ELEqualCriteria = EUIAccountDomain.EUIADEgalCriteria
+        ELError = EUIAccountDomain.EUIADAnomaliesBookGrpCriteria
+        ' The contract types: GData's message group 60 (GGlobal.GetContractTypeLabels).
+        EIContractType = 60
+    End Enum
+
+    Public Enum EMessageCode As Integer
+        EEntry = 1
+        EExit = 2
+    End Enum
+
+    ''' <summary>Criterion codes as frmCriteria tests them: the EReportCriteria values.</summary>
+    Public Enum ECriteria As Integer
+        EAmount = EReportCriteria.ERCAmount
+        ETicketPrice = EReportCriteria.ERCTicketPrice
+        EValidity = EReportCriteria.ERCValidity
+        EInvoiceEntries = EReportCriteria.ERCFreeInfo1
+        EPrestationInvoice = EReportCriteria.ERCFreeInfo2
+    End Enum
+
+    ''' <summary>Domains of the grouping lists (message groups).</summary>
+    Public Enum EDomain As Integer
+        EGRPCriteres = EUIAccountDomain.EUIADMoreInfoBookGrpCriteria
+        EDCumul = EUIAccountDomain.EUIADMIPaymentBookGrpCriteria
+    End Enum
+
+    Public Enum ELanguageDomain As Integer
+        EldSaleStudy = EUIAccountDomain.EUIADTempoBookGrpCriteria
+    End Enum
+
+    Public Enum ETables As Integer
+        ECountry = EUIAccountDomain.EUIADSkiBookGrpCriteria
+    End Enum
+
+    Public Enum EListDomains As Integer
+        ELCheckTicketNumberDomain = EUIAccountDomain.EUIADCheckTicketNumberGrpCriteria
+    End Enum
+
+    Public Enum ELanguage As Integer
+        EreportMsg = EUIAccountDomain.EUIADRefUnitBook
+        ECriteria = EUIAccountDomain.EUIADReportCriteria
+        EEgalCriteria = EUIAccountDomain.EUIADEgalCriteria
+        EDFFeature = EUIAccountDomain.EUIADRefUnit
+    End Enum
+
+    Public Enum EReferencesDomain As Integer
+        EDOMRefUnit = EUIAccountDomain.EUIADRefUnit
+        EDOMRefBookGRP = EUIAccountDomain.EUIADRefUnitBookGrpCriteria
+    End Enum
+
+    Public Enum EDefaultRefUnit As Integer
+        EDRUIndividual = 0
+    End Enum
+
+    Public Enum EDefaultRefBookGRP As Integer
+        EDBGCustomer = 0
+    End Enum
+
+    ''' <summary>Calendar.Type of the report calendars (3, as mdiSaleBook writes it).</summary>
+    Public Enum ECalendarType As Integer
+        ECTPeriod = 3
+        ECTFiscalModel = 3
+        ECTRef = 3
+        ECTFinancial = 3
+        ECTDaySaturneHoliday = 3
+        ETCMoreInfo = 3
+    End Enum
+
+    Public Class GCSCalendar
+        Public Enum ECalendarType As Integer
+            ECTFinancial = GDeclaration.ECalendarType.ECTFinancial
+        End Enum
+    End Class
+
+    Public Enum ETypeCalendar As Integer
+        ETCMoreInfo = ECalendarType.ETCMoreInfo
+    End Enum
+
+    Public Enum CalendarType As Integer
+        ECTDaySaturneHoliday = ECalendarType.ECTDaySaturneHoliday
+    End Enum
+
+    Public Enum enumRefUnit As Integer
+        Year = GData.GDeclaration.ERefUnit.year
+    End Enum
+
+    ''' <summary>Columns of the model lists: code and label.</summary>
+    Public Enum eCol As Integer
+        ELast = 2
+    End Enum
+
+    ''' <summary>Report destinations (0: the viewer window).</summary>
+    Public Enum EDirection As Integer
+        EDScreen = 0
+    End Enum
+
+    Public Enum ETVReports As Integer
+        EPreview = EDirection.EDScreen
+    End Enum
+
+    ''' <summary>The status-bar state of an idle window (GStatusBar.State's first argument).</summary>
+    Public Enum EStatusBarMessageIndex As Integer
+        EReadv = 1
+    End Enum
+
+    Public Enum EStatusBarPanel As Integer
+        ECurState = 1
+    End Enum
+
+    Public Enum EStatusBarState As Integer
+        Ready = 1
+    End Enum
+
+    Public Enum GXState As Integer
+        Ready = 1
+    End Enum
+
+    Public Enum EInfoItem As Integer
+        EReady = 1
     End Enum
 End Module

@@ -27,6 +27,13 @@ Friend Class frmAccount
 	''' </summary>
 	Public Choice As Short
 	Public MyStatusBar As GUI.GStatusBar
+
+    ''' <summary>The panels of the main window's status bar, as MyStatusBar.State numbers them.</summary>
+    Public Class hWndMain
+        Public Enum StatusPanel
+            StatusPanelPanel1 = 1
+        End Enum
+    End Class
     Public MyForm As New GUI.GForm
 
     Public Sub New()

@@ -370,23 +370,23 @@ Friend Class frmCertificationList
     ''' </summary>
     Private Sub LoadMessage()
         gpBoxFilters.Text = GGlobal.MMessage.FindMessage(88, ELabel.EFilterGroup)
-        lblDeb.Text = GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGPeriodFromBeginDate)
-        lblEnd.Text = GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGPeriodFromEndDate)
+        lblDeb.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPeriodFromBeginDate)
+        lblEnd.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPeriodFromEndDate)
         chkNotCertified.Text = GGlobal.MMessage.FindMessage(88, ELabel.EFilterNotCertified)
 
-        cmdList.Text = GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGList)
+        cmdList.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGList)
 
         List.Columns(CSTATUS).Caption = String.Empty
         List.Columns(CACCOUNTINGDATE).Caption = GGlobal.MMessage.FindMessage(88, ELabel.EColAccountingDate)
         List.Columns(CSHIFT).Caption = GGlobal.MMessage.FindMessage(88, ELabel.EColShift)
         List.Columns(CINCIDENT).Caption = GGlobal.MMessage.FindMessage(88, ELabel.EColIncident)
 
-        cmdOpen.Text = GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGOpen)
+        cmdOpen.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGOpen)
 
         Me.Text = GGlobal.MMessage.FindMessage(88, ELabel.EFrmTitle)
 
-        cmdPrint.Text = GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGPrint)
-        cmdClose.Text = GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGClose)
+        cmdPrint.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPrint)
+        cmdClose.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGClose)
     End Sub
 
     ''' <summary>
@@ -659,8 +659,8 @@ Friend Class frmCertificationList
         Dim startDate As New GBDate(CDate(mskDateDeb.Text))
         Dim EndDate As New GBDate(CDate(mskDateEnd.Text))
 
-        criterions.Add("FRHBeginDate='" & GB.VBtoCR(GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGPeriodFromBeginDate)) & " " & startDate.DateFormatString() & "'")
-        criterions.Add("FRHEndDate='" & GB.VBtoCR(GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EGPeriodFromEndDate)) & " " & EndDate.DateFormatString() & "'")
+        criterions.Add("FRHBeginDate='" & GB.VBtoCR(GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPeriodFromBeginDate)) & " " & startDate.DateFormatString() & "'")
+        criterions.Add("FRHEndDate='" & GB.VBtoCR(GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPeriodFromEndDate)) & " " & EndDate.DateFormatString() & "'")
         If chkNotCertified.Checked Then
             criterions.Add("FRHNotCertified='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(88, ELabel.EReportFilterOnlyNotCertifiedShift)) & "'")
         Else

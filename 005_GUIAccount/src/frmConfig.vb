@@ -5,7 +5,6 @@ Imports VB = Microsoft.VisualBasic
 Imports System.ComponentModel
 Imports System.Data.SqlClient
 Imports GUI.GDeclaration
-Imports GUI.GGlobal
 
 Friend Class frmConfig
     Inherits System.Windows.Forms.Form
@@ -147,7 +146,7 @@ Friend Class frmConfig
         '-----> For the picture
 
 
-        mskLogo.Text = GUI.GGlobal.UI.PictureName
+        mskLogo.Text = UI.PictureName
 
         ' Load Messages
 
@@ -166,20 +165,20 @@ Friend Class frmConfig
 
     Private Sub loadMessage()
 
-        Me.Text = GUI.GGlobal.MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ETitle)
+        Me.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ETitle)
 
-        cmdCancel.Text = GUI.GGlobal.MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ELCancel)
-        cmdOK.Text = GUI.GGlobal.MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ELOK)
-        cmdSearch.Text = GUI.GGlobal.MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.EcmdSearch) & " ..."
-        lblLogo.Text = GUI.GGlobal.MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.Elbllogo)
-        cmdHelp.Text = GUI.GGlobal.MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.EcmdHelp)
+        cmdCancel.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ELCancel)
+        cmdOK.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ELOK)
+        cmdSearch.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.EcmdSearch) & " ..."
+        lblLogo.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.Elbllogo)
+        cmdHelp.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.EcmdHelp)
 
-        dt = GUI.GGlobal.MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.Edt) & " ..."
+        dt = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.Edt) & " ..."
 
-        SSTab1.TabPages(0).Text = GUI.GGlobal.MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ETab1)
-        SSTab1.TabPages(1).Text = GUI.GGlobal.MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ETab2)
+        SSTab1.TabPages(0).Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ETab1)
+        SSTab1.TabPages(1).Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ETab2)
 
-        chkReportName.Text = GUI.GGlobal.MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.EchkReportName)
+        chkReportName.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.EchkReportName)
 
     End Sub
     Private Sub UpdateContext()

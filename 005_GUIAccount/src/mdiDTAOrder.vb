@@ -98,11 +98,11 @@ Friend Class mdiDTAOrder
             Me.Text = MMessage.FindMessage(87, 0)
         End If
 
-        cmdClose.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EClose)
-        cmdReport.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EExecute)
-        fraDate.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EDateApply)
-        lblDeb.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EBegin)
-        lblEnd.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GDeclaration.EGGUIDglobalMessages.EEnd)
+        cmdClose.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EClose)
+        cmdReport.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EExecute)
+        fraDate.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EDateApply)
+        lblDeb.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EBegin)
+        lblEnd.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEnd)
     End Sub
 
     Private Sub cmdClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmdClose.Click
