@@ -275,8 +275,8 @@ Friend Class GMGUIAccount
                 CValues.Add(CVALUE, Nothing, Nothing, Nothing)
                 MDBResultSet.MoveNext()
             Next i
+            MDBResultSet.Close()
         End If
-        MDBResultSet.Close()
 
         LoadCriteria = OK
     End Function
@@ -313,8 +313,8 @@ Friend Class GMGUIAccount
                 CValues.Add(CVALUE, Nothing, Nothing, Nothing)
                 MDBResultSet.MoveNext()
             Next i
+            MDBResultSet.Close()
         End If
-        MDBResultSet.Close()
         LoadStatCode = OK
     End Function
 

@@ -950,6 +950,7 @@ Friend Class frmAccount
         ' The enum is concatenated as its numeric value, which is what RType is compared against.
         Sql = Sql + " AND RType= " & ReportType
         CountModels = MDB.ExecuteQueryWithResult(Sql, Rs, nbr)
+        If Not CountModels Then Return False
         ' The third argument of ExecuteQueryWithResult receives the number of rows found, which
         ' IsPaperCDStock tests as such. A count(*) query returns one row, so nbr is overwritten
         ' here with the Nbr column, which holds the real count.

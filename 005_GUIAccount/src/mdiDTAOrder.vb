@@ -129,7 +129,9 @@ Friend Class mdiDTAOrder
         If ForDeletionOfMoreInfo = True Then
             Dim MoreInfos As List(Of GBasic.GCodeAndCompany) = GDataGDGlobal_definst.GD.FindAllMoreInfoCodesForPersonalData
             If MoreInfos Is Nothing OrElse MoreInfos.Count = 0 Then
+                mdiMainForm.Cursor = Cursors.Default
                 Me.Close()
+                Exit Sub
             End If
             Dim DeletionOK As Boolean = True
             ' Stops at the first failed deletion, so later entries are not attempted and the

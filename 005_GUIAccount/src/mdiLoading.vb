@@ -531,7 +531,7 @@ Partial Friend Class mdiLoading
                             While CashStateFound And AllCSsAreValidated
                                 AllCSsAreValidated = AllCSsAreValidated And ((CS.Status And ECashStateStatus.EVSCashValidate) = ECashStateStatus.EVSCashValidate)
                                 ' If you found one of the previous day, it don't matter here
-                                CashStateFound = GAccountGAGlobal_definst.GA.FindNextCashState(CompanyCode, DayPick, CS)
+                                CashStateFound = GAccountGAGlobal_definst.GA.FindNextCashState(UI.company.Code, DayPick, CS)
                             End While
 
                             If AllCSsAreValidated Then
