@@ -1,9 +1,12 @@
 ''' <summary>
 ''' New codes for the data objects that a program creates: the next number (five digits, "00001")
-''' after the highest numeric code of the company's objects of that kind; False (GD.Error) when the
-''' table can't be read.
+''' after the highest numeric code of the company's objects of that kind and the codes already
+''' handed out for them (a program may take several codes before it stores the objects); False
+''' (GD.Error) when the table can't be read.
 ''' </summary>
 Public Class GCodeGenerator
+    Private Shared ReadOnly mHandedOut As New Dictionary(Of String, Long)
+
     Private Shared Function NextCode(ByVal Table As String, ByVal Where As String, ByRef Code As String, ByVal ParamArray Args() As Object) As Boolean
         Dim Rows As DataTable = GDB.Rows("SELECT Code FROM " & Table & " WHERE " & Where, Args)
         If Rows Is Nothing Then Return False
@@ -11,6 +14,10 @@ Public Class GCodeGenerator
         For Each Row As DataRow In Rows.Rows
             If Not IsDBNull(Row(0)) AndAlso Long.TryParse(CStr(Row(0)).Trim(), Globalization.NumberStyles.None, Nothing, Number) Then Highest = Math.Max(Highest, Number)
         Next
+        Dim Kind As String = Table & "|" & String.Join("|", Args)
+        Dim Last As Long
+        If mHandedOut.TryGetValue(Kind, Last) Then Highest = Math.Max(Highest, Last)
+        mHandedOut(Kind) = Highest + 1
         Code = (Highest + 1).ToString("00000")
         Return True
     End Function
@@ -73,10 +80,7 @@ Public Class GCodeGenerator
         Return NextCode("Unit", "CompanyCode=?", Code, Company.Code.Value)
     End Function
 
-    ''' <summary>
-    ''' The code of a new ticket of a product type, customer type and validity: the next ticket
-    ''' code of the company (tickets of one product differ by these, so each gets its own code).
-    ''' </summary>
+    ''' <summary>The code of a new ticket of a product type, customer type and validity: the next ticket code of the company.</summary>
     Public Shared Function GetTicketCode(ByVal Company As GCompany, ByVal ProductType As GProductType, ByVal CustomerType As GCustomerType, ByVal Validity As GValidity, ByRef Code As String) As Boolean
         Return NextCode("Ticket", "CompanyCode=?", Code, Company.Code.Value)
     End Function

@@ -12,6 +12,14 @@ Public Class GTicket
     Public SortOrder As Integer
     Public TType As GDeclaration.ETicketType
     Public UsedForStock As New GBBoolean
+    Public Label As New GBString
+    Public CustomerType_Code As New GBString
+    Public CustomerType_CompanyCode As New GBString
+    Public ProductType_Code As New GBString
+    Public ProductType_CompanyCode As New GBString
+    Public Unit_Code As New GBString
+    Public Unit_CompanyCode As New GBString
+    Public TomorrowSaleAllowed As New GBBoolean
 
     Public Sub New()
         MyBase.New("Ticket", "CompanyCode,Code,MinUnit")

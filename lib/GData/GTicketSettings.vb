@@ -5,14 +5,7 @@
 Public MustInherit Class GTicketSettings
     Inherits GDataObject
 
-    Public Label As New GBString
     Public ExternalRef As New GBString
-    Public CustomerType_Code As New GBString
-    Public CustomerType_CompanyCode As New GBString
-    Public ProductType_Code As New GBString
-    Public ProductType_CompanyCode As New GBString
-    Public Unit_Code As New GBString
-    Public Unit_CompanyCode As New GBString
     Public Support_Code As New GBString
     Public Support_CompanyCode As New GBString
     Public TaxCode As New GBString
@@ -56,7 +49,6 @@ Public MustInherit Class GTicketSettings
     Public ReloadGroupTicket_CompanyCode As New GBString
     Public SaleValidityRule As GDeclaration.ESaleValidityRule
     Public Status As Integer
-    Public TomorrowSaleAllowed As New GBBoolean
     Public B2CRequired As New GBBoolean
     Public Valid As New GBBoolean
     Public ValidityDate As New GBDate
