@@ -80,8 +80,21 @@ Public Class GCodeGenerator
         Return NextCode("Unit", "CompanyCode=?", Code, Company.Code.Value)
     End Function
 
-    ''' <summary>The code of a new ticket of a product type, customer type and validity: the next ticket code of the company.</summary>
+    Private Shared ReadOnly mTicketCodes As New Dictionary(Of String, String)
+
+    ''' <summary>
+    ''' The code of the ticket of a product type, customer type and validity (its unit): the code of
+    ''' the company's ticket that has them when there is one (a new import finds its tickets again),
+    ''' the code handed out before for them, else a new ticket code.
+    ''' </summary>
     Public Shared Function GetTicketCode(ByVal Company As GCompany, ByVal ProductType As GProductType, ByVal CustomerType As GCustomerType, ByVal Validity As GValidity, ByRef Code As String) As Boolean
-        Return NextCode("Ticket", "CompanyCode=?", Code, Company.Code.Value)
+        Dim Existing As Object = GDB.Scalar("SELECT Code FROM Ticket WHERE CompanyCode=? AND ProductType_Code=? AND CustomerType_Code=? AND Unit_Code=? ORDER BY Code",
+                                            Company.Code.Value, ProductType.Code.Value, CustomerType.Code.Value, Validity.Code.Value)
+        If Existing IsNot Nothing Then Code = CStr(Existing).Trim() : Return True
+        Dim Kind As String = String.Join("|", Company.Code.Value, ProductType.Code.Value, CustomerType.Code.Value, Validity.Code.Value)
+        If mTicketCodes.TryGetValue(Kind, Code) Then Return True
+        If Not NextCode("Ticket", "CompanyCode=?", Code, Company.Code.Value) Then Return False
+        mTicketCodes(Kind) = Code
+        Return True
     End Function
 End Class
