@@ -687,6 +687,9 @@ Partial Friend Class GDTA
   ''' GNotification's own ordering.
   ''' </summary>
   Friend Shared Function GetNotifications(ByVal timestamp As DateTime, ByVal lang As GDeclaration.ELanguageAutomat) As GetNotificationsAnswer
+    If GAccessControl.CurrentAccessControlType <> GAccessControl.AccessControlTypeEnum.AccessControlDTA Then
+      Return New GetNotificationsAnswer(GetNotificationsResult.NotConfigured)
+    End If
     Dim msgs As GACDTA.SalesMessageService.Notification() = CType(GAccessControl.CurrentAccessControl, GACDTA.GAccessControlDTA).GetNotification(timestamp)
     If msgs Is Nothing Then
       LogGError("GetNotifications Error")

@@ -960,8 +960,8 @@ L_ERR:
         If Not GGSDC Is Nothing Then GGSDC.DisconnectDBAll()
         ' Forcing a collection and running pending finalizers lets objects still holding database
         ' resources be finalized before this returns.
-        GC.Collect()
-        GC.WaitForPendingFinalizers()
+        System.GC.Collect()
+        System.GC.WaitForPendingFinalizers()
     End Sub
 
     ''' <summary>

@@ -116,14 +116,14 @@ Public MustInherit Class GSaleOpe
         End Get
     End Property
     ''' <summary>
-    ''' The value comes from _PSRNMs and is returned as a copy; null when unset.
+    ''' Returned as a copy; null when unset.
     ''' </summary>
     Public ReadOnly Property UPIDs() As String()
         Get
-            If _PSRNMs Is Nothing Then
+            If _UPIDs Is Nothing Then
                 Return Nothing
             Else
-                Return CType(_PSRNMs.Clone, String())
+                Return CType(_UPIDs.Clone, String())
             End If
         End Get
     End Property
@@ -440,11 +440,11 @@ Friend Class GSCashdesk
             mvarNumInvoice = vData
         End Set
     End Property
-    Public Function AddNew(ByRef GCommit As Boolean) As Boolean
+    Public Function AddNew(Optional ByRef GCommit As Boolean = True) As Boolean
         AddNew = GGlobal.MSCashDesk.AddNewSCashDesk(Me, GCommit)
 
     End Function
-    Public Function Update(ByRef GCommit As Boolean) As Boolean
+    Public Function Update(Optional ByRef GCommit As Boolean = True) As Boolean
         Update = GGlobal.MSCashDesk.UpdateSCashDesk(Me, GCommit)
     End Function
 
@@ -577,10 +577,10 @@ Friend Class GSCashStateControl
         End Set
     End Property
 
-    Public Function AddNew(ByRef GCommit As Boolean) As Boolean
+    Public Function AddNew(Optional ByRef GCommit As Boolean = True) As Boolean
         AddNew = GGlobal.MSCashStateControl.AddNewSCashStateControl(Me, GCommit)
     End Function
-    Public Function Update(ByRef GCommit As Boolean) As Boolean
+    Public Function Update(Optional ByRef GCommit As Boolean = True) As Boolean
         Update = GGlobal.MSCashStateControl.UpdateSCashStateControl(Me, GCommit)
     End Function
     ''' <summary>
@@ -705,10 +705,10 @@ Public Class GStateInfo
         Return retour
     End Function
     Public Sub Write_FeederState1(ByVal vData As GDeclaration.EFeederState)
-        StateSuper.WriteInteger(SECTSTATE, "State1", CType(vData, Short))
+        StateSuper.WriteInteger("Feeder", "State1", CType(vData, Short))
     End Sub
     Public Sub Write_FeederState2(ByVal vData As GDeclaration.EFeederState)
-        StateSuper.WriteInteger(SECTSTATE, "State2", CType(vData, Short))
+        StateSuper.WriteInteger("Feeder", "State2", CType(vData, Short))
     End Sub
     ''' <summary>
     ''' Combines both feeders into one state. An unknown second feeder falls back to the first

@@ -73,6 +73,7 @@ Module GGlobal
     Public Const PIDCODE As String = "UPID"
     Public Const PSERNUM As String = "PSRNM"
     Public Const CARD_ISSUER As String = "ICARD"
+    Public Const DATATORECEIVEFILE As String = "DataToReceive.dat"
 
 
     Public SOpeTransaction As GSOperation
@@ -87,6 +88,12 @@ Module GGlobal
 #End Region
 
 #Region "Validity / Cleaning"
+
+    Public ReadOnly Property GPath() As String
+        Get
+            Return GB.GPath
+        End Get
+    End Property
 
     Public Function GetLastError() As String
         GetLastError = strLastLogErrorMsg
@@ -294,13 +301,17 @@ Module GGlobal
 #End Region
 
 #Region "Windows API"
-    Public Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
+    Public Sub Sleep(ByVal dwMilliseconds As Integer)
+        System.Threading.Thread.Sleep(dwMilliseconds)
+    End Sub
 
     ''' <summary>
     ''' The count is signed 32-bit milliseconds, so it turns negative after about 24.9 days of
     ''' uptime.
     ''' </summary>
-    Public Declare Function GetTickCount Lib "kernel32.dll" () As Integer
+    Public Function GetTickCount() As Integer
+        Return Environment.TickCount
+    End Function
 #End Region
 
 End Module

@@ -4,8 +4,8 @@ Imports GSale
 Friend Class GMSCashStateControl
 
     ''' <summary>
-    ''' The caller's field values are not inserted as they stand. Every field is first overwritten
-    ''' from the current cash state, and the turnover then starts at 0.
+    ''' The caller's field values are not inserted as they stand. Every field but the turnover is
+    ''' first overwritten from the current cash state.
     ''' </summary>
     Public Function AddNewSCashStateControl(ByVal SCashStateControl As GSCashStateControl, ByVal GCommit As Boolean) As Boolean
 
@@ -13,9 +13,7 @@ Friend Class GMSCashStateControl
         Dim Result As Boolean
 
         Result = True
-        ' Initialisation du montant du chiffre d'affaires
         CopySCashStateToSCashStateControl(SCashStateControl)
-        SCashStateControl.TurnOver.Value = 0
 
         SQLInstruction = "Insert Into SCashStateControl (CompanyCode,InternalRef,UserCode,CashDeskCode,"
         SQLInstruction = SQLInstruction & "CashDeskModelCode,CreationDate,PositionNumber,AccountingDate,NumFirstTicket,"

@@ -108,6 +108,7 @@ Friend Class GSaleAutomat
                 GSL.SCashState.Update(True)
             End If
 
+            SCashStateControl.TurnOver.Value = 0
             If Not SCashStateControl.AddNew() Then GoTo Err
         End If
 
