@@ -4,6 +4,8 @@
 Public Class MediaKind
     Public Property Value As MediaKindEnum
 
+    Public Shared ReadOnly Property SwatchGlove As New MediaKind(MediaKindEnum.SwatchGlove)
+
     Public Sub New()
     End Sub
 
