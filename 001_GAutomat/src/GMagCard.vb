@@ -59,6 +59,76 @@ Error_Renamed:
     End Function
 
     ''' <summary>
+    ''' Reads a privilege card: from the magnetic track the host read, or, with no track, from the
+    ''' key card on the key card system's reader. The card sets the magnetic-card sale: its
+    ''' contract customer (and the tickets that customer pays cash), its price group and tickets,
+    ''' its quantity limits; CardInfo shows the card to the host.
+    ''' </summary>
+    Public Function CheckMagCard(ByVal lang As GDeclaration.ELanguageAutomat, ByVal strTrack As String, ByVal CardInfo As GCardInfo, ByVal DateVal As Date, ByRef strError As String) As GDeclaration.ECheckMagCard
+        Dim Card As GBCard.GMoneticCard = Nothing
+
+        strError = ""
+        If Not bInitOk Then Return GDeclaration.ECheckMagCard.EMC_INIT_NOT_DONE
+        GGlobal.CurrentLanguage = lang
+
+        If String.IsNullOrEmpty(strTrack) Then
+            CurrentCardSystem = CardSystemKC
+            PaperSource = GDevice.GDeclaration.EPaperSource.OnitContactLess
+            If Not CardSystemKC.ReadCard(strTrack) Then
+                strError = "No key card on the reader"
+                Return GDeclaration.ECheckMagCard.EMC_ERROR_TEXT
+            End If
+        Else
+            CurrentCardSystem = CardSystemMag
+        End If
+        If Not UpgradeSupport.GC.MPrivateCard.ReadCard(strTrack, CurrentCardSystem, Card) Then
+            GGlobal.LogGError("CheckMagCard")
+            strError = GGlobal.GetLastError()
+            Return GDeclaration.ECheckMagCard.EMC_ERROR_TEXT
+        End If
+
+        If Card.CardType <> GDeclaration.EAutCardType.ECMQ And Card.CardType <> GDeclaration.EAutCardType.ECLUB Then
+            Return GDeclaration.ECheckMagCard.EMC_INVALID_CARD_TYPE
+        End If
+
+        GGlobal.ContractCustomer = Nothing
+        collCashTickets = New GBasic.GCollectionGBString
+        If Card.ContractCustomerCode <> "" Then
+            GGlobal.ContractCustomer = GDataProxy.GetContractCustomer(New GBString(Card.ContractCustomerCompanyCode), New GBString(Card.ContractCustomerCode))
+            If GGlobal.ContractCustomer Is Nothing Then Return GDeclaration.ECheckMagCard.EMC_ERR_CONTRACT_CUSTOMER
+            LoadCashTickets(GGlobal.ContractCustomer)
+        End If
+
+        GGlobal.MagPriceGroup = New GPriceGroup
+        If Not UpgradeSupport.GD.FindPriceGroup(New GBString(Card.PriceGroupCompanyCode), New GBString(Card.PriceGroupCode), GGlobal.MagPriceGroup) Then
+            Return GDeclaration.ECheckMagCard.EMC_ERR_PRICEGROUP
+        End If
+        If Not GGlobal.MTicket.LoadTickets(GGlobal.MagPriceGroup, GGlobal.ListMagTickets) OrElse GGlobal.ListMagTickets.Count = 0 OrElse DateVal > Card.EndValidity Then
+            Return GDeclaration.ECheckMagCard.EMC_NO_VALID_TICKETS
+        End If
+
+        CardMaxQuantity = Card.MaxQuantity
+        CardTotQuantity = Card.TotQuantity
+        With CardInfo
+            .mvarMinQuantity = Card.MinQuantity
+            .mvarMaxQuantity = Card.MaxQuantity
+            .mvarCardType = CType(Card.CardType, GDeclaration.EAutCardType)
+            .mvarCardNumber = Card.CardNumber
+            .mvarOwnerCompanyCode = Card.OwnerCompanyCode
+            .mvarContractCustomerCode = Card.ContractCustomerCode
+            .mvarClientCode = Card.ClientCode
+            .mvarClientSurname = Card.ClientSurname
+            .mvarClientName = Card.ClientName
+            .mvarCardEndValidity = Card.EndValidity
+            .mvarCardTotQuantity = Card.TotQuantity
+            .mvarCardDayQuantity = Card.DayQuantity
+            .mvarBddMaxQuantity = Card.BddMaxQuantity
+            .mvarBddMaxPerDay = Card.BddMaxPerDay
+        End With
+        Return GDeclaration.ECheckMagCard.EMC_OK
+    End Function
+
+    ''' <summary>
     ''' With nothing sold (Quantity 0) this returns False and leaves strTrack unchanged;
     ''' bSwallowCard is already reset to False.
     ''' </summary>

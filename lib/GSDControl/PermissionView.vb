@@ -101,6 +101,51 @@ Public Class PermissionView
         Return props.ToArray()
     End Function
 
+    Private Shared ReadOnly Property GD As GData.GGData
+        Get
+            Return New GData.GDGlobal().GD
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' The tickets of the price group that extend this permission's ticket: those of the
+    ''' ticket's reload group (ReloadGroupTicket) that the group sells; with a filter, only those
+    ''' of the filter group too. Empty when the ticket has no reload group.
+    ''' </summary>
+    Public Function FindReloadTickets(ByVal CompanyCode As String, ByVal CashDeskModelCode As String, ByVal Ticket As GData.GTicket, ByVal PriceGroup As GData.GPriceGroup, ByVal Filter As GData.GGroup) As List(Of GData.GTicket)
+        Dim tickets As New List(Of GData.GTicket)
+        If Ticket.ReloadGroupTicket_Code.Value = "" Then Return tickets
+        Dim rs As GBasic.GMDBResultSet = Nothing
+        Dim n As Integer
+        If Not GD.ExecuteQueryWithResult("SELECT DISTINCT Ticket_Code, Ticket_MinUnit FROM GroupTicket WHERE CompanyCode = ? AND Group_Code = ? ORDER BY Ticket_Code, Ticket_MinUnit", rs, n,
+                Ticket.ReloadGroupTicket_CompanyCode.Value, Ticket.ReloadGroupTicket_Code.Value) Then Return tickets
+        While Not rs.EOF
+            Dim reload As New GData.GTicket
+            If GD.FindTicketInPG(PriceGroup.CompanyCode, PriceGroup.Code, Ticket.ReloadGroupTicket_CompanyCode, New GBasic.GBString(CStr(rs.rdoColumns("Ticket_Code").Value)), CShort(rs.rdoColumns("Ticket_MinUnit").Value), reload) _
+                    AndAlso (Filter Is Nothing OrElse Filter.FindLinkTicket(reload)) Then
+                tickets.Add(reload)
+            End If
+            rs.MoveNext()
+        End While
+        rs.Close()
+        Return tickets
+    End Function
+
+    ''' <summary>
+    ''' What reloads the pay-later account of the permission: the account ticket of its ticket
+    ''' (PaylaterContractOver), its price in the price group today and the units a permission of
+    ''' it gives. Nothing when the ticket has no account ticket, or the group does not sell it.
+    ''' </summary>
+    Public Function FindPaylaterData(ByVal Ticket As GData.GTicket, ByVal PriceGroup As GData.GPriceGroup) As PaylaterView
+        If Ticket.PaylaterContractOver_Code.Value = "" Then Return Nothing
+        Dim account As New GData.GTicket
+        If Not GD.FindTicketWithoutKeyInPG(PriceGroup.CompanyCode, PriceGroup.Code, Ticket.PaylaterContractOver_CompanyCode, Ticket.PaylaterContractOver_Code, 1, account) Then Return Nothing
+        Dim price As New GBasic.GBDouble
+        If Not PriceGroup.FindPriceWithDate(account, account.MinUnit, GD.MainCurrency.Code, New GBasic.GBDate(Now), price, True) Then Return Nothing
+        Return New PaylaterView With {.TicketCodeUsage = New GBasic.GTicketCodeUsage(account.CompanyCode.Value, account.Code.Value, account.MinUnit),
+            .Amount = CDec(price.Value), .PermissionNumberOfUnits = CInt(account.PermissionNumberOfUnits.Value)}
+    End Function
+
     ''' <summary>
     ''' The ticket to encode rewrites this permission (extension, pay-later reload) instead of
     ''' adding one.
