@@ -2,7 +2,7 @@
 ''' A printing format (print mask) of a support and printer type: the text, barcode and picture
 ''' fields that a ticket prints.
 ''' </summary>
-Public Class GPrintingFormat
+Partial Public Class GPrintingFormat
     Inherits GDataObject
 
     Public Code As New GBString
