@@ -22,4 +22,8 @@ Public Class GUnit
     Public Shared Function MakeItemListWithoutCode(ByVal Company As GCompany, ByVal WithEmpty As Boolean) As GItemList
         Return ItemList(Of GUnit)(WithEmpty, "Label", "CompanyCode=?", Company.Code.Value)
     End Function
+
+    Public Shared Function FindBestLabel(ByVal Company As GBString, ByVal Code As GBString, ByVal Language As GDeclaration.EListLanguage, ByRef Label As GLabelView) As Boolean
+        Return LabelOf(Of GUnit)(Language, Label, Company.Value, Code.Value)
+    End Function
 End Class
