@@ -236,7 +236,7 @@ CREATE TABLE Support (
   Code varchar(255), CompanyCode varchar(255), Label varchar(255), ExternalRef varchar(255),
   Duplicate boolean NOT NULL DEFAULT false, SupportType_Code varchar(255),
   SupportType_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_CompanyCode varchar(255),
-  Ticket_MinUnit integer NOT NULL DEFAULT 0,
+  Ticket_MinUnit integer NOT NULL DEFAULT 0, Paper_Code varchar(255), Paper_CompanyCode varchar(255),
   PRIMARY KEY (CompanyCode, Code));
 -- GSupportType
 CREATE TABLE SupportType (
@@ -318,10 +318,9 @@ CREATE TABLE CDMCompany (CashDeskModel_CompanyCode varchar(255), CashDeskModel_C
 CREATE TABLE TmpCDMPriceGroup (CashDeskModel_CompanyCode varchar(255), CashDeskModel_Code varchar(255),
   PriceGroup_CompanyCode varchar(255), PriceGroup_Code varchar(255), PriceGroup_Sale boolean NOT NULL DEFAULT true,
   PRIMARY KEY (CashDeskModel_CompanyCode, CashDeskModel_Code, PriceGroup_CompanyCode, PriceGroup_Code));
--- The tickets a cash desk model sells, one row per usage (unit count) of each ticket of its price groups.
+-- The tickets a cash desk model sells (through its price groups), one row per usage (unit count) of each.
 CREATE VIEW TmpCDMTicket AS
-  SELECT M.CashDeskModel_CompanyCode, M.CashDeskModel_Code, M.PriceGroup_CompanyCode, M.PriceGroup_Code,
-         P.Ticket_CompanyCode, P.Ticket_Code, P.Ticket_MinUnit, U.Ticket_Usage
+  SELECT DISTINCT M.CashDeskModel_CompanyCode, M.CashDeskModel_Code, P.Ticket_CompanyCode, P.Ticket_Code, P.Ticket_MinUnit, U.Ticket_Usage
   FROM TmpCDMPriceGroup M
   JOIN ParamTicket P ON P.PriceGroup_CompanyCode = M.PriceGroup_CompanyCode AND P.PriceGroup_Code = M.PriceGroup_Code
   JOIN Ticket T ON T.CompanyCode = P.Ticket_CompanyCode AND T.Code = P.Ticket_Code AND T.MinUnit = P.Ticket_MinUnit
@@ -352,3 +351,7 @@ CREATE TABLE TicketMoreInfo (Id serial PRIMARY KEY, PriceGroup_CompanyCode varch
 CREATE TABLE TicketPrintingFormat (Id serial PRIMARY KEY, PriceGroup_CompanyCode varchar(255), PriceGroup_Code varchar(255),
   Ticket_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_MinUnit smallint NOT NULL DEFAULT 0,
   PFType integer NOT NULL DEFAULT 0, PrintingFormat_CompanyCode varchar(255), PrintingFormat_Code varchar(255));
+-- Stock movements of the papers (tickets stock): received into the central stock (CashDeskCode '') or
+-- sent to a cash desk; written by the stock program (not part of the project), read by the stock reports.
+CREATE TABLE PaperMovement (CompanyCode varchar(255), Paper_Code varchar(255), CashDeskCode varchar(255) NOT NULL DEFAULT '',
+  MovementDate timestamp NOT NULL, Quantity integer NOT NULL, FirstNumber integer NOT NULL DEFAULT 0, LastNumber integer NOT NULL DEFAULT 0);

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' A support (medium) tickets are issued on: paper, keycard, barcode, ...; its deposit ticket
-''' (Ticket_*) and its kind (MediaKind).
+''' (Ticket_*), its kind (MediaKind) and the paper (stock) it is printed on.
 ''' </summary>
 Public Class GSupport
     Inherits GDataObject
@@ -15,6 +15,8 @@ Public Class GSupport
     Public Ticket_Code As New GBString
     Public Ticket_CompanyCode As New GBString
     Public Ticket_MinUnit As New GBLong
+    Public Paper_Code As New GBString
+    Public Paper_CompanyCode As New GBString
 
     Public Sub New()
         MyBase.New("Support", "CompanyCode,Code")
