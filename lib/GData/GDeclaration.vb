@@ -300,13 +300,13 @@ Public Module GDeclaration
     End Enum
 
     ''' <summary>
-    ''' Default running dates of an export batch that GData adds to the export's own list (its
-    ''' numbers 0, 3 and 4 are left for these); the batch's message domain EMDStartDate names them.
+    ''' The default running dates of an export batch that take an offset, by the numbers of the
+    ''' export run's own rules: end date minus, today plus, today minus the offset.
     ''' </summary>
     Public Enum EDefaultRunningDate
-        EDRDLastDaysN = 0
-        EDRDTomorow = 3
-        EDRDLastEndOfMonth = 4
+        EDRDLastEndOfMonth = 25
+        EDRDTomorow = 26
+        EDRDLastDaysN = 27
     End Enum
 
     ''' <summary>
