@@ -12,6 +12,11 @@ Public Class GBString
         Me.Value = value
     End Sub
 
+    ''' <summary>A text stands for a GBString of that value.</summary>
+    Public Shared Widening Operator CType(ByVal s As String) As GBString
+        Return New GBString(s)
+    End Operator
+
     Public Property Value() As String
         Get
             Return mValue
@@ -36,6 +41,15 @@ Public Class GBString
     Public Function VBtoSQLEgal(Optional ByVal BaseType As GDeclaration.EDBDriverType = GDeclaration.EDBDriverType.EDBPostgreSQL) As String
         If mValue.Length = 0 Then Return " IS NULL "
         Return " = " & Quote(mValue) & " "
+    End Function
+
+    ''' <summary>
+    ''' The opposite comparison, to follow a column name: " <> 'text' ", or " IS NOT NULL " when
+    ''' empty.
+    ''' </summary>
+    Public Function VBtoSQLDiff(Optional ByVal BaseType As GDeclaration.EDBDriverType = GDeclaration.EDBDriverType.EDBPostgreSQL) As String
+        If mValue.Length = 0 Then Return " IS NOT NULL "
+        Return " <> " & Quote(mValue) & " "
     End Function
 
     ''' <summary>
