@@ -1,0 +1,110 @@
+''' <summary>
+''' Checks and imports a contractor's catalogue (catalogue.xml, served by the inventory service
+''' stand-in) through 004's GDTGlobal and GImporter, in the order 001's GDTAConfigurator calls
+''' them, into the main database of a company that holds only its reference rows.
+''' </summary>
+Public Class ImporterTests
+    Private Const COMPANY As String = "ALPS"
+    Private ReadOnly CatalogueFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "dta004-catalogue.xml")
+    Private ReadOnly Messages As New List(Of String)
+
+    Private Shared Function Open(ByVal dsn As String) As GMDB
+        Dim db As New GMDB
+        Assert.True(db.Init(dsn), GBGlobal.GB.Error.ToString())
+        Return db
+    End Function
+
+    Private Shared Function Count(ByVal db As GMDB, ByVal sql As String) As Integer
+        Return CInt(db.Query(sql, New Object() {}).Rows(0)(0))
+    End Function
+
+    ''' <summary>
+    ''' Empties both databases, enters the company's reference rows and the DTA settings that
+    ''' point the inventory service at the catalogue file, then makes the host's connections.
+    ''' </summary>
+    Public Sub New()
+        For Each dsn As String In {"GData", "GACDTA"}
+            Dim db As GMDB = Open(dsn)
+            For Each row As DataRow In db.Query("SELECT tablename FROM pg_tables WHERE schemaname = 'public'", New Object() {}).Rows
+                Assert.True(db.ExecuteQuery("TRUNCATE TABLE " & CStr(row(0)), New Object() {}))
+            Next
+            db.Dispose()
+        Next
+        Dim gd As GMDB = Open("GData")
+        Assert.True(gd.ExecuteQuery("INSERT INTO Company (Code, Name) VALUES (?, ?)", New Object() {COMPANY, "Valley resort"}))
+        Assert.True(gd.ExecuteQuery("INSERT INTO TCurrency (Code, CompanyCode, Label, CodeIso) VALUES ('LOC', ?, 'Local', '')", New Object() {COMPANY}))
+        Assert.True(gd.ExecuteQuery("INSERT INTO Config (Id, StartDate, EndDate, MainCurrency_Code, MainCurrency_CompanyCode) VALUES (1, ?, ?, 'LOC', ?)", New Object() {New Date(2026, 11, 1), New Date(2027, 5, 1), COMPANY}))
+        Assert.True(gd.ExecuteQuery("INSERT INTO CashDesk (Code, CompanyCode, Label, LockKey) VALUES ('01', ?, 'Desk', ?)", New Object() {COMPANY, Environment.MachineName}))
+        For Each dataType As Integer In [Enum].GetValues(GetType(GData.GDeclaration.EDataType))
+            gd.ExecuteQuery("INSERT INTO DataPresentation (CompanyCode, DataType, SortOrder) VALUES (?, ?, 0)", New Object() {COMPANY, dataType})
+        Next
+        gd.Dispose()
+        Dim cfg As New GACDTA.GCConfig With {.BaseServiceURL = CatalogueFile, .PointOfSaleName = "Kiosk Valley",
+            .EncodingMode = GSDControl.GAccessControl.EncodingModeEnum.InfineonISO}
+        Assert.True(cfg.Update())
+        IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "catalogue.xml"), CatalogueFile, True)
+
+        Assert.True(GBGlobal.GB.Init(False), GBGlobal.GB.Error.ToString())
+        Dim gdg As New GData.GDGlobal
+        Assert.True(gdg.GD.Init(), gdg.GD.Error.ToString())
+        gdg.GD.CompanyCode.Value = COMPANY
+    End Sub
+
+    ''' <summary>
+    ''' New GDTGlobal, Init, ConnectInventory: what GDTAConfigurator does before each call.
+    ''' </summary>
+    Private Function Connect() As GDTAImport.GGDTAImport
+        Dim imp As GDTAImport.GGDTAImport = New GDTAImport.GDTGlobal().GDTAImp
+        Assert.True(imp.Init(), imp.Error.ToString())
+        Assert.True(imp.ConnectInventory(), imp.Error.ToString())
+        AddHandler imp.Importer.MessageEvent, AddressOf Messages.Add
+        Return imp
+    End Function
+
+    <Fact>
+    Public Sub CheckSaysImportNeededImportWritesTheCatalogueAndTheSameVersionIsNothingToDo()
+        Dim imp As GDTAImport.GGDTAImport = Connect()
+        Dim infos As List(Of GACDTA.InventoryService.CatalogInfo) = imp.Importer.GetCatalogInfos()
+        Assert.Equal("WIN Winter ALP", String.Join(";", infos.Select(Function(i) i.CatalogId & " " & i.Name & " " & i.ContractorId)))
+
+        Dim upToDate As Boolean
+        Assert.True(imp.Importer.CheckContractors(True, upToDate), imp.Error.ToString())
+        Assert.False(upToDate)
+        Assert.True(imp.Importer.ImportContractors(True), imp.Error.ToString() & String.Join(vbLf, Messages))
+
+        Dim gd As GMDB = Open("GData")
+        Dim q = Function(sql As String) Count(gd, sql)
+        Assert.Equal(2, q("SELECT COUNT(*) FROM PriceGroup WHERE ExternalRef LIKE '%PC_'"))
+        Assert.Equal(2, q("SELECT COUNT(*) FROM CustomerType WHERE ExternalRef LIKE '%CC_' AND AgeMin > 0"))
+        Assert.Equal(1, q("SELECT COUNT(*) FROM ProductType WHERE ExternalRef LIKE '%SKI'"))
+        Assert.Equal(3, q("SELECT COUNT(*) FROM Unit WHERE ExternalRef LIKE 'WIN%'"))
+        Assert.Equal(3, q("SELECT COUNT(*) FROM Validity WHERE ExternalRef LIKE 'WIN%'"))
+        Assert.Equal(1, q("SELECT COUNT(*) FROM Support WHERE ExternalRef LIKE '%BC'"))
+        Assert.Equal(1, q("SELECT COUNT(*) FROM MoreInfo WHERE ExternalRef LIKE '%Holder'"))
+        Assert.True(q("SELECT COUNT(*) FROM PrintingFormat") >= 1)
+        Assert.Equal(1, q("SELECT COUNT(*) FROM CashDesk WHERE Label = 'Kiosk Valley'"))
+        Assert.Equal(6, q("SELECT COUNT(*) FROM Ticket WHERE Valid AND (ExternalRef LIKE '%DAY' OR ExternalRef LIKE '%WEEK' OR ExternalRef LIKE '%HALF')"))
+        gd.Dispose()
+        Assert.Equal(1, Count(Open("GACDTA"), "SELECT COUNT(*) FROM TicketAttributes WHERE AttrKey = 'Zone' AND StrValue = 'Valley'"))
+        Assert.Equal("1", GACDTA.GContractorCatalogue.GetContractor(New GBString(COMPANY), New GBString("WIN")).CatalogVersion.Value)
+
+        imp = Connect()
+        Assert.False(imp.Importer.CheckContractors(True, upToDate))
+        Assert.True(upToDate)
+    End Sub
+
+    <Fact>
+    Public Sub ACatalogueWithoutSupportedCurrencyStopsWithTheImportersMessage()
+        Dim doc As New Xml.XmlDocument
+        doc.Load(CatalogueFile)
+        Dim currencies As Xml.XmlNode = doc.SelectSingleNode("//Contractor/SupportedCurrencies")
+        currencies.ParentNode.RemoveChild(currencies)
+        doc.Save(CatalogueFile)
+
+        Dim imp As GDTAImport.GGDTAImport = Connect()
+        Dim upToDate As Boolean
+        Assert.False(imp.Importer.CheckContractors(True, upToDate))
+        Assert.False(upToDate)
+        Assert.Equal("The contractor has no supported currency", imp.Error.message.Message)
+    End Sub
+End Class
