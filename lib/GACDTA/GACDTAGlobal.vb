@@ -48,6 +48,25 @@ Public Module GACDTAGlobal
             Return Nothing
         End Function
 
+        ''' <summary>
+        ''' What an imported ticket is, from the company group the importer filed it in:
+        ''' merchandise is a Product, a package a Package, any other ticket a MainProduct.
+        ''' </summary>
+        Public Shared Function GetProductObjectType(ByVal Ticket As GData.GTicket) As GAccessControlDTA.ProductObjectTypeEnum
+            If InGroup(Ticket, GAccessControlDTA.Package_Group) Then Return GAccessControlDTA.ProductObjectTypeEnum.Package
+            If InGroup(Ticket, GAccessControlDTA.Merchandize_Group) Then Return GAccessControlDTA.ProductObjectTypeEnum.Product
+            Return GAccessControlDTA.ProductObjectTypeEnum.MainProduct
+        End Function
+
+        Private Shared Function InGroup(ByVal Ticket As GData.GTicket, ByVal GroupId As String) As Boolean
+            Dim groups As GBasic.GGenericCollection(Of GData.GGroup) = GData.GGroup.FindByExternalRef(New GBasic.GBString(GBasic.GGBasic.FormatId(Ticket.CompanyCode, New GBasic.GBString(GroupId))))
+            If groups Is Nothing Then Return False
+            For Each grp As GData.GGroup In groups
+                If grp.FindLinkTicket(Ticket) Then Return True
+            Next
+            Return False
+        End Function
+
     End Class
 
 End Module

@@ -14,6 +14,30 @@ Public Class GAccessControlDTA
     Public Const Package_Group As String = "DTA_Package"
 
     ''' <summary>
+    ''' What a sale item is in the catalogue it comes from.
+    ''' </summary>
+    Public Enum ProductObjectTypeEnum
+        Product
+        MainProduct
+        AdditionalProduct
+        Package
+    End Enum
+
+    ''' <summary>
+    ''' The catalogue's own id in an external reference (catalogue id, then id).
+    ''' </summary>
+    Public Shared Function GetIdFromExternalRef(ByVal ExternalRef As String) As String
+        Return GBasic.GGBasic.GetCodeFromId(ExternalRef).Value
+    End Function
+
+    ''' <summary>
+    ''' The catalogue id in an external reference.
+    ''' </summary>
+    Public Shared Function GetContractorCatalogueIdFromExternalRef(ByVal ExternalRef As String) As String
+        Return GBasic.GGBasic.GetCompanyCodeFromId(ExternalRef).Value
+    End Function
+
+    ''' <summary>
     ''' The DTA connection settings; Nothing when none are stored.
     ''' </summary>
     Public Function FindConfig() As GCConfig
