@@ -94,6 +94,23 @@ Public Class ImporterTests
     End Sub
 
     <Fact>
+    Public Sub ANewVersionUpdatesTheImportedTicketsInPlace()
+        Dim imp As GDTAImport.GGDTAImport = Connect()
+        Dim upToDate As Boolean
+        Assert.True(imp.Importer.CheckContractors(True, upToDate))
+        Assert.True(imp.Importer.ImportContractors(True), imp.Error.ToString())
+        IO.File.WriteAllText(CatalogueFile, IO.File.ReadAllText(CatalogueFile).Replace("<Version>1</Version>", "<Version>2</Version>").Replace(">Day pass<", ">Day ticket<"))
+
+        imp = Connect()
+        Assert.True(imp.Importer.CheckContractors(True, upToDate))
+        Assert.True(imp.Importer.ImportContractors(True), imp.Error.ToString())
+        Dim tickets As DataTable = Open("GData").Query("SELECT Code, Label FROM Ticket WHERE Valid ORDER BY Code", New Object() {})
+        Assert.Equal("00001 Day ticket Adult;00002 Day ticket Child;00003 6-day pass Adult", String.Join(";", tickets.Rows.Cast(Of DataRow).Take(3).Select(Function(r) CStr(r(0)) & " " & CStr(r(1)))))
+        Assert.Equal(6, tickets.Rows.Count)
+        Assert.Equal("2", GACDTA.GContractorCatalogue.GetContractor(New GBString(COMPANY), New GBString("WIN")).CatalogVersion.Value)
+    End Sub
+
+    <Fact>
     Public Sub ACatalogueWithoutSupportedCurrencyStopsWithTheImportersMessage()
         Dim doc As New Xml.XmlDocument
         doc.Load(CatalogueFile)
