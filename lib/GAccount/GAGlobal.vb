@@ -1,17 +1,11 @@
 ''' <summary>
 ''' Hands out the library's one GGAccount: every GAGlobal gives the same GA.
+''' GA is shared, so a file that imports GAccount.GAGlobal reads it as GA.
 ''' </summary>
 Public Class GAGlobal
     Private Shared ReadOnly mGA As New GGAccount
 
-    Public ReadOnly Property GA() As GGAccount
-        Get
-            Return mGA
-        End Get
-    End Property
-
-    ''' <summary>The same object, for the library's own code.</summary>
-    Friend Shared ReadOnly Property Instance() As GGAccount
+    Public Shared ReadOnly Property GA() As GGAccount
         Get
             Return mGA
         End Get

@@ -20,7 +20,7 @@ Public Class GCashState
 
     ''' <summary>Saves the row, in the caller's transaction if one is open (GA.BeginTransaction).</summary>
     Public Function Update() As Boolean
-        Return GRecord.Update(GAGlobal.Instance.DB, "CashState", Me, GSCashState.Fields, {"CompanyCode", "InternalRef"})
+        Return GRecord.Update(GAGlobal.GA.DB, "CashState", Me, GSCashState.Fields, {"CompanyCode", "InternalRef"})
     End Function
 
 End Class

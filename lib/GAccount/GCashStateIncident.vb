@@ -14,15 +14,15 @@ Public Class GCashStateIncident
     ''' <summary>Writes the incident, created now.</summary>
     Public Function AddNew(Optional ByVal GCommit As Boolean = True) As Boolean
         CreationDate.Value = Now
-        Return Done(GAGlobal.Instance.Write(GCommit, Function(DB) GRecord.Insert(DB, "CashStateIncident", Me, Fields)))
+        Return Done(GAGlobal.GA.Write(GCommit, Function(DB) GRecord.Insert(DB, "CashStateIncident", Me, Fields)))
     End Function
 
     Public Function Update(Optional ByVal GCommit As Boolean = True) As Boolean
-        Return Done(GAGlobal.Instance.Write(GCommit, Function(DB) GRecord.Update(DB, "CashStateIncident", Me, {"Label"}, Keys)))
+        Return Done(GAGlobal.GA.Write(GCommit, Function(DB) GRecord.Update(DB, "CashStateIncident", Me, {"Label"}, Keys)))
     End Function
 
     Public Function Delete(Optional ByVal GCommit As Boolean = True) As Boolean
-        Return Done(GAGlobal.Instance.Write(GCommit, Function(DB) DB.ExecuteQuery("DELETE FROM CashStateIncident WHERE CompanyCode=? AND SCashState_InternalRef=?", GRecord.Values(Me, Keys))))
+        Return Done(GAGlobal.GA.Write(GCommit, Function(DB) DB.ExecuteQuery("DELETE FROM CashStateIncident WHERE CompanyCode=? AND SCashState_InternalRef=?", GRecord.Values(Me, Keys))))
     End Function
 
     ''' <summary>A failure is also told in GD.Error, which the incident dialog shows.</summary>

@@ -131,12 +131,12 @@ Public Class GGAccount
         For Each SCS As GSCashState In SCashStates
             If LoadSCashState(SCS, AutomaticMoreInfoCancel, SaleOperations, PaymentOperations, OrderOperations) Then Loaded += 1 Else Failed += 1
         Next
-        GSLGlobal.Instance.DisconnectSCashState()
+        GSLGlobal.GSL.DisconnectSCashState()
         Return Failed = 0
     End Function
 
     Private Function LoadSCashState(ByVal SCS As GSCashState, ByVal AutomaticMoreInfoCancel As Boolean, ByRef SaleOperations As Integer, ByRef PaymentOperations As Integer, ByRef OrderOperations As Integer) As Boolean
-        Dim GSL As GGSale = GSLGlobal.Instance
+        Dim GSL As GGSale = GSLGlobal.GSL
         If Not GSL.GetSCashState(SCS.CompanyCode, SCS.AccountingDate, SCS.UserCode, SCS.CashDeskModelCode, SCS.CashDeskCode, SCS.PositionNumber) Then Return False
         Dim State As GSCashState = GSL.SCashState
         If (State.Status And ECashStateStatus.EStatusLoaded) <> 0 Then
@@ -199,7 +199,7 @@ Public Class GGAccount
         For Each CS As GCashState In CashStates
             If UnLoadCashState(CS) Then Unloaded += 1
         Next
-        GSLGlobal.Instance.DisconnectSCashState()
+        GSLGlobal.GSL.DisconnectSCashState()
         Return Unloaded = CashStates.Count
     End Function
 
@@ -208,7 +208,7 @@ Public Class GGAccount
             Fail("UnLoadCashStates", "The cash state's day is validated", CS.InternalRef.Value)
             Return False
         End If
-        Dim GSL As GGSale = GSLGlobal.Instance
+        Dim GSL As GGSale = GSLGlobal.GSL
         If Not GSL.GetSCashState(CS.CompanyCode, CS.AccountingDate, CS.UserCode, CS.CashDeskModelCode, CS.CashDeskCode, CS.PositionNumber) Then Return False
         GSL.SCashState.Status = GSL.SCashState.Status And Not ECashStateStatus.EStatusLoaded
 

@@ -12,6 +12,10 @@ Public Class GBString
         Me.Value = value
     End Sub
 
+    Public Sub New(ByVal value As GBString)
+        Me.Value = value.Value
+    End Sub
+
     ''' <summary>A text stands for a GBString of that value.</summary>
     Public Shared Widening Operator CType(ByVal s As String) As GBString
         Return New GBString(s)

@@ -55,7 +55,7 @@ Public Class GSCashState
     ''' a transaction of its own; without, it is part of the caller's.
     ''' </summary>
     Public Function Update(Optional ByVal GCommit As Boolean = True) As Boolean
-        Return GSLGlobal.Instance.Write(GCommit, Function(DB) GRecord.Update(DB, "SCashState", Me, Fields, {"InternalRef"}))
+        Return GSLGlobal.GSL.Write(GCommit, Function(DB) GRecord.Update(DB, "SCashState", Me, Fields, {"InternalRef"}))
     End Function
 
     ''' <summary>
@@ -64,7 +64,7 @@ Public Class GSCashState
     ''' </summary>
     Private Function DataToSign() As String
         Dim Signer As New SignCashState(InternalRef.Value)
-        Dim Rows As DataTable = GSLGlobal.Instance.Query("SELECT Quantity, Amount, TaxRate FROM SOperation WHERE OperationType IN (?,?,?,?) ORDER BY InternalRef",
+        Dim Rows As DataTable = GSLGlobal.GSL.Query("SELECT Quantity, Amount, TaxRate FROM SOperation WHERE OperationType IN (?,?,?,?) ORDER BY InternalRef",
             GsaleNS.EOperationType.EOPSale, GsaleNS.EOperationType.EOPSaleCancel, GsaleNS.EOperationType.EOPInflow, GsaleNS.EOperationType.EOPOutFlow)
         If Rows Is Nothing Then Return Nothing
         For Each Row As DataRow In Rows.Rows
@@ -91,11 +91,11 @@ Public Class GSCashState
     ''' The operations of a transaction other than its payments and the transaction itself.
     ''' </summary>
     Public Function FindAllSOperationsFromTransactionEx(ByVal TransactionCode As Integer, ByVal Mode As FindFirstSOperationFromTransactionModeEnum, ByRef List As List(Of GSOperation)) As Boolean
-        Return GSLGlobal.Instance.FindSOperations("TransactionCode=? AND OperationType NOT IN (?,?)", List, TransactionCode, EOperation.PAYMENT, EOperation.TRANSACTION)
+        Return GSLGlobal.GSL.FindSOperations("TransactionCode=? AND OperationType NOT IN (?,?)", List, TransactionCode, EOperation.PAYMENT, EOperation.TRANSACTION)
     End Function
 
     Public Function FindAllPaymentOperationsFromTransaction(ByVal TransactionCode As Integer, ByRef List As List(Of GSOperation)) As Boolean
-        Return GSLGlobal.Instance.FindSOperations("TransactionCode=? AND OperationType=?", List, TransactionCode, EOperation.PAYMENT)
+        Return GSLGlobal.GSL.FindSOperations("TransactionCode=? AND OperationType=?", List, TransactionCode, EOperation.PAYMENT)
     End Function
 
 End Class

@@ -1,17 +1,11 @@
 ''' <summary>
 ''' Hands out the library's one GGSale: every GSLGlobal gives the same GSL.
+''' GSL is shared, so a file that imports GSale.GSLGlobal reads it as GSL.
 ''' </summary>
 Public Class GSLGlobal
     Private Shared ReadOnly mGSL As New GGSale
 
-    Public ReadOnly Property GSL() As GGSale
-        Get
-            Return mGSL
-        End Get
-    End Property
-
-    ''' <summary>The same object, for the libraries' own code.</summary>
-    Friend Shared ReadOnly Property Instance() As GGSale
+    Public Shared ReadOnly Property GSL() As GGSale
         Get
             Return mGSL
         End Get

@@ -66,23 +66,23 @@ Public Class GSOperation
     ''' </summary>
     Public Function AddNew(Optional ByVal GCommit As Boolean = False) As Boolean
         OperationDate.Value = Now
-        Return GSLGlobal.Instance.Write(GCommit, Function(DB) GRecord.Insert(DB, "SOperation", Me, Fields))
+        Return GSLGlobal.GSL.Write(GCommit, Function(DB) GRecord.Insert(DB, "SOperation", Me, Fields))
     End Function
 
     Public Function Update(Optional ByVal GCommit As Boolean = False) As Boolean
-        Return GSLGlobal.Instance.Write(GCommit, Function(DB) GRecord.Update(DB, "SOperation", Me, Fields, {"InternalRef"}))
+        Return GSLGlobal.GSL.Write(GCommit, Function(DB) GRecord.Update(DB, "SOperation", Me, Fields, {"InternalRef"}))
     End Function
 
     Public Function AddNewSSaleMoreInfo(ByVal MoreInfo As GSSaleMoreInfo, Optional ByVal GCommit As Boolean = False) As Boolean
-        Return GSLGlobal.Instance.Write(GCommit, Function(DB) GRecord.Insert(DB, "SSaleMoreInfo", MoreInfo, GSSaleMoreInfo.Fields, {"SOperation_InternalRef"}, {InternalRef}))
+        Return GSLGlobal.GSL.Write(GCommit, Function(DB) GRecord.Insert(DB, "SSaleMoreInfo", MoreInfo, GSSaleMoreInfo.Fields, {"SOperation_InternalRef"}, {InternalRef}))
     End Function
 
     Public Function AddNewSPaymentMoreInfo(ByVal MoreInfo As GSPaymentMoreInfo, Optional ByVal GCommit As Boolean = False) As Boolean
-        Return GSLGlobal.Instance.Write(GCommit, Function(DB) GRecord.Insert(DB, "SPaymentMoreInfo", MoreInfo, GSPaymentMoreInfo.Fields, {"SOperation_InternalRef"}, {InternalRef}))
+        Return GSLGlobal.GSL.Write(GCommit, Function(DB) GRecord.Insert(DB, "SPaymentMoreInfo", MoreInfo, GSPaymentMoreInfo.Fields, {"SOperation_InternalRef"}, {InternalRef}))
     End Function
 
     Public Function AddNewSSaleSupport(ByVal SaleSupport As GSSaleSupport, Optional ByVal GCommit As Boolean = False) As Boolean
-        Return GSLGlobal.Instance.Write(GCommit, Function(DB) GRecord.Insert(DB, "SSaleSupport", SaleSupport, GSSaleSupport.Fields, {"SOperation_InternalRef"}, {InternalRef}))
+        Return GSLGlobal.GSL.Write(GCommit, Function(DB) GRecord.Insert(DB, "SSaleSupport", SaleSupport, GSSaleSupport.Fields, {"SOperation_InternalRef"}, {InternalRef}))
     End Function
 
     ''' <summary>
@@ -100,7 +100,7 @@ Public Class GSOperation
             SQL &= " AND NumOrder=?"
             Parameters.Add(NumOrder)
         End If
-        Dim Rows As DataTable = GSLGlobal.Instance.Query(SQL & " ORDER BY NumOrder", Parameters.ToArray())
+        Dim Rows As DataTable = GSLGlobal.GSL.Query(SQL & " ORDER BY NumOrder", Parameters.ToArray())
         If Rows Is Nothing Then Return False
         List = GRecord.ReadAll(Of GSSaleMoreInfo)(Rows, GSSaleMoreInfo.Fields)
         Return True
