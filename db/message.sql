@@ -13,3 +13,4 @@ END $$ LANGUAGE plpgsql;
 \ir message/gdata.sql
 \ir message/gdtaimport.sql
 \ir message/gui.sql
+\ir message/guiaccount.sql

@@ -5,8 +5,9 @@
 Public Class GMDBDAO
     Inherits GMDB
 
-    Public Overloads Function ExecuteQueryWithResult(ByVal SQL As String, ByRef RS As DAO.Recordset, ByRef Number As Integer) As Boolean
-        Dim table As DataTable = Query(SQL, Nothing)
+    ''' <summary>Runs a query, each "?" bound in order to Values(i).</summary>
+    Public Overloads Function ExecuteQueryWithResult(ByVal SQL As String, ByRef RS As DAO.Recordset, ByRef Number As Integer, ByVal ParamArray Values As Object()) As Boolean
+        Dim table As DataTable = Query(SQL, Values)
         If table Is Nothing Then Return False
         RS = New DAO.Recordset(table)
         Number = table.Rows.Count

@@ -1,23 +1,27 @@
 ''' <summary>
 ''' A ticket of a company by code and usage. The key of a ticket is its code followed by the
-''' usage in two digits ("AB05" is code AB, usage 5).
+''' usage ("AB05" or "AB5" is code AB, usage 5; the callers write Code & Usage unpadded).
 ''' </summary>
 Public Class GTicketCodeUsage
     Public Property CompanyCode() As String
     Public Property Code() As String
     Public Property Usage() As Short
 
-    ''' <summary>From a ticket key; a key without two trailing digits is all code, usage 0.</summary>
+    ''' <summary>
+    ''' From a ticket key: its two trailing digits are the usage, else its one trailing digit; a key
+    ''' with no trailing digit is all code, usage 0.
+    ''' </summary>
     Public Sub New(ByVal CompanyCode As String, ByVal Key As String)
         Me.CompanyCode = CompanyCode
         Key = Trim(If(Key, String.Empty))
+        Dim n As Integer = 0
         If Key.Length > 2 AndAlso Char.IsDigit(Key(Key.Length - 1)) AndAlso Char.IsDigit(Key(Key.Length - 2)) Then
-            Code = Key.Substring(0, Key.Length - 2).TrimEnd()
-            Usage = CShort(Key.Substring(Key.Length - 2))
-        Else
-            Code = Key
-            Usage = 0
+            n = 2
+        ElseIf Key.Length > 1 AndAlso Char.IsDigit(Key(Key.Length - 1)) Then
+            n = 1
         End If
+        Code = Key.Substring(0, Key.Length - n).TrimEnd()
+        Usage = If(n = 0, 0S, CShort(Key.Substring(Key.Length - n)))
     End Sub
 
     Public Sub New(ByVal CompanyCode As String, ByVal Code As String, ByVal Usage As Short)

@@ -61,9 +61,9 @@ Public Class GGSale
         Return mDB.EndTransaction(OK)
     End Function
 
-    ''' <summary>Runs a query on the connected shift.</summary>
-    Public Function ExecuteQueryWithResult(ByVal SQL As String, ByRef RS As DAO.Recordset, ByRef Number As Integer) As Boolean
-        Return mDB.ExecuteQueryWithResult(SQL, RS, Number)
+    ''' <summary>Runs a query on the connected shift, each "?" bound in order to Values(i).</summary>
+    Public Function ExecuteQueryWithResult(ByVal SQL As String, ByRef RS As DAO.Recordset, ByRef Number As Integer, ByVal ParamArray Values As Object()) As Boolean
+        Return mDB.ExecuteQueryWithResult(SQL, RS, Number, Values)
     End Function
 
     Friend Function Query(ByVal SQL As String, ByVal ParamArray Parameters As Object()) As DataTable

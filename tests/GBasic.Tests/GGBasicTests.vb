@@ -46,5 +46,8 @@ Public Class GGBasicTests
         Dim ts As New GTicketCodeUsage("", "AB05")
         Assert.Equal("AB", ts.Code)
         Assert.Equal(5S, ts.Usage)
+        ts = New GTicketCodeUsage("", "DAY1")
+        Assert.Equal("DAY", ts.Code)
+        Assert.Equal(1S, ts.Usage)
     End Sub
 End Class

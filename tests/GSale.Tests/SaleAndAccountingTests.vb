@@ -118,6 +118,9 @@ Public Class SaleAndAccountingTests
         Assert.Equal(1, N)
         Assert.True(GSL.ExecuteQueryWithResult("SELECT Sum(Quantity) as Qty FROM SOperation WHERE OperationType IN (" & CInt(EOperationType.IT_Sale) & "," & CInt(EOperationType.IT_Rebate) & ")", RS, N))
         Assert.Equal(2, CInt(RS.Fields("Qty").Value))
+        ' With values bound to its "?" (GACPermission's look-up of a sale operation).
+        Assert.True(GSL.ExecuteQueryWithResult("SELECT PaymentTypeCode FROM SOperation WHERE OperationType=?", RS, N, CInt(EOperation.PAYMENT)))
+        Assert.Equal("CASH", Trim(RS.Fields("PaymentTypeCode").Value))
         Dim TurnOver, Term As Double
         Assert.True(GSL.CalculateTurnOver(Nothing, Nothing, TurnOver, Term, False))
         Assert.Equal(24.0, TurnOver)
