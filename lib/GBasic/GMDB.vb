@@ -136,6 +136,11 @@ Public Class GMDB
         Return ExecuteQueryWithResult(SQL, RS, 0)
     End Function
 
+    ''' <summary>The same, without the count.</summary>
+    Public Function ExecuteQueryWithResult(ByVal SQL As String, ByRef RS As GMDBResultSet) As Boolean
+        Return ExecuteQueryWithResult(SQL, RS, 0)
+    End Function
+
     ''' <summary>
     ''' Runs a query with "?" parameters; the rows, or Nothing when it failed.
     ''' </summary>
