@@ -27,6 +27,13 @@ Friend Class frmAccount
 	''' </summary>
 	Public Choice As Short
 	Public MyStatusBar As GUI.GStatusBar
+
+    ''' <summary>The panels of the main window's status bar, as MyStatusBar.State numbers them.</summary>
+    Public Class hWndMain
+        Public Enum StatusPanel
+            StatusPanelPanel1 = 1
+        End Enum
+    End Class
     Public MyForm As New GUI.GForm
 
     Public Sub New()
@@ -943,6 +950,7 @@ Friend Class frmAccount
         ' The enum is concatenated as its numeric value, which is what RType is compared against.
         Sql = Sql + " AND RType= " & ReportType
         CountModels = MDB.ExecuteQueryWithResult(Sql, Rs, nbr)
+        If Not CountModels Then Return False
         ' The third argument of ExecuteQueryWithResult receives the number of rows found, which
         ' IsPaperCDStock tests as such. A count(*) query returns one row, so nbr is overwritten
         ' here with the Nbr column, which holds the real count.
