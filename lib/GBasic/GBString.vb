@@ -44,6 +44,15 @@ Public Class GBString
     End Function
 
     ''' <summary>
+    ''' The opposite comparison, to follow a column name: " <> 'text' ", or " IS NOT NULL " when
+    ''' empty.
+    ''' </summary>
+    Public Function VBtoSQLDiff(Optional ByVal BaseType As GDeclaration.EDBDriverType = GDeclaration.EDBDriverType.EDBPostgreSQL) As String
+        If mValue.Length = 0 Then Return " IS NOT NULL "
+        Return " <> " & Quote(mValue) & " "
+    End Function
+
+    ''' <summary>
     ''' Takes a value read from the database, trimmed; NULL gives an empty text.
     ''' </summary>
     Public Sub SQLToVB(ByVal v As Object)
