@@ -62,6 +62,14 @@ Partial Public Class GGData
         End Get
     End Property
 
+    ''' <summary>Keeps a copy of the error GBasic recorded (a failed query).</summary>
+    Private Sub TakeGBError()
+        With GBGlobal.GB.Error
+            [Error] = New GError
+            [Error].InitWithString(.message.Message, .Level, .Class, .Method, .Info, .System, .ErrNumber, .Description)
+        End With
+    End Sub
+
     Friend Sub SetError(ByVal ClassName As String, ByVal Method As String, ByVal Text As String)
         [Error].InitWithString(Text, GBasic.GDeclaration.EErrorLevel.ELError, ClassName, Method, "", "", 0, "")
     End Sub
@@ -73,9 +81,21 @@ Partial Public Class GGData
     Public Function Init() As Boolean
         MMessage.Init(MessageSource)
         If Not ConnectDB() Then Return False
-        If Not GDConfig.LoadKey(1) Then Return False
+        Return ReadConfig()
+    End Function
+
+    ''' <summary>
+    ''' Reads the configuration row, the currencies and the single company's code. An empty
+    ''' database (no configuration yet, see InitSkibadgeDTA) keeps the season of GBasic's settings.
+    ''' </summary>
+    Private Function ReadConfig() As Boolean
+        GDConfig = New GDConfig
+        If Not GDConfig.LoadKey(1) Then
+            If GDB.Rows("SELECT Id FROM Config") Is Nothing Then Return False
+            GDConfig.StartDate.Value = GBGlobal.GB.SeasonStartDate
+            GDConfig.EndDate.Value = GBGlobal.GB.SeasonEndDate
+        End If
         MainCurrency = FindConfigCurrency(GDConfig.MainCurrency_CompanyCode, GDConfig.MainCurrency_Code)
-        If MainCurrency Is Nothing Then Return False
         SecondCurrency = Nothing
         If GDConfig.SecondCurrency_Code.Value <> "" Then SecondCurrency = FindConfigCurrency(GDConfig.MainCurrency_CompanyCode, GDConfig.SecondCurrency_Code)
         If NumberOfCompany() = 1 Then CompanyCode.Value = CStr(GDB.Scalar("SELECT Code FROM Company")).Trim()
@@ -84,14 +104,14 @@ Partial Public Class GGData
 
     Private Function FindConfigCurrency(ByVal CompanyCode As GBString, ByVal Code As GBString) As GCurrency
         Dim Currency As New GCurrency
-        If Currency.LoadKey(CompanyCode.Value, Code.Value) Then Return Currency
+        If Code.Value <> "" AndAlso Currency.LoadKey(CompanyCode.Value, Code.Value) Then Return Currency
         Return Nothing
     End Function
 
     ''' <summary>(Re)opens the connections to the main database.</summary>
     Public Function ConnectDB() As Boolean
         If Not mMDB.Init(mDSN) Then
-            [Error] = GBGlobal.GB.Error
+            TakeGBError()
             Return False
         End If
         Try
@@ -137,9 +157,10 @@ Partial Public Class GGData
         Return True
     End Function
 
-    Public Function ExecuteQueryWithResult(ByVal SQL As String, ByRef RS As GMDBResultSet, ByRef Number As Integer) As Boolean
-        If mMDB.ExecuteQueryWithResult(SQL, RS, Number) Then Return True
-        [Error] = GBGlobal.GB.Error
+    ''' <summary>Runs a query on the main database; each ? of SQL takes the next of Values.</summary>
+    Public Function ExecuteQueryWithResult(ByVal SQL As String, ByRef RS As GMDBResultSet, ByRef Number As Integer, ByVal ParamArray Values() As Object) As Boolean
+        If mMDB.ExecuteQueryWithResult(SQL, RS, Number, Values) Then Return True
+        TakeGBError()
         Return False
     End Function
 
