@@ -21,7 +21,7 @@ Friend Class GUIReport
     ''' <summary>
     ''' Checks the mandatory fields before inserting, so nothing is written when one is empty.
     ''' </summary>
-    Friend Function AddNew(ByRef GCommit As Boolean) As Boolean
+    Friend Function AddNew(Optional ByRef GCommit As Boolean = False) As Boolean
         Dim OK As Boolean
 
         OK = True
@@ -37,7 +37,7 @@ Friend Class GUIReport
     ''' Splits CVALUE's comma-separated value into chunks of at most 255 characters and inserts one
     ''' criteria row for each chunk. On return CVALUE.Value holds the last chunk stored.
     ''' </summary>
-    Friend Function AddLinkCriteria(ByRef CType_Renamed As GDeclaration.EReportCriteria, ByRef CVALUE As GReport.GCriteria, ByRef CriteriaType As GDeclaration.ECriteriaType, ByRef GCommit As Boolean) As Boolean
+    Friend Function AddLinkCriteria(ByRef CType_Renamed As GDeclaration.EReportCriteria, ByRef CVALUE As GReport.GCriteria, ByRef CriteriaType As GDeclaration.ECriteriaType, Optional ByRef GCommit As Boolean = False) As Boolean
         Dim strValue As New GBasic.GBString
         Dim strA As String = String.Empty
         Dim strB As String = String.Empty
@@ -56,9 +56,10 @@ Friend Class GUIReport
                 ' An item that would push the chunk past 255 characters is not consumed: strValue
                 ' is not advanced, and the item starts the next chunk. For example, a
                 ' 250-character chunk followed by a 10-character item (261 characters) stores the
-                ' 250 characters, and the 10-character item begins the second row.
-                If Len(strC) <= 255 Then
-                    CVALUE.Value.Value = strC
+                ' 250 characters, and the 10-character item begins the second row. An item that is
+                ' longer than 255 characters on its own is stored cut to 255.
+                If Len(strC) <= 255 Or strC = strA Then
+                    CVALUE.Value.Value = Left(strC, 255)
                     strValue.Value = strB
                 End If
                 If strB = "" Or Len(strC) > 255 Then
@@ -100,7 +101,7 @@ Friend Class GUIReport
     ''' <summary>
     ''' ValidateDelete always passes, so a delete needs no mandatory fields.
     ''' </summary>
-    Friend Function Delete(ByRef GCommit As Boolean) As Boolean
+    Friend Function Delete(Optional ByRef GCommit As Boolean = True) As Boolean
         Dim OK As Boolean
 
         OK = True
@@ -115,7 +116,7 @@ Friend Class GUIReport
     ''' <summary>
     ''' Runs no validation before deleting.
     ''' </summary>
-    Friend Function DeleteAllCriteria(ByRef GCommit As Boolean) As Boolean
+    Friend Function DeleteAllCriteria(Optional ByRef GCommit As Boolean = False) As Boolean
         Dim OK As Boolean
 
         OK = True
@@ -129,7 +130,7 @@ Friend Class GUIReport
     ''' <summary>
     ''' Update requires the same mandatory fields as AddNew.
     ''' </summary>
-    Public Function Update(ByRef GCommit As Boolean) As Boolean
+    Public Function Update(Optional ByRef GCommit As Boolean = False) As Boolean
         Dim OK As Boolean
 
         OK = True

@@ -936,4 +936,61 @@ Friend Class frmCriteria
 		EBoolean
 		EList
 	End Enum
+	
+	
+	''' <summary>
+	''' Selects the item of the combo whose value is Value (a criterion code or an EEgalCriteria);
+	''' none when no item has it.
+	''' </summary>
+	Private Sub SelectItem(combo As ComboBox, value As Object)
+		Dim wanted As String = If(TypeOf value Is [Enum], CLng(value).ToString(), Trim(CStr(value)))
+		combo.SelectedIndex = -1
+		For Each item As OneToOneRelationStruct In combo.Items
+			If Trim(CStr(item.Value)) = wanted Then
+				combo.SelectedItem = item
+				Exit For
+			End If
+		Next
+	End Sub
+	
+	
+	''' <summary>
+	''' Another criterion takes the edited one's place: its value starts empty and the editor of
+	''' its kind is shown.
+	''' </summary>
+	Private Sub cmbCriteria_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+		Dim item As OneToOneRelationStruct = TryCast(cmbCriteria.SelectedItem, OneToOneRelationStruct)
+		If item Is Nothing OrElse Criteria Is Nothing OrElse Trim(CStr(item.Value)) = Criteria.Criteria.Value Then Exit Sub
+		Criteria.Criteria.Value = Trim(CStr(item.Value))
+		Criteria.Value.Value = String.Empty
+		_useSpecificReportCriteria = False
+		Criteria = Criteria
+		_modify = True
+		UpdateContext()
+	End Sub
+	
+	
+	Private Sub cmbEgality_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
+		Dim item As OneToOneRelationStruct = TryCast(cmbEgality.SelectedItem, OneToOneRelationStruct)
+		If item Is Nothing OrElse Criteria Is Nothing Then Exit Sub
+		Criteria.Egality.Value = (CInt(item.Value) = EEgalCriteria.EEgal)
+		_modify = True
+		UpdateContext()
+	End Sub
+	
+	
+	''' <summary>The selected rows are greyed as the rows to select are.</summary>
+	Private Sub GridViewSelected_CustomDrawCell(sender As Object, e As DevExpress.XtraGrid.Views.Base.RowCellCustomDrawEventArgs)
+		GridViewToSelect_CustomDrawCell(sender, e)
+	End Sub
+	
+	
+	''' <summary>
+	''' The values the accounting data holds for the criteria typed as free text (shifts, card
+	''' numbers, ticket numbers, more-info values, ...) in the period the window gave.
+	''' </summary>
+	Private Function MakeItemListAccount() As GItemList
+		Return UpgradeSupport.GReportGRGlobal_definst.GR.MakeItemListAccount(GetReportCriteriaToUse(), _startDate, _endDate)
+	End Function
+
 End Class

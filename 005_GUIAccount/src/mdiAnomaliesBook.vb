@@ -695,4 +695,35 @@ L0:
             Me.List.Refresh()
         End If
 	End Sub
+    ' The file imports GGlobal.UI and GGlobal.MMessage to name their members bare (company,
+    ' StartDate, EndDate, ReportNameFromModel, FindMessage): an import does not reach the members
+    ' of an object, so these hand them on.
+    Private ReadOnly Property company() As GData.GCompany
+        Get
+            Return UI.company
+        End Get
+    End Property
+
+    Private ReadOnly Property StartDate() As GBasic.GBDate
+        Get
+            Return UI.StartDate
+        End Get
+    End Property
+
+    Private ReadOnly Property EndDate() As GBasic.GBDate
+        Get
+            Return UI.EndDate
+        End Get
+    End Property
+
+    Private ReadOnly Property ReportNameFromModel() As Boolean
+        Get
+            Return UI.ReportNameFromModel
+        End Get
+    End Property
+
+    Private Function FindMessage(ByVal Domain As Integer, ByVal Code As Integer) As String
+        Return MMessage.FindMessage(Domain, Code)
+    End Function
+
 End Class

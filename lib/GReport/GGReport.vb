@@ -274,6 +274,48 @@ Public Class GGReport
         Return True
     End Function
 
+    ''' <summary>
+    ''' The values the accounting data of the period holds for a criterion typed as free text
+    ''' (frmCriteria's lists of shifts, card companies and numbers, ticket numbers, vouchers,
+    ''' external references, more-info values); Nothing for a criterion it holds no values of.
+    ''' </summary>
+    Public Function MakeItemListAccount(ByVal Criterion As EReportCriteria, ByVal StartDate As GBDate, ByVal EndDate As GBDate) As GItemList
+        Dim Period As String = " JOIN CashState C ON C.CompanyCode=O.CompanyCode AND C.InternalRef=O.CashState_InternalRef WHERE O.CompanyCode=? AND C.AccountingDate>=? AND C.AccountingDate<?"
+        Dim InfoPeriod As String = " M JOIN CashState C ON C.CompanyCode=M.SaleOperation_CompanyCode AND C.InternalRef=M.SaleOperation_CashStateRef WHERE M.SaleOperation_CompanyCode=? AND C.AccountingDate>=? AND C.AccountingDate<?"
+        Dim Values As New List(Of Object) From {mCompanyCode.Value, StartDate.Value.Date, EndDate.Value.Date.AddDays(1)}
+        Dim SQL As String
+        Select Case Criterion
+            Case EReportCriteria.ERCShift
+                SQL = "SELECT DISTINCT O.CashDeskCode, O.CashDeskModelCode, O.UserCode, O.PositionNumber FROM CashState O WHERE O.CompanyCode=? AND O.AccountingDate>=? AND O.AccountingDate<?"
+            Case EReportCriteria.ERCCardCompany : SQL = "SELECT DISTINCT O.ClientCompanyCode FROM SaleOperation O" & Period
+            Case EReportCriteria.ERCCardNumber : SQL = "SELECT DISTINCT O.ClientCode FROM SaleOperation O" & Period
+            Case EReportCriteria.ERCTicketNumber : SQL = "SELECT DISTINCT O.NumFirstTicket FROM SaleOperation O" & Period & " AND O.NumFirstTicket > 0"
+            Case EReportCriteria.ERCVoucher : SQL = "SELECT DISTINCT O.Voucher FROM SaleOperation O" & Period
+            Case EReportCriteria.ERCExternalref : SQL = "SELECT DISTINCT O.ExternalRef FROM SaleOperation O" & Period
+            Case EReportCriteria.ERCRecycledDate
+                SQL = "SELECT DISTINCT C.AccountingDate FROM SaleOperation O" & Period & " AND O.Deposit AND O.OperationType = ?"
+                Values.Add(CInt(GsaleNS.EOperationType.EOPSaleCancel))
+            Case EReportCriteria.ERCSerialNumber, EReportCriteria.ERCMoreInfoPerDate : SQL = "SELECT DISTINCT M.Info FROM SaleMoreInfo" & InfoPeriod
+            Case EReportCriteria.ERCPaymentMoreInfo
+                SQL = "SELECT DISTINCT M.Info FROM PaymentMoreInfo" & InfoPeriod.Replace("SaleOperation_", "PaymentOperation_")
+            Case EReportCriteria.ERCFreeInfo1, EReportCriteria.ERCFreeInfo2
+                Dim Company As New GData.GCompany
+                Call New GData.GDGlobal().GD.FindCompany(mCompanyCode, Company)
+                SQL = "SELECT DISTINCT M.Info FROM SaleMoreInfo" & InfoPeriod & " AND M.MoreInfoCode=?"
+                Values.Add(If(Criterion = EReportCriteria.ERCFreeInfo1, Company.FreeBookInfo1_Code, Company.FreeBookInfo2_Code).Value)
+            Case Else
+                Return Nothing
+        End Select
+        Dim Rows As DataTable = Query(SQL, Values.ToArray())
+        If Rows Is Nothing Then Return Nothing
+        Dim List As New GItemList(True, True)
+        For Each Row As DataRow In Rows.Rows
+            Dim Value As String = String.Join("-", Row.ItemArray.Select(Function(V) If(TypeOf V Is Date, CDate(V).ToString("dd/MM/yyyy"), Str(V))))
+            If Value.Trim("-"c) <> String.Empty Then List.Add(New GItem(Value, String.Empty, Value))
+        Next
+        Return List
+    End Function
+
     ''' <summary>The anomalies a criterion of the anomalies book may name.</summary>
     Public Function MakeErrorItemList() As GItemList
         Dim List As New GItemList(False, True)
