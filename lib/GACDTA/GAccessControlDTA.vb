@@ -72,4 +72,57 @@ Public Class GAccessControlDTA
         If answer Is Nothing Then Return Nothing
         Return CType(New XmlSerializer(GetType(SalesConfigurationService.PointOfSale)).Deserialize(New Xml.XmlNodeReader(answer)), SalesConfigurationService.PointOfSale)
     End Function
+
+    Private Shared Function Address() As String
+        Dim cfg As GCConfig = GCConfig.Read()
+        Return If(cfg Is Nothing, String.Empty, cfg.BaseServiceURL)
+    End Function
+
+    ''' <summary>
+    ''' The client of the sales service at the configured address.
+    ''' </summary>
+    Public Shared Function GetSalesService() As SalesService.SalesServiceClient
+        Return New SalesService.SalesServiceClient(Address())
+    End Function
+
+    ''' <summary>
+    ''' The first electronic payment type of the sales configuration; Nothing when there is none.
+    ''' </summary>
+    Public Shared Function GetDefaultElectronicPaymentType() As PaymentConfigurationService.PaymentType
+        For Each pt As Xml.XmlElement In New DTASales.SalesServer(Address()).GetPaymentTypes()
+            Dim electronic As Xml.XmlNode = pt.SelectSingleNode("Electronic")
+            If electronic IsNot Nothing AndAlso Xml.XmlConvert.ToBoolean(electronic.InnerText) Then
+                Return New PaymentConfigurationService.PaymentType With {.Id = pt.SelectSingleNode("Id").InnerText, .ShortName = pt.SelectSingleNode("ShortName").InnerText}
+            End If
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' The contractor's notifications still valid at Timestamp; Nothing when the service can't
+    ''' be reached.
+    ''' </summary>
+    Public Function GetNotification(ByVal Timestamp As Date) As SalesMessageService.Notification()
+        Try
+            Dim ser As New XmlSerializer(GetType(SalesMessageService.Notification))
+            Return New DTASales.SalesServer(Address()).GetNotifications(Timestamp).Select(Function(n) CType(ser.Deserialize(New Xml.XmlNodeReader(n)), SalesMessageService.Notification)).ToArray()
+        Catch ex As Exception
+            GBasic.GBGlobal.GB.Error.InitWithString(ex.Message, GBasic.GDeclaration.EErrorLevel.ELError, "GAccessControlDTA", "GetNotification")
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Revokes a permission at the contractor.
+    ''' </summary>
+    Public Sub RevokePermission(ByVal PermissionId As String, ByVal Reason As String)
+        Call New DTASales.SalesServer(Address()).RevokePermission(PermissionId, Reason)
+    End Sub
+
+    ''' <summary>
+    ''' Blocks a data carrier at the contractor from FromDate to ToDate.
+    ''' </summary>
+    Public Sub BlockDataCarrier(ByVal CompanyCode As String, ByVal DataCarrierId As GSDControl.DataCarrierIdView, ByVal FromDate As Date, ByVal ToDate As Date, ByVal Reason As String)
+        Call New DTASales.SalesServer(Address()).BlockIdentification(DataCarrierId.ToString(), FromDate, ToDate, Reason)
+    End Sub
 End Class
