@@ -14,7 +14,7 @@ Public Class DataControlTests
         db.ExecuteQuery("CREATE TABLE gxtest.Company (Code varchar(10), Name varchar(40))")
         db.ExecuteQuery("INSERT INTO gxtest.Company VALUES ('B2', 'Second'), ('A1  ', 'First')")
         db.ExecuteQuery("DELETE FROM gxtest.Message WHERE Domain = 85")
-        db.ExecuteQuery("INSERT INTO gxtest.Message VALUES (85, 11, 'Zone'), (85, 12, 'Day'), (85, 13, 'Cash desk')")
+        db.ExecuteQuery("INSERT INTO gxtest.Message (Domain, Code, Message) VALUES (85, 11, 'Zone'), (85, 12, 'Day'), (85, 13, 'Cash desk')")
         db.Dispose()
     End Sub
 
