@@ -1,7 +1,7 @@
 ''' <summary>
 ''' A drop-down list of the messages of one domain of a message database (DatabaseName,
-''' Domain), read as GXEList.GEList reads them, limited by CodeLimit (an SQL condition on the
-''' code) and ordered by OrderBy (SQL, default by code). EmptyAllowed puts an empty choice
+''' Domain), read as GXEList.GEList reads them (in Language), limited by CodeLimit (an SQL
+''' condition on the code) and ordered by OrderBy (SQL, default by code). EmptyAllowed puts an empty choice
 ''' first. BoundText is the code of the chosen message; Change is raised when it changes.
 ''' </summary>
 Public Class GECombo
@@ -12,6 +12,7 @@ Public Class GECombo
     Private mDB As GBasic.GMDB
     Private mDatabaseName As String = ""
     Private mDomain As String = ""
+    Private mLanguage As String = ""
     Private mCodeLimit As String = ""
     Private mOrderBy As String = ""
     Private mEmptyAllowed As Boolean
@@ -74,8 +75,16 @@ Public Class GECombo
         End Set
     End Property
 
-    ''' <summary>The language of the texts (the message database holds one).</summary>
-    Public Property Language() As Object
+    ''' <summary>The language code of the texts (GB.Language); a message without a text in it shows its default one.</summary>
+    Public Property Language() As String
+        Get
+            Return mLanguage
+        End Get
+        Set(ByVal value As String)
+            mLanguage = If(value, "")
+            mLoaded = False
+        End Set
+    End Property
 
     Private Sub EnsureLoaded()
         If mLoaded OrElse mDatabaseName = "" OrElse mDomain = "" Then Exit Sub
@@ -88,7 +97,7 @@ Public Class GECombo
         End If
         mDB = GXEList.GEList.Connect(mDB, mDatabaseName)
         Dim rows As DataTable = Nothing
-        If mDB IsNot Nothing Then rows = GXEList.GEList.ReadMessages(mDB, mDomain, mCodeLimit, mOrderBy)
+        If mDB IsNot Nothing Then rows = GXEList.GEList.ReadMessages(mDB, mDomain, mLanguage, mCodeLimit, mOrderBy)
         If rows IsNot Nothing Then
             For Each row As DataRow In rows.Rows
                 mCodes.Add(CStr(row("Code")))

@@ -1,8 +1,8 @@
 ''' <summary>
 ''' A list of the messages of one domain of a message database (DatabaseName: its DSN or file,
-''' Domain: the domain), each shown by its text and bound by its code. BoundText is the code
-''' of the chosen message. Sorted lists them by text, else by code. The messages are read when
-''' first needed after DatabaseName or Domain change.
+''' Domain: the domain, Language: the language of the texts), each shown by its text and bound
+''' by its code. BoundText is the code of the chosen message. Sorted lists them by text, else
+''' by code. The messages are read when first needed after DatabaseName, Domain or Language change.
 ''' </summary>
 Public Class GEList
     Inherits UserControl
@@ -13,6 +13,7 @@ Public Class GEList
     Private mDB As GBasic.GMDB
     Private mDatabaseName As String = ""
     Private mDomain As String = ""
+    Private mLanguage As String = ""
     Private mLoaded As Boolean
     Private mSorted As Boolean
     Private mPending As String = ""
@@ -44,8 +45,16 @@ Public Class GEList
         End Set
     End Property
 
-    ''' <summary>The language of the texts (the message database holds one).</summary>
-    Public Property Language() As Object
+    ''' <summary>The language code of the texts (GB.Language); a message without a text in it shows its default one.</summary>
+    Public Property Language() As String
+        Get
+            Return mLanguage
+        End Get
+        Set(ByVal value As String)
+            mLanguage = If(value, "")
+            mLoaded = False
+        End Set
+    End Property
 
     Public Property Sorted() As Boolean
         Get
@@ -58,14 +67,16 @@ Public Class GEList
     End Property
 
     ''' <summary>
-    ''' The code and text of the messages of Domain that pass CodeLimit (an SQL condition, may be
-    ''' empty), ordered by OrderBy (SQL, may be empty: by code). Nothing when they can't be read.
+    ''' The code and text of the messages of Domain, each in Language where it has a text in it
+    ''' (else its default text), that pass CodeLimit (an SQL condition on Code, may be empty),
+    ''' ordered by OrderBy (SQL, may be empty: by code). Nothing when they can't be read.
     ''' </summary>
-    Public Shared Function ReadMessages(ByVal DB As GBasic.GMDB, ByVal Domain As String, ByVal CodeLimit As String, ByVal OrderBy As String) As DataTable
-        Dim SQL As String = "SELECT Code, Message FROM Message WHERE Domain = ?"
-        If CodeLimit <> "" Then SQL = SQL & " AND (" & CodeLimit & ")"
+    Public Shared Function ReadMessages(ByVal DB As GBasic.GMDB, ByVal Domain As String, ByVal Language As String, ByVal CodeLimit As String, ByVal OrderBy As String) As DataTable
+        Dim SQL As String = "SELECT Code, Message FROM (SELECT DISTINCT ON (Code) Code, Message FROM Message" _
+            & " WHERE Domain = ? AND Language IN (?, '') ORDER BY Code, Language DESC) AS Message"
+        If CodeLimit <> "" Then SQL = SQL & " WHERE (" & CodeLimit & ")"
         SQL = SQL & " ORDER BY " & If(OrderBy <> "", OrderBy, "Code")
-        Return DB.Query(SQL, New Object() {CInt(Val(Domain))})
+        Return DB.Query(SQL, New Object() {CInt(Val(Domain)), If(Language, "")})
     End Function
 
     ''' <summary>Opens DatabaseName for a control that reads it; Nothing when it can't be opened.</summary>
@@ -83,7 +94,7 @@ Public Class GEList
         mCodes.Clear()
         mDB = Connect(mDB, mDatabaseName)
         Dim rows As DataTable = Nothing
-        If mDB IsNot Nothing Then rows = ReadMessages(mDB, mDomain, "", If(mSorted, "Message", ""))
+        If mDB IsNot Nothing Then rows = ReadMessages(mDB, mDomain, mLanguage, "", If(mSorted, "Message", ""))
         If rows IsNot Nothing Then
             For Each row As DataRow In rows.Rows
                 mCodes.Add(CStr(row("Code")))

@@ -8,13 +8,12 @@ Public Class DataControlTests
     Shared Sub New()
         Dim db As New GBasic.GMDB
         Assert.True(db.Init(DSN))
-        db.ExecuteQuery("CREATE SCHEMA IF NOT EXISTS gxtest")
+        db.ExecuteQuery("DROP SCHEMA IF EXISTS gxtest CASCADE")
         db.ExecuteQuery("SELECT public.message_source('gxtest')")
-        db.ExecuteQuery("DROP TABLE IF EXISTS gxtest.Company")
         db.ExecuteQuery("CREATE TABLE gxtest.Company (Code varchar(10), Name varchar(40))")
         db.ExecuteQuery("INSERT INTO gxtest.Company VALUES ('B2', 'Second'), ('A1  ', 'First')")
-        db.ExecuteQuery("DELETE FROM gxtest.Message WHERE Domain = 85")
         db.ExecuteQuery("INSERT INTO gxtest.Message (Domain, Code, Message) VALUES (85, 11, 'Zone'), (85, 12, 'Day'), (85, 13, 'Cash desk')")
+        db.ExecuteQuery("INSERT INTO gxtest.Message (Domain, Code, Language, Message) VALUES (85, 13, 'FR', 'Caisse')")
         db.Dispose()
     End Sub
 
@@ -43,7 +42,7 @@ Public Class DataControlTests
         combo.GConnectClose()
     End Sub
 
-    ''' <summary>The grouping lists of the report windows: the messages of a domain, chosen by code.</summary>
+    ''' <summary>The grouping lists of the report windows: the messages of a domain in a language, chosen by code.</summary>
     <Fact>
     Public Sub MessageListsShowADomainAndChooseByCode()
         Dim list As New GXEList.GEList
@@ -63,6 +62,9 @@ Public Class DataControlTests
         combo.BoundText = "13"
         Assert.Equal("Cash desk", combo.Text)
         Assert.Equal(New Object() {"", "Zone", "Cash desk"}, combo.Items.Cast(Of Object)().ToArray())
+        combo.Language = "FR"
+        combo.BoundText = "13"
+        Assert.Equal(New Object() {"", "Zone", "Caisse"}, combo.Items.Cast(Of Object)().ToArray())
         combo.BoundText = "12"
         Assert.Equal("", combo.BoundText)
     End Sub
