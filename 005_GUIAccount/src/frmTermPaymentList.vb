@@ -142,13 +142,13 @@ Friend Class frmTermPaymentList
 		If MyList.RowCount > 0 Then
 
 			' With no saved position, the list starts on the first row.
-			If GetCurRows(CStr(18)) = "" Then
+			If GetCurRows(CStr(23)) = "" Then
 				TL.MoveFirst()
 			Else
 				' If the saved offset cannot be applied, the handler below moves back one row
 				' instead.
 				On Error GoTo L0
-				TL.MoveRelative(0, CInt(GetCurRows(CStr(18))))
+				TL.MoveRelative(0, CInt(GetCurRows(CStr(23))))
 			End If
 		End If
 
@@ -175,7 +175,7 @@ L0:
 	
 	Private Sub frmTermPaymentList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
 		' This is saved under the same key that RefreshList reads back on the next load.
-		SaveCurRows(CStr(18), CShort(MyList.RowCount), CStr(TL.Bookmark))
+		SaveCurRows(CStr(23), CShort(MyList.RowCount), CStr(TL.Bookmark))
 		
 		' The status bar is cleared so other windows do not show this list's count.
 		mdiMainForm.MyStatusBar.State(EStatusBarPanel.ECurState, "")

@@ -176,6 +176,7 @@ Public Module GDeclaration
     Public Enum ECheckTicketNumberGrpCriteria As Integer
         ECTNCheckTicketNumber = 0
         ECTNUser = 1
+        ECTNCashDeskModel = 2
         ECTNCashDesk = 3
         ECTNDate = 8
     End Enum

@@ -165,6 +165,20 @@ Public Class GGReport
         Return If(Codes, String.Empty)
     End Function
 
+    ''' <summary>
+    ''' The papers (table Paper) the tickets of a company are printed on, by ticket code: through
+    ''' the ticket's support (Support.Paper_Code). Nothing when they can't be read.
+    ''' </summary>
+    Friend Function TicketPapers(ByVal Company As String) As Dictionary(Of String, String)
+        Dim Rows As DataTable = QueryReference("SELECT T.Code, S.Paper_Code FROM Ticket T JOIN Support S ON S.CompanyCode=T.CompanyCode AND S.Code=T.Support_Code WHERE T.CompanyCode=?", Company)
+        If Rows Is Nothing Then Return Nothing
+        Dim Papers As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+        For Each Row As DataRow In Rows.Rows
+            Papers(Str(Row(0))) = Str(Row(1))
+        Next
+        Return Papers
+    End Function
+
 #End Region
 
 #Region "Operations"
@@ -310,7 +324,7 @@ Public Class GGReport
         If Rows Is Nothing Then Return Nothing
         Dim List As New GItemList(True, True)
         For Each Row As DataRow In Rows.Rows
-            Dim Value As String = String.Join("-", Row.ItemArray.Select(Function(V) If(TypeOf V Is Date, CDate(V).ToString("dd/MM/yyyy"), Str(V))))
+            Dim Value As String = String.Join("-", Row.ItemArray.Select(Function(V) If(TypeOf V Is Date, New GBDate(CDate(V)).DateFormatString(), Str(V))))
             If Value.Trim("-"c) <> String.Empty Then List.Add(New GItem(Value, String.Empty, Value))
         Next
         Return List

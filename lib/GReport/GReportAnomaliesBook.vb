@@ -1,7 +1,8 @@
 ''' <summary>
 ''' The anomalies book: what does not hold in the accounting data of the period (GDeclaration's
 ''' EAnomaly): ticket numbers skipped or used twice at a cash desk, cancels of no sale of their
-''' shift, sales whose amount is not their price, shifts whose payments are not their sales.
+''' shift, sales whose amount is not their price (a ticket given free is none), shifts whose
+''' payments are not their sales.
 ''' </summary>
 Public Class GReportAnomaliesBook
     Inherits GReportBook
@@ -23,7 +24,7 @@ Public Class GReportAnomaliesBook
         For Each Row As DataRow In mRows.Rows
             If Text(Row("OperationKind")) = "0" AndAlso Not Sales.Contains(Text(Row("CashState_InternalRef")) & "|" & Text(Row("MSaleOperation_InternalRef"))) Then
                 Add(Found, Row, EAnomaly.EANCancelWithoutSale, Math.Abs(CDbl(Row("Amount"))))
-            ElseIf Text(Row("OperationKind")) = "1" AndAlso CDbl(Row("TicketPrice")) > 0 AndAlso CDbl(Row("DiscountRate")) = 0 AndAlso
+            ElseIf Text(Row("OperationKind")) = "1" AndAlso CDbl(Row("TicketPrice")) > 0 AndAlso CDbl(Row("Amount")) <> 0 AndAlso CDbl(Row("DiscountRate")) = 0 AndAlso
                    Math.Abs(CDbl(Row("Amount")) - CDbl(Row("TicketPrice")) * CDbl(Row("TicketQuantity"))) > 0.005 Then
                 Add(Found, Row, EAnomaly.EANAmountNotPrice, CDbl(Row("Amount")) - CDbl(Row("TicketPrice")) * CDbl(Row("TicketQuantity")))
             End If

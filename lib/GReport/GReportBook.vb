@@ -12,7 +12,7 @@ Public MustInherit Class GReportBook
     ''' <summary>The columns the books show, in the order of their captions (message domain EColumn).</summary>
     Friend Shared ReadOnly Columns As String() = {"Day", "Shift", "UserCode", "CashDeskModelCode", "CashDeskCode", "TicketCode", "TicketLabel", "Validity", "PriceGroupCode",
         "ContractCustomerCode", "PaymentTypeCode", "Quantity", "SAmount", "TaxAmount", "NetAmount", "RateTax", "NumFirstTicket", "Count", "Info", "Free", "Info1", "Info2",
-        "Hour", "Paper", "CardNumber", "Anomaly", "SerialNumber", "RefUnits", "Units", "Voucher", "ExternalRef", "Label", "Stock", "Printed", "Sent", "Missing", "OperationDate", "Value", "Sample"}
+        "Hour", "Paper", "CardNumber", "Anomaly", "SerialNumber", "RefUnits", "Units", "Voucher", "ExternalRef", "Label", "Stock", "Printed", "Sent", "Missing", "OperationDate", "Value", "Sample", "SaleDate", "Received", "Remaining", "LastNumber"}
 
     ''' <summary>The column each grouping level (ESaleBookGrpCriteria) groups by, with the table its labels come from.</summary>
     Friend Shared ReadOnly Levels As New Dictionary(Of Integer, String()) From {
@@ -100,9 +100,12 @@ Public MustInherit Class GReportBook
         Keep(TCS, "ContractType") : Keep(CS, "Contract") : Keep(OperationTypes, "OperationKind") : Keep(Supers, "SupervisorCode") : Keep(ExternalRefs, "ExternalRef")
         Keep(Pays, "PaymentTypeCode") : Keep(CardCompanys, "ClientCompanyCode") : Keep(CardNumbers, "ClientCode")
         KeepNumber(Amounts, "Amount") : KeepNumber(VATs, "RateTax") : KeepNumber(TicketPrices, "TicketPrice")
-        KeepWhere(Deposits, Function(Row, C) C.Values().Contains(If(CBool(Row("Deposit")), "1", "0")))
-        KeepWhere(VDs, Function(Row, C) C.Values().Any(Function(V) IsDate(V) AndAlso Not IsDBNull(Row("StartValidityDate")) AndAlso CDate(Row("StartValidityDate")).Date <= CDate(V) AndAlso
-            (IsDBNull(Row("EndValidityDate")) OrElse CDate(Row("EndValidityDate")).Date >= CDate(V))))
+        ' A deposit criterion keeps the deposits ("1") or the others ("0"), or the deposits taken ("A",
+        ' entries) or given back ("I", exits).
+        KeepWhere(Deposits, Function(Row, C) C.Values().Contains(If(CBool(Row("Deposit")), "1", "0")) OrElse
+            (CBool(Row("Deposit")) AndAlso C.Values().Contains(If(Text(Row("OperationKind")) = "1", "A", "I"))))
+        KeepWhere(VDs, Function(Row, C) C.Values().Any(Function(V) IsDay(V) AndAlso Not IsDBNull(Row("StartValidityDate")) AndAlso CDate(Row("StartValidityDate")).Date <= Day(V) AndAlso
+            (IsDBNull(Row("EndValidityDate")) OrElse CDate(Row("EndValidityDate")).Date >= Day(V))))
     End Sub
 
     ''' <summary>
@@ -193,6 +196,15 @@ Public MustInherit Class GReportBook
 
     Protected Shared Function Text(ByVal Value As Object) As String
         Return If(Value Is Nothing OrElse IsDBNull(Value), String.Empty, Trim(CStr(Value)))
+    End Function
+
+    ''' <summary>Whether a criterion's value is a day as the programs type it (GBDate's format).</summary>
+    Protected Shared Function IsDay(ByVal Value As String) As Boolean
+        Return Date.TryParseExact(Value, GBDate.StringFormatOfDate(), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Nothing)
+    End Function
+
+    Protected Shared Function Day(ByVal Value As String) As Date
+        Return Date.ParseExact(Value, GBDate.StringFormatOfDate(), Globalization.CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>A number typed in either culture ("5,5" or "5.5").</summary>

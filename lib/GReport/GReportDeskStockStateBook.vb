@@ -1,6 +1,7 @@
-''' <summary>The paper stock report at an end date (see Make).</summary>
+''' <summary>The stock state per desk: for the papers stocked at the desks (Paper.CashDeskStock), what each desk
+''' was sent up to the end date, printed, and keeps.</summary>
 Public Class GReportDeskStockStateBook
-    Inherits GReportBook
+    Inherits GReportStock
 
     Protected Overrides ReadOnly Property ReportType() As Integer
         Get
@@ -9,15 +10,11 @@ Public Class GReportDeskStockStateBook
     End Property
 
     Public Function Make(ByVal Company As GBString, ByVal EndDate As GBDate, ByVal StatusBar As GUI.GStatusBar) As Boolean
-        Return GR.Fail("Make", Me.GetType().Name)
-    End Function
-
-    Public Function Header(ByVal Company As GData.GCompany, ByVal SCompany As String, ByVal EndDate As GBDate) As Boolean
-        HeaderStart(Company, SCompany, Nothing, EndDate)
-        Return True
-    End Function
-
-    Public Function Edit(Optional ByVal Destination As Integer = 0) As Boolean
-        Return Show(Nothing)
+        If Not LoadStock(Company, Beginning, EndDate, True, StatusBar) Then Return False
+        Drop("Received")
+        Dim Stocked As DataTable = GR.QueryReference("SELECT Code FROM Paper WHERE CompanyCode=? AND CashDeskStock", GR.CompanyCode.Value)
+        If Stocked Is Nothing Then Return False
+        Keep(PaperCriteria(Stocked), "Paper")
+        Return Build({ESaleBookGrpCriteria.ESBGCashDesk, ESaleBookGrpCriteria.ESBGPaper}, False, True, {}, {"Sent", "Printed", "Remaining"})
     End Function
 End Class

@@ -6,6 +6,14 @@
 Public Class GReportMoreInfoBook
     Inherits GReportBook
 
+    ''' <summary>Its grouping list holds criterion codes (the list shares its message group with the criterion names): the level each gives.</summary>
+    Private Shared ReadOnly CriterionLevels As New Dictionary(Of Integer, ESaleBookGrpCriteria) From {
+        {EReportCriteria.ERCUser, ESaleBookGrpCriteria.ESBGUser}, {EReportCriteria.ERCCashDeskModel, ESaleBookGrpCriteria.ESBGCashDeskModel}, {EReportCriteria.ERCCashDesk, ESaleBookGrpCriteria.ESBGCashDesk},
+        {EReportCriteria.ERCTicket, ESaleBookGrpCriteria.ESBGTicket}, {EReportCriteria.ERCGRPTicketType, ESaleBookGrpCriteria.ESBGTicketType}, {EReportCriteria.ERCGRPTicketAcc, ESaleBookGrpCriteria.ESBGTicketAcc},
+        {EReportCriteria.ERCContractCustomer, ESaleBookGrpCriteria.ESBGContractCustomer}, {EReportCriteria.ERCMoreInfo, ESaleBookGrpCriteria.ESBGMoreInfo}, {EReportCriteria.ERCPriceGroup, ESaleBookGrpCriteria.ESBGPriceGroup},
+        {EReportCriteria.ERCUnit, ESaleBookGrpCriteria.ESBGUnit}, {EReportCriteria.ERCShift, ESaleBookGrpCriteria.ESBGShift}, {EReportCriteria.ERCStatGroup, ESaleBookGrpCriteria.ESBGStatGroup},
+        {EReportCriteria.ERCProductType, ESaleBookGrpCriteria.ESBGProductType}, {EReportCriteria.ERCCustomerType, ESaleBookGrpCriteria.ESBGCustomerType}, {EReportCriteria.ERCValidity, ESaleBookGrpCriteria.ESBGValidity}}
+
     Protected Overrides ReadOnly Property ReportType() As Integer
         Get
             Return EReportType.ERTMoreInfoBook
@@ -30,7 +38,7 @@ Public Class GReportMoreInfoBook
             AddRefUnits(-1)
             Measures.Add("RefUnits")
         End If
-        Dim Grp As New List(Of Integer) From {Grp1, Grp2, Grp3}
+        Dim Grp As List(Of Integer) = {Grp1, Grp2, Grp3}.Select(Function(G) If(CriterionLevels.ContainsKey(G), CInt(CriterionLevels(G)), 0)).ToList()
         If Not Grp.Contains(ESaleBookGrpCriteria.ESBGMoreInfo) Then Grp.Insert(If(RefInfoBefore, 0, 3), ESaleBookGrpCriteria.ESBGMoreInfo)
         Return Build(Grp.ToArray(), Detail, False, {"Day", "Shift", "TicketCode", "TicketLabel", "Info"}, Measures.ToArray())
     End Function

@@ -1,6 +1,6 @@
-''' <summary>The paper stock report at an end date (see Make).</summary>
+''' <summary>The stock printed on the desks up to the end date, per desk and paper.</summary>
 Public Class GReportPrintedOnDesk
-    Inherits GReportBook
+    Inherits GReportStock
 
     Protected Overrides ReadOnly Property ReportType() As Integer
         Get
@@ -9,15 +9,7 @@ Public Class GReportPrintedOnDesk
     End Property
 
     Public Function Make(ByVal Company As GBString, ByVal EndDate As GBDate, ByVal StatusBar As GUI.GStatusBar) As Boolean
-        Return GR.Fail("Make", Me.GetType().Name)
-    End Function
-
-    Public Function Header(ByVal Company As GData.GCompany, ByVal SCompany As String, ByVal EndDate As GBDate) As Boolean
-        HeaderStart(Company, SCompany, Nothing, EndDate)
-        Return True
-    End Function
-
-    Public Function Edit(Optional ByVal Destination As Integer = 0) As Boolean
-        Return Show(Nothing)
+        If Not LoadStock(Company, Beginning, EndDate, False, StatusBar) Then Return False
+        Return Build({ESaleBookGrpCriteria.ESBGCashDesk, ESaleBookGrpCriteria.ESBGPaper}, False, True, {}, {"Printed"})
     End Function
 End Class

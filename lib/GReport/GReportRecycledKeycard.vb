@@ -18,7 +18,7 @@ Public Class GReportRecycledKeycard
         If Not AddMoreInfo("SerialNumber", Nothing, "SaleMoreInfo", StartDate, EndDate) Then Return False
         KeepAll(Users:=Users, CDs:=CDs, PVs:=PVs)
         Keep(SerialNumbers, "SerialNumber")
-        KeepWhere(RecycledDates, Function(Row, C) C.Values().Any(Function(V) IsDate(V) AndAlso CDate(V).Date = CDate(Row("Day"))))
+        KeepWhere(RecycledDates, Function(Row, C) C.Values().Any(Function(V) IsDay(V) AndAlso Day(V) = CDate(Row("Day"))))
         Return Build({Grp1, Grp2, Grp3}, True, False, {"Day", "Shift", "TicketCode", "SerialNumber"}, {"Quantity", "SAmount"})
     End Function
 

@@ -21,6 +21,7 @@ Public Class GReportSaleCancel
         Next
         Dim Cancels As DataTable = mRows.Clone()
         Cancels.Columns.Add("Anomaly", GetType(String))
+        Cancels.Columns.Add("SaleDate", GetType(Date))
         Cancels.Columns.Add("Value", GetType(Double))
         Cancels.Columns.Add("Missing", GetType(Double))
         For Each Row As DataRow In mRows.Rows
@@ -28,7 +29,7 @@ Public Class GReportSaleCancel
             Dim Line As DataRow = Cancels.Rows.Add(Row.ItemArray)
             Dim Sale As DataRow = Nothing
             If Sales.TryGetValue(Text(Row("CashState_InternalRef")) & "|" & Text(Row("MSaleOperation_InternalRef")), Sale) Then
-                Line("Label") = Text(Sale("OperationDate"))
+                Line("SaleDate") = Sale("OperationDate")
                 Line("Value") = CDbl(Sale("SAmount"))
                 Line("Missing") = Math.Round(CDbl(Sale("SAmount")) + CDbl(Row("SAmount")), 2)
             Else
@@ -39,7 +40,7 @@ Public Class GReportSaleCancel
         Next
         mRows = Cancels
         KeepAll(Users:=Users, PVs:=PVs, CDs:=CDs)
-        Return Build({ESaleBookGrpCriteria.ESBGDate}, Detail, False, {"Shift", "TicketCode", "TicketLabel", "OperationDate", "Label", "Anomaly"}, {"Quantity", "Value", "SAmount", "Missing"})
+        Return Build({ESaleBookGrpCriteria.ESBGDate}, Detail, False, {"Shift", "TicketCode", "TicketLabel", "OperationDate", "SaleDate", "Anomaly"}, {"Quantity", "Value", "SAmount", "Missing"})
     End Function
 
     Public Function Header(ByVal Company As GData.GCompany, ByVal SCompany As String, ByVal Users As GCollectionGCriteria, ByVal PVs As GCollectionGCriteria, ByVal CDs As GCollectionGCriteria,

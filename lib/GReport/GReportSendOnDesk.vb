@@ -1,6 +1,7 @@
-''' <summary>The paper stock report at an end date (see Make).</summary>
+''' <summary>The stock sent to the desks up to the end date: each sending (its day and ticket numbers) per desk
+''' and paper.</summary>
 Public Class GReportSendOnDesk
-    Inherits GReportBook
+    Inherits GReportStock
 
     Protected Overrides ReadOnly Property ReportType() As Integer
         Get
@@ -9,15 +10,8 @@ Public Class GReportSendOnDesk
     End Property
 
     Public Function Make(ByVal Company As GBString, ByVal EndDate As GBDate, ByVal StatusBar As GUI.GStatusBar) As Boolean
-        Return GR.Fail("Make", Me.GetType().Name)
-    End Function
-
-    Public Function Header(ByVal Company As GData.GCompany, ByVal SCompany As String, ByVal EndDate As GBDate) As Boolean
-        HeaderStart(Company, SCompany, Nothing, EndDate)
-        Return True
-    End Function
-
-    Public Function Edit(Optional ByVal Destination As Integer = 0) As Boolean
-        Return Show(Nothing)
+        If Not LoadStock(Company, Beginning, EndDate, True, StatusBar) Then Return False
+        Drop("Received") : Drop("Printed")
+        Return Build({ESaleBookGrpCriteria.ESBGCashDesk, ESaleBookGrpCriteria.ESBGPaper}, True, True, {"Day", "NumFirstTicket", "LastNumber"}, {"Sent"})
     End Function
 End Class

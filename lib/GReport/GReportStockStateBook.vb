@@ -1,6 +1,7 @@
-''' <summary>The paper stock report at an end date (see Make).</summary>
+''' <summary>The stock state: per paper, what the central stock received up to the end date, what was printed
+''' at the desks, and what remains.</summary>
 Public Class GReportStockStateBook
-    Inherits GReportBook
+    Inherits GReportStock
 
     Protected Overrides ReadOnly Property ReportType() As Integer
         Get
@@ -9,15 +10,8 @@ Public Class GReportStockStateBook
     End Property
 
     Public Function Make(ByVal Company As GBString, ByVal EndDate As GBDate, ByVal StatusBar As GUI.GStatusBar) As Boolean
-        Return GR.Fail("Make", Me.GetType().Name)
-    End Function
-
-    Public Function Header(ByVal Company As GData.GCompany, ByVal SCompany As String, ByVal EndDate As GBDate) As Boolean
-        HeaderStart(Company, SCompany, Nothing, EndDate)
-        Return True
-    End Function
-
-    Public Function Edit(Optional ByVal Destination As Integer = 0) As Boolean
-        Return Show(Nothing)
+        If Not LoadStock(Company, Beginning, EndDate, True, StatusBar) Then Return False
+        Drop("Sent")
+        Return Build({ESaleBookGrpCriteria.ESBGPaper}, False, False, {}, {"Received", "Printed", "Remaining"})
     End Function
 End Class

@@ -5,8 +5,9 @@
 ''' 102 skipped), the cancel of one AD of the first sale, 1 AD given free (reason FR, more-info
 ''' ADULT = yes), 1 AD on contract customer CC1 with card C7 (number 104), cash paid 80.
 ''' 06/01/2024, shift D2-M1-U2-1: 3 AD (90, numbers 200-202, order O1, card C7), the start cash of
-''' 100, the refund of a keycard deposit (5, serial KC1), card payment 85 (MI payment info RES = R1).
-''' AD: unit D1 (1 day), product type PT, customer type ADU, stat group S1, ticket type TT.
+''' 100, the refund of a keycard deposit (5, serial KC1), 2 CH on card C8 (numbers 203, 204), card
+''' payment 85 (customer CC1, MI payment info RES = R1), cash paid 40.
+''' AD: unit D1 (1 day), product type PT, customer type ADU, stat groups S1 and S3, ticket type TT.
 ''' CH: unit D6 (6 days of reference unit 1), customer type CHI, stat group S2, ticket type TT.
 ''' </summary>
 Public Class AccountingData
@@ -14,9 +15,15 @@ Public Class AccountingData
     Public Shared ReadOnly Day1 As New Date(2024, 1, 5)
     Public Shared ReadOnly Day2 As New Date(2024, 1, 6)
     Private Shared Done As Boolean
+    Private Shared ReadOnly Lock As New Object
 
     Public Shared Sub Ensure()
-        If Done Then Exit Sub
+        SyncLock Lock
+            If Not Done Then Insert()
+        End SyncLock
+    End Sub
+
+    Private Shared Sub Insert()
         Dim Main As New GMDB, Acc As New GMDB
         Assert.True(Main.Init("GData"), GBGlobal.GB.Error.ToString())
         Assert.True(Acc.Init("GAccount"), GBGlobal.GB.Error.ToString())
@@ -29,6 +36,7 @@ Public Class AccountingData
             "INSERT INTO Unit (CompanyCode, Code, Label, RefUnit, NumberOfRefUnit) VALUES (?, 'D6', 'Six days', 1, 6)",
             "INSERT INTO GroupTicket (CompanyCode, Group_Type, Group_Code, Ticket_Code, Ticket_MinUnit) VALUES (?, '1', 'S1', 'AD', 1)",
             "INSERT INTO GroupTicket (CompanyCode, Group_Type, Group_Code, Ticket_Code, Ticket_MinUnit) VALUES (?, '1', 'S2', 'CH', 1)",
+            "INSERT INTO GroupTicket (CompanyCode, Group_Type, Group_Code, Ticket_Code, Ticket_MinUnit) VALUES (?, '1', 'S3', 'AD', 1)",
             "INSERT INTO GroupTicket (CompanyCode, Group_Type, Group_Code, Ticket_Code, Ticket_MinUnit) VALUES (?, '3', 'TT', 'AD', 1)",
             "INSERT INTO GroupTicket (CompanyCode, Group_Type, Group_Code, Ticket_Code, Ticket_MinUnit) VALUES (?, '3', 'TT', 'CH', 1)",
             "INSERT INTO ContractCustomer (CompanyCode, Code, Name, CustomerType, ContractType, Contract_Code) VALUES (?, 'CC1', 'Hotel', 'ENT', 2, 'K1')",
@@ -48,11 +56,14 @@ Public Class AccountingData
         Sale(Acc, "S2", 1, 1, 0, "AD", 3, 30, 90, 200, "", "C7", "O1", False)
         Sale(Acc, "S2", 2, 6, 0, "", 0, 0, 100, 0, "", "", "", False)
         Sale(Acc, "S2", 3, 2, 0, "KC", 1, 5, 5, 0, "", "", "", True)
+        Sale(Acc, "S2", 4, 1, 0, "CH", 1, 20, 20, 203, "", "C8", "", False)
+        Sale(Acc, "S2", 5, 1, 0, "CH", 1, 20, 20, 204, "", "C8", "", False)
         MoreInfo(Acc, "SaleMoreInfo", "S1", 4, "FREASON", "FR")
         MoreInfo(Acc, "SaleMoreInfo", "S1", 4, "ADULT", "yes")
         MoreInfo(Acc, "SaleMoreInfo", "S2", 3, "SERIAL", "KC1")
         Payment(Acc, "S1", 10, "CASH", 80, "")
         Payment(Acc, "S2", 10, "CARD", 85, "CC1")
+        Payment(Acc, "S2", 11, "CASH", 40, "")
         MoreInfo(Acc, "PaymentMoreInfo", "S2", 10, "RES", "R1")
         Assert.True(GRGlobal.GR.InitAccount(Company), GBGlobal.GB.Error.ToString())
         Done = True

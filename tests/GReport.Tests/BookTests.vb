@@ -79,7 +79,7 @@ Public Class BookTests
         Assert.True(Book.Make(AccountingData.Company, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, StartDate, EndDate, Nothing,
                               ESaleBookGrpCriteria.ESBGPaymentType, 0, 0, False, False, Nothing), GBGlobal.GB.Error.ToString())
         Assert.Equal({"CARD", "CASH"}, AccountingData.Rows(Book.Table, "G1").Select(Function(R) CStr(R("Group1"))).ToArray())
-        Assert.Equal(165.0, AccountingData.Total(Book.Table, "SAmount"))
+        Assert.Equal(205.0, AccountingData.Total(Book.Table, "SAmount"))
     End Sub
 
     <Fact>
@@ -102,6 +102,6 @@ Public Class BookTests
         Log.CloseLog()
         Dim Lines As String() = IO.File.ReadAllLines(File)
         Assert.Equal(5, Lines.Length)
-        Assert.Contains("G11 : 165 OK", Lines(4))
+        Assert.Contains("G11 : 205 OK", Lines(4))
     End Sub
 End Class
