@@ -144,10 +144,10 @@ Friend Class GMSCashStateControl
         SCashStateControl.UserCode.SQLToVB(MyResult.Fields("UserCode").Value)
         SCashStateControl.CashDeskCode.SQLToVB(MyResult.Fields("CashDeskCode").Value)
         SCashStateControl.CashDeskModelCode.SQLToVB(MyResult.Fields("CashDeskModelCode").Value)
-        ' No NULL check on these columns, unlike NumInvoice in SCashDesk, so they are expected to
-        ' be filled.
+        ' The accounting date of an open shift is not set yet (NULL) and reads as a null date; the
+        ' other columns are expected to be filled.
         SCashStateControl.PositionNumber = MyResult.Fields("PositionNumber").Value
-        SCashStateControl.AccountingDate.Value = MyResult.Fields("AccountingDate").Value
+        SCashStateControl.AccountingDate.SQLToVB(MyResult.Fields("AccountingDate").Value)
         SCashStateControl.CreationDate.Value = MyResult.Fields("CreationDate").Value
         SCashStateControl.NumFirstTicket = MyResult.Fields("NumFirstTicket").Value
         SCashStateControl.NumLastTicket = MyResult.Fields("NumLastTicket").Value

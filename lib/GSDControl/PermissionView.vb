@@ -108,12 +108,13 @@ Public Class PermissionView
     End Property
 
     ''' <summary>
-    ''' The tickets of the price group that extend this permission's ticket: those of the
-    ''' ticket's reload group (ReloadGroupTicket) that the group sells; with a filter, only those
-    ''' of the filter group too. Empty when the ticket has no reload group.
+    ''' The products of the price group that extend this permission's ticket (Code: the ticket's
+    ''' key, code and usage): the tickets of the ticket's reload group (ReloadGroupTicket) that the
+    ''' group sells, at their first usage; with a filter, only those of the filter group too.
+    ''' Empty when the ticket has no reload group.
     ''' </summary>
-    Public Function FindReloadTickets(ByVal CompanyCode As String, ByVal CashDeskModelCode As String, ByVal Ticket As GData.GTicket, ByVal PriceGroup As GData.GPriceGroup, ByVal Filter As GData.GGroup) As List(Of GData.GTicket)
-        Dim tickets As New List(Of GData.GTicket)
+    Public Function FindReloadTickets(ByVal CompanyCode As String, ByVal CashDeskModelCode As String, ByVal Ticket As GData.GTicket, ByVal PriceGroup As GData.GPriceGroup, ByVal Filter As GData.GGroup) As List(Of GProductView)
+        Dim tickets As New List(Of GProductView)
         If Ticket.ReloadGroupTicket_Code.Value = "" Then Return tickets
         Dim rs As GBasic.GMDBResultSet = Nothing
         Dim n As Integer
@@ -123,7 +124,7 @@ Public Class PermissionView
             Dim reload As New GData.GTicket
             If GD.FindTicketInPG(PriceGroup.CompanyCode, PriceGroup.Code, Ticket.ReloadGroupTicket_CompanyCode, New GBasic.GBString(CStr(rs.rdoColumns("Ticket_Code").Value)), CShort(rs.rdoColumns("Ticket_MinUnit").Value), reload) _
                     AndAlso (Filter Is Nothing OrElse Filter.FindLinkTicket(reload)) Then
-                tickets.Add(reload)
+                tickets.Add(New GProductView With {.Code = reload.Code.Value & reload.MinUnit, .Duration = reload.MinUnit})
             End If
             rs.MoveNext()
         End While

@@ -72,9 +72,11 @@ Public Class GProductFilter
 End Class
 
 ''' <summary>
-''' A product as the access control knows it: how long it lasts (in the units of its validity).
+''' A product as the access control knows it: its ticket key (code and usage) and how long it
+''' lasts (in the units of its validity).
 ''' </summary>
 Public Class GProductView
+    Public Property Code As String = ""
     Public Property Duration As Integer
 End Class
 
