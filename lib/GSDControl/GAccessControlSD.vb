@@ -123,12 +123,14 @@ Public Class GAccessControlSD
             For Each rt As GDevice.GRTicketCode In request.RTicketsCodes
                 Dim p As SDControlServer.ServerPermission = If(rt.PermissionUPID <> "", mServer.FindPermission(rt.PermissionUPID), Nothing)
                 If p IsNot Nothing Then
-                    ' Extension or reload of the permission read on the card.
-                    p.ValidFrom = rt.StartValidity
-                    p.ValidTo = rt.EndValidity
-                    p.Units += rt.NumberOfUnit
-                    p.Credit += rt.NumberOfUnit
-                    p.PriceGroupCode = request.PriceGroupCode.Value
+                    ' The permission read on the card: units for its pay-later account, or else
+                    ' extended to the new end of validity.
+                    If rt.NumberOfUnit > 0 Then
+                        p.Units += rt.NumberOfUnit
+                        p.Credit += rt.NumberOfUnit
+                    Else
+                        p.ValidTo = rt.EndValidity
+                    End If
                     mServer.UpdatePermission(p)
                 Else
                     Dim key As New GBasic.GTicketCodeUsage(request.CompanyCode.Value, rt.TicketCode)
