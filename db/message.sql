@@ -14,3 +14,4 @@ END $$ LANGUAGE plpgsql;
 \ir message/gdtaimport.sql
 \ir message/gui.sql
 \ir message/guiaccount.sql
+\ir message/gautomat.sql
