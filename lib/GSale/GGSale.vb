@@ -144,7 +144,7 @@ Public Class GGSale
 
     ''' <summary>
     ''' Opens a new shift on the desk and connects to it: its schema, made from the model, and its
-    ''' row, signed with no operation yet.
+    ''' row, signed with no operation and no ticket yet.
     ''' </summary>
     Public Function CreateCurrentSCashState(ByVal CompanyCode As GBString, ByVal UserCode As GBString, ByVal CashDeskModelCode As GBString, ByVal CashDeskCode As GBString) As Boolean
         Dim State As New GSCashState
@@ -155,6 +155,8 @@ Public Class GGSale
         State.InternalRef.Value = CashDeskCode.Value & "-" & GBGlobal.GB.InternalRef().ToString("0")
         State.CreationDate.Value = Now
         State.Status = ECashStateStatus.ECSS_PRECLOSE
+        ' No ticket yet: the range from 1 to 0 is empty, the first one handed out is NumLastTicket + 1.
+        State.NumFirstTicket = 1
 
         Dim Schema As String = State.SchemaName
         If Not mDB.BeginTransaction() Then Return False

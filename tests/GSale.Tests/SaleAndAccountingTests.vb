@@ -116,6 +116,7 @@ Public Class SaleAndAccountingTests
         Dim RS As DAO.Recordset = Nothing, N As Integer
         Assert.True(GSL.ExecuteQueryWithResult("SELECT NumFirstTicket, NumLastTicket FROM SCashState", RS, N))
         Assert.Equal(1, N)
+        Assert.Equal(2, CInt(RS.Fields("NumLastTicket").Value) - CInt(RS.Fields("NumFirstTicket").Value) + 1)
         Assert.True(GSL.ExecuteQueryWithResult("SELECT Sum(Quantity) as Qty FROM SOperation WHERE OperationType IN (" & CInt(EOperationType.IT_Sale) & "," & CInt(EOperationType.IT_Rebate) & ")", RS, N))
         Assert.Equal(2, CInt(RS.Fields("Qty").Value))
         ' With values bound to its "?" (GACPermission's look-up of a sale operation).
