@@ -28,6 +28,12 @@ Public Class GReportViewer
         AddHandler Save.Click, AddressOf Save_Click
         If Doc.DataSource IsNot Nothing Then
             Dim Grid As New DataGridView With {.Dock = DockStyle.Fill, .ReadOnly = True, .AllowUserToAddRows = False, .DataSource = Doc.DataSource}
+            ' The columns are headed by their captions, as SaveText writes them.
+            AddHandler Grid.DataBindingComplete, Sub()
+                                                     For Each Col As DataGridViewColumn In Grid.Columns
+                                                         Col.HeaderText = Doc.DataSource.Columns(Col.DataPropertyName).Caption
+                                                     Next
+                                                 End Sub
             Controls.Add(Grid)
             If Doc.GraphicType <> 0 Then
                 Dim Chart As New Panel With {.Dock = DockStyle.Top, .Height = 260, .BackColor = Color.White}
