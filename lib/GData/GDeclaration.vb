@@ -319,9 +319,9 @@ Public Module GDeclaration
         EMDTraceLevel = 62
     End Enum
 
-    ''' <summary>Domains of the report grouping lists.</summary>
+    ''' <summary>Domains of the report grouping lists in the accounting program's texts (the VAT book's: 67).</summary>
     Public Enum EDomain
-        EDRptVATBook = 4
+        EDRptVATBook = 67
     End Enum
 
     ''' <summary>
