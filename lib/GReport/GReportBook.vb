@@ -17,7 +17,7 @@ Public MustInherit Class GReportBook
     ''' <summary>The column each grouping level (ESaleBookGrpCriteria) groups by, with the table its labels come from.</summary>
     Friend Shared ReadOnly Levels As New Dictionary(Of Integer, String()) From {
         {ESaleBookGrpCriteria.ESBGUser, {"UserCode", "Cashier"}}, {ESaleBookGrpCriteria.ESBGCashDeskModel, {"CashDeskModelCode", "CashDeskModel"}},
-        {ESaleBookGrpCriteria.ESBGCashDesk, {"CashDeskCode", "CashDesk"}}, {ESaleBookGrpCriteria.ESBGTicket, {"TicketCode", ""}},
+        {ESaleBookGrpCriteria.ESBGCashDesk, {"CashDeskCode", "CashDesk"}}, {ESaleBookGrpCriteria.ESBGTicket, {"TicketCode", "Ticket"}},
         {ESaleBookGrpCriteria.ESBGUnit, {"Unit", "Unit"}}, {ESaleBookGrpCriteria.ESBGProductType, {"ProductType", "ProductType"}},
         {ESaleBookGrpCriteria.ESBGCustomerType, {"CustomerType", "CustomerType"}}, {ESaleBookGrpCriteria.ESBGDate, {"Day", ""}},
         {ESaleBookGrpCriteria.ESBGValidity, {"Validity", ""}}, {ESaleBookGrpCriteria.ESBGPriceGroup, {"PriceGroupCode", "PriceGroup"}},
@@ -345,7 +345,7 @@ Public MustInherit Class GReportBook
     Protected Sub HeaderStart(ByVal Company As GData.GCompany, ByVal SCompany As String, ByVal StartDate As GBDate, ByVal EndDate As GBDate, Optional ByVal CalendarCode As GBString = Nothing)
         mHeader.Clear()
         Dim Line As String = GR.Text(GGReport.EText.ECompany) & " : " & Company.Code.Value & " " & Company.Name.Value
-        If Not String.IsNullOrEmpty(SCompany) AndAlso SCompany.Trim() <> (Company.Code.Value & " " & Company.Name.Value).Trim() Then Line &= " (" & SCompany.Trim() & ")"
+        If Not String.IsNullOrEmpty(SCompany) AndAlso Not {Company.Name.Value.Trim(), (Company.Code.Value & " " & Company.Name.Value).Trim()}.Contains(SCompany.Trim()) Then Line &= " (" & SCompany.Trim() & ")"
         mHeader.Add(Line)
         If StartDate IsNot Nothing Then
             mHeader.Add(GR.Text(GGReport.EText.EPeriod) & " : " & StartDate.Value.ToString("dd/MM/yyyy") & " " & GR.Text(GGReport.EText.ETo) & " " & EndDate.Value.ToString("dd/MM/yyyy"))
@@ -392,9 +392,22 @@ Public MustInherit Class GReportBook
             Doc.set_FFormulas(i, "FRHInfo" & i & "='" & mHeader(i).Replace("'", "''") & "'")
         Next
         Doc.DataSource = mTable
+        ' A chart shows the groups of the first level (or the lines), named by their group.
+        If GType <> EGraphicType.EGTNone Then Doc.DataSource = ChartRows()
         Doc.GraphicType = GType
         Doc.Action = 1
         Return True
+    End Function
+
+    ''' <summary>The rows a chart draws: those of the first grouping level (else the lines), without their RowType.</summary>
+    Private Function ChartRows() As DataTable
+        Dim Kind As String = If(mTable.Columns.Contains("Group1"), "G1", "D")
+        Dim Chart As DataTable = mTable.Clone()
+        For Each Row As DataRow In mTable.Select("RowType='" & Kind & "'")
+            Chart.ImportRow(Row)
+        Next
+        Chart.Columns.Remove("RowType")
+        Return Chart
     End Function
 
 #End Region
