@@ -83,6 +83,7 @@ Public Class GDeclaration
         ESNone
         ESAsc
         ESDesc
+        ESUnsorted = ESNone
     End Enum
 
     ''' <summary>
@@ -139,6 +140,9 @@ Public Class GDeclaration
         EDRDEndDateMinusOffset = 25
         EDRDTodayPlusOffset = 26
         EDRDTodayMinusOffset = 27
+        ''' <summary>The names a new batch's defaults are given under (GBatch).</summary>
+        EDRDLastEndDate = EDRDLastEndDatePlusOne
+        EDRDCurrentDate = EDRDToday
     End Enum
 
     ''' <summary>
@@ -220,6 +224,7 @@ Public Class GDeclaration
         EHLTNone
         EHLTRefInfoLabel
         EHLTColExpComment
+        EmptyType = EHLTNone
     End Enum
 
     ''' <summary>
@@ -243,6 +248,9 @@ Public Class GDeclaration
         EDTSign
         EDTAmount
         EDTBoolean
+        ''' <summary>The names GRefInfo.IsNumeric tests.</summary>
+        ITDate = EDTDate
+        ITInteger = EDTNum
     End Enum
 
     ''' <summary>
@@ -257,6 +265,7 @@ Public Class GDeclaration
         ECLower = 8
         ECGreaterEgal = 16
         ECLowerEgal = 32
+        EC_Equal = ECEgal
     End Enum
 
     ''' <summary>
@@ -312,6 +321,23 @@ Public Class GDeclaration
         EETPaymentOrder = 4096
         EETSaleCTNum = 8192
         EETMileHisto = 16384
+        ''' <summary>
+        ''' The names frmTableExp offers working dates under: each stands for the types whose query
+        ''' filters on the same dates.
+        ''' </summary>
+        EExportSalary = EETSale
+        EExportDisplacement = EEVoucher
+        EExportHealthCard = EEClientSale
+        EExportHealthCard_DREAL_INVOICE = EETPayment
+        EExportHealthCard_CMU = EEClientPayment
+        EExportHealthCard_PREVALIDATION = EETSaleCTNum
+        EExportFasifacFactures = EETInvoice
+        EExportFasifacPaiements = EETContractCustomer
+        EExportQualac = EEClient
+        EExportFasifacAvoir = EEClientBadgeHisto
+        EExportFasifacPaiementsFactures = EETInvoicePayment
+        EExportSalaryJournal = EETPaymentOrder
+        EExportDisplacementJournal = EETMileHisto
     End Enum
 
     ''' <summary>
@@ -591,6 +617,8 @@ Public Class GDeclaration
         ERI_Client_ThirdPartMailing
         ERI_Sale_ExternalRef
         ERI_Payment_ExternalRef
+        ''' <summary>Tested by GColExp.Translate; no catalogue entry carries it.</summary>
+        ERICTrgFunctionalCode
     End Enum
 
     Public Enum ERefCriteria
@@ -644,6 +672,82 @@ Public Class GDeclaration
         ESTSignN
         ESTSepVal
         ESTDefaultValue
+    End Enum
+
+    '-- Message domains and column data types as the classes name them, in the numbers above.
+
+    Public Enum EMessage
+        ERefCriteriaMsg = EGGEXPDomain.EGGEXPDRefCriteria
+        EComparisonMsg = EGGEXPDomain.EGGEXPDComparison
+        EObjectMsg = EGGEXPDomain.EGGEXPDObjectNames
+        ''' <summary>The "new" text of the definition forms (frmExport's ENew).</summary>
+        EMCode = 11
+    End Enum
+
+    Public Enum EMessages
+        EMExportType = EGGEXPDomain.EGGEXPDTypeExp
+    End Enum
+
+    Public Enum EDomain
+        EDTableExp = EGGEXPDomain.EGGEXPDTypeExp
+    End Enum
+
+    Public Enum EMessageType
+        EMTTable = EGGEXPDomain.EGGEXPDRefInfo
+    End Enum
+
+    Public Enum EEMsg
+        EEMRefInfo_unknown = EGGEXPDomain.EGGEXPDRefInfo
+    End Enum
+
+    Public Enum EMessageCategory
+        EMCRefInfo = EGGEXPDomain.EGGEXPDRefInfo
+        EMCGGError = EGGEXPDomain.EGGEXPDGMLine
+        EMCOperation = EGGEXPDomain.EGGEXPDOperation
+        EMCESort = EGGEXPDomain.EGGEXPDSort
+        EMCCommon = EGGEXPDomain.EGGEXPDObjectNames
+        EMCReports = EGGEXPDomain.EGGEXPDReportLine
+        EMCLateFunction = EGGEXPDomain.EGGEXPDLateFunction
+        EMCEarlyFunction = EGGEXPDomain.EGGEXPDEarlyFunction
+    End Enum
+
+    Public Enum EMessageCommon
+        ESLine = EObjectName.EONLine
+    End Enum
+
+    ''' <summary>Texts of the start-up failures, shown before the message database is open.</summary>
+    Public Enum EInitMessages
+        EIM_Message
+        EIM_DB
+    End Enum
+
+    ''' <summary>Translation lists of frmTranslation: sign (+/-) and yes/no values.</summary>
+    Public Enum ERefCType
+        ETypeBoolean = EDataType.EDTSign
+        ETypeDeclaration = EDataType.EDTBoolean
+    End Enum
+
+    Public Enum ERefInfoDataType
+        EString = EDataType.EDTText
+        EInteger = EDataType.EDTNum
+        EDate = EDataType.EDTDate
+        EDouble = EDataType.EDTAmount
+        EBool = EDataType.EDTBoolean
+    End Enum
+
+    Public Enum ERIDataType
+        ERIString = EDataType.EDTText
+        ERINumber = EDataType.EDTNum
+        ERIDate = EDataType.EDTDate
+        ERIMoney = EDataType.EDTAmount
+        ERIBoolean = EDataType.EDTBoolean
+    End Enum
+
+    Public Enum ERefInfoType
+        ERIT_TEXT = EDataType.EDTText
+        ERIT_LONG = EDataType.EDTNum
+        ERIT_DATE = EDataType.EDTDate
+        ERIT_DOUBLE = EDataType.EDTAmount
     End Enum
 
 End Class

@@ -78,6 +78,18 @@ Module GGlobal
             DblVBToSQL = dVBDouble.VBtoSQL
         End If
     End Function
+    ''' <summary>
+    ''' The text of a start-up failure. It is not read from the message database, which may be the
+    ''' one that failed to open.
+    ''' </summary>
+    Public Function MessageForInit(ByVal Message As GDeclaration.EInitMessages) As String
+        Select Case Message
+            Case GDeclaration.EInitMessages.EIM_Message
+                MessageForInit = "Cannot open the messages of"
+            Case Else
+                MessageForInit = "Cannot open the database"
+        End Select
+    End Function
     Public Function VBToCrlf(ByRef s As String) As String
         ' Case-insensitive, so "<crlf>" also becomes vbCrLf.
         VBToCrlf = IIf(UCase(s) = CRLF, vbCrLf, s)

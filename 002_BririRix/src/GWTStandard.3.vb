@@ -1,5 +1,3 @@
-#If Not GWTStandard <= 0 Then
-
 Imports GGCLient.GGC.ClientCardObject
 Imports GFreeTime.GFree.Manage
 Imports GSale.GSale1.Manage
@@ -12,10 +10,6 @@ Imports GSDCONTROL.GSDC.GSDControl
 Imports VB = Microsoft.VisualBasic
 
 Partial Class GWTStandard
-
-    '------------------------------------------------------------------------
-    Private StartDate As GBasic.GBDate
-    Private EndDate As GBasic.GBDate
 
     '------------------------------------------------------------------------
     Private Function MakeQueryMileHisto(ByRef Line As BririRix.GLine, ByRef Limit As GLimit, ByRef WorkingDate As EWorkingDate, ByRef req As String) As Boolean
@@ -263,5 +257,3 @@ Partial Class GWTStandard
     End Function 'Make query MileHisto
 
 End Class
-
-#End If

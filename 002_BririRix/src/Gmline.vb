@@ -698,7 +698,7 @@ SuiteTraitement:
 						ERefInfoCode.ERI_VersionG7
 					Line.ColExpList.Item(ColNum).SetNoDBVal()
 				Case Else
-					GGEXPI.Error.Init(MMessage, EMessageCategory.EMCGGError, GMColExp.EGMColExp.ERefInfoNotAllowed, EErrorLevel.ELError, "GMLine", "RunToFilePath", MMessage.FindMessage(EMessageCategory.EMCRefInfo, Line.ColExpList.Item(ColNum).RefInfo_Code), "", 0, "")
+					GGEXPI.Error.Init(MMessage, EMessageCategory.EMCGGError, GMLine.EGMLine.EFieldNotValid, EErrorLevel.ELError, "GMLine", "RunToFilePath", MMessage.FindMessage(EMessageCategory.EMCRefInfo, Line.ColExpList.Item(ColNum).RefInfo_Code), "", 0, "")
 					Line.Trace(ErrMessage)
 					PathToRun = ""
 					GoTo SuiteTraitement

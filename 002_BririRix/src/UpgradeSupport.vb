@@ -5,6 +5,7 @@
 Friend Module UpgradeSupport
 	Friend BririRixGlobal_definst As New BririRixGlobal
 	Friend GAccountGAGlobal_definst As New GAccount.GAGlobal
+	Friend GA As GAccount.GGAccount = GAccountGAGlobal_definst.GA
 	Friend GBasicGBGlobal_definst As New GBasic.GBGlobal
 	Friend GDataGDGlobal_definst As New GData.GDGlobal
 	Friend GGCLientGGCGlobal_definst As New GGCLient.GGCGlobal

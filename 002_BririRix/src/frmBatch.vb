@@ -656,6 +656,56 @@ Friend Class frmBatch
 		List.Splits(0).DisplayColumns(CLABEL).AllowSizing = False
 	End Sub
 	
+	''' <summary>
+	''' Fills the mail tab: one row per cashier of the company who takes export mails, with this
+	''' batch's MailConfig settings for them (never, until saved). The mail and result columns show
+	''' the alert kinds by name.
+	''' </summary>
+	Private Sub LoadList()
+		Dim Cashiers As New SortedList(Of String, GData.GCashier)
+		Dim AlertType As GData.GCashier.EMailAdvertType
+		Dim Mail As GMail
+		Dim Row As Integer
+		Dim Col As Short
+		Dim Item As C1.Win.C1TrueDBGrid.ValueItem
+		
+		For Each AlertType In New GData.GCashier.EMailAdvertType() {GData.GCashier.EMailAdvertType.TEmail_Export_Success, GData.GCashier.EMailAdvertType.TEmail_Export_Error}
+			For Each Cashier As GData.GCashier In UpgradeSupport.GDataGDGlobal_definst.GD.GetCashiersWithExportMailAlert(GGlobal.GGEXPI.Company.Code, AlertType)
+				If Not Cashiers.ContainsKey(Cashier.Code.Value) Then Cashiers.Add(Cashier.Code.Value, Cashier)
+			Next
+		Next
+		
+		Call XMail.Redim(0, Cashiers.Count - 1, CMCODE, CMRESULT)
+		For Each Cashier As GData.GCashier In Cashiers.Values
+			Mail = New GMail
+			XMail.Value(Row, CMCODE) = Cashier.Code.Value
+			XMail.Value(Row, CMNAME) = Cashier.Name.Value
+			XMail.Value(Row, CMAIL) = CInt(GData.GCashier.EMailAdvertType.ENone)
+			XMail.Value(Row, CMRESULT) = CInt(GData.GCashier.EMailAdvertType.ENone)
+			If Batch.Code.Value <> "" AndAlso Mail.Find(GGlobal.GGEXPI.Company.Code, Batch.Code, Cashier.Code) Then
+				XMail.Value(Row, CMAIL) = CInt(Mail.MailUsage)
+				XMail.Value(Row, CMRESULT) = CInt(Mail.MailResult)
+			End If
+			Row = Row + 1
+		Next
+		
+		For Col = CMAIL To CMRESULT
+			With TDBGrid1.Columns(Col).ValueItems
+				.Values.Clear()
+				.Translate = True
+				.Presentation = C1.Win.C1TrueDBGrid.PresentationEnum.ComboBox
+				For Each AlertType In New GData.GCashier.EMailAdvertType() {GData.GCashier.EMailAdvertType.ENone, GData.GCashier.EMailAdvertType.TEmail_Export_Error, GData.GCashier.EMailAdvertType.TEmail_Export_Success, GData.GCashier.EMailAdvertType.EBoth}
+					' Never, Error, OK and All follow each other in the messages, as the kinds above.
+					Item = New C1.Win.C1TrueDBGrid.ValueItem
+					Item.Value = CInt(AlertType)
+					Item.DisplayValue = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblNever + .Values.Count)
+					.Values.Add(Item)
+				Next
+			End With
+		Next Col
+		Call XMail.BindToGrid(TDBGrid1)
+	End Sub
+	
 	'*******************************************************************************
 	' Name:     Sub cmdAdd_Click
 	' Purpose:  Called when the user clicks the cmdAdd button.

@@ -197,7 +197,7 @@ Friend Class frmExportList
 	Private Sub TDBGrid1_RowColChange(ByVal eventSender As System.Object, ByVal eventArgs As C1.Win.C1TrueDBGrid.RowColChangeEventArgs) Handles TDBGrid1.RowColChange
 		' The guard stops adding once every row is selected.
 		If MyList.SelBookmarks.Count < MyList.RowCount Then
-			MyList.SelBookmarks.Add(TL.Bookmark, Nothing, Nothing, Nothing)
+			MyList.SelBookmarks.Add(TL.Bookmark)
 		End If
 		CurRow = TDBGrid1.Bookmark
 		UpdateContext()

@@ -93,7 +93,7 @@ Friend Class frmTranslationList
 				OK = Trans.Find(GGlobal.GGEXPI.Company.Code, TransCode)
 				If OK Then
 					If GGlobal.MTranslation.IsDeleteValid(Trans) Then
-						OK = Trans.Delete()
+						OK = Trans.Delete(True)
 					End If
 				End If
 				If Not OK Then

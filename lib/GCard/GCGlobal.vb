@@ -4,7 +4,7 @@
 Public Class GCGlobal
     Private Shared ReadOnly mGC As New GGCard
 
-    Public ReadOnly Property GC() As GGCard
+    Public Shared ReadOnly Property GC() As GGCard
         Get
             Return mGC
         End Get

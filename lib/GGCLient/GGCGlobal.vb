@@ -4,7 +4,7 @@
 Public Class GGCGlobal
     Private Shared ReadOnly mGGC As New GGGCLient
 
-    Public ReadOnly Property GGC() As GGGCLient
+    Public Shared ReadOnly Property GGC() As GGGCLient
         Get
             Return mGGC
         End Get

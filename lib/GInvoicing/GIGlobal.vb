@@ -4,7 +4,7 @@
 Public Class GIGlobal
     Private Shared ReadOnly mGI As New GGInvoicing
 
-    Public ReadOnly Property GI() As GGInvoicing
+    Public Shared ReadOnly Property GI() As GGInvoicing
         Get
             Return mGI
         End Get
