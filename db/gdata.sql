@@ -11,6 +11,14 @@ CREATE TABLE Account (
   BankName varchar(255), BankBIC varchar(255), BankAddress1 varchar(255), BankAddress2 varchar(255),
   BankPostCode varchar(255), BankTown varchar(255), BankCountry varchar(255),
   PRIMARY KEY (CompanyCode, Code));
+-- GBarCodeField
+CREATE TABLE BarCodeField (
+  CompanyCode varchar(255), PrintingFormat_Code varchar(255), InternalRef double precision,
+  Label varchar(255), Info text, InfoCode integer NOT NULL DEFAULT 0, Format integer NOT NULL DEFAULT 0,
+  Style integer NOT NULL DEFAULT 0, WritingDirection integer NOT NULL DEFAULT 0,
+  XPos smallint NOT NULL DEFAULT 0, YPos smallint NOT NULL DEFAULT 0, XDim smallint NOT NULL DEFAULT 0,
+  YDim smallint NOT NULL DEFAULT 0,
+  PRIMARY KEY (CompanyCode, PrintingFormat_Code, InternalRef));
 -- GCalendar
 CREATE TABLE Calendar (
   Code varchar(255), CompanyCode varchar(255), Type integer NOT NULL DEFAULT 0, Label varchar(255),
@@ -147,91 +155,7 @@ CREATE TABLE Paper (
 CREATE TABLE ParamTicket (
   PriceGroup_Code varchar(255), PriceGroup_CompanyCode varchar(255), Ticket_Code varchar(255),
   Ticket_CompanyCode varchar(255), Ticket_MinUnit smallint NOT NULL DEFAULT 0, CompanyCode varchar(255),
-  Label varchar(255), ExternalRef varchar(255), CustomerType_Code varchar(255),
-  CustomerType_CompanyCode varchar(255), ProductType_Code varchar(255),
-  ProductType_CompanyCode varchar(255), Unit_Code varchar(255), Unit_CompanyCode varchar(255),
-  Support_Code varchar(255), Support_CompanyCode varchar(255), TaxCode varchar(255),
-  Tax_CompanyCode varchar(255), Calendar_Code varchar(255), Calendar_CompanyCode varchar(255),
-  Calendar_Type integer NOT NULL DEFAULT 0, DefaultPrice boolean NOT NULL DEFAULT false,
-  Duplicate boolean NOT NULL DEFAULT false, CDuplicate boolean NOT NULL DEFAULT false,
-  CRetraining boolean NOT NULL DEFAULT false, CRetrainingType integer NOT NULL DEFAULT 0,
-  CSupport_Code varchar(255), CSupport_CompanyCode varchar(255),
-  CVariableSupport boolean NOT NULL DEFAULT false, VariableSupport boolean NOT NULL DEFAULT false,
-  DepositAllowed boolean NOT NULL DEFAULT false, Discount boolean NOT NULL DEFAULT false,
-  DuplicatePrintingFormat_Code varchar(255), DuplicatePrintingFormat_CompanyCode varchar(255),
-  Duration integer NOT NULL DEFAULT 0, DurationUnit integer NOT NULL DEFAULT 0,
-  EndSeason boolean NOT NULL DEFAULT false, LinkedCancelable boolean NOT NULL DEFAULT false,
-  OnePrinting boolean NOT NULL DEFAULT false, PaylaterContractOver_Code varchar(255),
-  PaylaterContractOver_CompanyCode varchar(255), PaylaterContractOver_Type integer NOT NULL DEFAULT 0,
-  PaylaterContractRefund_Code varchar(255), PaylaterContractRefund_CompanyCode varchar(255),
-  PaylaterContractRefund_Type integer NOT NULL DEFAULT 0,
-  PermissionNumberOfUnits integer NOT NULL DEFAULT 0, PermissionType integer NOT NULL DEFAULT 0,
-  PriceMode integer NOT NULL DEFAULT 0, Printable boolean NOT NULL DEFAULT false,
-  ProrataPrice boolean NOT NULL DEFAULT false, RefundTicket_Code varchar(255),
-  RefundTicket_CompanyCode varchar(255), RefundTicket_MinUnit integer NOT NULL DEFAULT 0,
-  ReloadGroupTicket_Code varchar(255), ReloadGroupTicket_CompanyCode varchar(255),
-  SaleValidityRule integer NOT NULL DEFAULT 0, Status integer NOT NULL DEFAULT 0,
-  TomorrowSaleAllowed boolean NOT NULL DEFAULT false, B2CRequired boolean NOT NULL DEFAULT false,
-  Valid boolean NOT NULL DEFAULT false, ValidityDate timestamp,
-  ValidityDateType integer NOT NULL DEFAULT 0, WithoutUsage boolean NOT NULL DEFAULT false,
-  PRIMARY KEY (PriceGroup_CompanyCode, PriceGroup_Code, Ticket_CompanyCode, Ticket_Code, Ticket_MinUnit));
--- GPaymentType
-CREATE TABLE PaymentType (
-  Code varchar(255), CompanyCode varchar(255), Label varchar(255),
-  PRIMARY KEY (CompanyCode, Code));
--- GPeriodType
-CREATE TABLE PeriodType (
-  Code varchar(255), CompanyCode varchar(255), Calendar_Code varchar(255),
-  Calendar_Type integer NOT NULL DEFAULT 0, Label varchar(255), ExternalRef varchar(255),
-  PRIMARY KEY (CompanyCode, Calendar_Code, Calendar_Type, Code));
--- GPrice
-CREATE TABLE Price (
-  PriceGroup_Code varchar(255), PriceGroup_CompanyCode varchar(255), Ticket_Code varchar(255),
-  Ticket_CompanyCode varchar(255), Ticket_MinUnit smallint NOT NULL DEFAULT 0,
-  PeriodType_Code varchar(255), PeriodType_CompanyCode varchar(255), Calendar_Code varchar(255),
-  Calendar_Type integer NOT NULL DEFAULT 0, Currency_Code varchar(255),
-  Currency_CompanyCode varchar(255), Price double precision, DiscountPrice double precision,
-  UNIQUE NULLS NOT DISTINCT (PriceGroup_CompanyCode, PriceGroup_Code, Ticket_CompanyCode, Ticket_Code, Ticket_MinUnit, PeriodType_CompanyCode, Calendar_Code, Calendar_Type, PeriodType_Code, Currency_CompanyCode, Currency_Code));
--- GPriceGroup
-CREATE TABLE PriceGroup (
-  Code varchar(255), CompanyCode varchar(255), Label varchar(255), ExternalRef varchar(255),
-  Group_Code varchar(255), Group_CompanyCode varchar(255), Group_Type varchar(255),
-  Calendar_Code varchar(255), Calendar_CompanyCode varchar(255),
-  Calendar_Type integer NOT NULL DEFAULT 0, PGType integer NOT NULL DEFAULT 0,
-  SortOrder integer NOT NULL DEFAULT 0,
-  PRIMARY KEY (CompanyCode, Code));
--- GPrintingFormat
-CREATE TABLE PrintingFormat (
-  Code varchar(255), CompanyCode varchar(255), Label varchar(255), ExternalRef varchar(255),
-  Support_Code varchar(255), Support_CompanyCode varchar(255),
-  PrinterType_Code integer NOT NULL DEFAULT 0, OPOSUsage integer NOT NULL DEFAULT 0,
-  XDim integer NOT NULL DEFAULT 0, YDim integer NOT NULL DEFAULT 0,
-  PRIMARY KEY (CompanyCode, Code));
--- GProductType
-CREATE TABLE ProductType (
-  Code varchar(255), CompanyCode varchar(255), Label varchar(255), ExternalRef varchar(255),
-  SortOrder integer NOT NULL DEFAULT 0,
-  PRIMARY KEY (CompanyCode, Code));
--- GSupport
-CREATE TABLE Support (
-  Code varchar(255), CompanyCode varchar(255), Label varchar(255), ExternalRef varchar(255),
-  Duplicate boolean NOT NULL DEFAULT false, SupportType_Code varchar(255),
-  SupportType_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_CompanyCode varchar(255),
-  Ticket_MinUnit integer NOT NULL DEFAULT 0, MediaKind integer NOT NULL DEFAULT 0,
-  PRIMARY KEY (CompanyCode, Code));
--- GTax
-CREATE TABLE Tax (
-  Code varchar(255), CompanyCode varchar(255), Label varchar(255), FiscalId varchar(255),
-  ExternalRef varchar(255),
-  PRIMARY KEY (CompanyCode, Code));
--- GTicket
-CREATE TABLE Ticket (
-  Code varchar(255), CompanyCode varchar(255), MinUnit smallint NOT NULL DEFAULT 0,
-  MaxUnit smallint NOT NULL DEFAULT 0, SortOrder integer NOT NULL DEFAULT 0,
-  TType integer NOT NULL DEFAULT 0, UsedForStock boolean NOT NULL DEFAULT false, Label varchar(255),
-  ExternalRef varchar(255), CustomerType_Code varchar(255), CustomerType_CompanyCode varchar(255),
-  ProductType_Code varchar(255), ProductType_CompanyCode varchar(255), Unit_Code varchar(255),
-  Unit_CompanyCode varchar(255), Support_Code varchar(255), Support_CompanyCode varchar(255),
+  ExternalRef varchar(255), Support_Code varchar(255), Support_CompanyCode varchar(255),
   TaxCode varchar(255), Tax_CompanyCode varchar(255), Calendar_Code varchar(255),
   Calendar_CompanyCode varchar(255), Calendar_Type integer NOT NULL DEFAULT 0,
   DefaultPrice boolean NOT NULL DEFAULT false, Duplicate boolean NOT NULL DEFAULT false,
@@ -253,9 +177,125 @@ CREATE TABLE Ticket (
   RefundTicket_CompanyCode varchar(255), RefundTicket_MinUnit integer NOT NULL DEFAULT 0,
   ReloadGroupTicket_Code varchar(255), ReloadGroupTicket_CompanyCode varchar(255),
   SaleValidityRule integer NOT NULL DEFAULT 0, Status integer NOT NULL DEFAULT 0,
-  TomorrowSaleAllowed boolean NOT NULL DEFAULT false, B2CRequired boolean NOT NULL DEFAULT false,
-  Valid boolean NOT NULL DEFAULT false, ValidityDate timestamp,
-  ValidityDateType integer NOT NULL DEFAULT 0, WithoutUsage boolean NOT NULL DEFAULT false,
+  B2CRequired boolean NOT NULL DEFAULT false, Valid boolean NOT NULL DEFAULT false,
+  ValidityDate timestamp, ValidityDateType integer NOT NULL DEFAULT 0,
+  WithoutUsage boolean NOT NULL DEFAULT false,
+  PRIMARY KEY (PriceGroup_CompanyCode, PriceGroup_Code, Ticket_CompanyCode, Ticket_Code, Ticket_MinUnit));
+-- GPaymentType
+CREATE TABLE PaymentType (
+  Code varchar(255), CompanyCode varchar(255), Label varchar(255),
+  PRIMARY KEY (CompanyCode, Code));
+-- GPeriod
+CREATE TABLE Period (
+  CompanyCode varchar(255), Calendar_Code varchar(255), Calendar_Type integer NOT NULL DEFAULT 0,
+  PeriodType_Code varchar(255), StartDate timestamp, EndDate timestamp,
+  PRIMARY KEY (CompanyCode, Calendar_Code, Calendar_Type, StartDate));
+-- GPeriodType
+CREATE TABLE PeriodType (
+  Code varchar(255), CompanyCode varchar(255), Calendar_Code varchar(255),
+  Calendar_Type integer NOT NULL DEFAULT 0, Label varchar(255), ExternalRef varchar(255),
+  PRIMARY KEY (CompanyCode, Calendar_Code, Calendar_Type, Code));
+-- GPictureField
+CREATE TABLE PictureField (
+  CompanyCode varchar(255), PrintingFormat_Code varchar(255), InternalRef double precision,
+  Label varchar(255), InfoCode varchar(255), Format integer NOT NULL DEFAULT 0,
+  MoreInfo_Code varchar(255), MoreInfo_CompanyCode varchar(255), XPos smallint NOT NULL DEFAULT 0,
+  YPos smallint NOT NULL DEFAULT 0, ZoomX smallint NOT NULL DEFAULT 0,
+  ZoomY smallint NOT NULL DEFAULT 0,
+  PRIMARY KEY (CompanyCode, PrintingFormat_Code, InternalRef));
+-- GPrice
+CREATE TABLE Price (
+  PriceGroup_Code varchar(255), PriceGroup_CompanyCode varchar(255), Ticket_Code varchar(255),
+  Ticket_CompanyCode varchar(255), Ticket_MinUnit smallint NOT NULL DEFAULT 0,
+  PeriodType_Code varchar(255), PeriodType_CompanyCode varchar(255), Calendar_Code varchar(255),
+  Calendar_Type integer NOT NULL DEFAULT 0, Currency_Code varchar(255),
+  Currency_CompanyCode varchar(255), Price double precision, DiscountPrice double precision,
+  UNIQUE NULLS NOT DISTINCT (PriceGroup_CompanyCode, PriceGroup_Code, Ticket_CompanyCode, Ticket_Code, Ticket_MinUnit, PeriodType_CompanyCode, Calendar_Code, Calendar_Type, PeriodType_Code, Currency_CompanyCode, Currency_Code));
+-- GPriceGroup
+CREATE TABLE PriceGroup (
+  Code varchar(255), CompanyCode varchar(255), Label varchar(255), ExternalRef varchar(255),
+  Group_Code varchar(255), Group_CompanyCode varchar(255), Group_Type varchar(255),
+  Calendar_Code varchar(255), Calendar_CompanyCode varchar(255),
+  Calendar_Type integer NOT NULL DEFAULT 0, PGType integer NOT NULL DEFAULT 0,
+  SortOrder integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (CompanyCode, Code));
+-- GPrintingFormat
+CREATE TABLE PrintingFormat (
+  Code varchar(255), CompanyCode varchar(255), Label varchar(255), ExternalRef varchar(255),
+  Support_Code varchar(255), Support_CompanyCode varchar(255),
+  PrinterType_Code integer NOT NULL DEFAULT 0, OPOSUsage integer NOT NULL DEFAULT 0,
+  XDim smallint NOT NULL DEFAULT 0, YDim smallint NOT NULL DEFAULT 0,
+  PRIMARY KEY (CompanyCode, Code));
+-- GProductType
+CREATE TABLE ProductType (
+  Code varchar(255), CompanyCode varchar(255), Label varchar(255), ExternalRef varchar(255),
+  SortOrder integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (CompanyCode, Code));
+-- GSupport
+CREATE TABLE Support (
+  Code varchar(255), CompanyCode varchar(255), Label varchar(255), ExternalRef varchar(255),
+  Duplicate boolean NOT NULL DEFAULT false, SupportType_Code varchar(255),
+  SupportType_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_CompanyCode varchar(255),
+  Ticket_MinUnit integer NOT NULL DEFAULT 0, Paper_Code varchar(255), Paper_CompanyCode varchar(255),
+  PRIMARY KEY (CompanyCode, Code));
+-- GSupportType
+CREATE TABLE SupportType (
+  Code varchar(255), CompanyCode varchar(255), Label varchar(255), Kind integer NOT NULL DEFAULT 0,
+  PRIMARY KEY (CompanyCode, Code));
+-- GTax
+CREATE TABLE Tax (
+  Code varchar(255), CompanyCode varchar(255), Label varchar(255), FiscalId varchar(255),
+  ExternalRef varchar(255),
+  PRIMARY KEY (CompanyCode, Code));
+-- GTextField
+CREATE TABLE TextField (
+  CompanyCode varchar(255), PrintingFormat_Code varchar(255), InternalRef double precision,
+  Label varchar(255), Info text, InfoCode integer NOT NULL DEFAULT 0,
+  InfoType integer NOT NULL DEFAULT 0, TicketInfoType integer NOT NULL DEFAULT 0,
+  DisplayFormat integer NOT NULL DEFAULT 0, Ticket_Code varchar(255), Ticket_CompanyCode varchar(255),
+  Ticket_MinUnit integer NOT NULL DEFAULT 0, MoreInfo_Code varchar(255),
+  MoreInfo_CompanyCode varchar(255), Advert_Code varchar(255), Advert_CompanyCode varchar(255),
+  XPos smallint NOT NULL DEFAULT 0, YPos smallint NOT NULL DEFAULT 0, XDim smallint NOT NULL DEFAULT 0,
+  YDim smallint NOT NULL DEFAULT 0, FrameWidth double precision, FrameHeight double precision,
+  Alignment integer NOT NULL DEFAULT 0, LineAlignment integer NOT NULL DEFAULT 0,
+  WritingDirection integer NOT NULL DEFAULT 0, Font varchar(255), Style integer NOT NULL DEFAULT 0,
+  TextColor integer NOT NULL DEFAULT 0, BackColor integer NOT NULL DEFAULT 0,
+  ULCase integer NOT NULL DEFAULT 0, FirstChar smallint NOT NULL DEFAULT 0,
+  NumberOfChar smallint NOT NULL DEFAULT 0, AutoIncr integer NOT NULL DEFAULT 0,
+  Editable boolean NOT NULL DEFAULT false,
+  PRIMARY KEY (CompanyCode, PrintingFormat_Code, InternalRef));
+-- GTicket
+CREATE TABLE Ticket (
+  Code varchar(255), CompanyCode varchar(255), MinUnit smallint NOT NULL DEFAULT 0,
+  MaxUnit smallint NOT NULL DEFAULT 0, SortOrder integer NOT NULL DEFAULT 0,
+  TType integer NOT NULL DEFAULT 0, UsedForStock boolean NOT NULL DEFAULT false, Label varchar(255),
+  CustomerType_Code varchar(255), CustomerType_CompanyCode varchar(255), ProductType_Code varchar(255),
+  ProductType_CompanyCode varchar(255), Unit_Code varchar(255), Unit_CompanyCode varchar(255),
+  TomorrowSaleAllowed boolean NOT NULL DEFAULT false, ExternalRef varchar(255),
+  Support_Code varchar(255), Support_CompanyCode varchar(255), TaxCode varchar(255),
+  Tax_CompanyCode varchar(255), Calendar_Code varchar(255), Calendar_CompanyCode varchar(255),
+  Calendar_Type integer NOT NULL DEFAULT 0, DefaultPrice boolean NOT NULL DEFAULT false,
+  Duplicate boolean NOT NULL DEFAULT false, CDuplicate boolean NOT NULL DEFAULT false,
+  CRetraining boolean NOT NULL DEFAULT false, CRetrainingType integer NOT NULL DEFAULT 0,
+  CSupport_Code varchar(255), CSupport_CompanyCode varchar(255),
+  CVariableSupport boolean NOT NULL DEFAULT false, VariableSupport boolean NOT NULL DEFAULT false,
+  DepositAllowed boolean NOT NULL DEFAULT false, Discount boolean NOT NULL DEFAULT false,
+  DuplicatePrintingFormat_Code varchar(255), DuplicatePrintingFormat_CompanyCode varchar(255),
+  Duration integer NOT NULL DEFAULT 0, DurationUnit integer NOT NULL DEFAULT 0,
+  EndSeason boolean NOT NULL DEFAULT false, LinkedCancelable boolean NOT NULL DEFAULT false,
+  OnePrinting boolean NOT NULL DEFAULT false, PaylaterContractOver_Code varchar(255),
+  PaylaterContractOver_CompanyCode varchar(255), PaylaterContractOver_Type integer NOT NULL DEFAULT 0,
+  PaylaterContractRefund_Code varchar(255), PaylaterContractRefund_CompanyCode varchar(255),
+  PaylaterContractRefund_Type integer NOT NULL DEFAULT 0,
+  PermissionNumberOfUnits integer NOT NULL DEFAULT 0, PermissionType integer NOT NULL DEFAULT 0,
+  PriceMode integer NOT NULL DEFAULT 0, Printable boolean NOT NULL DEFAULT false,
+  ProrataPrice boolean NOT NULL DEFAULT false, RefundTicket_Code varchar(255),
+  RefundTicket_CompanyCode varchar(255), RefundTicket_MinUnit integer NOT NULL DEFAULT 0,
+  ReloadGroupTicket_Code varchar(255), ReloadGroupTicket_CompanyCode varchar(255),
+  SaleValidityRule integer NOT NULL DEFAULT 0, Status integer NOT NULL DEFAULT 0,
+  B2CRequired boolean NOT NULL DEFAULT false, Valid boolean NOT NULL DEFAULT false,
+  ValidityDate timestamp, ValidityDateType integer NOT NULL DEFAULT 0,
+  WithoutUsage boolean NOT NULL DEFAULT false,
   PRIMARY KEY (CompanyCode, Code, MinUnit));
 -- GUnit
 CREATE TABLE Unit (
@@ -278,10 +318,9 @@ CREATE TABLE CDMCompany (CashDeskModel_CompanyCode varchar(255), CashDeskModel_C
 CREATE TABLE TmpCDMPriceGroup (CashDeskModel_CompanyCode varchar(255), CashDeskModel_Code varchar(255),
   PriceGroup_CompanyCode varchar(255), PriceGroup_Code varchar(255), PriceGroup_Sale boolean NOT NULL DEFAULT true,
   PRIMARY KEY (CashDeskModel_CompanyCode, CashDeskModel_Code, PriceGroup_CompanyCode, PriceGroup_Code));
--- The tickets a cash desk model sells, one row per usage (unit count) of each ticket of its price groups.
+-- The tickets a cash desk model sells (through its price groups), one row per usage (unit count) of each.
 CREATE VIEW TmpCDMTicket AS
-  SELECT M.CashDeskModel_CompanyCode, M.CashDeskModel_Code, M.PriceGroup_CompanyCode, M.PriceGroup_Code,
-         P.Ticket_CompanyCode, P.Ticket_Code, P.Ticket_MinUnit, U.Ticket_Usage
+  SELECT DISTINCT M.CashDeskModel_CompanyCode, M.CashDeskModel_Code, P.Ticket_CompanyCode, P.Ticket_Code, P.Ticket_MinUnit, U.Ticket_Usage
   FROM TmpCDMPriceGroup M
   JOIN ParamTicket P ON P.PriceGroup_CompanyCode = M.PriceGroup_CompanyCode AND P.PriceGroup_Code = M.PriceGroup_Code
   JOIN Ticket T ON T.CompanyCode = P.Ticket_CompanyCode AND T.Code = P.Ticket_Code AND T.MinUnit = P.Ticket_MinUnit
@@ -295,3 +334,24 @@ CREATE TABLE TaxPeriod (CompanyCode varchar(255), Tax_Code varchar(255), StartDa
 -- Labels of the data objects in other languages (Kind = the object's table, ObjectKey = its key but the company).
 CREATE TABLE LocalizedLabel (Kind varchar(255), CompanyCode varchar(255), ObjectKey varchar(255),
   Language integer NOT NULL, Label varchar(255) DEFAULT '', PRIMARY KEY (Kind, CompanyCode, ObjectKey, Language));
+-- What is linked to a ticket, for its own settings (PriceGroup_* null) or in a price group
+-- (GTicket/GParamTicket.LinkTicket, LinkSupport, LinkMoreInfo, LinkPrintingFormat); Id keeps the order.
+CREATE TABLE LinkTicket (Id serial PRIMARY KEY, PriceGroup_CompanyCode varchar(255), PriceGroup_Code varchar(255),
+  Ticket_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_MinUnit smallint NOT NULL DEFAULT 0,
+  Link_CompanyCode varchar(255), Link_Code varchar(255), Link_MinUnit smallint NOT NULL DEFAULT 0, LinkType integer NOT NULL DEFAULT 0,
+  OnMainTicket boolean NOT NULL DEFAULT false, FreeLink boolean NOT NULL DEFAULT false, BindToUnitUsage boolean NOT NULL DEFAULT false,
+  Quantity smallint NOT NULL DEFAULT 1, PrintPhoto boolean NOT NULL DEFAULT false, Control boolean NOT NULL DEFAULT false);
+CREATE TABLE TicketSupport (Id serial PRIMARY KEY, PriceGroup_CompanyCode varchar(255), PriceGroup_Code varchar(255),
+  Ticket_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_MinUnit smallint NOT NULL DEFAULT 0,
+  SupportType integer NOT NULL DEFAULT 0, Support_CompanyCode varchar(255), Support_Code varchar(255));
+CREATE TABLE TicketMoreInfo (Id serial PRIMARY KEY, PriceGroup_CompanyCode varchar(255), PriceGroup_Code varchar(255),
+  Ticket_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_MinUnit smallint NOT NULL DEFAULT 0,
+  MoreInfo_CompanyCode varchar(255), MoreInfo_Code varchar(255), Prompt boolean NOT NULL DEFAULT false, Control boolean NOT NULL DEFAULT false,
+  StartDate timestamp, EndDate timestamp, Usage smallint NOT NULL DEFAULT 0, Position smallint NOT NULL DEFAULT 0, Mips boolean NOT NULL DEFAULT false);
+CREATE TABLE TicketPrintingFormat (Id serial PRIMARY KEY, PriceGroup_CompanyCode varchar(255), PriceGroup_Code varchar(255),
+  Ticket_CompanyCode varchar(255), Ticket_Code varchar(255), Ticket_MinUnit smallint NOT NULL DEFAULT 0,
+  PFType integer NOT NULL DEFAULT 0, PrintingFormat_CompanyCode varchar(255), PrintingFormat_Code varchar(255));
+-- Stock movements of the papers (tickets stock): received into the central stock (CashDeskCode '') or
+-- sent to a cash desk; written by the stock program (not part of the project), read by the stock reports.
+CREATE TABLE PaperMovement (CompanyCode varchar(255), Paper_Code varchar(255), CashDeskCode varchar(255) NOT NULL DEFAULT '',
+  MovementDate timestamp NOT NULL, Quantity integer NOT NULL, FirstNumber integer NOT NULL DEFAULT 0, LastNumber integer NOT NULL DEFAULT 0);

@@ -4,8 +4,8 @@ Imports GSale
 Friend Class GMSCashStateControl
 
     ''' <summary>
-    ''' The caller's field values are not inserted as they stand. Every field is first overwritten
-    ''' from the current cash state, and the turnover then starts at 0.
+    ''' The caller's field values are not inserted as they stand. Every field but the turnover is
+    ''' first overwritten from the current cash state.
     ''' </summary>
     Public Function AddNewSCashStateControl(ByVal SCashStateControl As GSCashStateControl, ByVal GCommit As Boolean) As Boolean
 
@@ -13,9 +13,7 @@ Friend Class GMSCashStateControl
         Dim Result As Boolean
 
         Result = True
-        ' Initialisation du montant du chiffre d'affaires
         CopySCashStateToSCashStateControl(SCashStateControl)
-        SCashStateControl.TurnOver.Value = 0
 
         SQLInstruction = "Insert Into SCashStateControl (CompanyCode,InternalRef,UserCode,CashDeskCode,"
         SQLInstruction = SQLInstruction & "CashDeskModelCode,CreationDate,PositionNumber,AccountingDate,NumFirstTicket,"
@@ -146,10 +144,10 @@ Friend Class GMSCashStateControl
         SCashStateControl.UserCode.SQLToVB(MyResult.Fields("UserCode").Value)
         SCashStateControl.CashDeskCode.SQLToVB(MyResult.Fields("CashDeskCode").Value)
         SCashStateControl.CashDeskModelCode.SQLToVB(MyResult.Fields("CashDeskModelCode").Value)
-        ' No NULL check on these columns, unlike NumInvoice in SCashDesk, so they are expected to
-        ' be filled.
+        ' The accounting date of an open shift is not set yet (NULL) and reads as a null date; the
+        ' other columns are expected to be filled.
         SCashStateControl.PositionNumber = MyResult.Fields("PositionNumber").Value
-        SCashStateControl.AccountingDate.Value = MyResult.Fields("AccountingDate").Value
+        SCashStateControl.AccountingDate.SQLToVB(MyResult.Fields("AccountingDate").Value)
         SCashStateControl.CreationDate.Value = MyResult.Fields("CreationDate").Value
         SCashStateControl.NumFirstTicket = MyResult.Fields("NumFirstTicket").Value
         SCashStateControl.NumLastTicket = MyResult.Fields("NumLastTicket").Value
