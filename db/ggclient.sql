@@ -1,7 +1,8 @@
 -- The client database (lib/GGCLient, DSN GGCLient: the CRM), one for every company: each row
 -- carries its CompanyCode. Clients, their families, the clients' sale and payment operations,
--- badge and mile histories, payment orders, each company's CRM settings (CConfig), and the card
--- system's free-time management models with their price groups (lib/GBCard).
+-- badge and mile histories, payment orders, orders, each company's CRM settings (CConfig), and the
+-- card system: privilege cards, free-time management models with their price groups (lib/GCard,
+-- lib/GBCard).
 
 CREATE TABLE Client (
   CompanyCode varchar(20) NOT NULL,
@@ -146,7 +147,71 @@ CREATE TABLE PaymentOrder (
 
 CREATE TABLE CConfig (
   CompanyCode varchar(20) NOT NULL PRIMARY KEY,
-  InfoListCountry varchar(20)
+  InfoListCountry varchar(20),
+  OrderCreditPaymentType varchar(20),
+  OCreditPayment_CompanyCode varchar(20),
+  OSourceForQueue varchar(20)
+);
+
+-- Parts of the clients' orders (WorkTable: GDeclaration.EOrderWorkTable) and their more-infos.
+CREATE TABLE SOOrder (
+  InternalRef double precision NOT NULL PRIMARY KEY,
+  MainInternalRef double precision NOT NULL DEFAULT 0,
+  CompanyCode varchar(20) NOT NULL,
+  Order_Code varchar(40),
+  WorkTable integer NOT NULL DEFAULT 0,
+  ClientCompanyCode varchar(20),
+  Client_Code varchar(20),
+  PriceGroupCode varchar(20),
+  TicketCode varchar(20),
+  TicketUsage smallint NOT NULL DEFAULT 0,
+  Quantity smallint NOT NULL DEFAULT 0,
+  LinkQuantity smallint NOT NULL DEFAULT 0,
+  RealNumberOfPrinted smallint NOT NULL DEFAULT 0,
+  NumControlTicket integer NOT NULL DEFAULT 0,
+  NumFirstTicket integer NOT NULL DEFAULT 0,
+  TicketPrice double precision NOT NULL DEFAULT 0,
+  Deposit boolean NOT NULL DEFAULT false,
+  StartValidityDate timestamp,
+  SCashState_InternalRef varchar(40)
+);
+
+CREATE TABLE SMIOrder (
+  SOOrder_InternalRef double precision NOT NULL,
+  CompanyCode varchar(20) NOT NULL,
+  MoreInfoCompanyCode varchar(20),
+  MoreInfoCode varchar(20) NOT NULL,
+  NumOrder integer NOT NULL DEFAULT 0,
+  Info varchar(255)
+);
+
+-- Privilege (monetic) cards, and the more-infos that store a card's data on a sale.
+CREATE TABLE MoneticCard (
+  OwnerCompanyCode varchar(20) NOT NULL,
+  CardNumber varchar(40) NOT NULL,
+  CardType integer NOT NULL DEFAULT 0,
+  ContractCustomerCompanyCode varchar(20),
+  ContractCustomerCode varchar(20),
+  PriceGroupCompanyCode varchar(20),
+  PriceGroupCode varchar(20),
+  ClientCompanyCode varchar(20),
+  ClientCode varchar(20),
+  EndValidity timestamp,
+  MinQuantity smallint NOT NULL DEFAULT 0,
+  MaxQuantity smallint NOT NULL DEFAULT 0,
+  TotQuantity smallint NOT NULL DEFAULT 0,
+  DayQuantity smallint NOT NULL DEFAULT 0,
+  LastUseDate timestamp,
+  BddMaxQuantity smallint NOT NULL DEFAULT 0,
+  BddMaxPerDay smallint NOT NULL DEFAULT 0,
+  PRIMARY KEY (OwnerCompanyCode, CardNumber)
+);
+
+CREATE TABLE CardMoreInfo (
+  CompanyCode varchar(20) NOT NULL,
+  CardMoreInfo varchar(40) NOT NULL,
+  MoreInfoCode varchar(20) NOT NULL,
+  PRIMARY KEY (CompanyCode, CardMoreInfo)
 );
 
 -- Free-time management models and the price groups whose tickets their cards give.
