@@ -14,4 +14,5 @@ END $$ LANGUAGE plpgsql;
 \ir message/gdtaimport.sql
 \ir message/gui.sql
 \ir message/guiaccount.sql
+\ir message/greport.sql
 \ir message/gautomat.sql

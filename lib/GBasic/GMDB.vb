@@ -176,10 +176,12 @@ Public Class GMDB
     ''' <summary>
     ''' Bridges what PostgreSQL reads otherwise than the given SQL: a bracketed name [Name] and
     ''' a column named with a word PostgreSQL reserves (Check, Offset, Limit) become quoted
-    ''' names, in lower case as the schema's unquoted names are. Text in quotes is left as is.
+    ''' names, in lower case as the schema's unquoted names are; Jet's "DELETE * FROM" becomes
+    ''' "DELETE FROM". Text in quotes is left as is.
     ''' </summary>
     Public Shared Function TranslateSQL(ByVal SQL As String) As String
         If String.IsNullOrEmpty(SQL) Then Return SQL
+        SQL = RegularExpressions.Regex.Replace(SQL, "^(\s*DELETE)\s+\*", "$1", RegularExpressions.RegexOptions.IgnoreCase)
         Dim sb As New StringBuilder(SQL.Length + 16)
         Dim i As Integer = 0
         While i < SQL.Length

@@ -42,6 +42,10 @@ Public Class GMDBTests
         Assert.True(db.ExecuteQueryWithResultNoNbr("SELECT Created FROM Report", rs))
         readDate.SQLToVB(rs.rdoColumns("Created").Value)
         Assert.True(readDate.DateIsNull)
+        ' Jet's DELETE * (002 GMLimitCriteria).
+        Assert.True(db.ExecuteQuery("DELETE * FROM Report WHERE CompanyCode" & company.VBtoSQLEgal))
+        Assert.True(db.ExecuteQueryWithResult("SELECT Code FROM Report", rs, n))
+        Assert.Equal(0, n)
         db.Dispose()
     End Sub
 
