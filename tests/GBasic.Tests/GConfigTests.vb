@@ -33,6 +33,10 @@ Public Class GConfigTests
         Assert.True(b)
         Assert.True(again.ReadInteger("Report", "ReportName", 0, n))
         Assert.Equal(2S, n)
+        ' The code's spelling of a path need not have the files' case (GB.GPath & "\INI\BririRix.ini").
+        Dim upper As New GConfig
+        upper.Init(file.Replace("ini\GUIAccount.ini", "INI\guiaccount.INI"))
+        Assert.True(upper.ReadString("Database", "GUIAccount", "", s))
         Dim lines As String() = IO.File.ReadAllLines(file)
         Assert.Equal("; settings", lines(0))
         Assert.Equal(2, Array.IndexOf(lines, "Message = Message\Msg.mdb"))
