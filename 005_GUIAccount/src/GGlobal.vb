@@ -51,8 +51,8 @@ Module GGlobal
     ''' <summary>Message groups of the tempo book (values of EUIAccountDomain).</summary>
     Public Enum MNEmplacement As Integer
         EMNGBReportBook = GDeclaration.EUIAccountDomain.EUIADTempoBook
-        EMNGB = GDeclaration.EUIAccountDomain.EUIADTempoBookGrpCriteria
-        EMNGBAccount = GDeclaration.EUIAccountDomain.EUIADAccount
+        EMNGB = GDeclaration.EUIAccountDomain.EUIADEgalCriteria
+        EMNGBAccount = GDeclaration.EUIAccountDomain.EUIADReportCriteria
     End Enum
 
     ''' <summary>The status-bar state of an idle window (GStatusBar.State's first argument).</summary>

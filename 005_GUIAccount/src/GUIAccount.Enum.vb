@@ -394,9 +394,9 @@ Module GDeclaration
     Public Enum ECriteria As Integer
         EAmount = EReportCriteria.ERCAmount
         ETicketPrice = EReportCriteria.ERCTicketPrice
-        EValidity = EReportCriteria.ERCValidity
-        EInvoiceEntries = EReportCriteria.ERCFreeInfo1
-        EPrestationInvoice = EReportCriteria.ERCFreeInfo2
+        EValidity = EReportCriteria.ERCValidityDate
+        EInvoiceEntries = EReportCriteria.ERCSaleDeposit
+        EPrestationInvoice = EReportCriteria.ERCOperationType
     End Enum
 
     ''' <summary>Domains of the grouping lists (message groups).</summary>
