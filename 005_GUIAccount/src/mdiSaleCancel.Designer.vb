@@ -116,23 +116,23 @@ Partial Class mdiSaleCancel
 		Me.cmdSave.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
 		Me.cmdSave.Location = New System.Drawing.Point(96, 108)
 		Me.cmdSave.Name = "cmdSave"
-		Me.cmdSave.Size = New System.Drawing.Size(84, 27)
+		Me.cmdSave.Size = New System.Drawing.Size(100, 27)
 		Me.cmdSave.TabIndex = 3
 		Me.cmdSave.UseVisualStyleBackColor = True
 		'
 		'CmdSaveTo
 		'
 		Me.CmdSaveTo.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.CmdSaveTo.Location = New System.Drawing.Point(184, 108)
+		Me.CmdSaveTo.Location = New System.Drawing.Point(200, 108)
 		Me.CmdSaveTo.Name = "CmdSaveTo"
-		Me.CmdSaveTo.Size = New System.Drawing.Size(84, 27)
+		Me.CmdSaveTo.Size = New System.Drawing.Size(156, 27)
 		Me.CmdSaveTo.TabIndex = 4
 		Me.CmdSaveTo.UseVisualStyleBackColor = True
 		'
 		'cmdClose
 		'
 		Me.cmdClose.Font = New System.Drawing.Font("Tahoma", 9.75!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-		Me.cmdClose.Location = New System.Drawing.Point(272, 108)
+		Me.cmdClose.Location = New System.Drawing.Point(364, 108)
 		Me.cmdClose.Name = "cmdClose"
 		Me.cmdClose.Size = New System.Drawing.Size(84, 27)
 		Me.cmdClose.TabIndex = 5

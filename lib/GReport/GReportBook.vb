@@ -316,6 +316,7 @@ Public MustInherit Class GReportBook
     ''' <summary>A group's code followed by its label.</summary>
     Private Function Display(ByVal Key As String, ByVal Level As Integer) As String
         Dim Source As String() = Levels(Level)(1).Split("|"c)
+        If Levels(Level)(0) = "Day" AndAlso Key <> String.Empty Then Return Date.ParseExact(Key, "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture).ToString("dd/MM/yyyy")
         If Source(0) = String.Empty OrElse Key = String.Empty Then Return Key
         Dim Label As String = GR.Label(Source(0), If(mCompany <> String.Empty, mCompany, GR.CompanyCode.Value), Key, If(Source.Length > 1, Source(1), Nothing))
         Return If(Label = String.Empty, Key, Key & " " & Label)

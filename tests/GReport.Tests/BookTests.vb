@@ -23,7 +23,7 @@ Public Class BookTests
         Dim Users As DataRow() = AccountingData.Rows(Book.Table, "G1")
         Assert.Equal({"U1", "U2"}, Users.Select(Function(R) CStr(R("Group1"))).ToArray())
         Assert.Equal({60.0, 85.0}, Users.Select(Function(R) CDbl(R("SAmount"))).ToArray())
-        Assert.Equal("2024-01-05", CStr(AccountingData.Rows(Book.Table, "G2")(0)("Group2")))
+        Assert.Equal("05/01/2024", CStr(AccountingData.Rows(Book.Table, "G2")(0)("Group2")))
         Assert.Empty(AccountingData.Rows(Book.Table, "D"))
     End Sub
 
