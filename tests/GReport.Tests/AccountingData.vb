@@ -111,4 +111,9 @@ Public Class AccountingData
     Public Shared Function Rows(ByVal Table As DataTable, ByVal RowType As String) As DataRow()
         Return Table.Select("RowType='" & RowType & "'")
     End Function
+
+    ''' <summary>The rows of a type as column value -> measure.</summary>
+    Public Shared Function Groups(ByVal Table As DataTable, ByVal RowType As String, ByVal Column As String, ByVal Measure As String) As Dictionary(Of String, Double)
+        Return Rows(Table, RowType).ToDictionary(Function(R) CStr(R(Column)), Function(R) CDbl(R(Measure)))
+    End Function
 End Class

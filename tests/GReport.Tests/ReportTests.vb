@@ -10,10 +10,6 @@ Public Class ReportTests
         AccountingData.Ensure()
     End Sub
 
-    Private Shared Function Groups(ByVal Table As DataTable, ByVal RowType As String, ByVal Column As String, ByVal Measure As String) As Dictionary(Of String, Double)
-        Return AccountingData.Rows(Table, RowType).ToDictionary(Function(R) CStr(R(Column)), Function(R) CDbl(R(Measure)))
-    End Function
-
     <Fact>
     Public Sub MoreInfoBookGroupsBySaleMoreInfoThenByCriterionCodes()
         Dim Book As New GReportMoreInfoBook
@@ -30,7 +26,7 @@ Public Class ReportTests
         Dim Book As New GReportMIPaymentBook
         Assert.True(Book.Make(AccountingData.Company, AccountingData.Criteria("R1", True, "RES"), 1, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing,
                               StartDate, EndDate, 0, 0, False, Nothing, Nothing), GBGlobal.GB.Error.ToString())
-        Assert.Equal(New Dictionary(Of String, Double) From {{"R1", 85}}, Groups(Book.Table, "G1", "Group1", "SAmount"))
+        Assert.Equal(New Dictionary(Of String, Double) From {{"R1", 85}}, AccountingData.Groups(Book.Table, "G1", "Group1", "SAmount"))
     End Sub
 
     <Fact>
@@ -39,7 +35,7 @@ Public Class ReportTests
         Assert.True(Book.Make(AccountingData.Company, 1, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing,
                               Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, StartDate, EndDate, Nothing, ESaleBookGrpCriteria.ESBGUnit, 0, 0, False, False, Nothing), GBGlobal.GB.Error.ToString())
         ' D1: 2 - 1 + 1 + 1 + 3 days; D6: three sales of a six-day unit.
-        Assert.Equal(New Dictionary(Of String, Double) From {{"D1 Day", 6}, {"D6 Six days", 18}}, Groups(Book.Table, "G1", "Group1", "RefUnits"))
+        Assert.Equal(New Dictionary(Of String, Double) From {{"D1 Day", 6}, {"D6 Six days", 18}}, AccountingData.Groups(Book.Table, "G1", "Group1", "RefUnits"))
     End Sub
 
     <Fact>
@@ -47,7 +43,7 @@ Public Class ReportTests
         Dim Book As New GReportSkiBook
         Assert.True(Book.Make(AccountingData.Company, 0, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, StartDate, EndDate,
                               ESkiBookGrpCriteria.ESKGCustomerType, 0, False, "D6 Six days", "", "", Nothing), GBGlobal.GB.Error.ToString())
-        Assert.Equal(New Dictionary(Of String, Double) From {{"", -1}, {"ADU", 6}, {"CHI", 1.5}}, Groups(Book.Table, "G1", "Group1", "Units"))
+        Assert.Equal(New Dictionary(Of String, Double) From {{"", -1}, {"ADU", 6}, {"CHI", 1.5}}, AccountingData.Groups(Book.Table, "G1", "Group1", "Units"))
     End Sub
 
     <Fact>
@@ -55,7 +51,7 @@ Public Class ReportTests
         Dim Book As New GReportCrowdsBook
         Assert.True(Book.Make(AccountingData.Company, Nothing, Nothing, Nothing, StartDate, EndDate, Nothing, ESaleBookGrpCriteria.ESBGDate, 0, 0, False, False, Nothing, "2",
                               CStr(ECalendarUnite.ECATHours), "05/01/2024 00:00"), GBGlobal.GB.Error.ToString())
-        Dim Samples As Dictionary(Of String, Double) = Groups(Book.Table, "G2", "Group2", "Quantity")
+        Dim Samples As Dictionary(Of String, Double) = AccountingData.Groups(Book.Table, "G2", "Group2", "Quantity")
         ' 10:00 (2 AD) and 11:00 (1 CH) fall in the 10:00 sample of two hours; 14:00 holds one AD.
         Assert.Equal(3.0, Samples("2024-01-05 10:00"))
         Assert.Equal(1.0, Samples("2024-01-05 14:00"))
@@ -66,7 +62,7 @@ Public Class ReportTests
     Public Sub StartBookShowsTheStartCashOfEachShift()
         Dim Book As New GReportStartBook
         Assert.True(Book.Make(AccountingData.Company, Nothing, Nothing, Nothing, StartDate, EndDate, True, Nothing), GBGlobal.GB.Error.ToString())
-        Assert.Equal(New Dictionary(Of String, Double) From {{"D2-M1-U2-1", 100}}, Groups(Book.Table, "G1", "Group1", "SAmount"))
+        Assert.Equal(New Dictionary(Of String, Double) From {{"D2-M1-U2-1", 100}}, AccountingData.Groups(Book.Table, "G1", "Group1", "SAmount"))
     End Sub
 
     <Fact>
@@ -92,14 +88,14 @@ Public Class ReportTests
         Dim Book As New GReportCardBook
         Assert.True(Book.Make(AccountingData.Company, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, AccountingData.Criteria("C7"),
                               StartDate, EndDate, GCardBook.ECBCardTypeConst.ECBCTClub, ESaleBookGrpCriteria.ESBGCardNumber, 0, 0, False, Nothing), GBGlobal.GB.Error.ToString())
-        Assert.Equal(New Dictionary(Of String, Double) From {{"CARDCO C7", 120}}, Groups(Book.Table, "G1", "Group1", "SAmount"))
+        Assert.Equal(New Dictionary(Of String, Double) From {{"CARDCO C7", 120}}, AccountingData.Groups(Book.Table, "G1", "Group1", "SAmount"))
     End Sub
 
     <Fact>
     Public Sub TempoBookGroupsTheCardSalesByCard()
         Dim Book As New GReportTempoBook
         Assert.True(Book.Make(AccountingData.Company, Nothing, Nothing, Nothing, Nothing, Nothing, StartDate, EndDate, ESaleBookGrpCriteria.ESBGCardNumber, 0, 0, False), GBGlobal.GB.Error.ToString())
-        Assert.Equal(New Dictionary(Of String, Double) From {{"CARDCO C7", 120}, {"CARDCO C8", 40}}, Groups(Book.Table, "G1", "Group1", "SAmount"))
+        Assert.Equal(New Dictionary(Of String, Double) From {{"CARDCO C7", 120}, {"CARDCO C8", 40}}, AccountingData.Groups(Book.Table, "G1", "Group1", "SAmount"))
     End Sub
 
     <Fact>
@@ -114,14 +110,14 @@ Public Class ReportTests
     Public Sub TicketNumberCheckFindsTheSkippedNumberAtItsCashDesk()
         Dim Book As New GReportCheckTicketNumber
         Assert.True(Book.Make(AccountingData.Company, Nothing, Nothing, Nothing, StartDate, EndDate, ECheckTicketNumberGrpCriteria.ECTNCashDesk, Nothing), GBGlobal.GB.Error.ToString())
-        Assert.Equal(New Dictionary(Of String, Double) From {{"D1", 1}}, Groups(Book.Table, "G1", "Group1", "Missing"))
+        Assert.Equal(New Dictionary(Of String, Double) From {{"D1", 1}}, AccountingData.Groups(Book.Table, "G1", "Group1", "Missing"))
     End Sub
 
     <Fact>
     Public Sub DTAOrderCheckShowsTheSalesOfEachOrder()
         Dim Book As New GReportDTAOrder
         Assert.True(Book.Make(AccountingData.Company, StartDate, EndDate), GBGlobal.GB.Error.ToString())
-        Assert.Equal(New Dictionary(Of String, Double) From {{"O1", 90}}, Groups(Book.Table, "G1", "Group1", "SAmount"))
+        Assert.Equal(New Dictionary(Of String, Double) From {{"O1", 90}}, AccountingData.Groups(Book.Table, "G1", "Group1", "SAmount"))
     End Sub
 
     <Fact>
