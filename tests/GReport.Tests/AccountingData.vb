@@ -28,6 +28,8 @@ Public Class AccountingData
         Assert.True(Main.Init("GData"), GBGlobal.GB.Error.ToString())
         Assert.True(Acc.Init("GAccount"), GBGlobal.GB.Error.ToString())
         Dim C As String = Company.Value
+        ' The companies of earlier runs go (the accounting program's log-in lists every company).
+        Assert.True(Main.ExecuteQuery("DELETE FROM Company WHERE Name = 'Report test' AND Code <> ?", C), GBGlobal.GB.Error.ToString())
         Dim Ref As String() = {
             "INSERT INTO Company (Code, Name, FreeBookInfo1_Code) VALUES (?, 'Report test', 'ADULT')",
             "INSERT INTO Ticket (CompanyCode, Code, MinUnit, Label, Unit_Code, ProductType_Code, CustomerType_Code) VALUES (?, 'AD', 1, 'Adult day', 'D1', 'PT', 'ADU')",
