@@ -343,14 +343,14 @@ Partial Friend Class mdiMIPaymentBook
             .Language = GBasicGBGlobal_definst.GB.Language
             .DatabaseName = GGlobal.UI.MDataBaseName
             .Domain = GDeclaration.EDomain.EDCumul
-            .BoundText = CStr(GDeclaration.EReportCriteria.ERCContractCustomer)
+            .BoundText = CStr(GReport.GDeclaration.ESaleBookGrpCriteria.ESBGContractCustomer)
         End With
 
         With lstGrp2
             .Language = GBasicGBGlobal_definst.GB.Language
             .DatabaseName = GGlobal.UI.MDataBaseName
             .Domain = GDeclaration.EDomain.EDCumul
-            .BoundText = CStr(GDeclaration.EReportCriteria.ERCContractCustomer)
+            .BoundText = CStr(GReport.GDeclaration.ESaleBookGrpCriteria.ESBGContractCustomer)
         End With
 
     End Sub

@@ -1,7 +1,7 @@
 -- Texts of the report books (greport).
 -- Schema gmgreport (DSN GMGReport): lib/GReport's own texts (GGReport.EMessageDomain): 1 the
 -- criteria (EReportCriteria), 2 the grouping levels (ESaleBookGrpCriteria), 3 the report titles
--- (EReportType), 4 the report columns (GReportBook.Columns, from 1), 5 the header and error texts
+-- (EReportType), 4 the report columns (0 the row type, then GReportBook.Columns from 1), 5 the header and error texts
 -- (GGReport.EText), 6 the anomalies (EAnomaly).
 SELECT message_source('gmgreport');
 INSERT INTO gmgreport.Message (Domain, Code, Message) VALUES
@@ -105,6 +105,7 @@ INSERT INTO gmgreport.Message (Domain, Code, Message) VALUES
 (3, 42, 'Etat du stock par caisse'),
 (3, 43, 'Stock envoyé aux caisses'),
 (3, 44, 'Stock imprimé sur les caisses'),
+(4, 0, 'Ligne'),
 (4, 1, 'Date'),
 (4, 2, 'Session'),
 (4, 3, 'Utilisateur'),
@@ -145,6 +146,9 @@ INSERT INTO gmgreport.Message (Domain, Code, Message) VALUES
 (4, 38, 'Valeur'),
 (4, 39, 'Echantillon'),
 (4, 40, 'Date de la vente'),
+(4, 41, 'Reçus'),
+(4, 42, 'Reste'),
+(4, 43, 'Dernier numéro'),
 (5, 1, 'Société'),
 (5, 2, 'Période'),
 (5, 3, 'au'),
@@ -729,6 +733,10 @@ INSERT INTO gmguiaccount.Message (Domain, Code, Message) VALUES
 (51, 19, 'Détail'),
 (51, 20, 'Enregistrer &sous ...'),
 (51, 21, 'Nom'),
+(51, 30, 'des contremarques'),
+(51, 33, 'des cartes club'),
+(51, 34, 'des cartes actionnaires'),
+(51, 38, 'des cartes multiloisirs'),
 (52, 0, '(aucun)'),
 (52, 1, 'Utilisateur'),
 (52, 2, 'Point de vente'),

@@ -222,7 +222,7 @@ Public MustInherit Class GReportBook
     Protected Function Build(ByVal Grp As Integer(), ByVal Detail As Boolean, ByVal DetailGroup As Boolean, ByVal Details As String(), ByVal Measures As String()) As Boolean
         Dim Used As Integer() = Grp.Where(Function(G) G <> 0 AndAlso Levels.ContainsKey(G)).ToArray()
         mTable = New DataTable("Report")
-        mTable.Columns.Add("RowType", GetType(String))
+        mTable.Columns.Add("RowType", GetType(String)).Caption = GR.Text(GGReport.EMessageDomain.EColumn, 0, "RowType")
         For n As Integer = 0 To Used.Length - 1
             mTable.Columns.Add("Group" & (n + 1), GetType(String)).Caption = GR.Text(GGReport.EMessageDomain.EGrouping, Used(n), Levels(Used(n))(0))
         Next
