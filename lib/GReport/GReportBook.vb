@@ -222,7 +222,7 @@ Public MustInherit Class GReportBook
     Protected Function Build(ByVal Grp As Integer(), ByVal Detail As Boolean, ByVal DetailGroup As Boolean, ByVal Details As String(), ByVal Measures As String()) As Boolean
         Dim Used As Integer() = Grp.Where(Function(G) G <> 0 AndAlso Levels.ContainsKey(G)).ToArray()
         mTable = New DataTable("Report")
-        mTable.Columns.Add("RowType", GetType(String))
+        mTable.Columns.Add("RowType", GetType(String)).Caption = GR.Text(GGReport.EMessageDomain.EColumn, 0, "RowType")
         For n As Integer = 0 To Used.Length - 1
             mTable.Columns.Add("Group" & (n + 1), GetType(String)).Caption = GR.Text(GGReport.EMessageDomain.EGrouping, Used(n), Levels(Used(n))(0))
         Next
@@ -316,6 +316,7 @@ Public MustInherit Class GReportBook
     ''' <summary>A group's code followed by its label.</summary>
     Private Function Display(ByVal Key As String, ByVal Level As Integer) As String
         Dim Source As String() = Levels(Level)(1).Split("|"c)
+        If Levels(Level)(0) = "Day" AndAlso Key <> String.Empty Then Return Date.ParseExact(Key, "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture).ToString("dd/MM/yyyy")
         If Source(0) = String.Empty OrElse Key = String.Empty Then Return Key
         Dim Label As String = GR.Label(Source(0), If(mCompany <> String.Empty, mCompany, GR.CompanyCode.Value), Key, If(Source.Length > 1, Source(1), Nothing))
         Return If(Label = String.Empty, Key, Key & " " & Label)
