@@ -299,7 +299,7 @@ Friend Class GMBatch
            Batch.AllowAutomatic.Value = result.rdoColumns("AllowAutomatic").Value
 		Call Batch.ArchivePath.SQLToVB((result.rdoColumns("ArchivePath").Value))
 		Batch.TraceLevel = (result.rdoColumns("TraceLevel").Value)
-		Batch.LastEndDate.Value = (result.rdoColumns("LastEndDate").Value)
+		Call Batch.LastEndDate.SQLToVB((result.rdoColumns("LastEndDate").Value))
 		Batch.DefaultStartDate = (result.rdoColumns("DefaultStartDate").Value)
 		Batch.DefaultEndDate = (result.rdoColumns("DefaultEndDate").Value)
 		Batch.DefaultStartDateOffset = (result.rdoColumns("DefaultStartDateOffset").Value)
@@ -728,8 +728,8 @@ Friend Class GMBatch
 		
 		ReplaceFile.Value = Batch.ShellCmd.Value
 		' Every %File, in any letter case, is replaced with the full path of the archived
-		' Batch.txt.
-		ReplaceFile.Replace("%File", PathArchive & "\Batch.txt", CompareMethod.Text)
+		' Batch.txt, written as this machine writes paths.
+		ReplaceFile.Replace("%File", GBasicCS.GG7.LocalPath(PathArchive & "\Batch.txt"), CompareMethod.Text)
 		
 		' Shell starts the command and returns without waiting for it, so the copy and mails
 		' that follow do not wait for the command to finish.
