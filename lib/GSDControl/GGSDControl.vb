@@ -74,4 +74,29 @@ Public Class GGSDControl
         DisconnectDB()
         If GAccessControl.CurrentAccessControl IsNot Nothing Then GAccessControl.CurrentAccessControl.DisconnectDB()
     End Sub
+
+    ''' <summary>
+    ''' The access control's data of a ticket at a usage (Key: ticket code and usage, e.g.
+    ''' "ABC2"): the ticket, its consumer type and its validity, each with the reference the
+    ''' access control knows it by (their external references in the main database, or their
+    ''' codes when they have none). False (GB.Error) when the main database has no such ticket.
+    ''' </summary>
+    Public Function FindControlDataFromG7(ByVal CompanyCode As GBasic.GBString, ByVal Key As GBasic.GBString, ByVal Ticket As Object, ByVal CustomerType As Object, ByVal Validity As Object, ByVal Reserved As Object, ByRef Answer As GFindControlDataSki370Answer) As Boolean
+        Dim GD As GData.GGData = New GData.GDGlobal().GD
+        Dim code As New GBasic.GTicketCodeUsage(CompanyCode.Value, Key.Value)
+        Dim found As New GData.GTicket
+        If Not GD.FindTicketWithoutKey(CompanyCode, New GBasic.GBString(code.Code), code.Usage, found) Then
+            GBasic.GBGlobal.GB.Error.InitWithString("Ticket unknown to the access control", GBasic.GDeclaration.EErrorLevel.ELError, "GGSDControl", "FindControlDataFromG7", Key.Value, "", 0, "")
+            Return False
+        End If
+        Dim consumer As GData.GCustomerType = GData.GDataProxy.GetCustomerType(found.CustomerType_CompanyCode, found.CustomerType_Code)
+        Dim valid As GData.GValidity = GData.GDataProxy.GetValidity(found.Unit_CompanyCode, found.Unit_Code, code.Usage)
+        Answer = New GFindControlDataSki370Answer With {
+            .ACSkiTicket = New GACSkiTicket With {.Code = Key.Value, .SDInternalRef = If(found.ExternalRef.Value <> "", found.ExternalRef.Value, Key.Value)},
+            .ACSkiCustomerType = New GACSkiCustomerType With {.Code = found.CustomerType_Code.Value,
+                .SDInternalRef = If(consumer IsNot Nothing AndAlso consumer.ExternalRef.Value <> "", consumer.ExternalRef.Value, found.CustomerType_Code.Value)},
+            .ACSkiValidity = New GACSkiValidity With {.Duration = code.Usage,
+                .SDInternalRef = If(valid IsNot Nothing AndAlso valid.ExternalRef.Value <> "", valid.ExternalRef.Value, found.Unit_Code.Value & code.Usage)}}
+        Return True
+    End Function
 End Class

@@ -81,16 +81,29 @@ Public Class GProductView
 End Class
 
 ''' <summary>
-''' Ticket, consumer type and validity of a ski product as the access control describes them.
+''' Ticket, consumer type and validity of a ski product as the access control describes them:
+''' SDInternalRef is the access control's own reference of each.
 ''' </summary>
 Public Class GACSkiTicket
-    Public Property Code As String
+    Public Property Code As String = ""
+    Public Property SDInternalRef As String = ""
 End Class
 
 Public Class GACSkiCustomerType
-    Public Property Code As String
+    Public Property Code As String = ""
+    Public Property SDInternalRef As String = ""
 End Class
 
 Public Class GACSkiValidity
     Public Property Duration As Integer
+    Public Property SDInternalRef As String = ""
+End Class
+
+''' <summary>
+''' The access control's data of a ticket at a usage (GGSDControl.FindControlDataFromG7).
+''' </summary>
+Public Class GFindControlDataSki370Answer
+    Public Property ACSkiTicket As GACSkiTicket
+    Public Property ACSkiCustomerType As GACSkiCustomerType
+    Public Property ACSkiValidity As GACSkiValidity
 End Class
