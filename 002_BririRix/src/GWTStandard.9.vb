@@ -240,7 +240,8 @@ Partial Friend Class GWTStandard
 		' The contract customer and voucher filters use the WithNull variant, unlike the other
 		' criteria.
 		req = req & Limit.MakeQueryLimitWithNull(GDeclaration.ERefCriteria.ERCContractCustomerCode, "OO.ContractCustomerCode")
-		req = req & Limit.MakeQueryTicketLimit(GAccountGAGlobal_definst.GA.BaseType)
+		' The ticket limit is written against the sale alias SO; this query reads OrderOperation as OO.
+		req = req & Limit.MakeQueryTicketLimit(GAccountGAGlobal_definst.GA.BaseType).Replace("SO.", "OO.")
 		req = req & Limit.MakeQueryLimitWithNull(GDeclaration.ERefCriteria.ERCVoucher, "OO.Voucher")
 		' This line is reached only when every field code in the line was recognised.
 		MakeQueryVoucher = True

@@ -325,6 +325,10 @@ Partial Friend Class GWTStandard
                                         Run = ColExp.ExpandPaymentType()
                                         If Not Run Then GoTo X
                                     End If
+                                    If ColExp.NeedExpandCurrency Then
+                                        Run = ColExp.ExpandCurrency()
+                                        If Not Run Then GoTo X
+                                    End If
                                     If ColExp.NeedExpandLuhnKey Then
                                         Run = ColExp.ExpandLuhnKey()
                                         If Not Run Then GoTo X
