@@ -16,3 +16,5 @@ END $$ LANGUAGE plpgsql;
 \ir message/guiaccount.sql
 \ir message/greport.sql
 \ir message/gautomat.sql
+\ir message/briririx.sql
+\ir message/ginvoicing.sql
