@@ -1,0 +1,55 @@
+''' <summary>The certification control (frmCertificationList, frmCashStateIncident) on loaded shifts.</summary>
+Public Class CertificationTests
+
+    ''' <summary>The shifts of Day that the list shows as not certified.</summary>
+    Private Shared Function NotCertified(ByVal Day As Date) As Integer
+        Dim List As New frmCertificationList()
+        List.Show()
+        List.mskDateDeb.Text = New GBDate(Day).DateFormatString()
+        List.mskDateEnd.Text = New GBDate(Day).DateFormatString()
+        List.chkNotCertified.Checked = True
+        List.cmdList.PerformClick()
+        NotCertified = List.List.RowCount
+        List.Close()
+    End Function
+
+    <Fact>
+    Public Sub ALoadedShiftIsCertifiedUntilItsAccountingRowsChange()
+        Dim Day As Date = Today.AddDays(-7)
+        Run(Sub()
+                MainWindow()
+                Dim Ref As String = SaleShift(Day)
+                LoadDay(Day)
+                Assert.Equal(0, NotCertified(Day))
+
+                Dim Accounting As New GMDB
+                Assert.True(Accounting.Init("GAccount"))
+                Assert.True(Accounting.ExecuteQuery("UPDATE SaleOperation SET Amount=25 WHERE CompanyCode=? AND CashState_InternalRef=?", Company, Ref))
+                Assert.Equal(1, NotCertified(Day))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub OnlyASuperAdminWritesAShiftsIncident()
+        Dim Day As Date = Today.AddDays(-8)
+        Run(Sub()
+                MainWindow()
+                Dim Ref As New GBString(SaleShift(Day))
+                LoadDay(Day)
+                Assert.Equal(DialogResult.OK, Login(Company, "USR", "pw"))
+                Dim Incident As New frmCashStateIncident(Ref, New GBDate(Day), New GBString("T-M1-USR-1"), False, True)
+                Incident.Show()
+                Assert.False(Incident.textBoxIncident.Enabled OrElse Incident.cmdOk.Enabled)
+                Incident.Close()
+
+                Assert.Equal(DialogResult.OK, Login(Company, "ADM", "pw"))
+                Incident = New frmCashStateIncident(Ref, New GBDate(Day), New GBString("T-M1-USR-1"), False, True)
+                Incident.Show()
+                Incident.textBoxIncident.Text = "Amount corrected"
+                Incident.cmdOk.PerformClick()
+                Dim Found As New GAccount.GCashStateIncident
+                Assert.True(UpgradeSupport.GAccountGAGlobal_definst.GA.FindCertifiedCashStateIncident(New GBString(Company), Ref, Found))
+                Assert.Equal("Amount corrected", Found.Label.Value)
+            End Sub)
+    End Sub
+End Class

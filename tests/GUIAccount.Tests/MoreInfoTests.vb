@@ -1,0 +1,28 @@
+''' <summary>More-info maintenance of the loaded sales: personal data deleted for a period (mdiDTAOrder).</summary>
+Public Class MoreInfoTests
+
+    ''' <summary>The loaded serial numbers (more-info CTNUM) of the company with that value.</summary>
+    Private Shared Function Serials(ByVal Value As String) As Integer
+        Dim RS As GMDBResultSet = Nothing, N As Integer
+        Assert.True(UpgradeSupport.GAccountGAGlobal_definst.GA.ExecuteQueryWithResult("SELECT COUNT(*) FROM SaleMoreInfo WHERE MoreInfoCompanyCode='" & Company & "' AND MoreInfoCode='CTNUM' AND Info='" & Value & "'", RS, N))
+        Return CInt(RS.rdoColumns(0).Value)
+    End Function
+
+    <Fact>
+    Public Sub ThePersonalDataOfThePeriodAreDeleted()
+        Dim Day As Date = Today.AddDays(-9)
+        Run(Sub()
+                MainWindow()
+                SaleShift(Day)
+                LoadDay(Day)
+                Assert.NotEqual(0, Serials("SN1"))
+
+                Dim Deletion As New mdiDTAOrder With {.ForDeletionOfMoreInfo = True}
+                Deletion.Show()
+                Deletion.mskDateDeb.Text = New GBDate(Today).DateFormatString()
+                Deletion.mskDateEnd.Text = New GBDate(Today).DateFormatString()
+                Assert.Equal(1, Answering(Sub() Deletion.cmdReport.PerformClick()))
+                Assert.Equal(0, Serials("SN1"))
+            End Sub)
+    End Sub
+End Class
