@@ -12,12 +12,12 @@ Public MustInherit Class GReportBook
     ''' <summary>The columns the books show, in the order of their captions (message domain EColumn).</summary>
     Friend Shared ReadOnly Columns As String() = {"Day", "Shift", "UserCode", "CashDeskModelCode", "CashDeskCode", "TicketCode", "TicketLabel", "Validity", "PriceGroupCode",
         "ContractCustomerCode", "PaymentTypeCode", "Quantity", "SAmount", "TaxAmount", "NetAmount", "RateTax", "NumFirstTicket", "Count", "Info", "Free", "Info1", "Info2",
-        "Hour", "Paper", "CardNumber", "Anomaly", "SerialNumber", "RefUnits", "Units", "Voucher", "ExternalRef", "Label", "Stock", "Printed", "Sent", "Missing", "OperationDate", "Value", "Sample"}
+        "Hour", "Paper", "CardNumber", "Anomaly", "SerialNumber", "RefUnits", "Units", "Voucher", "ExternalRef", "Label", "Stock", "Printed", "Sent", "Missing", "OperationDate", "Value", "Sample", "SaleDate", "Received", "Remaining", "LastNumber"}
 
     ''' <summary>The column each grouping level (ESaleBookGrpCriteria) groups by, with the table its labels come from.</summary>
     Friend Shared ReadOnly Levels As New Dictionary(Of Integer, String()) From {
         {ESaleBookGrpCriteria.ESBGUser, {"UserCode", "Cashier"}}, {ESaleBookGrpCriteria.ESBGCashDeskModel, {"CashDeskModelCode", "CashDeskModel"}},
-        {ESaleBookGrpCriteria.ESBGCashDesk, {"CashDeskCode", "CashDesk"}}, {ESaleBookGrpCriteria.ESBGTicket, {"TicketCode", ""}},
+        {ESaleBookGrpCriteria.ESBGCashDesk, {"CashDeskCode", "CashDesk"}}, {ESaleBookGrpCriteria.ESBGTicket, {"TicketCode", "Ticket"}},
         {ESaleBookGrpCriteria.ESBGUnit, {"Unit", "Unit"}}, {ESaleBookGrpCriteria.ESBGProductType, {"ProductType", "ProductType"}},
         {ESaleBookGrpCriteria.ESBGCustomerType, {"CustomerType", "CustomerType"}}, {ESaleBookGrpCriteria.ESBGDate, {"Day", ""}},
         {ESaleBookGrpCriteria.ESBGValidity, {"Validity", ""}}, {ESaleBookGrpCriteria.ESBGPriceGroup, {"PriceGroupCode", "PriceGroup"}},
@@ -100,9 +100,12 @@ Public MustInherit Class GReportBook
         Keep(TCS, "ContractType") : Keep(CS, "Contract") : Keep(OperationTypes, "OperationKind") : Keep(Supers, "SupervisorCode") : Keep(ExternalRefs, "ExternalRef")
         Keep(Pays, "PaymentTypeCode") : Keep(CardCompanys, "ClientCompanyCode") : Keep(CardNumbers, "ClientCode")
         KeepNumber(Amounts, "Amount") : KeepNumber(VATs, "RateTax") : KeepNumber(TicketPrices, "TicketPrice")
-        KeepWhere(Deposits, Function(Row, C) C.Values().Contains(If(CBool(Row("Deposit")), "1", "0")))
-        KeepWhere(VDs, Function(Row, C) C.Values().Any(Function(V) IsDate(V) AndAlso Not IsDBNull(Row("StartValidityDate")) AndAlso CDate(Row("StartValidityDate")).Date <= CDate(V) AndAlso
-            (IsDBNull(Row("EndValidityDate")) OrElse CDate(Row("EndValidityDate")).Date >= CDate(V))))
+        ' A deposit criterion keeps the deposits ("1") or the others ("0"), or the deposits taken ("A",
+        ' entries) or given back ("I", exits).
+        KeepWhere(Deposits, Function(Row, C) C.Values().Contains(If(CBool(Row("Deposit")), "1", "0")) OrElse
+            (CBool(Row("Deposit")) AndAlso C.Values().Contains(If(Text(Row("OperationKind")) = "1", "A", "I"))))
+        KeepWhere(VDs, Function(Row, C) C.Values().Any(Function(V) IsDay(V) AndAlso Not IsDBNull(Row("StartValidityDate")) AndAlso CDate(Row("StartValidityDate")).Date <= Day(V) AndAlso
+            (IsDBNull(Row("EndValidityDate")) OrElse CDate(Row("EndValidityDate")).Date >= Day(V))))
     End Sub
 
     ''' <summary>
@@ -193,6 +196,15 @@ Public MustInherit Class GReportBook
 
     Protected Shared Function Text(ByVal Value As Object) As String
         Return If(Value Is Nothing OrElse IsDBNull(Value), String.Empty, Trim(CStr(Value)))
+    End Function
+
+    ''' <summary>Whether a criterion's value is a day as the programs type it (GBDate's format).</summary>
+    Protected Shared Function IsDay(ByVal Value As String) As Boolean
+        Return Date.TryParseExact(Value, GBDate.StringFormatOfDate(), Globalization.CultureInfo.InvariantCulture, Globalization.DateTimeStyles.None, Nothing)
+    End Function
+
+    Protected Shared Function Day(ByVal Value As String) As Date
+        Return Date.ParseExact(Value, GBDate.StringFormatOfDate(), Globalization.CultureInfo.InvariantCulture)
     End Function
 
     ''' <summary>A number typed in either culture ("5,5" or "5.5").</summary>
@@ -333,7 +345,7 @@ Public MustInherit Class GReportBook
     Protected Sub HeaderStart(ByVal Company As GData.GCompany, ByVal SCompany As String, ByVal StartDate As GBDate, ByVal EndDate As GBDate, Optional ByVal CalendarCode As GBString = Nothing)
         mHeader.Clear()
         Dim Line As String = GR.Text(GGReport.EText.ECompany) & " : " & Company.Code.Value & " " & Company.Name.Value
-        If Not String.IsNullOrEmpty(SCompany) AndAlso SCompany.Trim() <> (Company.Code.Value & " " & Company.Name.Value).Trim() Then Line &= " (" & SCompany.Trim() & ")"
+        If Not String.IsNullOrEmpty(SCompany) AndAlso Not {Company.Name.Value.Trim(), (Company.Code.Value & " " & Company.Name.Value).Trim()}.Contains(SCompany.Trim()) Then Line &= " (" & SCompany.Trim() & ")"
         mHeader.Add(Line)
         If StartDate IsNot Nothing Then
             mHeader.Add(GR.Text(GGReport.EText.EPeriod) & " : " & StartDate.Value.ToString("dd/MM/yyyy") & " " & GR.Text(GGReport.EText.ETo) & " " & EndDate.Value.ToString("dd/MM/yyyy"))
@@ -380,9 +392,22 @@ Public MustInherit Class GReportBook
             Doc.set_FFormulas(i, "FRHInfo" & i & "='" & mHeader(i).Replace("'", "''") & "'")
         Next
         Doc.DataSource = mTable
+        ' A chart shows the groups of the first level (or the lines), named by their group.
+        If GType <> EGraphicType.EGTNone Then Doc.DataSource = ChartRows()
         Doc.GraphicType = GType
         Doc.Action = 1
         Return True
+    End Function
+
+    ''' <summary>The rows a chart draws: those of the first grouping level (else the lines), without their RowType.</summary>
+    Private Function ChartRows() As DataTable
+        Dim Kind As String = If(mTable.Columns.Contains("Group1"), "G1", "D")
+        Dim Chart As DataTable = mTable.Clone()
+        For Each Row As DataRow In mTable.Select("RowType='" & Kind & "'")
+            Chart.ImportRow(Row)
+        Next
+        Chart.Columns.Remove("RowType")
+        Return Chart
     End Function
 
 #End Region
