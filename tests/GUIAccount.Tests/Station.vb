@@ -63,7 +63,7 @@ Friend Module Station
             Next
         Next
         ' Serial numbers of the tickets: a personal more-info.
-        Assert.True(Main.ExecuteQuery("INSERT INTO MoreInfo (CompanyCode, Code, Label, Type, PersonalData) VALUES (?, 'CTNUM', 'Serial', 1, true)", Company))
+        Assert.True(Main.ExecuteQuery("INSERT INTO MoreInfo (CompanyCode, Code, Label, Type, PersonalData) VALUES (?, 'CTNUM', 'Serial', 0, true)", Company))
         GGlobal.UI = New GGUIAccount()
         Assert.True(GGlobal.UI.Init(False), GBGlobal.GB.Error.ToString())
         Started = True
