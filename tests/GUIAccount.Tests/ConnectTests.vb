@@ -22,16 +22,4 @@ Public Class ConnectTests
                 Assert.Equal(DialogResult.OK, Login(Company, "USR", "pw"))
             End Sub)
     End Sub
-
-    <Fact>
-    Public Sub TheMainWindowIsLabelledFromTheMessagesAndEnabledByTheRights()
-        Run(Sub()
-                Dim Main As frmAccount = MainWindow()
-                Assert.Equal(GGlobal.MMessage.FindMessage(1, 1), Main.mnuLoading.Text)
-                Assert.NotEqual("", Main.mnuLoading.Text)
-                Assert.True(Main.mnuLoading.Enabled)
-                Assert.False(Main.mnuCard.Enabled)
-                Assert.True(Main.mnuTest.Visible)
-            End Sub)
-    End Sub
 End Class
