@@ -151,7 +151,7 @@ Public MustInherit Class GReportBook
 
     ''' <summary>
     ''' Adds the column RefUnits: the reference units each sale gives (quantity x usage x the
-    ''' number of reference units of the ticket's unit); RefUnit -1 counts every unit, another value
+    ''' number of reference units of the ticket's unit); RefUnit 0 or less counts every unit, a GData ERefUnit value
     ''' keeps only the sales whose unit is of that reference unit.
     ''' </summary>
     Protected Sub AddRefUnits(ByVal RefUnit As Integer)
@@ -159,7 +159,7 @@ Public MustInherit Class GReportBook
         For i As Integer = mRows.Rows.Count - 1 To 0 Step -1
             Dim Row As DataRow = mRows.Rows(i)
             Dim Unit As DataRow = GR.Unit(GR.CompanyCode.Value, Text(Row("Unit")))
-            If RefUnit >= 0 AndAlso (Unit Is Nothing OrElse CInt(Unit("RefUnit")) <> RefUnit) Then
+            If RefUnit > 0 AndAlso (Unit Is Nothing OrElse CInt(Unit("RefUnit")) <> RefUnit) Then
                 mRows.Rows.RemoveAt(i)
                 Continue For
             End If
@@ -215,12 +215,12 @@ Public MustInherit Class GReportBook
     End Function
 
     ''' <summary>
-    ''' Computes Table from the kept operations: one group per value of each level (0: none), its
+    ''' Computes Table from the kept operations: one group per value of each level (0: none; a level chosen twice counts once), its
     ''' totals of the Measures, the operations (Details columns) when Detail, the totals of the upper
     ''' levels too when DetailGroup, and the grand total.
     ''' </summary>
     Protected Function Build(ByVal Grp As Integer(), ByVal Detail As Boolean, ByVal DetailGroup As Boolean, ByVal Details As String(), ByVal Measures As String()) As Boolean
-        Dim Used As Integer() = Grp.Where(Function(G) G <> 0 AndAlso Levels.ContainsKey(G)).ToArray()
+        Dim Used As Integer() = Grp.Where(Function(G) G <> 0 AndAlso Levels.ContainsKey(G)).Distinct().ToArray()
         mTable = New DataTable("Report")
         mTable.Columns.Add("RowType", GetType(String)).Caption = GR.Text(GGReport.EMessageDomain.EColumn, 0, "RowType")
         For n As Integer = 0 To Used.Length - 1
@@ -313,10 +313,11 @@ Public MustInherit Class GReportBook
         Return Format(Row(Column))
     End Function
 
-    ''' <summary>A group's code followed by its label.</summary>
+    ''' <summary>A group's code followed by its label; a day or a sample as dd/MM/yyyy [HH:mm] (their keys sort as yyyy-MM-dd).</summary>
     Private Function Display(ByVal Key As String, ByVal Level As Integer) As String
         Dim Source As String() = Levels(Level)(1).Split("|"c)
         If Levels(Level)(0) = "Day" AndAlso Key <> String.Empty Then Return Date.ParseExact(Key, "yyyy-MM-dd", Globalization.CultureInfo.InvariantCulture).ToString("dd/MM/yyyy")
+        If Levels(Level)(0) = "Sample" AndAlso Key <> String.Empty Then Return Date.ParseExact(Key, "yyyy-MM-dd HH:mm", Globalization.CultureInfo.InvariantCulture).ToString("dd/MM/yyyy HH:mm")
         If Source(0) = String.Empty OrElse Key = String.Empty Then Return Key
         Dim Label As String = GR.Label(Source(0), If(mCompany <> String.Empty, mCompany, GR.CompanyCode.Value), Key, If(Source.Length > 1, Source(1), Nothing))
         Return If(Label = String.Empty, Key, Key & " " & Label)

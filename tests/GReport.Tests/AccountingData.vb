@@ -8,7 +8,7 @@
 ''' 100, the refund of a keycard deposit (5, serial KC1), 2 CH on card C8 (numbers 203, 204), card
 ''' payment 85 (customer CC1, MI payment info RES = R1), cash paid 40.
 ''' AD: unit D1 (1 day), product type PT, customer type ADU, stat groups S1 and S3, ticket type TT.
-''' CH: unit D6 (6 days of reference unit 1), customer type CHI, stat group S2, ticket type TT.
+''' CH: unit D6 (6 days of reference unit 2, day), customer type CHI, stat group S2, ticket type TT.
 ''' </summary>
 Public Class AccountingData
     Public Shared ReadOnly Company As New GBString("R" & Now.ToString("HHmmssfff"))
@@ -34,8 +34,8 @@ Public Class AccountingData
             "INSERT INTO Company (Code, Name, FreeBookInfo1_Code) VALUES (?, 'Report test', 'ADULT')",
             "INSERT INTO Ticket (CompanyCode, Code, MinUnit, Label, Unit_Code, ProductType_Code, CustomerType_Code) VALUES (?, 'AD', 1, 'Adult day', 'D1', 'PT', 'ADU')",
             "INSERT INTO Ticket (CompanyCode, Code, MinUnit, Label, Unit_Code, ProductType_Code, CustomerType_Code) VALUES (?, 'CH', 1, 'Child week', 'D6', 'PT', 'CHI')",
-            "INSERT INTO Unit (CompanyCode, Code, Label, RefUnit, NumberOfRefUnit) VALUES (?, 'D1', 'Day', 1, 1)",
-            "INSERT INTO Unit (CompanyCode, Code, Label, RefUnit, NumberOfRefUnit) VALUES (?, 'D6', 'Six days', 1, 6)",
+            "INSERT INTO Unit (CompanyCode, Code, Label, RefUnit, NumberOfRefUnit) VALUES (?, 'D1', 'Day', 2, 1)",
+            "INSERT INTO Unit (CompanyCode, Code, Label, RefUnit, NumberOfRefUnit) VALUES (?, 'D6', 'Six days', 2, 6)",
             "INSERT INTO GroupTicket (CompanyCode, Group_Type, Group_Code, Ticket_Code, Ticket_MinUnit) VALUES (?, '1', 'S1', 'AD', 1)",
             "INSERT INTO GroupTicket (CompanyCode, Group_Type, Group_Code, Ticket_Code, Ticket_MinUnit) VALUES (?, '1', 'S2', 'CH', 1)",
             "INSERT INTO GroupTicket (CompanyCode, Group_Type, Group_Code, Ticket_Code, Ticket_MinUnit) VALUES (?, '1', 'S3', 'AD', 1)",

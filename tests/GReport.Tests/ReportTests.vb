@@ -32,7 +32,7 @@ Public Class ReportTests
     <Fact>
     Public Sub RefUnitBookCountsTheReferenceUnitsOfTheChosenKind()
         Dim Book As New GReportRefUnitBook
-        Assert.True(Book.Make(AccountingData.Company, 1, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing,
+        Assert.True(Book.Make(AccountingData.Company, 2, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing,
                               Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, StartDate, EndDate, Nothing, ESaleBookGrpCriteria.ESBGUnit, 0, 0, False, False, Nothing), GBGlobal.GB.Error.ToString())
         ' D1: 2 - 1 + 1 + 1 + 3 days; D6: three sales of a six-day unit.
         Assert.Equal(New Dictionary(Of String, Double) From {{"D1 Day", 6}, {"D6 Six days", 18}}, AccountingData.Groups(Book.Table, "G1", "Group1", "RefUnits"))
@@ -53,9 +53,9 @@ Public Class ReportTests
                               CStr(ECalendarUnite.ECATHours), "05/01/2024 00:00"), GBGlobal.GB.Error.ToString())
         Dim Samples As Dictionary(Of String, Double) = AccountingData.Groups(Book.Table, "G2", "Group2", "Quantity")
         ' 10:00 (2 AD) and 11:00 (1 CH) fall in the 10:00 sample of two hours; 14:00 holds one AD.
-        Assert.Equal(3.0, Samples("2024-01-05 10:00"))
-        Assert.Equal(1.0, Samples("2024-01-05 14:00"))
-        Assert.Equal(3.0, Samples("2024-01-06 10:00"))
+        Assert.Equal(3.0, Samples("05/01/2024 10:00"))
+        Assert.Equal(1.0, Samples("05/01/2024 14:00"))
+        Assert.Equal(3.0, Samples("06/01/2024 10:00"))
     End Sub
 
     <Fact>
