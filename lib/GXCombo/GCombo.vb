@@ -149,12 +149,17 @@ Public Class GCombo
         End Set
     End Property
 
-    ''' <summary>Puts the code in the box and chooses its row (none if the code has no row).</summary>
+    ''' <summary>
+    ''' Puts the code in the box and chooses its row (none if the code has no row); Change is
+    ''' raised only when the code or the row changes.
+    ''' </summary>
     Private Sub SelectCode(ByVal code As String)
         code = If(code, "")
+        Dim Index As Integer = mBound.FindIndex(Function(b) String.Compare(b, code.Trim(), True) = 0)
+        If txtCode.Text = code AndAlso cmbList.SelectedIndex = Index Then Exit Sub
         mSyncing = True
         txtCode.Text = code
-        cmbList.SelectedIndex = mBound.FindIndex(Function(b) String.Compare(b, code.Trim(), True) = 0)
+        cmbList.SelectedIndex = Index
         mSyncing = False
         RaiseEvent Change(Me, EventArgs.Empty)
     End Sub

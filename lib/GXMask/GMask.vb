@@ -2,7 +2,7 @@
 ''' A masked edit box. Mask is written as the masks of the forms are ("##/##/####" for a date,
 ''' "AAAAA" for a code, nothing for free text); Text holds the prompts only when PromptInclude
 ''' is set. UpperLower = False turns what is typed to capitals. Change is raised at each change
-''' of the text.
+''' of the text, but for those between BeginInit and EndInit (the designer's settings).
 ''' </summary>
 Public Class GMask
     Inherits MaskedTextBox
@@ -10,6 +10,7 @@ Public Class GMask
 
     Private mMask As String = ""
     Private mPasswordChar As String = ""
+    Private mInitializing As Boolean
 
     Public Event Change(ByVal sender As Object, ByVal e As EventArgs)
 
@@ -85,12 +86,14 @@ Public Class GMask
 
     Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
         MyBase.OnTextChanged(e)
-        RaiseEvent Change(Me, e)
+        If Not mInitializing Then RaiseEvent Change(Me, e)
     End Sub
 
     Public Sub BeginInit() Implements ISupportInitialize.BeginInit
+        mInitializing = True
     End Sub
 
     Public Sub EndInit() Implements ISupportInitialize.EndInit
+        mInitializing = False
     End Sub
 End Class

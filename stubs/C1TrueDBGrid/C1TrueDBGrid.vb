@@ -22,6 +22,7 @@ Public Class C1TrueDBGrid
     Private mPos As Integer = -1
     Private mMoving As Boolean
     Private mPropBag As String = ""
+    Private mRowHeight As Integer
     Private mMultiSelect As MultiSelectEnum = MultiSelectEnum.Extended
     Private mMarquee As MarqueeEnum = MarqueeEnum.DottedCellBorder
     Private mAllowUpdate As Boolean = True
@@ -87,14 +88,31 @@ Public Class C1TrueDBGrid
         End Set
     End Property
 
+    ''' <summary>
+    ''' The rows' height, never below what the grid's font needs: under Mono a row lower than its
+    ''' text shows no text at all.
+    ''' </summary>
     Public Property RowHeight() As Integer
         Get
             Return View.RowTemplate.Height
         End Get
         Set(ByVal value As Integer)
-            If value > 0 Then View.RowTemplate.Height = value
+            If value > 0 Then mRowHeight = value : ApplyRowHeight()
         End Set
     End Property
+
+    Protected Overrides Sub OnFontChanged(ByVal e As EventArgs)
+        MyBase.OnFontChanged(e)
+        ApplyRowHeight()
+    End Sub
+
+    Private Sub ApplyRowHeight()
+        If mRowHeight = 0 Then Exit Sub
+        View.RowTemplate.Height = Math.Max(mRowHeight, View.Font.Height + 4)
+        For Each Row As DataGridViewRow In View.Rows
+            Row.Height = View.RowTemplate.Height
+        Next
+    End Sub
 
     Public Property CaptionHeight() As Integer
         Get

@@ -39,6 +39,10 @@ Public Class DataControlTests
         Assert.Equal("", combo.BoundText)
         Assert.Equal("", combo.defText)
         Assert.True(changes >= 3)
+        ' The same code again is no change (005 frmUpdateMoreInfo's designer sets BoundText = "").
+        changes = 0
+        combo.BoundText = "ZZ"
+        Assert.Equal(0, changes)
         combo.GConnectClose()
     End Sub
 
@@ -86,5 +90,19 @@ Public Class DataControlTests
         sel.Code = "B2"
         Assert.True(changed)
         Assert.Equal("B2 Second", label.Text)
+    End Sub
+
+    ''' <summary>The criteria editor's date box: what its designer sets raises no Change (005 frmCriteria).</summary>
+    <Fact>
+    Public Sub MaskRaisesNoChangeWhileTheDesignerSetsIt()
+        Dim mask As New GXMask.GMask
+        Dim changes As Integer
+        AddHandler mask.Change, Sub() changes += 1
+        mask.BeginInit()
+        mask.Mask = "##/##/####"
+        mask.EndInit()
+        Assert.Equal(0, changes)
+        mask.Text = "01022024"
+        Assert.True(changes > 0)
     End Sub
 End Class
