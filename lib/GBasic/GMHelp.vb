@@ -13,18 +13,23 @@ Public Class GMHelp
         Return Open(IO.Path.Combine(IO.Path.GetDirectoryName(GBasicCS.GG7.LocalPath(FileName)), Topic))
     End Function
 
+    ''' <summary>
+    ''' Opens Target in the machine's viewer; when it is missing or can't be shown, the user is
+    ''' told (as the help viewer does), unless GB.NoMsgBoxForError.
+    ''' </summary>
     Private Function Open(ByVal Target As String) As Boolean
         Target = GBasicCS.GG7.LocalPath(Target)
-        If Not IO.File.Exists(Target) Then
-            GBGlobal.GB.Error.InitWithString("Help file not found", GDeclaration.EErrorLevel.ELWarning, "GMHelp", "Display", Target, "", 0, "")
-            Return False
+        Dim Text As String = "Help file not found"
+        If IO.File.Exists(Target) Then
+            Try
+                Process.Start(Target)
+                Return True
+            Catch ex As ComponentModel.Win32Exception
+                Text = ex.Message
+            End Try
         End If
-        Try
-            Process.Start(Target)
-            Return True
-        Catch ex As ComponentModel.Win32Exception
-            GBGlobal.GB.Error.InitWithString(ex.Message, GDeclaration.EErrorLevel.ELWarning, "GMHelp", "Display", Target, "", 0, "")
-            Return False
-        End Try
+        GBGlobal.GB.Error.InitWithString(Text, GDeclaration.EErrorLevel.ELWarning, "GMHelp", "Display", Target, "", 0, "")
+        If Not GBGlobal.GB.NoMsgBoxForError Then MessageBox.Show(Text & ":" & vbNewLine & Target, "Help", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+        Return False
     End Function
 End Class

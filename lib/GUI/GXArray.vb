@@ -15,15 +15,22 @@ Public Class GXArray
     Private NbCols As Integer
 
     ''' <summary>
-    ''' Sizes the array to rows FirstRow..LastRow and columns FirstCol..LastCol; what it held is
-    ''' dropped. LastRow = FirstRow - 1 gives an empty array.
+    ''' Sizes the array to rows FirstRow..LastRow and columns FirstCol..LastCol; the values whose
+    ''' row and column are still within the bounds are kept. LastRow = FirstRow - 1 gives an empty
+    ''' array.
     ''' </summary>
     Public Sub [Redim](ByVal FirstRow As Integer, ByVal LastRow As Integer, ByVal FirstCol As Integer, ByVal LastCol As Integer)
+        Dim Old(,) As Object = Data, OldLB1 As Integer = LB1, OldLB2 As Integer = LB2, OldRows As Integer = NbRows, OldCols As Integer = NbCols
         LB1 = FirstRow
         LB2 = FirstCol
         NbRows = Math.Max(0, LastRow - FirstRow + 1)
         NbCols = Math.Max(0, LastCol - FirstCol + 1)
         ReDim Data(Math.Max(NbRows, 1) - 1, Math.Max(NbCols, 1) - 1)
+        For Row As Integer = Math.Max(OldLB1, LB1) To Math.Min(OldLB1 + OldRows, LB1 + NbRows) - 1
+            For Col As Integer = Math.Max(OldLB2, LB2) To Math.Min(OldLB2 + OldCols, LB2 + NbCols) - 1
+                Data(Row - LB1, Col - LB2) = Old(Row - OldLB1, Col - OldLB2)
+            Next
+        Next
     End Sub
 
     Public Property Value(ByVal Row As Integer, ByVal Col As Integer) As Object

@@ -64,9 +64,9 @@ Public Class GUITests
         Assert.False(GGUI.SendToEMail(Param))
     End Sub
 
-    ''' <summary>The report windows' criteria rows: a row inserted or deleted keeps the others.</summary>
+    ''' <summary>The report windows' criteria rows, the export forms' lists: a row inserted, deleted or added by Redim keeps the others.</summary>
     <Fact>
-    Public Sub XArrayInsertAndDeleteKeepTheOtherRows()
+    Public Sub XArrayRedimInsertAndDeleteKeepTheOtherRows()
         Dim X As New GXArray
         X.Redim(0, 2, 0, 1)
         For I As Integer = 0 To 2
@@ -78,6 +78,8 @@ Public Class GUITests
         Assert.Equal(3, X.NumberOfRows)
         Assert.Equal(2, X.UpperBound(1))
         Assert.Equal({"R0", "R2", "R3"}, {X.Value(0, 0), X.Value(1, 0), X.Value(2, 0)})
+        X.Redim(0, 3, 0, 1)
+        Assert.Equal({"R0", "R2", "R3", Nothing}, {X.Value(0, 0), X.Value(1, 0), X.Value(2, 0), X.Value(3, 0)})
     End Sub
 
     ''' <summary>A report window refuses an empty or inverted period.</summary>
