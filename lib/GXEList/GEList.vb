@@ -69,10 +69,11 @@ Public Class GEList
     ''' <summary>
     ''' The code and text of the messages of Domain, each in Language where it has a text in it
     ''' (else its default text), that pass CodeLimit (an SQL condition on Code, may be empty),
-    ''' ordered by OrderBy (SQL, may be empty: by code). Nothing when they can't be read.
+    ''' ordered by OrderBy (SQL, may be empty: by code; the text is also named Label). Nothing
+    ''' when they can't be read.
     ''' </summary>
     Public Shared Function ReadMessages(ByVal DB As GBasic.GMDB, ByVal Domain As String, ByVal Language As String, ByVal CodeLimit As String, ByVal OrderBy As String) As DataTable
-        Dim SQL As String = "SELECT Code, Message FROM (SELECT DISTINCT ON (Code) Code, Message FROM Message" _
+        Dim SQL As String = "SELECT Code, Message, Message AS Label FROM (SELECT DISTINCT ON (Code) Code, Message FROM Message" _
             & " WHERE Domain = ? AND Language IN (?, '') ORDER BY Code, Language DESC) AS Message"
         If CodeLimit <> "" Then SQL = SQL & " WHERE (" & CodeLimit & ")"
         SQL = SQL & " ORDER BY " & If(OrderBy <> "", OrderBy, "Code")

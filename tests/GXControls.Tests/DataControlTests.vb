@@ -67,8 +67,9 @@ Public Class DataControlTests
         Assert.Equal("Cash desk", combo.Text)
         Assert.Equal(New Object() {"", "Zone", "Cash desk"}, combo.Items.Cast(Of Object)().ToArray())
         combo.Language = "FR"
+        combo.OrderBy = "Label ASC"
         combo.BoundText = "13"
-        Assert.Equal(New Object() {"", "Zone", "Caisse"}, combo.Items.Cast(Of Object)().ToArray())
+        Assert.Equal(New Object() {"", "Caisse", "Zone"}, combo.Items.Cast(Of Object)().ToArray())
         combo.BoundText = "12"
         Assert.Equal("", combo.BoundText)
     End Sub
