@@ -1,4 +1,7 @@
-''' <summary>More-info maintenance of the loaded sales: personal data deleted for a period (mdiDTAOrder).</summary>
+''' <summary>
+''' More-info maintenance of the loaded sales: a value replaced (frmUpdateMoreInfo), personal data
+''' deleted for a period (mdiDTAOrder).
+''' </summary>
 Public Class MoreInfoTests
 
     ''' <summary>The loaded serial numbers (more-info CTNUM) of the company with that value.</summary>
@@ -7,6 +10,27 @@ Public Class MoreInfoTests
         Assert.True(UpgradeSupport.GAccountGAGlobal_definst.GA.ExecuteQueryWithResult("SELECT COUNT(*) FROM SaleMoreInfo WHERE MoreInfoCompanyCode='" & Company & "' AND MoreInfoCode='CTNUM' AND Info='" & Value & "'", RS, N))
         Return CInt(RS.rdoColumns(0).Value)
     End Function
+
+    <Fact>
+    Public Sub AValueIsReplacedInTheLoadedSales()
+        Dim Day As Date = Today.AddDays(-10)
+        Run(Sub()
+                MainWindow()
+                SaleShift(Day)
+                LoadDay(Day)
+                Dim Before As Integer = Serials("SN2")
+                Dim Update As New frmUpdateMoreInfo()
+                Update.Show()
+                Update.GComboMoreInfo.BoundText = "CTNUM"
+                Update.GMskValue.Text = "SN2"
+                Update.GMskMoreInfo.Text = "SNX"
+                Assert.True(Update.cmdUpdate.Enabled)
+                Assert.Equal(2, Answering(Sub() Update.cmdUpdate.PerformClick()))
+                Assert.Equal(0, Serials("SN2"))
+                Assert.Equal(Before, Serials("SNX"))
+                Update.Close()
+            End Sub)
+    End Sub
 
     <Fact>
     Public Sub ThePersonalDataOfThePeriodAreDeleted()
