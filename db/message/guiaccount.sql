@@ -153,7 +153,7 @@ INSERT INTO gmguiaccount.Message (Domain, Code, Message) VALUES
 (56, 1, 'Info complémentaire'),
 (56, 2, 'Valeur à remplacer'),
 (56, 3, 'Nouvelle valeur'),
-(56, 4, 'Mettre à jour'),
+(56, 4, 'Remplacer'),
 (56, 5, 'Fermer'),
 (56, 6, 'Remplacer cette valeur dans toutes les ventes et commandes ?'),
 (56, 7, 'Mise à jour'),
