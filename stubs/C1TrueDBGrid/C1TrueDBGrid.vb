@@ -5,8 +5,8 @@
 ' whose items are rows: a row that is itself an IList (e.g. an Object()) is read and written by
 ' column index, any other row by the property named by the column's DataField (or at the
 ' column's index). The grid holds the source, so Refresh/Rebind show what it holds now.
-' Columns come from the PropBag layout (its C1DataColumn elements: Caption, DataField), else
-' from the source's fields at binding. Bookmark is the index of the current row in the source.
+' Columns come from the PropBag layout (its C1DataColumn elements: Caption, DataField, and
+' C1DisplayColumn elements: Visible, FetchStyle, Width), else from the source's fields at binding. Bookmark is the index of the current row in the source.
 
 Public Class C1TrueDBGrid
     Inherits Control
@@ -189,7 +189,10 @@ Public Class C1TrueDBGrid
         End Get
     End Property
 
-    ''' <summary>The saved layout: the columns (C1DataColumn elements, Caption and DataField attributes).</summary>
+    ''' <summary>
+    ''' The saved layout: the columns (C1DataColumn elements, Caption and DataField attributes)
+    ''' and their display (C1DisplayColumn elements: Visible, FetchStyle, Width).
+    ''' </summary>
     Public Property PropBag() As String
         Get
             Return mPropBag
@@ -203,6 +206,19 @@ Public Class C1TrueDBGrid
             For Each node As System.Xml.XmlElement In doc.GetElementsByTagName("C1DataColumn")
                 mColumns.Add(New C1DataColumn(node.GetAttribute("Caption"), node.GetAttribute("DataField")))
             Next
+            ' The display of each column, in column order (the first split's DisplayColumns).
+            Dim i As Integer = 0
+            Dim shown As System.Xml.XmlNodeList = doc.GetElementsByTagName("DisplayColumns")
+            If shown.Count > 0 Then
+                For Each node As System.Xml.XmlElement In CType(shown(0), System.Xml.XmlElement).GetElementsByTagName("C1DisplayColumn")
+                    If i >= mColumns.Count Then Exit For
+                    Dim d As C1DisplayColumn = mColumns(i).Display
+                    If node("Visible") IsNot Nothing Then d.Visible = CBool(node("Visible").InnerText)
+                    If node("FetchStyle") IsNot Nothing Then d.FetchStyle = CBool(node("FetchStyle").InnerText)
+                    If node("Width") IsNot Nothing Then d.Width = CInt(node("Width").InnerText)
+                    i += 1
+                Next
+            End If
         End Set
     End Property
 
