@@ -74,9 +74,11 @@ Public Class SalesServer
     End Function
 
     ''' <summary>
-    ''' Books an order (its serialized content); gives its order id and confirmation number.
+    ''' Books an order (its serialized content: a request holding an Order with items); gives its
+    ''' order id and confirmation number.
     ''' </summary>
     Public Function CreateOrder(ByVal content As XmlElement, ByRef confirmationNumber As String) As String
+        If content Is Nothing OrElse content.SelectSingleNode("Order/OrderItems/*") Is Nothing Then Throw New ArgumentException("The request holds no order items")
         Dim doc As XmlDocument = Store()
         Dim orders As XmlElement = Child(doc.DocumentElement, "Orders")
         Dim n As Integer = orders.SelectNodes("Order").Count + 1
