@@ -1,10 +1,8 @@
-Imports System.IO
-
 ''' <summary>
 ''' A card system of a company (magnetic stripe or key card) and the reader/writer of its cards.
 ''' The company's systems are in ini\GGCardSystem.ini under the install path, section
-''' [&lt;company&gt;]: eMagStripCard=&lt;device&gt;, eKeyCard=&lt;device&gt;; the device is the file of the
-''' card on the reader/writer (a card reader stand-in: see ReadCard).
+''' [&lt;company&gt;]: eMagStripCard=&lt;device&gt;, eKeyCard=&lt;device&gt;, the address of the reader/writer
+''' of its cards.
 ''' </summary>
 Public Class GCardSystem
     Public Property Code As GDeclaration.ECardSystem
@@ -30,7 +28,7 @@ Public Class GCardSystem
     ''' Opens the reader/writer of the system's cards: it is there when its folder is.
     ''' </summary>
     Public Function InitReader() As Boolean
-        mReaderReady = Device <> "" AndAlso Directory.Exists(Path.GetDirectoryName(Path.GetFullPath(Device)))
+        mReaderReady = TicketDevices.CardReaderWriter.IsPresent(Device)
         If Not mReaderReady Then
             GBasic.GBGlobal.GB.Error.InitWithString("Card reader not found", GBasic.GDeclaration.EErrorLevel.ELError, "GCardSystem", "InitReader", Device, "", 0, "")
         End If
@@ -38,20 +36,17 @@ Public Class GCardSystem
     End Function
 
     ''' <summary>
-    ''' The data of the card on the reader (the device file's text); False when there is none.
+    ''' The data of the card on the reader; False when there is none.
     ''' </summary>
     Public Function ReadCard(ByRef Data As String) As Boolean
-        If Not File.Exists(Device) Then Return False
-        Data = File.ReadAllText(Device).TrimEnd()
-        Return True
+        Return TicketDevices.CardReaderWriter.Read(Device, Data)
     End Function
 
     ''' <summary>
-    ''' Encodes the data on the card on the writer (writes the device file).
+    ''' Encodes the data on the card on the writer.
     ''' </summary>
     Public Function WriteCard(ByVal Data As String) As Boolean
         If Not mReaderReady AndAlso Not InitReader() Then Return False
-        File.WriteAllText(Device, Data)
-        Return True
+        Return TicketDevices.CardReaderWriter.Write(Device, Data)
     End Function
 End Class

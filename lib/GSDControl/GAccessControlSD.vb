@@ -79,7 +79,7 @@ Public Class GAccessControlSD
 
     ''' <summary>
     ''' The key card at the printer's source: the one on a key detector (Param "COM&lt;n&gt;,..."),
-    ''' or a blank card from an encoder's stack, which becomes a card file of its own.
+    ''' or a blank card from an encoder's stack.
     ''' </summary>
     Private Shared Function TakeCard(ByVal printer As GDevice.GPrinter, ByRef detector As BLLKDLib) As RFDataCarrier
         If printer.Param.StartsWith("COM", StringComparison.OrdinalIgnoreCase) Then
@@ -88,11 +88,7 @@ Public Class GAccessControlSD
             detector.Connect()
             Return detector.ReadDataCarrier(ReadingUnit.ReadingUnitAll, GetBllReadFlags())
         End If
-        Dim card As New RFDataCarrier
-        card.Descriptor.SerialNumber = Guid.NewGuid().ToString("N").Substring(0, 8).ToUpperInvariant()
-        card.Descriptor.ChipId = 7
-        card.Save(IO.Path.Combine(BLLKDLib.DeviceFolder, "Stack" & printer.Code, card.Descriptor.SerialNumber & ".card"))
-        Return card
+        Return New CardStack(CStr(printer.Code)).TakeCard()
     End Function
 
     Public Function Encode(ByVal printer As GDevice.GPrinter, ByVal request As GDevice.GRequest) As Boolean Implements GDevice.IEncoder.Encode
@@ -150,7 +146,7 @@ Public Class GAccessControlSD
                     detector.WriteLayer(card, l)
                 Next
             Else
-                card.Save(IO.Path.Combine(BLLKDLib.DeviceFolder, "Stack" & printer.Code, card.Descriptor.SerialNumber & ".card"))
+                Call New CardStack(CStr(printer.Code)).Issue(card)
             End If
             request.SerialNumber.Value = id
             Return True
