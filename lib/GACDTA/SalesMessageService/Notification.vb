@@ -6,7 +6,7 @@ Namespace SalesMessageService
     Public Class Notification
         Public Property Id As String
         Public Property Name As String
-        Public Property Description As InventoryService.LocalizedText()
+        Public Property Description As LocalizedText()
         Public Property Severity As SeverityTypeEnum
         Public Property ValidFrom As Date
         Public Property ValidTo As Date

@@ -1,0 +1,118 @@
+Imports System.IO
+
+''' <summary>
+''' The kiosk's jobs through GAut, on the example kiosk's data (KioskFixture).
+''' </summary>
+Public Class SaleTests
+    Private ReadOnly Aut As GAut = KioskFixture.Aut
+
+    <Fact>
+    Public Sub InitReadsTheCashDeskAndWritesTheSupervisionFile()
+        Assert.Equal("K1", Aut.GetCashDeskCode())
+        Assert.Equal(New ELanguageAutomat() {ELanguageAutomat.en, ELanguageAutomat.fr}, KioskFixture.Config.Languages)
+        Assert.Contains("K1", Aut.FindAutomatCashDesks())
+        Assert.True(File.Exists(Path.Combine(KioskFixture.Work, "SupervisionAutomat", "K1.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub CatalogueGivesPricesWithAdditionalProductsAndRefusesWhatIsNotOnSale()
+        Assert.True(Aut.InitSale(), Aut.GetLastError())
+        Try
+            Dim codes As String() = Array.ConvertAll(Aut.GetPriceCategoriesFromContext(EContext.EContextCB), Function(c) c.Code)
+            Array.Sort(codes)
+            Assert.Equal(New String() {"LOW", "STD"}, codes)
+            Dim withLinks, unit As Decimal
+            Dim day As GTicketInfo = KioskFixture.Product(KioskFixture.Category("LOW"), "DAY", withLinks, unit)
+            Assert.Equal(38D, unit)
+            Assert.Equal(41D, withLinks)
+            Assert.Equal({"INS"}, Array.ConvertAll(day.GetAdditionalProducts(), Function(l) l.TicketCode))
+            Assert.True(day.IsTicketOKForSale(Now, Now))
+            Assert.False(KioskFixture.Product(KioskFixture.Category("STD"), "NIGHT").IsTicketOKForSale(Now, Now))
+        Finally
+            Aut.EndSale()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A customer buys a day pass (with its insurance) and an insurance, pays cash: both are
+    ''' printed, the sale and its payment are in the shift, the fiscal receipt in the journal.
+    ''' </summary>
+    <Fact>
+    Public Sub SaleIsIssuedRecordedAndReceipted()
+        Assert.True(Aut.InitSale(), Aut.GetLastError())
+        Dim low As GPriceCategory = KioskFixture.Category("LOW")
+        For Each code As String In {"DAY", "INS"}
+            Assert.True(KioskFixture.Product(low, code).PrepareSale().ValidateSale(1, ""), Aut.GetLastError())
+        Next
+        Dim count As Short, cash, customer As Decimal
+        Aut.GetInfoTransaction(True, count, cash, customer)
+        Assert.Equal(2S, count)
+        Assert.Equal(44D, cash)
+        Assert.Equal(7.34D, Aut.GetVATAmount(True, False))
+
+        KioskFixture.Issue()
+        Dim main As GSaleOpeMain = Aut.GetSaleOperations()(0).GetStatusMainProduct()
+        Dim printed As String = Path.Combine(KioskFixture.Work, "PRINT", "PRINTED", "K1_999999-" & main.TicketNumbers(0) & "-" & main.TicketNumbers(0) & ".txt")
+        Assert.Contains("Day pass", File.ReadAllText(printed))
+
+        Dim transaction As Integer
+        Assert.True(Aut.WriteTransactionEx(EWriteTransactionMode.EWTM_Cash, "CASH 44.00", Nothing, transaction), Aut.GetLastError())
+        Dim rows As DataTable = KioskFixture.Query("GSale", "SELECT OperationType, TicketCode, Amount, PaymentTypeCode FROM ""SKI-AUT-KIOSK-K1"".SOperation WHERE TransactionCode = ? ORDER BY InternalRef", transaction)
+        Assert.Equal({"DAY", "INS", "INS"}, (From r As DataRow In rows.Rows Where r("TicketCode") IsNot DBNull.Value AndAlso CStr(r("TicketCode")) <> "" Select CStr(r("TicketCode"))).ToArray())
+        Assert.Equal(44.0, (From r As DataRow In rows.Rows Where CStr(If(r("PaymentTypeCode"), "")) = "CASH" Select CDbl(r("Amount"))).Single())
+
+        Assert.True(Aut.FiscalDeviceWriteReceipt(Aut.GetFiscalDeviceFromG7Config(), False), Aut.GetLastError())
+        Dim journal As String = File.ReadAllText(Path.Combine(KioskFixture.Work, "fiscal-journal.txt"))
+        Assert.Contains("ITEM DAY1 'Day pass' qty=1 unit=38.00 amount=38.00", journal)
+        Assert.Contains("PAYMENT Cash CASH 'Cash' amount=44.00", journal)
+        Aut.EndSale()
+    End Sub
+
+    ''' <summary>
+    ''' Closing a shift whose control record was lost makes one with the shift's turnover.
+    ''' </summary>
+    <Fact>
+    Public Sub ShiftClosesWithItsTurnover()
+        Dim turnOver, b2b As Decimal
+        Aut.GetCashDeskAmount(turnOver, b2b)
+        Assert.True(Aut.IsCashDeskNotClosed())
+        KioskFixture.Query("GuiSale", "DELETE FROM SCashStateControl WHERE CompanyCode = 'SKI'")
+        Assert.True(Aut.StopCashDesk(), Aut.GetLastError())
+        Assert.False(Aut.IsCashDeskNotClosed())
+        Dim control As DataRow = KioskFixture.Query("GuiSale", "SELECT Status, TurnOver FROM SCashStateControl WHERE CompanyCode = 'SKI'").Rows(0)
+        Assert.Equal(CInt(GSale.GDeclaration.ECashStateStatus.CLOSED), CInt(control("Status")))
+        Assert.Equal(CDbl(turnOver), CDbl(control("TurnOver")))
+        Assert.True(Aut.OpenCashDesk(), Aut.GetLastError())
+    End Sub
+
+    ''' <summary>
+    ''' The supervision file: the feeder states the automat writes are the ones it reads back.
+    ''' </summary>
+    <Fact>
+    Public Sub SupervisionKeepsTheFeederStates()
+        Dim state As New GStateInfo
+        Assert.True(state.Init("K1"))
+        state.Write_FeederState1(EFeederState.EFS_NEAR_EMPTY)
+        state.Write_FeederState2(EFeederState.EFS_EMPTY)
+        Assert.Equal(EFeederState.EFS_NEAR_EMPTY, state.Read_FeederState())
+        state.SetPause(True, "Out of paper" & vbCrLf & "Call staff")
+        Dim pause As Boolean, msg As String = ""
+        state.GetPause(pause, msg)
+        Assert.True(pause)
+        Assert.Equal("Out of paper" & vbCrLf & "Call staff", msg)
+    End Sub
+
+    <Fact>
+    Public Sub MonitoringAnswersWithoutDTA()
+        Assert.True(Aut.CheckConnectionRemoteDB(), Aut.GetLastError())
+        Assert.True(Aut.CheckConnectionCRM(), Aut.GetLastError())
+        Assert.True(Aut.CheckOnlineServer(), Aut.GetLastError())
+        Assert.Equal(ETransmissionAutomat.ECTNone, Aut.GetConfigTransmission())
+        Assert.Equal(GetNotificationsResult.NotConfigured, Aut.GetNotifications(Now, ELanguageAutomat.en).Result)
+        Dim file As String = Path.Combine(KioskFixture.Work, "WorkTrans", "DataToReceive.dat")
+        Assert.False(Aut.IsDataToReceive())
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        IO.File.WriteAllText(file, "data")
+        Assert.True(Aut.IsDataToReceive())
+    End Sub
+End Class
