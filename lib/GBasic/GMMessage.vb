@@ -6,8 +6,8 @@
 Public Class GMMessage
     ''' <summary>Domains of the message database named by section.</summary>
     Public Enum ESection
-        ''' <summary>The list of stock control books.</summary>
-        ESectionStockControlBookList = 45
+        ''' <summary>The list of stock control book models (005's EUIADStockControlBookList).</summary>
+        ESectionStockControlBookList = 47
     End Enum
 
     Private ReadOnly mDB As New GMDB
