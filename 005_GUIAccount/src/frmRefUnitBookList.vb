@@ -82,7 +82,7 @@ Friend Class frmRefUnitBookList
         Dim Code As New GBasic.GBString
 
         RetBoolean = True
-        Err.Number = 0
+        CErr.Number = 0
         If GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EConfirmDelete) = MsgBoxResult.Yes Then
             Cursor = Cursors.WaitCursor
             Code.Value = TL.Columns(ELabel.EColCode).Text
@@ -260,7 +260,7 @@ MovePrevious:
         Dim Nbr As Integer
 
         RetBoolean = True
-        Err.Number = 0
+        CErr.Number = 0
 
         MyRdoRes = Nothing
         MyReq = "SELECT COUNT(*) AS Nbr "
