@@ -596,17 +596,17 @@ eError:
         ' replaces these values in Load.
         lstGrp1.DatabaseName = UI.MDataBaseName
         lstGrp1.Language = GBasicGBGlobal_definst.GB.Language
-        lstGrp1.Domain = EUIAccountDomain.EUIADVATBookGrpCriteria
+        lstGrp1.Domain = GData.EDomain.EDRptVATBook
         lstGrp1.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.EGrp1None  ' default value
 
         lstGrp2.DatabaseName = UI.MDataBaseName
         lstGrp2.Language = GBasicGBGlobal_definst.GB.Language
-        lstGrp2.Domain = EUIAccountDomain.EUIADVATBookGrpCriteria
+        lstGrp2.Domain = GData.EDomain.EDRptVATBook
         lstGrp2.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.EGrp1None ' default value
 
         lstGrp3.DatabaseName = UI.MDataBaseName
         lstGrp3.Language = GBasicGBGlobal_definst.GB.Language
-        lstGrp3.Domain = EUIAccountDomain.EUIADVATBookGrpCriteria
+        lstGrp3.Domain = GData.EDomain.EDRptVATBook
         lstGrp3.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.EGrp1None ' default value
 
     End Sub
