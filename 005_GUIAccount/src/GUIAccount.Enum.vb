@@ -430,7 +430,7 @@ Module GDeclaration
     End Enum
 
     Public Enum EDefaultRefUnit As Integer
-        EDRUIndividual = 0
+        EDRUIndividual = GData.GDeclaration.ERefUnit.day
     End Enum
 
     Public Enum EDefaultRefBookGRP As Integer

@@ -167,7 +167,7 @@ Partial Class mdiRefUnitBook
         Me.GEListRefUnit.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
         Me.GEListRefUnit.DatabaseName = GGlobal.UI.MDataBaseName
         Me.GEListRefUnit.Domain = CStr(GDeclaration.EReferencesDomain.EDOMRefUnit)
-        Me.GEListRefUnit.BoundText = CStr(GData.GDeclaration.ERefUnit.day)
+        Me.GEListRefUnit.BoundText = CStr(GDeclaration.EDefaultRefUnit.EDRUIndividual)
 
         LoadGcmbCalendar()
         LoadMessage()
