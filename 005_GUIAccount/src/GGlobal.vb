@@ -24,6 +24,13 @@ Module GGlobal
 
     Public Config As GConfig
 
+    ''' <summary>The error object that frmRefUnitBookList clears before a delete or a count: VB's Err.</summary>
+    Public ReadOnly Property CErr() As ErrObject
+        Get
+            Return Err()
+        End Get
+    End Property
+
     Public CurRows As Collection
     Public bUnloadBecauseDongle As Boolean
 
