@@ -5,6 +5,7 @@ Imports VB = Microsoft.VisualBasic
 Imports System.ComponentModel
 Imports System.Data.SqlClient
 Imports GUI.GDeclaration
+Imports GUI.GGlobal
 
 Friend Class frmConfig
     Inherits System.Windows.Forms.Form
