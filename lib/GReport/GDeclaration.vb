@@ -150,35 +150,18 @@ Public Module GDeclaration
 
     ''' <summary>Groupings of the ski book (codes of ESaleBookGrpCriteria).</summary>
     Public Enum ESkiBookGrpCriteria As Integer
-        ESKGNone = 0
-        ESKGUser = 1
-        ESKGCashDeskModel = 2
-        ESKGTicket = 4
-        ESKGUnit = 5
-        ESKGProductType = 6
         ESKGCustomerType = 7
-        ESKGDate = 8
-        ESKGValidity = 9
     End Enum
 
     ''' <summary>Grouping of the term payments (codes of ESaleBookGrpCriteria).</summary>
     Public Enum EListPayGrpCriteria As Integer
-        ELPGNone = 0
-        ELPGUser = 1
-        ELPGCashDeskModel = 2
-        ELPGCashDesk = 3
-        ELPGDate = 8
         ELPGContractCustomer = 14
-        ELPGPaymentType = 19
     End Enum
 
     ''' <summary>How the ticket-number check runs: over the whole numbering, or per cash desk, user or day.</summary>
     Public Enum ECheckTicketNumberGrpCriteria As Integer
         ECTNCheckTicketNumber = 0
-        ECTNUser = 1
-        ECTNCashDeskModel = 2
         ECTNCashDesk = 3
-        ECTNDate = 8
     End Enum
 
     ''' <summary>Criteria of the term payments (EReportCriteria codes).</summary>
@@ -194,7 +177,6 @@ Public Module GDeclaration
     Public Enum ECalendarUnite As Integer
         ECATMinutes = 16
         ECATHours = 17
-        ECATDay = 18
     End Enum
 
     ''' <summary>Message domains of the accounting program's grouping lists that the books name here.</summary>
