@@ -1,6 +1,3 @@
-Option Strict Off
-Option Explicit On
-
 ''' <summary>
 ''' Asks which chart a book is drawn as: bars, lines or a pie. GType keeps EGTNone when the dialog
 ''' is cancelled, and the book then shows nothing.

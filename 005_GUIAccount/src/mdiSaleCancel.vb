@@ -1,6 +1,3 @@
-Option Strict Off
-Option Explicit On
-
 ''' <summary>
 ''' Window of the sale/cancel reconciliation: a period, and whether each cancel is shown beside its
 ''' sale or only the totals of the days. Saved as a report model of type ERTSaleCancel.

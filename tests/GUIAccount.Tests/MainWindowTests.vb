@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>The main window (frmAccount): its menus, the configuration dialog, the window menu.</summary>
 Public Class MainWindowTests
 

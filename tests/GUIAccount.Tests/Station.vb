@@ -1,9 +1,3 @@
-Imports System.Collections.Concurrent
-Imports System.Globalization
-Imports System.IO
-Imports System.Runtime.ExceptionServices
-Imports System.Threading
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 ''' <summary>
