@@ -12,7 +12,7 @@ INSERT INTO gmguiaccount.Message (Domain, Code, Message) VALUES
 (1, 5, '&?'),
 (1, 6, 'Contrôle des &certifications'),
 (1, 7, '&Nouveau'),
-(1, 8, 'A partir d''un &modèle ...'),
+(1, 8, 'A partir d''un &modèle'),
 (1, 9, 'Journal des &ventes'),
 (1, 10, 'Journal des &clients en compte'),
 (1, 11, 'Bordereaux des règlements à &terme'),
