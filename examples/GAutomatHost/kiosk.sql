@@ -16,12 +16,16 @@ DELETE FROM Price WHERE PriceGroup_CompanyCode = 'SKI';
 DELETE FROM TmpCDMPriceGroup WHERE CashDeskModel_CompanyCode = 'SKI';
 DELETE FROM LinkTicket WHERE Ticket_CompanyCode = 'SKI';
 DELETE FROM TicketPrintingFormat WHERE Ticket_CompanyCode = 'SKI';
-DELETE FROM Config WHERE Id = 1;
 
 INSERT INTO Company (Code, Name) VALUES ('SKI', 'Snow Peak Resort');
+-- The configuration is the database's one row: the kiosk's season, payment types and currency.
 INSERT INTO Config (Id, StartDate, EndDate, CashPayment_Code, CashPayment_CompanyCode, TermPayment_Code, TermPayment_CompanyCode,
     MainCurrency_Code, MainCurrency_CompanyCode, ReservedPriceGroup_Code)
-  VALUES (1, now() - interval '60 days', now() + interval '180 days', 'CASH', 'SKI', 'TERM', 'SKI', 'EUR', 'SKI', 'FREE');
+  VALUES (1, now() - interval '60 days', now() + interval '180 days', 'CASH', 'SKI', 'TERM', 'SKI', 'EUR', 'SKI', 'FREE')
+  ON CONFLICT (Id) DO UPDATE SET StartDate = EXCLUDED.StartDate, EndDate = EXCLUDED.EndDate, CashPayment_Code = EXCLUDED.CashPayment_Code,
+    CashPayment_CompanyCode = EXCLUDED.CashPayment_CompanyCode, TermPayment_Code = EXCLUDED.TermPayment_Code,
+    TermPayment_CompanyCode = EXCLUDED.TermPayment_CompanyCode, MainCurrency_Code = EXCLUDED.MainCurrency_Code,
+    MainCurrency_CompanyCode = EXCLUDED.MainCurrency_CompanyCode, ReservedPriceGroup_Code = EXCLUDED.ReservedPriceGroup_Code;
 INSERT INTO TCurrency (Code, CompanyCode, Label, CodeAlpha, CodeIso, CFormat, Rate, CurrencyPrecision, CashPrecision)
   VALUES ('EUR', 'SKI', 'Euro', 'EUR', 'EUR', '0.00', 1, 0.01, 0.01);
 INSERT INTO PaymentType (Code, CompanyCode, Label) VALUES ('CB', 'SKI', 'Bank card'), ('CASH', 'SKI', 'Cash'), ('TERM', 'SKI', 'On account');

@@ -19,21 +19,25 @@ Public Class ImporterTests
     End Function
 
     ''' <summary>
-    ''' Empties both databases, enters the company's reference rows and the DTA settings that
+    ''' Empties both databases of the company's rows, enters the company's reference rows and the DTA settings that
     ''' point the inventory service at the catalogue file, then makes the host's connections.
     ''' </summary>
     Public Sub New()
+        ' Only the company's own rows are removed: other programs' tests share the databases.
         For Each dsn As String In {"GData", "GACDTA"}
             Dim db As GMDB = Open(dsn)
-            For Each row As DataRow In db.Query("SELECT tablename FROM pg_tables WHERE schemaname = 'public'", New Object() {}).Rows
-                Assert.True(db.ExecuteQuery("TRUNCATE TABLE " & CStr(row(0)), New Object() {}))
+            If dsn = "GACDTA" Then Assert.True(db.ExecuteQuery("DELETE FROM TicketAttributes WHERE CatalogId IN (SELECT CatalogId FROM ContractorCatalogue WHERE CompanyCode = ?)", New Object() {COMPANY}))
+            For Each row As DataRow In db.Query("SELECT table_name, string_agg(column_name || ' = ?', ' OR ') FROM information_schema.columns WHERE table_schema = 'public' AND column_name LIKE '%companycode' AND table_name IN (SELECT tablename FROM pg_tables WHERE schemaname = 'public') GROUP BY table_name", New Object() {}).Rows
+                Dim columns As String = CStr(row(1))
+                Assert.True(db.ExecuteQuery("DELETE FROM " & CStr(row(0)) & " WHERE " & columns, Enumerable.Repeat(Of Object)(COMPANY, columns.Split({" OR "}, StringSplitOptions.None).Length).ToArray()))
             Next
+            Assert.True(db.ExecuteQuery(If(dsn = "GData", "DELETE FROM Company WHERE Code = ?", "DELETE FROM ContractorCatalogue WHERE CompanyCode = ?"), New Object() {COMPANY}))
             db.Dispose()
         Next
         Dim gd As GMDB = Open("GData")
         Assert.True(gd.ExecuteQuery("INSERT INTO Company (Code, Name) VALUES (?, ?)", New Object() {COMPANY, "Valley resort"}))
         Assert.True(gd.ExecuteQuery("INSERT INTO TCurrency (Code, CompanyCode, Label, CodeIso) VALUES ('LOC', ?, 'Local', '')", New Object() {COMPANY}))
-        Assert.True(gd.ExecuteQuery("INSERT INTO Config (Id, StartDate, EndDate, MainCurrency_Code, MainCurrency_CompanyCode) VALUES (1, ?, ?, 'LOC', ?)", New Object() {New Date(2026, 11, 1), New Date(2027, 5, 1), COMPANY}))
+        Assert.True(gd.ExecuteQuery("INSERT INTO Config (Id, StartDate, EndDate, MainCurrency_Code, MainCurrency_CompanyCode) VALUES (1, ?, ?, 'LOC', ?) ON CONFLICT (Id) DO UPDATE SET StartDate = EXCLUDED.StartDate, EndDate = EXCLUDED.EndDate, MainCurrency_Code = EXCLUDED.MainCurrency_Code, MainCurrency_CompanyCode = EXCLUDED.MainCurrency_CompanyCode", New Object() {New Date(2026, 11, 1), New Date(2027, 5, 1), COMPANY}))
         Assert.True(gd.ExecuteQuery("INSERT INTO CashDesk (Code, CompanyCode, Label, LockKey) VALUES ('01', ?, 'Desk', ?)", New Object() {COMPANY, Environment.MachineName}))
         For Each dataType As Integer In [Enum].GetValues(GetType(GData.GDeclaration.EDataType))
             gd.ExecuteQuery("INSERT INTO DataPresentation (CompanyCode, DataType, SortOrder) VALUES (?, ?, 0)", New Object() {COMPANY, dataType})
@@ -74,18 +78,18 @@ Public Class ImporterTests
 
         Dim gd As GMDB = Open("GData")
         Dim q = Function(sql As String) Count(gd, sql)
-        Assert.Equal(2, q("SELECT COUNT(*) FROM PriceGroup WHERE ExternalRef LIKE '%PC_'"))
-        Assert.Equal(2, q("SELECT COUNT(*) FROM CustomerType WHERE ExternalRef LIKE '%CC_' AND AgeMin > 0"))
-        Assert.Equal(1, q("SELECT COUNT(*) FROM ProductType WHERE ExternalRef LIKE '%SKI'"))
-        Assert.Equal(3, q("SELECT COUNT(*) FROM Unit WHERE ExternalRef LIKE 'WIN%'"))
-        Assert.Equal(3, q("SELECT COUNT(*) FROM Validity WHERE ExternalRef LIKE 'WIN%'"))
-        Assert.Equal(1, q("SELECT COUNT(*) FROM Support WHERE ExternalRef LIKE '%BC'"))
-        Assert.Equal(1, q("SELECT COUNT(*) FROM MoreInfo WHERE ExternalRef LIKE '%Holder'"))
-        Assert.True(q("SELECT COUNT(*) FROM PrintingFormat") >= 1)
-        Assert.Equal(1, q("SELECT COUNT(*) FROM CashDesk WHERE Label = 'Kiosk Valley'"))
-        Assert.Equal(6, q("SELECT COUNT(*) FROM Ticket WHERE Valid AND (ExternalRef LIKE '%DAY' OR ExternalRef LIKE '%WEEK' OR ExternalRef LIKE '%HALF')"))
+        Assert.Equal(2, q("SELECT COUNT(*) FROM PriceGroup WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE '%PC_'"))
+        Assert.Equal(2, q("SELECT COUNT(*) FROM CustomerType WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE '%CC_' AND AgeMin > 0"))
+        Assert.Equal(1, q("SELECT COUNT(*) FROM ProductType WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE '%SKI'"))
+        Assert.Equal(3, q("SELECT COUNT(*) FROM Unit WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE 'WIN%'"))
+        Assert.Equal(3, q("SELECT COUNT(*) FROM Validity WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE 'WIN%'"))
+        Assert.Equal(1, q("SELECT COUNT(*) FROM Support WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE '%BC'"))
+        Assert.Equal(1, q("SELECT COUNT(*) FROM MoreInfo WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE '%Holder'"))
+        Assert.True(q("SELECT COUNT(*) FROM PrintingFormat WHERE CompanyCode = 'ALPS'") >= 1)
+        Assert.Equal(1, q("SELECT COUNT(*) FROM CashDesk WHERE CompanyCode = 'ALPS' AND Label = 'Kiosk Valley'"))
+        Assert.Equal(6, q("SELECT COUNT(*) FROM Ticket WHERE CompanyCode = 'ALPS' AND Valid AND (ExternalRef LIKE '%DAY' OR ExternalRef LIKE '%WEEK' OR ExternalRef LIKE '%HALF')"))
         gd.Dispose()
-        Assert.Equal(1, Count(Open("GACDTA"), "SELECT COUNT(*) FROM TicketAttributes WHERE AttrKey = 'Zone' AND StrValue = 'Valley'"))
+        Assert.Equal(1, Count(Open("GACDTA"), "SELECT COUNT(*) FROM TicketAttributes WHERE CatalogId = 'WIN' AND AttrKey = 'Zone' AND StrValue = 'Valley'"))
         Assert.Equal("1", GACDTA.GContractorCatalogue.GetContractor(New GBString(COMPANY), New GBString("WIN")).CatalogVersion.Value)
 
         imp = Connect()
@@ -104,7 +108,7 @@ Public Class ImporterTests
         imp = Connect()
         Assert.True(imp.Importer.CheckContractors(True, upToDate))
         Assert.True(imp.Importer.ImportContractors(True), imp.Error.ToString())
-        Dim tickets As DataTable = Open("GData").Query("SELECT Code, Label FROM Ticket WHERE Valid ORDER BY Code", New Object() {})
+        Dim tickets As DataTable = Open("GData").Query("SELECT Code, Label FROM Ticket WHERE CompanyCode = ? AND Valid ORDER BY Code", New Object() {COMPANY})
         Assert.Equal("00001 Day ticket Adult;00002 Day ticket Child;00003 6-day pass Adult", String.Join(";", tickets.Rows.Cast(Of DataRow).Take(3).Select(Function(r) CStr(r(0)) & " " & CStr(r(1)))))
         Assert.Equal(6, tickets.Rows.Count)
         Assert.Equal("2", GACDTA.GContractorCatalogue.GetContractor(New GBString(COMPANY), New GBString("WIN")).CatalogVersion.Value)
