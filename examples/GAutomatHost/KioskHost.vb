@@ -7,9 +7,9 @@
 '''   GAutomatHost &lt;cash desk&gt; cards   the same start, then a key card read, reloaded, extended
 '''                                    and its pay-later account reloaded, a magnetic card sale,
 '''                                    a CRM order picked up, an unknown reservation number
-'''   GAutomatHost &lt;cash desk&gt; dta     the same start (a DTA access control), then a DTA
-'''                                    reservation picked up and a day pass sold at the
-'''                                    contractor's price
+'''   GAutomatHost &lt;cash desk&gt; dta     the same start (a DTA access control), then the
+'''                                    contractor's notifications, a DTA reservation picked up
+'''                                    and a day pass sold at the contractor's price
 ''' </summary>
 Module KioskHost
     Private Aut As New GAut
@@ -183,6 +183,13 @@ Module KioskHost
     ''' (its order sent to the contractor).
     ''' </summary>
     Private Sub DTASales()
+        Dim news As GetNotificationsAnswer = Aut.GetNotifications(Today, ELanguageAutomat.en)
+        Console.WriteLine("notifications: {0}", news.Result)
+        If news.Notifications IsNot Nothing Then
+            For Each n As GNotification In news.Notifications
+                Console.WriteLine("  {0} {1}: {2}", n.Severity, n.Name, n.Description)
+            Next
+        End If
         Reservation(EReservationNumberType.DTAReservationNumber, "DTA-1")
         Check(Aut.InitSale(), "InitSale")
         Sell(Catalogue(Aut.GetPriceCategoriesFromContext(EContext.EContextCB)).FindAll(Function(p) p.TicketCode = "DDAY"))

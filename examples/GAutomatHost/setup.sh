@@ -122,6 +122,8 @@ XML
   cat > "$work/Devices/catalogue.xml.sales.xml" <<XML
 <Sales>
   <PaymentTypes><PaymentType><Id>EP</Id><ShortName>Card</ShortName><Electronic>true</Electronic></PaymentType></PaymentTypes>
+  <Notifications><Notification><Id>N1</Id><Name>Wind</Name><Severity>Warning</Severity><ValidFrom>$(date +%F)T00:00:00</ValidFrom>
+    <ValidTo>$(date +%F)T23:59:59</ValidTo><Description><LocalizedText><LanguageCode>en-GB</LanguageCode><Text>Upper lifts closed (wind)</Text></LocalizedText></Description></Notification></Notifications>
   <Orders><Order State="Reserved"><OrderId>RES-1</OrderId><ConfirmationNumber>DTA-1</ConfirmationNumber><Content>
     <Order xmlns:xsi="http://www.w3.org/2001/XMLSchema-instance"><Date>$(date +%F)T08:00:00</Date><OrderItems>
       <OrderItem xsi:type="TicketOrderItem"><ProductId>P-DAY</ProductId><ConsumerCategoryId>C-ADULT</ConsumerCategoryId>
