@@ -1,6 +1,7 @@
 ''' <summary>
-''' GData against the main database (DSN GData): each test starts from an emptied database with
-''' one company, its currency and configuration, two cashiers and a price group.
+''' GData against the main database (DSN GData), which the other programs' tests share: each test
+''' starts with its company's rows removed and made again (the company, its currency, two cashiers
+''' and a price group), and with a configuration row (another program's, when one is there).
 ''' </summary>
 Public Class GDataTests
     Private Const COMPANY As String = "RES"
@@ -13,12 +14,13 @@ Public Class GDataTests
     Public Sub New()
         Dim db As New GMDB
         Assert.True(db.Init("GData"), GBGlobal.GB.Error.ToString())
-        For Each row As DataRow In db.Query("SELECT tablename FROM pg_tables WHERE schemaname = 'public'", New Object() {}).Rows
-            Run(db, "TRUNCATE TABLE " & CStr(row(0)))
+        For Each row As DataRow In db.Query("SELECT table_name, string_agg(column_name || ' = ?', ' OR ') FROM information_schema.columns WHERE table_schema = 'public' AND column_name LIKE '%companycode' AND table_name <> 'config' AND table_name IN (SELECT tablename FROM pg_tables WHERE schemaname = 'public') GROUP BY table_name", New Object() {}).Rows
+            Run(db, "DELETE FROM " & CStr(row(0)) & " WHERE " & CStr(row(1)), Enumerable.Repeat(Of Object)(COMPANY, CStr(row(1)).Split("?"c).Length - 1).ToArray())
         Next
+        Run(db, "DELETE FROM Company WHERE Code = ?", COMPANY)
         Run(db, "INSERT INTO Company (Code, Name) VALUES (?, 'Resort')", COMPANY)
         Run(db, "INSERT INTO TCurrency (CompanyCode, Code, Label, CodeAlpha, CFormat, CurrencyPrecision, Rate) VALUES (?, 'EUR', 'Euro', 'EUR', '0.00', 0.05, 1)", COMPANY)
-        Run(db, "INSERT INTO Config (Id, StartDate, EndDate, MainCurrency_CompanyCode, MainCurrency_Code) VALUES (1, ?, ?, ?, 'EUR')", #11/1/2024#, #5/1/2025#, COMPANY)
+        Run(db, "INSERT INTO Config (Id, StartDate, EndDate, MainCurrency_CompanyCode, MainCurrency_Code) VALUES (1, ?, ?, ?, 'EUR') ON CONFLICT (Id) DO NOTHING", #11/1/2024#, #5/1/2025#, COMPANY)
         Run(db, "INSERT INTO Cashier (CompanyCode, Code, Name, Password, Mail, ComptaMailAlert) VALUES (?, 'ANN', 'Ann', 'secret', 'ann@resort', 2), (?, 'BOB', 'Bob', 'pw', 'bob@resort', 1), (?, 'EVE', 'Eve', 'pw', NULL, 3)", COMPANY, COMPANY, COMPANY)
         Run(db, "INSERT INTO CashierRight (CompanyCode, Cashier_Code, RightCode) VALUES (?, 'ANN', 'SAccount')", COMPANY)
         Run(db, "INSERT INTO PriceGroup (CompanyCode, Code, Label, PGType) VALUES (?, 'PUB', 'Public', 0)", COMPANY)
@@ -104,23 +106,36 @@ Public Class GDataTests
         Assert.Equal({"BOB"}, everyVerification.ConvertAll(Function(c) c.Code.Value).ToArray())
     End Sub
 
+    ''' <summary>
+    ''' Seeding needs a database with no company: it runs on a schema of its own (gdata_seed, made
+    ''' from db/gdata.sql in the main database), which the connections take first through PGOPTIONS.
+    ''' </summary>
     <Fact>
     Public Sub AnEmptyDatabaseIsSeededForTheAutomatOnce()
-        Dim db As New GMDB
-        Assert.True(db.Init("GData"))
-        Run(db, "DELETE FROM Company")
-        Run(db, "DELETE FROM Config")
-        db.Dispose()
-        Assert.True(GD.Init(), GD.Error.ToString())
-        Assert.Equal(0, GD.NumberOfCompany())
-        Assert.True(GD.InitSkibadgeDTA(), GD.Error.ToString())
-        Assert.Equal("00001", GD.CompanyCode.Value)
-        Assert.NotNull(GD.MainCurrency)
-        Dim key As New GBString, desk As New GData.GCashDesk
-        Assert.True(GBGlobal.GB.LockKey(key))
-        Assert.True(GD.FindCashDeskWithLockKey(GD.CompanyCode, key, desk))
-        Assert.True(New GData.GDataPresentation().Find(GD.CompanyCode.Value, GData.GDeclaration.EDataType.Period))
-        Assert.True(GD.InitSkibadgeDTA())
-        Assert.Equal(1, GD.NumberOfCompany())
+        Dim script As String = IO.Path.Combine(IO.Path.GetDirectoryName(Environment.GetEnvironmentVariable("ODBCINI")), "gdata.sql")
+        Environment.SetEnvironmentVariable("PGOPTIONS", "-c search_path=gdata_seed,public")
+        Try
+            Dim make As Process = Process.Start(New ProcessStartInfo("psql", String.Format("-X -q -v ON_ERROR_STOP=1 -h 127.0.0.1 -U postgres -d gdata -c ""DROP SCHEMA IF EXISTS gdata_seed CASCADE"" -c ""CREATE SCHEMA gdata_seed"" -f ""{0}""", script)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+            make.StandardOutput.ReadToEnd()
+            make.WaitForExit()
+            Assert.Equal(0, make.ExitCode)
+            Assert.True(GD.Init(), GD.Error.ToString())
+            Assert.Equal(0, GD.NumberOfCompany())
+            Assert.True(GD.InitSkibadgeDTA(), GD.Error.ToString())
+            Assert.Equal("00001", GD.CompanyCode.Value)
+            Assert.NotNull(GD.MainCurrency)
+            Dim key As New GBString, desk As New GData.GCashDesk
+            Assert.True(GBGlobal.GB.LockKey(key))
+            Assert.True(GD.FindCashDeskWithLockKey(GD.CompanyCode, key, desk))
+            Assert.True(New GData.GDataPresentation().Find(GD.CompanyCode.Value, GData.GDeclaration.EDataType.Period))
+            Assert.True(GD.InitSkibadgeDTA())
+            Assert.Equal(1, GD.NumberOfCompany())
+        Finally
+            Environment.SetEnvironmentVariable("PGOPTIONS", Nothing)
+            GD.DisconnectDB()
+            Dim db As New GMDB
+            If db.Init("GData") Then db.ExecuteQuery("DROP SCHEMA IF EXISTS gdata_seed CASCADE", New Object() {})
+            db.Dispose()
+        End Try
     End Sub
 End Class
