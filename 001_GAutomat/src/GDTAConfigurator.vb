@@ -967,6 +967,9 @@ L_ERR:
     ''' <summary>
     ''' Example: File "GData" copies &lt;G7Path&gt;\ModelDB\GData.mdb over
     ''' &lt;GPath&gt;\DB\GData.mdb. Any exception is logged and turned into False.
+    ''' A database file stands for the database of its base name (GMDB), whose model is its
+    ''' schema without rows, so that database's tables are emptied; a file without a database
+    ''' (GSafe, GSDControl) stays a copy.
     ''' </summary>
     Private Shared Function CopyModelDB(ByVal File As String) As Boolean
         Dim source As String = Path.Combine(GB.G7Path, "ModelDB\" & File & ".mdb")
@@ -977,6 +980,15 @@ L_ERR:
             GGlobal.LogError("CopyModelDB " & ex.Message)
             Return False
         End Try
+        Using db As New GBasic.GMDB
+            If Not db.Init(dest, False) Then Return True
+            For Each table As DataRow In db.Query("SELECT tablename FROM pg_tables WHERE schemaname = 'public'", New Object() {}).Rows
+                If Not db.ExecuteQuery("TRUNCATE TABLE " & CStr(table(0)), New Object() {}) Then
+                    GGlobal.LogGError("CopyModelDB " & File)
+                    Return False
+                End If
+            Next
+        End Using
         Return True
     End Function
 

@@ -18,9 +18,10 @@ Module KioskHost
 
     Function Main(ByVal args As String()) As Integer
         If args.Length < 2 Then
-            Console.WriteLine("usage: GAutomatHost <cash desk> sale|cards|dta")
+            Console.WriteLine("usage: GAutomatHost <cash desk> sale|cards|dta, GAutomatHost - setup <catalogue file>")
             Return 2
         End If
+        If args(1) = "setup" Then Return KioskSetup.Run(args(2))
         Try
             Aut.SetSpecialFlags(args(0), False, False, False)
             Check(Aut.Init(False, True, Cfg), "Init")

@@ -5,6 +5,7 @@
 #   sale   a customer buys two products paid cash; the shift's operations are then listed
 #   cards  key card reload, extension and pay-later, a privilege card sale, a web shop order
 #   dta    (the contractor's access control) a DTA reservation and a sale at the contractor's price
+#   setup  a new DTA kiosk set up from the contractor's catalogue (catalogue.xml), then a sale of it
 # Printed tickets: PRINT/PRINTED; key cards, the access control's permissions and the
 # contractor's orders: Devices; fiscal journal: fiscal-journal.txt; traces: Trace.
 # Needs PostgreSQL up (db/up.sh) and the build (dotnet build All.sln); PGPORT as for them.
@@ -31,3 +32,7 @@ echo "== key card on the antenna"; cat "$work/Devices/COM1.card"
 bash "$here/setup.sh" "$work" dta
 echo "== dta"; mono "$exe" K1 dta
 echo "== contractor's orders"; cat "$work/Devices/catalogue.xml.sales.xml"
+
+bash "$here/setup.sh" "$work" setup
+echo "== setup"; mono "$exe" - setup "$work/Devices/catalogue.xml"
+echo "== sale of the imported catalogue"; mono "$exe" 00001 sale

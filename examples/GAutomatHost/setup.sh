@@ -134,3 +134,10 @@ XML
 </Sales>
 XML
 fi
+# With "setup": a new kiosk of the contractor's access control (DTA) to be set up by the set-up
+# command (KioskSetup.vb): its catalogue file Devices/catalogue.xml (catalogue.xml), served by the
+# inventory and sales stand-ins.
+if [ "${2:-}" = setup ]; then
+  printf '[AccessControl]\nType=AccessControlDTA\n' > "$work/ini/GSDControl.ini"
+  cp "$here/catalogue.xml" "$work/Devices/catalogue.xml"
+fi
