@@ -33,7 +33,7 @@ Module KioskSetup
                 Console.WriteLine("catalogue {0} on sale: {1}", c, c.SaleEnabled)
             Next
             Dim read As SaleChannelConfig = GDTAConfigurator.GetSaleChannelConfig()
-            Console.WriteLine("sale channel: {0}", If(read Is Nothing, "none", read.ToExtendedString()))
+            Console.WriteLine("sale channel: {0}", If(read Is Nothing, "none (the company does not hold the DTA control option)", read.ToExtendedString()))
             Return 0
         Catch ex As ApplicationException
             Console.WriteLine("FAILED: " & ex.Message)

@@ -34,5 +34,5 @@ echo "== dta"; mono "$exe" K1 dta
 echo "== contractor's orders"; cat "$work/Devices/catalogue.xml.sales.xml"
 
 bash "$here/setup.sh" "$work" setup
-echo "== setup"; mono "$exe" - setup "$work/Devices/catalogue.xml"
-echo "== sale of the imported catalogue"; mono "$exe" 00001 sale
+echo; echo "== setup"; mono "$exe" - setup "$work/Devices/catalogue.xml"
+echo "== sale of the imported catalogue"; mono "$exe" 00001 sale || echo "(the kiosk does not sell the imported products yet: README, 001 set-up)"
