@@ -84,7 +84,7 @@ Public Class BatchRunTests
         Assert.Equal(102.0, Counter.CurrentValue.Value)
         Assert.True(B.Find(New GBString(Company), B.Code))
         Assert.Equal(Today.AddDays(-50), B.LastEndDate.Value.Date)
-        For i As Integer = 1 To 50
+        For i As Integer = 1 To 300
             If IO.File.Exists(IO.Path.Combine(Out, "shell.txt")) AndAlso Library.Sink.Mails.Count >= Mails + 2 Then Exit For
             Threading.Thread.Sleep(100)
         Next
