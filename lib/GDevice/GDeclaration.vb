@@ -6,15 +6,15 @@ Public Module GDeclaration
 
     ''' <summary>
     ''' Printer types, numbered as the automat's own printer types; the other names are those of
-    ''' the printing formats and of older drivers.
+    ''' the printing formats and of older drivers. The contractor's print masks name CO printers
+    ''' by model (COX70, CO460): taken as the one-stack and three-stack CO printers the automat is
+    ''' set up with, so that the formats the importer makes for them serve those printers.
     ''' </summary>
     Public Enum EPrinterType
         MC_none = 0
         Undefined = 0
         eUndefined = 0
         ePrintPCIQuickLabel = 1
-        GIadaquaCOX70 = 2
-        GIadaquaCO460 = 3
         EPTSD370_TX_3 = 10
         EPTEvolisSB = 13
         USBPrinter = 13
@@ -24,7 +24,9 @@ Public Module GDeclaration
         EPTKeyDuo = 17
         EPTINTERMECPF4_USB = 20
         EPTCoUnlimited1S = 21
+        GIadaquaCOX70 = 21
         EPTCoUnlimited3S = 22
+        GIadaquaCO460 = 22
         RTP01 = 22
         EPTCoUnlimitedLeporello = 24
         Ptr_Continuous = 24

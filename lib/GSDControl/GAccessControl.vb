@@ -6,12 +6,12 @@
 Public Class GAccessControl
 
     ''' <summary>
-    ''' How media are encoded: by this sale point alone, or through a reader or the server.
+    ''' How media are encoded: by this sale point alone (its own encoder), or at a reader.
     ''' </summary>
     Public Enum EncodingModeEnum
         StandAlone = 0
+        encodeP6Alone = 0
         encodingReader = 1
-        encodeP6Alone = 2
         InfineonISO = 3
     End Enum
 
