@@ -17,6 +17,9 @@ Public Class C1TrueDBGrid
     Private ReadOnly mSplits As SplitCollection
     Private ReadOnly mImages As New List(Of Image)
     Private ReadOnly mSelBookmarks As New SelectedRowCollection(Me)
+    ''' <summary>The selected rows (SelBookmarks); the view's highlight follows them.</summary>
+    Private ReadOnly mSel As New List(Of Integer)
+    Private mSyncing As Boolean
     Private mSource As Object
     Private mList As IList
     Private mPos As Integer = -1
@@ -241,6 +244,8 @@ Public Class C1TrueDBGrid
         Dim vc As DataGridViewColumn = View.Columns(i)
         Dim d As C1DisplayColumn = col.Display
         vc.HeaderText = col.Caption
+        ' Out of Fill while the width is set: Mono's view keeps a width set on a Fill column.
+        vc.AutoSizeMode = DataGridViewAutoSizeColumnMode.NotSet
         vc.Width = Math.Max(d.Width, 2)
         vc.Visible = d.Visible
         vc.ReadOnly = d.Locked OrElse Not mAllowUpdate
@@ -277,6 +282,7 @@ Public Class C1TrueDBGrid
             Next
         End If
         mPos = If(RowCount > 0, 0, -1)
+        mSel.Clear()
         Rebind(True)
     End Sub
 
@@ -363,6 +369,7 @@ Public Class C1TrueDBGrid
     ''' <summary>Shows again what the source holds (row count and cells).</summary>
     Public Overrides Sub Refresh()
         If View.Columns.Count > 0 Then View.RowCount = RowCount
+        mSel.RemoveAll(Function(b) b >= RowCount)
         MoveTo(Math.Min(mPos, RowCount - 1))
         View.Invalidate()
         MyBase.Refresh()
@@ -450,10 +457,15 @@ Public Class C1TrueDBGrid
         Me.Bookmark = target
     End Sub
 
-    ''' <summary>Makes Row the current row; RowColChange is raised when it changes.</summary>
+    ''' <summary>
+    ''' Makes Row the current row; RowColChange is raised when it changes. A multi-select grid
+    ''' selects just that row; a single-select grid leaves its selection when the row changes.
+    ''' </summary>
     Private Sub MoveTo(ByVal row As Integer)
         Dim last As Integer = mPos
         mPos = row
+        If View.MultiSelect OrElse last <> mPos Then mSel.Clear()
+        If View.MultiSelect AndAlso mPos >= 0 AndAlso mPos < RowCount Then mSel.Add(mPos)
         ShowPosition()
         If last <> mPos Then RaiseEvent RowColChange(Me, New RowColChangeEventArgs(last, Col))
     End Sub
@@ -466,15 +478,25 @@ Public Class C1TrueDBGrid
             If mPos >= 0 AndAlso mPos < View.RowCount AndAlso View.Columns.Count > 0 Then
                 Dim c As Integer = If(View.CurrentCell Is Nothing, FirstVisibleColumn(), View.CurrentCell.ColumnIndex)
                 If c >= 0 Then View.CurrentCell = View(c, mPos)
-                If View.MultiSelect Then
-                    View.ClearSelection()
-                    View.Rows(mPos).Selected = True
-                End If
             Else
                 View.CurrentCell = Nothing
             End If
         Finally
             mMoving = False
+        End Try
+        ShowSelection()
+    End Sub
+
+    ''' <summary>Highlights the selected rows in the view.</summary>
+    Friend Sub ShowSelection()
+        mSyncing = True
+        Try
+            View.ClearSelection()
+            For Each b As Integer In mSel
+                If b >= 0 AndAlso b < View.RowCount Then View.Rows(b).Selected = True
+            Next
+        Finally
+            mSyncing = False
         End Try
     End Sub
 
@@ -492,9 +514,9 @@ Public Class C1TrueDBGrid
         End Get
     End Property
 
-    Friend ReadOnly Property ViewRows() As DataGridViewRowCollection
+    Friend ReadOnly Property Selected() As List(Of Integer)
         Get
-            Return View.Rows
+            Return mSel
         End Get
     End Property
 #End Region
@@ -540,15 +562,34 @@ Public Class C1TrueDBGrid
         e.Handled = True
     End Sub
 
+    ''' <summary>
+    ''' The user moved: a single-select grid drops its selection first (Mono's view raises this
+    ''' before it handles the click, so a row the RowColChange handler selects is kept).
+    ''' </summary>
     Private Sub View_CurrentCellChanged(ByVal sender As Object, ByVal e As EventArgs) Handles View.CurrentCellChanged
         If mMoving OrElse View.CurrentCell Is Nothing Then Exit Sub
         Dim last As Integer = mPos
         mPos = View.CurrentCell.RowIndex
+        If Not View.MultiSelect AndAlso last <> mPos Then mSel.Clear()
         RaiseEvent RowColChange(Me, New RowColChangeEventArgs(last, View.CurrentCell.ColumnIndex))
     End Sub
 
+    ''' <summary>
+    ''' The rows the user selects are the selection; a click that selects a cell leaves it, and
+    ''' its highlight comes back once the click is handled.
+    ''' </summary>
     Private Sub View_SelectionChanged(ByVal sender As Object, ByVal e As EventArgs) Handles View.SelectionChanged
-        If Not mMoving Then RaiseEvent SelChange(Me, New CancelEventArgs)
+        If mMoving OrElse mSyncing Then Exit Sub
+        If View.SelectedRows.Count > 0 Then
+            mSel.Clear()
+            For Each r As DataGridViewRow In View.SelectedRows
+                mSel.Add(r.Index)
+            Next
+            mSel.Sort()
+        ElseIf mSel.Count > 0 AndAlso IsHandleCreated Then
+            BeginInvoke(New MethodInvoker(AddressOf ShowSelection))
+        End If
+        RaiseEvent SelChange(Me, New CancelEventArgs)
     End Sub
 
     Private Sub View_ColumnHeaderMouseClick(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs) Handles View.ColumnHeaderMouseClick
@@ -585,37 +626,29 @@ Public Class SelectedRowCollection
         mGrid = grid
     End Sub
 
-    Private Function Bookmarks() As List(Of Integer)
-        Dim list As New List(Of Integer)
-        For Each r As DataGridViewRow In mGrid.ViewRows
-            If r.Selected Then list.Add(r.Index)
-        Next
-        Return list
-    End Function
-
     Public ReadOnly Property Count() As Integer
         Get
-            Return Bookmarks().Count
+            Return mGrid.Selected.Count
         End Get
     End Property
 
     Default Public ReadOnly Property Item(ByVal index As Integer) As Integer
         Get
-            Return Bookmarks()(index)
+            Return mGrid.Selected(index)
         End Get
     End Property
 
     Public Sub Add(ByVal bookmark As Integer)
-        mGrid.ViewRows(bookmark).Selected = True
+        If Not mGrid.Selected.Contains(bookmark) Then mGrid.Selected.Add(bookmark)
+        mGrid.ShowSelection()
     End Sub
 
     Public Sub Clear()
-        For Each r As DataGridViewRow In mGrid.ViewRows
-            r.Selected = False
-        Next
+        mGrid.Selected.Clear()
+        mGrid.ShowSelection()
     End Sub
 
     Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-        Return Bookmarks().GetEnumerator()
+        Return mGrid.Selected.ToList().GetEnumerator()
     End Function
 End Class
