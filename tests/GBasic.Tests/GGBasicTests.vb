@@ -49,5 +49,8 @@ Public Class GGBasicTests
         ts = New GTicketCodeUsage("", "DAY1")
         Assert.Equal("DAY", ts.Code)
         Assert.Equal(1S, ts.Usage)
+        ts = New GTicketCodeUsage("", "0000110")
+        Assert.Equal("00001", ts.Code)
+        Assert.Equal(10S, ts.Usage)
     End Sub
 End Class
