@@ -1,16 +1,20 @@
 ''' <summary>
-''' New codes for the data objects that a program creates: the next number (five digits, "00001")
-''' after the highest numeric code of the company's objects of that kind and the codes already
-''' handed out for them (a program may take several codes before it stores the objects); False
-''' (GD.Error) when the table can't be read.
+''' New codes for the data objects that a program creates: the next number (five digits, "00001";
+''' "00000" for the first cash desk model, the DTA automat's) after the highest numeric code of the
+''' company's objects of that kind and the codes already handed out for them (a program may take
+''' several codes before it stores the objects); False (GD.Error) when the table can't be read.
 ''' </summary>
 Public Class GCodeGenerator
     Private Shared ReadOnly mHandedOut As New Dictionary(Of String, Long)
 
     Private Shared Function NextCode(ByVal Table As String, ByVal Where As String, ByRef Code As String, ByVal ParamArray Args() As Object) As Boolean
+        Return NextCodeFrom(1, Table, Where, Code, Args)
+    End Function
+
+    Private Shared Function NextCodeFrom(ByVal First As Long, ByVal Table As String, ByVal Where As String, ByRef Code As String, ByVal ParamArray Args() As Object) As Boolean
         Dim Rows As DataTable = GDB.Rows("SELECT Code FROM " & Table & " WHERE " & Where, Args)
         If Rows Is Nothing Then Return False
-        Dim Highest As Long = 0, Number As Long
+        Dim Highest As Long = First - 1, Number As Long
         For Each Row As DataRow In Rows.Rows
             If Not IsDBNull(Row(0)) AndAlso Long.TryParse(CStr(Row(0)).Trim(), Globalization.NumberStyles.None, Nothing, Number) Then Highest = Math.Max(Highest, Number)
         Next
@@ -27,7 +31,7 @@ Public Class GCodeGenerator
     End Function
 
     Public Shared Function GetNextCashDeskModelCode(ByVal Company As GCompany, ByRef Code As String) As Boolean
-        Return NextCode("CashDeskModel", "CompanyCode=?", Code, Company.Code.Value)
+        Return NextCodeFrom(0, "CashDeskModel", "CompanyCode=?", Code, Company.Code.Value)
     End Function
 
     Public Shared Function GetNextCurrencyCode(ByVal Company As GCompany, ByRef Code As String) As Boolean

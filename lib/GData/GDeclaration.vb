@@ -131,9 +131,10 @@ Public Module GDeclaration
         ETicketPaylaterContractNone = 0
     End Enum
 
+    ''' <summary>The price of a ticket: its price group's (automatic, Group as the import names it) or typed at the sale.</summary>
     Public Enum ETicketPriceMode
         ETicketPriceModeAutomatic = 0
-        Group = 1
+        Group = 0
         Variable = 2
     End Enum
 

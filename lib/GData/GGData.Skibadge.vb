@@ -8,9 +8,10 @@ Partial Public Class GGData
     ''' <summary>
     ''' When the database holds no company, creates one company ("00001") with its configuration
     ''' (the season of GBasic's settings, the currencies and payment types below), the main currency
-    ''' of this machine's region, the presentation of each data kind, the default cash desk model
-    ''' "00000", the automat's user "AUTO" and this machine's central automat cash desk (its lock
-    ''' key), then reads the configuration again. True when the database is ready.
+    ''' of this machine's region, the presentation of each data kind, the automat's user "AUTO" and
+    ''' this machine's central automat cash desk (its lock key), which sells with cash desk model
+    ''' "00000": the sale profile that the first catalogue import makes (GCodeGenerator's first
+    ''' cash desk model code). Then reads the configuration again. True when the database is ready.
     ''' </summary>
     Public Function InitSkibadgeDTA() As Boolean
         If NumberOfCompany() > 0 Then Return ReadConfig()
@@ -34,11 +35,6 @@ Partial Public Class GGData
         Config.CashPayment_Code.Value = "00001"
         Config.TermPayment_CompanyCode.Value = FirstCode
         Config.TermPayment_Code.Value = "00003"
-        Dim Model As New GCashDeskModel
-        Model.CompanyCode.Value = FirstCode
-        Model.Code.Value = "00000"
-        Model.Label.Value = "DTA"
-        Model.Valid.Value = True
         Dim Cashier As New GCashier
         Cashier.CompanyCode.Value = FirstCode
         Cashier.Code.Value = "AUTO"
@@ -52,10 +48,10 @@ Partial Public Class GGData
         Desk.TypeCode = 32
         Desk.AutomatType.Value = GDeclaration.ECashDeskAutomatType.TicketMachine
         Desk.AutomatUserCode.Value = Cashier.Code.Value
-        Desk.AutomatCaskDeskModelCode.Value = Model.Code.Value
+        Desk.AutomatCaskDeskModelCode.Value = "00000"
         Desk.AutomatPaymentType.Value = "00002"
         Desk.AutomatCashPaymentType.Value = "00001"
-        Dim Done As Boolean = Company.AddNew() AndAlso Currency.AddNew() AndAlso Config.AddNew() AndAlso Model.AddNew() AndAlso Cashier.AddNew() AndAlso Desk.AddNew()
+        Dim Done As Boolean = Company.AddNew() AndAlso Currency.AddNew() AndAlso Config.AddNew() AndAlso Cashier.AddNew() AndAlso Desk.AddNew()
         Dim Labels() As String = {"Cash", "Card", "Term payment"}
         For i As Integer = 0 To Labels.Length - 1
             Dim Payment As New GPaymentType

@@ -51,7 +51,8 @@ Public MustInherit Class GTicketSettings
     Public Status As Integer
     Public B2CRequired As New GBBoolean
     Public Valid As New GBBoolean
-    Public ValidityDate As New GBDate
+    ''' <summary>The fixed end of validity; none (null) until one is set.</summary>
+    Public ValidityDate As New GBDate(Date.MinValue)
     Public ValidityDateType As GDeclaration.EValidityDateMode
     Public WithoutUsage As New GBBoolean
 

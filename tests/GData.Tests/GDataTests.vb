@@ -49,7 +49,6 @@ Public Class GDataTests
         ticket.Label.Value = "Day"
         ticket.Valid.Value = True
         ticket.Duration.Value = 1
-        ticket.ValidityDate.SetDateNull()
         Assert.True(ticket.AddNew(False), GD.Error.ToString())
         Assert.False(ticket.AddNew(False))
         ticket.Label.Value = "Day pass"
@@ -69,7 +68,6 @@ Public Class GDataTests
         param.Ticket_Code.Value = "DAY"
         param.Valid.Value = True
         param.Duration.Value = 2
-        param.ValidityDate.SetDateNull()
         Assert.True(param.AddNew(False), GD.Error.ToString())
         Assert.True(GD.FindTicketWithoutKeyInPG(New GBString(COMPANY), New GBString("PUB"), New GBString(COMPANY), New GBString("DAY"), 2, found))
         Assert.Equal(2, found.Duration.Value)
@@ -88,7 +86,6 @@ Public Class GDataTests
         db.Dispose()
         Dim ticket As New GData.GTicket With {.SaleValidityRule = GData.GDeclaration.ESaleValidityRule.Calendar}
         ticket.Valid.Value = True
-        ticket.ValidityDate.SetDateNull()
         ticket.Calendar_CompanyCode.Value = COMPANY
         ticket.Calendar_Code.Value = "CAL"
         ticket.Calendar_Type.Value = 1
@@ -127,6 +124,11 @@ Public Class GDataTests
             Dim key As New GBString, desk As New GData.GCashDesk
             Assert.True(GBGlobal.GB.LockKey(key))
             Assert.True(GD.FindCashDeskWithLockKey(GD.CompanyCode, key, desk))
+            ' The desk sells with the sale profile that the catalogue import makes first.
+            Dim company As New GData.GCompany, model As String = ""
+            Assert.True(GD.FindCompany(GD.CompanyCode, company))
+            Assert.True(GData.GCodeGenerator.GetNextCashDeskModelCode(company, model))
+            Assert.Equal(desk.AutomatCaskDeskModelCode.Value, model)
             Assert.True(New GData.GDataPresentation().Find(GD.CompanyCode.Value, GData.GDeclaration.EDataType.Period))
             Assert.True(GD.InitSkibadgeDTA())
             Assert.Equal(1, GD.NumberOfCompany())
