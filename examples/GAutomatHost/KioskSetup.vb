@@ -1,9 +1,9 @@
 ''' <summary>
 ''' The kiosk's DTA set-up (GAutomatHost - setup &lt;catalogue file&gt;), as the kiosk's set-up does
-''' it through GDTAConfigurator before the kiosk starts: a new model, the devices (a virtual
-''' ticket printer), the contractor's catalogues, the check, the import, the check again, the
-''' catalogues put on sale and the sale channel read back. The contractor's service is the
-''' catalogue file. The importer's messages are printed as they come.
+''' it through GDTAConfigurator before the kiosk starts: a new model, the devices (a one-stack
+''' CO Unlimited ticket printer and key card encoder), the contractor's catalogues, the check, the
+''' import, the check again, the catalogues put on sale and the sale channel read back. The
+''' contractor's service is the catalogue file. The importer's messages are printed as they come.
 ''' </summary>
 Module KioskSetup
     Private Sub Check(ByVal ok As Boolean, ByVal what As String)
@@ -19,7 +19,7 @@ Module KioskSetup
         Try
             Check(GDTAConfigurator.CreateModel(), "CreateModel")
             Console.WriteLine("model created")
-            Dim devices As New DeviceConfig With {.PrinterType = EAutPrinterType.EPTVirtualPrinter}
+            Dim devices As New DeviceConfig With {.PrinterType = EAutPrinterType.EPTCoUnlimited1S}
             Check(GDTAConfigurator.ChangeDeviceConfig(devices, False), "ChangeDeviceConfig")
             Dim channel As New SaleChannelConfig("RES", "kiosk", "secret", catalogueFile, False, "Kiosk 1", "", False)
             Dim catalogs As Catalog() = Nothing
