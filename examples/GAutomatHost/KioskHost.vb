@@ -21,8 +21,8 @@ Module KioskHost
             Console.WriteLine("usage: GAutomatHost <cash desk> sale|cards|dta, GAutomatHost - setup <catalogue file>")
             Return 2
         End If
-        If args(1) = "setup" Then Return KioskSetup.Run(args(2))
         Try
+            If args(1) = "setup" Then KioskSetup.Run(args(2)) : Return 0
             Aut.SetSpecialFlags(args(0), False, False, False)
             Check(Aut.Init(False, True, Cfg), "Init")
             Console.WriteLine("init: cash desk {0}, season {1}, languages {2}", Aut.GetCashDeskCode(), Aut.GetSeasonCode(), Cfg.Languages.Length)

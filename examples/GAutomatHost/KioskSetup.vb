@@ -14,30 +14,24 @@ Module KioskSetup
         Console.WriteLine("  " & message)
     End Sub
 
-    Function Run(ByVal catalogueFile As String) As Integer
+    Sub Run(ByVal catalogueFile As String)
         AddHandler GDTAConfigurator.ImportEvent, AddressOf Show
-        Try
-            Check(GDTAConfigurator.CreateModel(), "CreateModel")
-            Console.WriteLine("model created")
-            Dim devices As New DeviceConfig With {.PrinterType = EAutPrinterType.EPTCoUnlimited1S}
-            Check(GDTAConfigurator.ChangeDeviceConfig(devices, False), "ChangeDeviceConfig")
-            Dim channel As New SaleChannelConfig("RES", "kiosk", "secret", catalogueFile, False, "Kiosk 1", "", False)
-            Dim catalogs As Catalog() = Nothing
-            Console.WriteLine("catalogues: {0} {1}", GDTAConfigurator.GetCatalogInfos(channel, catalogs), String.Join(", ", Array.ConvertAll(If(catalogs, {}), Function(c) c.ToString())))
-            Console.WriteLine("check: {0}", GDTAConfigurator.CheckImportNeeded())
-            Check(GDTAConfigurator.Import(False, devices, channel, False), "Import")
-            Console.WriteLine("check again: {0}", GDTAConfigurator.CheckImportNeeded())
-            catalogs = GDTAConfigurator.GetCatalogs()
-            Check(catalogs IsNot Nothing AndAlso GDTAConfigurator.SetCatalogsEnabledForSale(Array.ConvertAll(catalogs, Function(c) c.Id)), "SetCatalogsEnabledForSale")
-            For Each c As Catalog In GDTAConfigurator.GetCatalogs()
-                Console.WriteLine("catalogue {0} on sale: {1}", c, c.SaleEnabled)
-            Next
-            Dim read As SaleChannelConfig = GDTAConfigurator.GetSaleChannelConfig()
-            Console.WriteLine("sale channel: {0}", If(read Is Nothing, "none (the company does not hold the DTA control option)", read.ToExtendedString()))
-            Return 0
-        Catch ex As ApplicationException
-            Console.WriteLine("FAILED: " & ex.Message)
-            Return 1
-        End Try
-    End Function
+        Check(GDTAConfigurator.CreateModel(), "CreateModel")
+        Console.WriteLine("model created")
+        Dim devices As New DeviceConfig With {.PrinterType = EAutPrinterType.EPTCoUnlimited1S}
+        Check(GDTAConfigurator.ChangeDeviceConfig(devices, False), "ChangeDeviceConfig")
+        Dim channel As New SaleChannelConfig("RES", "kiosk", "secret", catalogueFile, False, "Kiosk 1", "", False)
+        Dim catalogs As Catalog() = Nothing
+        Console.WriteLine("catalogues: {0} {1}", GDTAConfigurator.GetCatalogInfos(channel, catalogs), String.Join(", ", Array.ConvertAll(If(catalogs, {}), Function(c) c.ToString())))
+        Console.WriteLine("check: {0}", GDTAConfigurator.CheckImportNeeded())
+        Check(GDTAConfigurator.Import(False, devices, channel, False), "Import")
+        Console.WriteLine("check again: {0}", GDTAConfigurator.CheckImportNeeded())
+        catalogs = GDTAConfigurator.GetCatalogs()
+        Check(catalogs IsNot Nothing AndAlso GDTAConfigurator.SetCatalogsEnabledForSale(Array.ConvertAll(catalogs, Function(c) c.Id)), "SetCatalogsEnabledForSale")
+        For Each c As Catalog In GDTAConfigurator.GetCatalogs()
+            Console.WriteLine("catalogue {0} on sale: {1}", c, c.SaleEnabled)
+        Next
+        Dim read As SaleChannelConfig = GDTAConfigurator.GetSaleChannelConfig()
+        Console.WriteLine("sale channel: {0}", If(read Is Nothing, "none (the company does not hold the DTA control option)", read.ToExtendedString()))
+    End Sub
 End Module
