@@ -1,5 +1,3 @@
-Imports System.IO
-
 ' The set-up works on the process's databases and settings: its tests run one after the other.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
