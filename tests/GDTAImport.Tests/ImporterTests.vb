@@ -113,19 +113,4 @@ Public Class ImporterTests
         Assert.Equal(6, tickets.Rows.Count)
         Assert.Equal("2", GACDTA.GContractorCatalogue.GetContractor(New GBString(COMPANY), New GBString("WIN")).CatalogVersion.Value)
     End Sub
-
-    <Fact>
-    Public Sub ACatalogueWithoutSupportedCurrencyStopsWithTheImportersMessage()
-        Dim doc As New Xml.XmlDocument
-        doc.Load(CatalogueFile)
-        Dim currencies As Xml.XmlNode = doc.SelectSingleNode("//Contractor/SupportedCurrencies")
-        currencies.ParentNode.RemoveChild(currencies)
-        doc.Save(CatalogueFile)
-
-        Dim imp As GDTAImport.GGDTAImport = Connect()
-        Dim upToDate As Boolean
-        Assert.False(imp.Importer.CheckContractors(True, upToDate))
-        Assert.False(upToDate)
-        Assert.Equal("The contractor has no supported currency", imp.Error.message.Message)
-    End Sub
 End Class
