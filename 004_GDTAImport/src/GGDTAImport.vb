@@ -10,18 +10,14 @@ Public Class GGDTAImport
     Public Property Importer As GImporter
 
     ''' <summary>
-    ''' Opens the message texts (INI\GDTAImport.ini, [Database] Message), reads the company and
+    ''' Opens the message texts (Message\GMGDTAImport.mdb), reads the company and
     ''' the DTA settings, and makes a new importer. False, with Error set, when one is missing.
     ''' </summary>
     Public Function Init() As Boolean
         [Error] = GGlobal.MyGbasic.GB.Error
-        Dim ini As New GBasic.GConfig
-        Dim messageDB As String = String.Empty
-        ini.Init(GGlobal.MyGbasic.GB.GPath & "\INI\GDTAImport.ini")
-        ini.ReadString("Database", "Message", "Message\GMGDTAImport.mdb", messageDB, False)
         GGlobal.MMessage = New GBasic.GMMessage
-        If Not GGlobal.MMessage.Init(GGlobal.MyGbasic.GB.G7Path & "\" & messageDB) Then
-            [Error].InitWithString("Message database " & messageDB & " can't be opened", GBasic.GDeclaration.EErrorLevel.ELError, Me.GetType.Name, "Init")
+        If Not GGlobal.MMessage.Init(GGlobal.MyGbasic.GB.G7Path & "\Message\GMGDTAImport.mdb") Then
+            [Error].InitWithString("Message database Message\GMGDTAImport.mdb can't be opened", GBasic.GDeclaration.EErrorLevel.ELError, Me.GetType.Name, "Init")
             Return False
         End If
         Company = GData.GDataProxy.GetCompany(GGlobal.MyGdata.GD.CompanyCode)
