@@ -153,6 +153,22 @@ CREATE TABLE CConfig (
   OSourceForQueue varchar(20)
 );
 
+-- The clients' orders (web shop): the header, read and moved by GACDTA.GOrder; ExternalRef is the
+-- reservation number the customer shows.
+CREATE TABLE TOrder (
+  CompanyCode varchar(20) NOT NULL,
+  Code varchar(40) NOT NULL,
+  WorkTable integer NOT NULL DEFAULT 0,
+  ExternalRef varchar(100),
+  Voucher varchar(50),
+  Client_Code varchar(20),
+  ContractCustomer_CompanyCode varchar(20),
+  ContractCustomer_Code varchar(20),
+  OrderSource_ListCode varchar(20),
+  OrderDate timestamp,
+  PRIMARY KEY (CompanyCode, Code)
+);
+
 -- Parts of the clients' orders (WorkTable: GDeclaration.EOrderWorkTable) and their more-infos.
 CREATE TABLE SOOrder (
   InternalRef double precision NOT NULL PRIMARY KEY,

@@ -20,7 +20,7 @@ Public Class GGGCLient
         CConfig.DB = mDB
     End Sub
 
-    Friend ReadOnly Property DB() As GMDB
+    Public ReadOnly Property DB() As GMDB
         Get
             Return mDB
         End Get

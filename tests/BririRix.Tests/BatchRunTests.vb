@@ -64,6 +64,8 @@ Public Class BatchRunTests
         Dim B As GBatch = TwoExports(51, 50, Counter)
         Dim Out As String = IO.Path.Combine(B.ArchivePath.Value, B.Code.Value & "_out")
         B.BatchPath.Value = IO.Path.Combine(Out, "figures.txt")
+        ' The command runs unawaited before the run copies its file to Out (and makes Out).
+        IO.Directory.CreateDirectory(Out)
         B.ShellCmd.Value = "cp %File " & IO.Path.Combine(Out, "shell.txt")
         B.MailAlert.Value = True
         Assert.True(B.Update(True))
