@@ -230,13 +230,25 @@ Public Class C1TrueDBGrid
         View.RowCount = 0
         View.Columns.Clear()
         For Each col As C1DataColumn In mColumns
-            Dim vc As New DataGridViewTextBoxColumn
+            Dim vc As DataGridViewColumn = New DataGridViewTextBoxColumn
+            If IsComboBox(col) Then
+                ' Edited with a drop-down of the value items' display values.
+                Dim texts As List(Of String) = col.ValueItems.Values.Select(Function(v) CStr(v.DisplayValue)).ToList()
+                If col.ValueItems.Presentation = PresentationEnum.SortedComboBox Then texts.Sort()
+                Dim cc As New DataGridViewComboBoxColumn With {.DisplayStyleForCurrentCellOnly = True}
+                cc.Items.AddRange(texts.ToArray())
+                vc = cc
+            End If
             vc.SortMode = DataGridViewColumnSortMode.NotSortable
             View.Columns.Add(vc)
             ColumnChanged(col)
         Next
         If View.Columns.Count > 0 Then View.RowCount = RowCount
     End Sub
+
+    Private Shared Function IsComboBox(ByVal col As C1DataColumn) As Boolean
+        Return col.ValueItems.Presentation = PresentationEnum.ComboBox OrElse col.ValueItems.Presentation = PresentationEnum.SortedComboBox
+    End Function
 
     Friend Sub ColumnChanged(ByVal col As C1DataColumn)
         Dim i As Integer = mColumns.IndexOf(col)
@@ -376,7 +388,7 @@ Public Class C1TrueDBGrid
     End Sub
 
     Public Sub Rebind(Optional ByVal holdFields As Boolean = True)
-        If View.Columns.Count <> mColumns.Count Then ColumnsChanged()
+        If View.Columns.Count <> mColumns.Count OrElse mColumns.Any(AddressOf IsComboBox) Then ColumnsChanged()
         Refresh()
     End Sub
 
@@ -590,6 +602,11 @@ Public Class C1TrueDBGrid
             BeginInvoke(New MethodInvoker(AddressOf ShowSelection))
         End If
         RaiseEvent SelChange(Me, New CancelEventArgs)
+    End Sub
+
+    ''' <summary>A value that no item of a drop-down column shows is left as it is.</summary>
+    Private Sub View_DataError(ByVal sender As Object, ByVal e As DataGridViewDataErrorEventArgs) Handles View.DataError
+        If TypeOf View.Columns(e.ColumnIndex) Is DataGridViewComboBoxColumn Then e.ThrowException = False
     End Sub
 
     Private Sub View_ColumnHeaderMouseClick(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs) Handles View.ColumnHeaderMouseClick
