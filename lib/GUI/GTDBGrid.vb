@@ -32,8 +32,9 @@ Public Class GTDBGrid
             RowCount = -1
             Exit Sub
         End If
-        List.DataSource = Rows
+        ' The count first: the binding raises the list's RowColChange, whose handlers read it.
         RowCount = Rows.Rows.Count
+        List.DataSource = Rows
         If FirstColRatio > 0 AndAlso List.Splits(0).DisplayColumns.Count > 1 Then
             List.Splits(0).DisplayColumns(0).Width = CInt(List.Width * FirstColRatio)
         End If
