@@ -1,6 +1,6 @@
 #!/usr/bin/env bash
 # The example of 001_GAutomat: a kiosk on cash desk K1 of company SKI, run three times on its
-# try data (setup.sh: kiosk.sql, then cards.sql/crm.sql/order.sql, then dta.sql) in a scratch
+# try data (setup.sh: kiosk.sql, then cards.sql/crm.sql, then dta.sql) in a scratch
 # install folder made from install/ ($KIOSK_DIR, default $TMPDIR/gautomat-kiosk):
 #   sale   a customer buys two products paid cash; the shift's operations are then listed
 #   cards  key card reload, extension and pay-later, a privilege card sale, a web shop order

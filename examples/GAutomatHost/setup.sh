@@ -68,8 +68,6 @@ INI
 if [ "${2:-}" = cards ]; then
   "${psql[@]}" -d gdata -f "$here/cards.sql" >/dev/null
   "${psql[@]}" -d ggclient -f "$here/crm.sql" >/dev/null
-  # The web shop order WEB-1, once the CRM database has its order table.
-  if [ -n "$("${psql[@]}" -d ggclient -tAc "SELECT to_regclass('torder')")" ]; then "${psql[@]}" -d ggclient -f "$here/order.sql" >/dev/null; fi
   cat > "$work/ini/GSDControl.ini" <<INI
 [AccessControl]
 Type=accessControlSDSimulator

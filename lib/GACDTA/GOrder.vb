@@ -39,19 +39,12 @@ Public Class GOrder
         End Get
     End Property
 
-    Private Shared mDB As GBasic.GMDB
-
     ''' <summary>
-    ''' The client database, opened on first use.
+    ''' The client database: the CRM connection itself, in the transactions its caller opens.
     ''' </summary>
     Private Shared ReadOnly Property DB As GBasic.GMDB
         Get
-            If mDB Is Nothing Then
-                Dim base As New GBasic.GMDB
-                If Not base.Init(GGCLient.GGGCLient.DSN, False) Then Return base
-                mDB = base
-            End If
-            Return mDB
+            Return GGC.DB
         End Get
     End Property
 
