@@ -1,5 +1,3 @@
-Imports GBasic
-
 ''' <summary>
 ''' Fills a list box from a query on a DSN: it shows field DisplayField and its SelectedValue is
 ''' field ValueField of the chosen row.

@@ -1,5 +1,3 @@
-Imports GBasic
-
 ''' <summary>Shows an error to the user.</summary>
 Public Class GErrorMessage
 

@@ -1,7 +1,3 @@
-Imports System.Drawing.Printing
-Imports System.Net.Mail
-Imports GBasic
-
 ''' <summary>
 ''' The GUI library's global object (GUIGlobal.GU): its texts, the common dialogs (splash,
 ''' about, items to choose, what a deletion touches, a day), the field checks of the entry forms,

@@ -1,6 +1,3 @@
-Imports C1.Win.C1TrueDBGrid
-Imports GBasic
-
 ''' <summary>
 ''' A list window's grid (List, a C1 TrueDBGrid) filled by a query (Req) on a DSN: Init opens
 ''' the DSN, Refresh runs Req and binds its rows; the grid's columns take the fields by their

@@ -1,5 +1,3 @@
-Imports GBasic
-
 ''' <summary>
 ''' The texts of the GUI library, from its domains of the message database (see
 ''' GDeclaration.EGUIDomain).

@@ -1,5 +1,3 @@
-Imports System.ComponentModel
-
 ''' <summary>
 ''' A two-dimensional array of values (rows, columns) that a grid shows: BindToGrid binds the grid
 ''' to the array's rows, one field per column, and the grid reads the values in place, so a

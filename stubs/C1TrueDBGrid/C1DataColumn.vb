@@ -30,8 +30,6 @@ Public Class C1DataColumn
     ''' <summary>The field of the data source the column shows; empty: the field at the column's index.</summary>
     Public Property DataField() As String = ""
 
-    Public Property NumberFormat() As String = ""
-
     Public ReadOnly Property ValueItems() As ValueItems
         Get
             Return mValueItems
@@ -70,7 +68,7 @@ Public Class C1DataColumn
         End Set
     End Property
 
-    Public Function CellValue(ByVal row As Integer) As Object
+    Friend Function CellValue(ByVal row As Integer) As Object
         Return Grid.GetCellValue(row, Index)
     End Function
 
@@ -84,7 +82,6 @@ Public Class C1DataColumn
             Dim item As ValueItem = mValueItems.Find(value)
             If item IsNot Nothing Then Return CStr(item.DisplayValue)
         End If
-        If NumberFormat <> "" AndAlso TypeOf value Is IFormattable Then Return CType(value, IFormattable).ToString(NumberFormat, Nothing)
         Return CStr(value)
     End Function
 End Class
@@ -192,12 +189,6 @@ Public Class C1DisplayColumn
         mColumn = column
         AddHandler mStyle.Changed, AddressOf Changed
     End Sub
-
-    Public ReadOnly Property DataColumn() As C1DataColumn
-        Get
-            Return mColumn
-        End Get
-    End Property
 
     Public Property Width() As Integer
         Get
@@ -307,12 +298,6 @@ Public Class SplitCollection
         Get
             If index <> 0 Then Throw New ArgumentOutOfRangeException("index")
             Return mSplit
-        End Get
-    End Property
-
-    Public ReadOnly Property Count() As Integer
-        Get
-            Return 1
         End Get
     End Property
 End Class

@@ -1,7 +1,7 @@
 ' Stand-in for ComponentOne's C1.Win.C1TrueDBGrid.C1TrueDBGrid, a third-party data grid that can't
 ' be had here. A small working grid: a WinForms DataGridView in virtual mode shows the rows of the
 ' data source, with only the members the parts call.
-' Data source (DataSource or SetDataBinding): a DataTable/DataView (any IListSource) or an IList
+' Data source (DataSource): a DataTable/DataView (any IListSource) or an IList
 ' whose items are rows: a row that is itself an IList (e.g. an Object()) is read and written by
 ' column index, any other row by the property named by the column's DataField (or at the
 ' column's index). The grid holds the source, so Refresh/Rebind show what it holds now.
@@ -273,30 +273,24 @@ Public Class C1TrueDBGrid
         Get
             Return mSource
         End Get
+        ' Binds the grid to the source; a grid with no columns takes the source's fields.
         Set(ByVal value As Object)
-            SetDataBinding(value, "", True)
+            mSource = value
+            If TypeOf value Is IListSource Then
+                mList = CType(value, IListSource).GetList()
+            Else
+                mList = TryCast(value, IList)
+            End If
+            If mColumns.Count = 0 Then
+                For Each name As String In SourceFields()
+                    mColumns.Add(New C1DataColumn(name, name))
+                Next
+            End If
+            mPos = If(RowCount > 0, 0, -1)
+            mSel.Clear()
+            Rebind(True)
         End Set
     End Property
-
-    ''' <summary>Binds the grid to a source; holdFields keeps the columns there are (else they come from the source).</summary>
-    Public Sub SetDataBinding(ByVal dataSource As Object, ByVal dataMember As String, Optional ByVal holdFields As Boolean = False)
-        mSource = dataSource
-        If TypeOf dataSource Is DataSet AndAlso dataMember <> "" Then dataSource = CType(dataSource, DataSet).Tables(dataMember)
-        If TypeOf dataSource Is IListSource Then
-            mList = CType(dataSource, IListSource).GetList()
-        Else
-            mList = TryCast(dataSource, IList)
-        End If
-        If Not holdFields OrElse mColumns.Count = 0 Then
-            mColumns.Clear()
-            For Each name As String In SourceFields()
-                mColumns.Add(New C1DataColumn(name, name))
-            Next
-        End If
-        mPos = If(RowCount > 0, 0, -1)
-        mSel.Clear()
-        Rebind(True)
-    End Sub
 
     Private Function SourceFields() As List(Of String)
         Dim names As New List(Of String)
@@ -446,10 +440,6 @@ Public Class C1TrueDBGrid
         Bookmark = If(RowCount > 0, 0, -1)
     End Sub
 
-    Public Sub MoveLast()
-        Bookmark = RowCount - 1
-    End Sub
-
     ''' <summary>Moves down one row; past the last row the grid stands after it.</summary>
     Public Sub MoveNext()
         If mPos <= RowCount Then MoveTo(mPos + 1)
@@ -479,7 +469,7 @@ Public Class C1TrueDBGrid
         If View.MultiSelect OrElse last <> mPos Then mSel.Clear()
         If View.MultiSelect AndAlso mPos >= 0 AndAlso mPos < RowCount Then mSel.Add(mPos)
         ShowPosition()
-        If last <> mPos Then RaiseEvent RowColChange(Me, New RowColChangeEventArgs(last, Col))
+        If last <> mPos Then RaiseEvent RowColChange(Me, New RowColChangeEventArgs)
     End Sub
 
     ''' <summary>Shows the current row in the view (once the view is on screen).</summary>
@@ -583,7 +573,7 @@ Public Class C1TrueDBGrid
         Dim last As Integer = mPos
         mPos = View.CurrentCell.RowIndex
         If Not View.MultiSelect AndAlso last <> mPos Then mSel.Clear()
-        RaiseEvent RowColChange(Me, New RowColChangeEventArgs(last, View.CurrentCell.ColumnIndex))
+        RaiseEvent RowColChange(Me, New RowColChangeEventArgs)
     End Sub
 
     ''' <summary>

@@ -77,21 +77,12 @@ Public Class Style
         End Set
     End Property
 
-    Public Property Font() As Font
     Public Property ForegroundImage() As Image
     Public Property ForeGroundPicturePosition() As ForeGroundPicturePositionEnum = ForeGroundPicturePositionEnum.LeftOfText
 End Class
 
 Public Class RowColChangeEventArgs
     Inherits EventArgs
-
-    Public Sub New(ByVal lastRow As Integer, ByVal lastCol As Integer)
-        Me.LastRow = lastRow
-        Me.LastCol = lastCol
-    End Sub
-
-    Public ReadOnly Property LastRow() As Integer
-    Public ReadOnly Property LastCol() As Integer
 End Class
 
 Public Class ColEventArgs
@@ -106,8 +97,6 @@ End Class
 
 Public Class CancelEventArgs
     Inherits EventArgs
-
-    Public Property Cancel() As Boolean
 End Class
 
 ''' <summary>Asks for the style of a whole row (raised while FetchRowStyles is True).</summary>

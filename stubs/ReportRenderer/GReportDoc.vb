@@ -6,8 +6,6 @@
 ' file (SaveText). A report file named in ReportFileName is not read: its layout and queries are
 ' the renderer's.
 
-Imports System.IO
-
 ''' <summary>A report to show: see the note at the top of this file.</summary>
 Public Class GReportDoc
     Public ReportTitle As String = String.Empty

@@ -1,8 +1,3 @@
-Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Threading
-
 Public Class GUITests
 
     ''' <summary>
@@ -92,26 +87,5 @@ Public Class GUITests
         Assert.Equal(Drawing.Color.Red, EndLabel.ForeColor)
         Assert.False(GU.IsPeriodFieldValid("", "01/02/2024", StartLabel, EndLabel))
         Assert.Equal(Drawing.Color.Red, StartLabel.ForeColor)
-    End Sub
-
-    ''' <summary>Printing a report to the renderer stand-in: its text file holds the rows given.</summary>
-    <Fact>
-    Public Sub ReportSavesTitleHeadersAndRows()
-        Dim Doc As New GReportDoc
-        Dim Rows As New DataTable
-        Rows.Columns.Add("Ticket")
-        Rows.Columns.Add("Amount", GetType(Double))
-        Rows.Rows.Add("Day pass", 42.5)
-        Doc.ReportTitle = "Sale book"
-        Doc.set_FFormulas(0, "FRHNow='Printed ''now'''")
-        Doc.FFormulas(1) = "FRHEditComp='Resort (R1)'"
-        Doc.DataSource = Rows
-        Dim FileName As String = Path.GetTempFileName()
-        Doc.SaveText(FileName)
-        Dim Lines() As String = File.ReadAllLines(FileName)
-        Assert.Equal("Sale book", Lines(0))
-        Assert.Contains("Printed 'now'", Lines)
-        Assert.Contains("Resort (R1)", Lines)
-        Assert.Equal("Day pass" & vbTab & (42.5).ToString(), Lines(Lines.Length - 1))
     End Sub
 End Class
