@@ -38,7 +38,7 @@ End Namespace
 
 Namespace AxCalObjXLib
     Public Class _DfpCalendarEvents_ChangeEvent
-        Public oldDay, oldMonth, oldYear, newDay, newMonth, newYear As Integer
+        Public oldMonth, oldYear, newDay, newMonth, newYear As Integer
     End Class
 
     Public Class _DfpCalendarEvents_DblClickEvent
@@ -121,7 +121,7 @@ Namespace AxCalObjXLib
             If D < mDateMin Then D = mDateMin
             If D > mDateMax Then D = mDateMax
             If D = mDate Then Exit Sub
-            Dim e As New _DfpCalendarEvents_ChangeEvent With {.oldDay = mDate.Day, .oldMonth = mDate.Month, .oldYear = mDate.Year,
+            Dim e As New _DfpCalendarEvents_ChangeEvent With {.oldMonth = mDate.Month, .oldYear = mDate.Year,
                 .newDay = D.Day, .newMonth = D.Month, .newYear = D.Year}
             If D.Month <> mDate.Month OrElse D.Year <> mDate.Year Then
                 mDayText.Clear()

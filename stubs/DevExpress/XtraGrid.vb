@@ -183,13 +183,6 @@ Namespace DevExpress.XtraGrid.Views.Base
     Public Class RowCellCustomDrawEventArgs
         Inherits EventArgs
 
-        Public Sub New(ByVal rowHandle As Integer, ByVal column As DevExpress.XtraGrid.Columns.GridColumn)
-            Me.RowHandle = rowHandle
-            Me.Column = column
-        End Sub
-
-        Public ReadOnly Property RowHandle() As Integer
-        Public ReadOnly Property Column() As DevExpress.XtraGrid.Columns.GridColumn
         Public ReadOnly Property Appearance() As New DevExpress.Utils.AppearanceObject
         Public Property Handled() As Boolean
     End Class
@@ -442,7 +435,7 @@ Namespace DevExpress.XtraGrid
 
         Private Sub Shown_CellFormatting(ByVal sender As Object, ByVal e As DataGridViewCellFormattingEventArgs) Handles Shown.CellFormatting
             If mMainView Is Nothing OrElse e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub
-            Dim args As New DevExpress.XtraGrid.Views.Base.RowCellCustomDrawEventArgs(e.RowIndex, ColumnOf(e.ColumnIndex))
+            Dim args As New DevExpress.XtraGrid.Views.Base.RowCellCustomDrawEventArgs
             mMainView.OnCustomDrawCell(args)
             If Not args.Appearance.ForeColor.IsEmpty Then e.CellStyle.ForeColor = args.Appearance.ForeColor
         End Sub

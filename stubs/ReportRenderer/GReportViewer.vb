@@ -46,7 +46,7 @@ Public Class GReportViewer
     End Sub
 
     ''' <summary>Opens the viewer of Doc.</summary>
-    Public Shared Sub Display(ByVal Doc As GReportDoc)
+    Friend Shared Sub Display(ByVal Doc As GReportDoc)
         Dim Viewer As New GReportViewer(Doc)
         Viewer.Show()
     End Sub
