@@ -7,7 +7,7 @@ INSERT INTO gmgui.Message (Domain, Code, Message) VALUES
 (1000, 11, 'Yes'), (1000, 12, 'No'), (1000, 13, 'Code'), (1000, 14, 'Edit'), (1000, 15, 'Period'),
 (1000, 16, 'Today'), (1000, 17, 'Yesterday'), (1000, 18, 'This week'), (1000, 19, 'Last week'),
 (1000, 20, 'This month'), (1000, 21, 'Last month'), (1000, 22, 'Delete'), (1000, 23, 'is used by:'),
-(1000, 24, 'Ready'), (1000, 25, 'Save'), (1000, 26, 'Version'), (1000, 27, 'Choose'),
+(1000, 24, 'Ready'), (1000, 26, 'Version'), (1000, 27, 'Choose'),
 (1001, 0, 'Do you want to delete the selection?'),
 (1001, 1, 'The changes are not saved. Close anyway?'),
 (1001, 2, 'Do you want to quit?'),

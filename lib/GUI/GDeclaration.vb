@@ -100,7 +100,6 @@ Public Class GDeclaration
         EDelete = 22
         EUsedBy = 23
         EReady = 24
-        ESave = 25
         EVersion = 26
         EChooseItems = 27
     End Enum
