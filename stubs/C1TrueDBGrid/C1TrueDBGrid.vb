@@ -414,16 +414,6 @@ Public Class C1TrueDBGrid
         End Set
     End Property
 
-    Public Property Col() As Integer
-        Get
-            If View.CurrentCell Is Nothing Then Return 0
-            Return View.CurrentCell.ColumnIndex
-        End Get
-        Set(ByVal value As Integer)
-            If mPos >= 0 AndAlso mPos < RowCount AndAlso View.IsHandleCreated Then View.CurrentCell = View(value, mPos)
-        End Set
-    End Property
-
     Private Function TopRow() As Integer
         Return Math.Max(0, View.FirstDisplayedScrollingRowIndex)
     End Function
@@ -647,11 +637,6 @@ Public Class SelectedRowCollection
 
     Public Sub Add(ByVal bookmark As Integer)
         If Not mGrid.Selected.Contains(bookmark) Then mGrid.Selected.Add(bookmark)
-        mGrid.ShowSelection()
-    End Sub
-
-    Public Sub Clear()
-        mGrid.Selected.Clear()
         mGrid.ShowSelection()
     End Sub
 
