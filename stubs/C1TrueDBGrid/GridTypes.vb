@@ -3,13 +3,10 @@
 
 Public Enum MarqueeEnum
     DottedCellBorder
-    SolidCellBorder
-    HighlightCell
     HighlightRow
     HighlightRowRaiseCell
     NoMarquee
     FloatingEditor
-    DottedRowBorder
 End Enum
 
 Public Enum MultiSelectEnum
@@ -21,8 +18,6 @@ End Enum
 Public Enum FlatModeEnum
     Standard
     Flat
-    Popup
-    System
 End Enum
 
 Public Enum RowSizingEnum
@@ -33,21 +28,13 @@ End Enum
 
 Public Enum PresentationEnum
     Normal
-    RadioButton
     ComboBox
     SortedComboBox
-    CheckBox
 End Enum
 
 Public Enum ForeGroundPicturePositionEnum
-    Near
-    Far
     LeftOfText
-    RightOfText
-    TopOfText
-    BottomOfText
     PictureOnly
-    TextOnly
 End Enum
 
 ''' <summary>The look of a cell, a row or a column.</summary>

@@ -22,17 +22,14 @@ Namespace CalObjXLib
 
     Public Enum FormatConstants
         fpSmallDate
-        fpLongDate
     End Enum
 
     Public Enum WeekDayHdrConstants
         fpShortName
-        fpLongName
     End Enum
 
     Public Enum FirstDayOfWeekConstants
         vbSunday = 1
-        vbMonday = 2
     End Enum
 End Namespace
 

@@ -20,16 +20,10 @@ End Namespace
 Namespace DevExpress.Utils
     Public Enum HorzAlignment
         [Default]
-        Near
-        Center
-        Far
     End Enum
 
     Public Enum VertAlignment
-        [Default]
-        Top
         Center
-        Bottom
     End Enum
 
     Public Class TextOptions
@@ -162,8 +156,6 @@ End Namespace
 
 Namespace DevExpress.XtraGrid.Views.Base
     Public Enum ShowFilterPanelMode
-        [Default]
-        ShowAlways
         Never
     End Enum
 
@@ -190,8 +182,6 @@ End Namespace
 
 Namespace DevExpress.XtraGrid.Views.Grid
     Public Enum DrawFocusRectStyle
-        None
-        CellFocus
         RowFocus
     End Enum
 

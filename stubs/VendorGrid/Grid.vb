@@ -7,8 +7,6 @@ Public Class Grid
 
     Public Enum ImageAlignment
         near
-        center
-        far
     End Enum
 
     ''' <summary>Where the images of the cells stand (kept; the cells here show text).</summary>
