@@ -11,9 +11,9 @@ Public Class DataControlTests
         db.ExecuteQuery("DROP SCHEMA IF EXISTS gxtest CASCADE")
         db.ExecuteQuery("SELECT public.message_source('gxtest')")
         db.ExecuteQuery("CREATE TABLE gxtest.Company (Code varchar(10), Name varchar(40))")
-        db.ExecuteQuery("INSERT INTO gxtest.Company VALUES ('B2', 'Second'), ('A1  ', 'First')")
-        db.ExecuteQuery("INSERT INTO gxtest.Message (Domain, Code, Message) VALUES (85, 11, 'Zone'), (85, 12, 'Day'), (85, 13, 'Cash desk')")
-        db.ExecuteQuery("INSERT INTO gxtest.Message (Domain, Code, Language, Message) VALUES (85, 13, 'FR', 'Caisse')")
+        db.ExecuteQuery("INSERT INTO gxtest.Company VALUES (?, ?), (?, ?)", "B2", "Second", "A1  ", "First")
+        db.ExecuteQuery("INSERT INTO gxtest.Message (Domain, Code, Message) VALUES (?, ?, ?), (?, ?, ?), (?, ?, ?)", 85, 11, "Zone", 85, 12, "Day", 85, 13, "Cash desk")
+        db.ExecuteQuery("INSERT INTO gxtest.Message (Domain, Code, Language, Message) VALUES (?, ?, ?, ?)", 85, 13, "FR", "Caisse")
         db.Dispose()
     End Sub
 
