@@ -80,10 +80,7 @@ Public Class GCombo
         mSyncing = True
         cmbList.Items.Clear()
         mBound.Clear()
-        If mDB Is Nothing OrElse mDB.DSN <> GBasic.GMDB.DSNName(mDSN) Then
-            mDB = New GBasic.GMDB
-            If Not mDB.Init(mDSN) Then mDB = Nothing
-        End If
+        mDB = GXEList.GEList.Connect(mDB, mDSN)
         Dim rows As DataTable = Nothing
         If mDB IsNot Nothing Then rows = mDB.Query(mSQL, Nothing)
         If rows IsNot Nothing Then

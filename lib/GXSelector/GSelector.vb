@@ -83,10 +83,7 @@ Public Class GSelector
         If Not mLoaded AndAlso mDSN <> "" AndAlso mSQL <> "" AndAlso mCodeField <> "" AndAlso mLabelField <> "" Then
             mLoaded = True
             mLabels.Clear()
-            If mDB Is Nothing OrElse mDB.DSN <> GBasic.GMDB.DSNName(mDSN) Then
-                mDB = New GBasic.GMDB
-                If Not mDB.Init(mDSN) Then mDB = Nothing
-            End If
+            mDB = GXEList.GEList.Connect(mDB, mDSN)
             Dim rows As DataTable = Nothing
             If mDB IsNot Nothing Then rows = mDB.Query(mSQL, Nothing)
             If rows IsNot Nothing Then
