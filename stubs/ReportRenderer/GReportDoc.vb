@@ -63,7 +63,7 @@ Public Class GReportDoc
     ''' The header lines: the text of each formula, in slot order ("Name='a ''b'''" gives
     ''' "a 'b'"), and of each parameter ("Name: value").
     ''' </summary>
-    Public Function HeaderLines() As List(Of String)
+    Friend Function HeaderLines() As List(Of String)
         Dim Lines As New List(Of String)
         For Each Formula As String In mFormulas.Values
             Dim At As Integer = Formula.IndexOf("="c)
@@ -79,7 +79,7 @@ Public Class GReportDoc
     End Function
 
     ''' <summary>Writes the title, the header lines and the rows (tab-separated) to FileName.</summary>
-    Public Sub SaveText(ByVal FileName As String)
+    Friend Sub SaveText(ByVal FileName As String)
         Using W As New StreamWriter(FileName, False, Text.Encoding.UTF8)
             W.WriteLine(ReportTitle)
             W.WriteLine()
