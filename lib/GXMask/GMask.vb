@@ -1,7 +1,8 @@
 ''' <summary>
 ''' A masked edit box. Mask is written as the masks of the forms are ("##/##/####" for a date,
 ''' "AAAAA" for a code, nothing for free text); Text holds the prompts only when PromptInclude
-''' is set. UpperLower = False turns what is typed to capitals. Change is raised at each change
+''' is set. What is typed takes the place of the character at the caret, so a filled date can be
+''' typed over. UpperLower = False turns what is typed to capitals. Change is raised at each change
 ''' of the text, but for those between BeginInit and EndInit (the designer's settings).
 ''' </summary>
 Public Class GMask
@@ -16,6 +17,7 @@ Public Class GMask
 
     Public Sub New()
         PromptInclude = True
+        InsertKeyMode = InsertKeyMode.Overwrite
     End Sub
 
     ''' <summary>The mask: # a digit, A a letter or digit, 9 an optional digit, other characters as they stand.</summary>
