@@ -1,6 +1,3 @@
-Imports GSDControl
-Imports GKDLibCS
-
 ''' <summary>
 ''' Result of the check of a user keycard or barcode: the read status, the data carrier that was
 ''' read (key detector) or the permissions that came with it (external reader), and the carrier's

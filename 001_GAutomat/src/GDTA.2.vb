@@ -1,5 +1,3 @@
-Imports GSDControl
-
 Partial Friend Class GDTA
   ''' <summary>
   ''' The identification of the i-th printed ticket of an operation for the DTA order: the data

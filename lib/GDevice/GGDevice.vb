@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>
 ''' The device layer: printers, encoders and readers of the sale point, the supports they serve
 ''' and the queue of print requests. The set-up is the file LocalIni\&lt;season&gt;\GDevice.ini

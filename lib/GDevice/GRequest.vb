@@ -1,6 +1,3 @@
-Imports System.Globalization
-Imports System.IO
-
 ''' <summary>
 ''' A request to print or encode one ticket (with the tickets it carries), as the sale point
 ''' queues it for the print task: a file &lt;cash desk&gt;_&lt;code&gt;.req in PRINT\WAIT, then

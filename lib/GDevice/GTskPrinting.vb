@@ -1,6 +1,3 @@
-Imports System.IO
-Imports System.Threading
-
 ''' <summary>
 ''' The print task: takes the requests queued in PRINT\WAIT one by one, moves each to
 ''' PRINT\INPROCESS, has the printer of its support print it (paper) or the encoder write it

@@ -1,5 +1,3 @@
-Imports GKDLibCS
-
 ''' <summary>
 ''' The access control of the ski area (its own server, or the server's simulator): the
 ''' permissions of key cards and barcodes are the server's; a key card is encoded by the key

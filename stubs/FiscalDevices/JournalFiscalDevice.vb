@@ -1,6 +1,3 @@
-Imports System.Globalization
-Imports System.IO
-
 ' Stand-in for a fiscal printer, which can't be had here: it keeps its receipt journal in a text
 ' file, one line per shift event, receipt, item and payment.
 

@@ -4,8 +4,6 @@
 ' stand-in's device folder), or READER<code>.card there; its permissions are the access
 ' control's.
 
-Imports GKDLibCS
-
 Public Class GGDrvPReader
     Implements GDevice.IReaderDriver, GSDControl.IReaderPermission
 

@@ -1,5 +1,3 @@
-Imports System.IO
-
 ' Stand-in for the key detector library (a serial RF reader/writer of key cards), which can't be
 ' had here. The card on the detector of serial port COM<n> is the file COM<n>.card of the device
 ' folder: $GPATH/Devices (or the temp folder's Devices when GPATH is not set). A try prepares that

@@ -1,5 +1,3 @@
-Imports System.IO
-
 ' Stand-in for the key card stack of an encoder (a ticket printer that encodes key cards), which
 ' can't be had here: each card taken from it is a new blank chip whose card file is kept in the
 ' device folder, Stack<stack>/<serial number>.card (see RFDataCarrier), once encoded.

@@ -1,5 +1,3 @@
-Imports System.IO
-
 ' The key card of the key detector stand-in (see BLLKDLib): a text file of Key=Value lines,
 '   SerialNumber=0A1B2C3D   the chip's serial number (hex)
 '   ChipId=7                the chip type (26 is a single-use chip)

@@ -1,5 +1,3 @@
-Imports System.IO
-
 ' Stand-in for the access-control server (the system that holds the permissions written on key
 ' cards and barcodes and that the gates ask), which can't be had here. It keeps its permissions
 ' in one XML file, the store: a try prepares the permissions of its cards there, and the sale

@@ -1,5 +1,3 @@
-Imports System.IO
-
 ' Stand-in for the card readers/writers of the privilege cards (magnetic stripe or key card),
 ' which can't be had here: the card on a reader is a text file holding its track, which a try
 ' prepares; writing a card writes the file.

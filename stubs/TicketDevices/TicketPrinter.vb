@@ -1,5 +1,3 @@
-Imports System.IO
-
 ' Stand-in for the ticket printers of a sale point, which can't be had here: a printed ticket
 ' becomes a text file.
 

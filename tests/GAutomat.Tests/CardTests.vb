@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>
 ''' Key cards read on the kiosk's antenna (the access control of the example kiosk: the server
 ''' stand-in's permission store), reloaded, extended and their pay-later account reloaded.

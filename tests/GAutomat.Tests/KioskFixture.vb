@@ -1,5 +1,3 @@
-Imports System.IO
-
 ' The automat is one per process: its tests run one after the other.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 

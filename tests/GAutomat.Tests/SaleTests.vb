@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>
 ''' The kiosk's jobs through GAut, on the example kiosk's data (KioskFixture).
 ''' </summary>
