@@ -6,7 +6,6 @@
 Public Class GTskPrinting
     Public Enum StartModeEnum
         KeepFilesInQueue = 0
-        EmptyQueue = 1
     End Enum
 
     Private Shared mThread As Thread
@@ -23,11 +22,6 @@ Public Class GTskPrinting
         Try
             Directory.CreateDirectory(GGDevice.PrintPath("WAIT"))
             Directory.CreateDirectory(GGDevice.PrintPath("INPROCESS"))
-            If Mode = StartModeEnum.EmptyQueue Then
-                For Each f As String In Directory.GetFiles(GGDevice.PrintPath("WAIT"))
-                    File.Delete(f)
-                Next
-            End If
         Catch ex As Exception
             GGDevice.GB.Error.InitWithString("Cannot start the print task", GBasic.GDeclaration.EErrorLevel.ELError, "GTskPrinting", "StartTskPrinting", GGDevice.PrintPath("WAIT"), ex.Message, 0, "")
             Return False
