@@ -31,7 +31,7 @@ Public Class GAccessControlSD
         Return New PermissionView With {.Id = p.Id, .SerialNumber = p.SerialNumber, .IssuerControlId = p.IssuerControlId,
             .IssuerG7CompanyCode = p.CompanyCode, .DomainNumber = p.DomainNumber, .TicketCode = p.TicketCode, .TicketUsage = p.TicketUsage,
             .TicketNumber = p.TicketNumber, .Label = p.Label, .CashDeskCode = p.CashDeskCode, .StartValidityDate = p.ValidFrom,
-            .EndValidityDate = p.ValidTo, .LastUse = p.LastUse, .NumberOfUnits = p.Units, .IsDepositTicket = p.Deposit, .IsBlocked = p.Blocked,
+            .EndValidityDate = p.ValidTo, .LastUse = p.LastUse, .IsDepositTicket = p.Deposit, .IsBlocked = p.Blocked,
             .PriceGroupCode = p.PriceGroupCode, .PriceGroupCompanyCode = p.PriceGroupCompanyCode, .B2BCustomerCode = p.B2BCustomerCode,
             .B2BCustomerCompanyCode = p.B2BCustomerCompanyCode, .RemainingCredit = p.Credit}
     End Function

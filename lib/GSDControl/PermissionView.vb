@@ -18,7 +18,6 @@ Public Class PermissionView
     Public Property StartValidityDate As Date
     Public Property EndValidityDate As Date
     Public Property LastUse As Date
-    Public Property NumberOfUnits As Integer
     Public Property IsDepositTicket As Boolean
     Public Property IsBlocked As Boolean
     Public Property PriceGroupCode As String = ""
