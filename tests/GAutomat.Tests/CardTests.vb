@@ -45,7 +45,7 @@ Public Class CardTests
     <Fact>
     Public Sub PrivilegeCardSaleWritesTheCard()
         File.WriteAllText(Path.Combine(KioskFixture.Work, "Devices", "PRIVILEGE.card"), "SKI;C100")
-        KioskFixture.Query("GGCLient", "UPDATE MoneticCard SET TotQuantity = 2, DayQuantity = 0 WHERE OwnerCompanyCode = 'SKI' AND CardNumber = 'C100'")
+        KioskFixture.Query("GGCLient", "UPDATE MoneticCard SET TotQuantity = ?, DayQuantity = ? WHERE OwnerCompanyCode = ? AND CardNumber = ?", 2, 0, "SKI", "C100")
         Assert.True(Aut.InitSale(), Aut.GetLastError())
         Dim info As New GCardInfo, err As String = ""
         Assert.Equal(ECheckMagCard.EMC_OK, Aut.CheckMagCard(ELanguageAutomat.en, "", info, Now, err))
@@ -59,6 +59,6 @@ Public Class CardTests
         Assert.True(Aut.WriteTransactionEx(EWriteTransactionMode.EWTM_Cash, ""), Aut.GetLastError())
         Assert.True(Aut.WriteKeyCard(), Aut.GetLastError())
         Aut.EndSale()
-        Assert.Equal(3, CInt(KioskFixture.Query("GGCLient", "SELECT TotQuantity FROM MoneticCard WHERE OwnerCompanyCode = 'SKI' AND CardNumber = 'C100'").Rows(0)(0)))
+        Assert.Equal(3, CInt(KioskFixture.Query("GGCLient", "SELECT TotQuantity FROM MoneticCard WHERE OwnerCompanyCode = ? AND CardNumber = ?", "SKI", "C100").Rows(0)(0)))
     End Sub
 End Class

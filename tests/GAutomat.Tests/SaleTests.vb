@@ -74,10 +74,10 @@ Public Class SaleTests
         Dim turnOver, b2b As Decimal
         Aut.GetCashDeskAmount(turnOver, b2b)
         Assert.True(Aut.IsCashDeskNotClosed())
-        KioskFixture.Query("GuiSale", "DELETE FROM SCashStateControl WHERE CompanyCode = 'SKI'")
+        KioskFixture.Query("GuiSale", "DELETE FROM SCashStateControl WHERE CompanyCode = ?", "SKI")
         Assert.True(Aut.StopCashDesk(), Aut.GetLastError())
         Assert.False(Aut.IsCashDeskNotClosed())
-        Dim control As DataRow = KioskFixture.Query("GuiSale", "SELECT Status, TurnOver FROM SCashStateControl WHERE CompanyCode = 'SKI'").Rows(0)
+        Dim control As DataRow = KioskFixture.Query("GuiSale", "SELECT Status, TurnOver FROM SCashStateControl WHERE CompanyCode = ?", "SKI").Rows(0)
         Assert.Equal(CInt(GSale.GDeclaration.ECashStateStatus.CLOSED), CInt(control("Status")))
         Assert.Equal(CDbl(turnOver), CDbl(control("TurnOver")))
         Assert.True(Aut.OpenCashDesk(), Aut.GetLastError())

@@ -105,8 +105,8 @@ Public Class DTASetupTests
     Public Sub ImportWritesTheCatalogueAndSetsUpTheCentralCashDesk()
         Assert.True(GDTAConfigurator.Import(False, Devices, Channel, True), GDTAConfigurator.GetLastError())
         Assert.Contains("Import of contractor Alpine Lifts", Messages)
-        Assert.Equal(2L, Scalar("GData", "SELECT COUNT(*) FROM PriceGroup WHERE ExternalRef LIKE 'WIN|PC_'"))
-        Assert.Equal(6L, Scalar("GData", "SELECT COUNT(*) FROM Ticket WHERE Valid AND ExternalRef LIKE 'WIN|%'"))
+        Assert.Equal(2L, Scalar("GData", "SELECT COUNT(*) FROM PriceGroup WHERE ExternalRef LIKE ?", "WIN|PC_"))
+        Assert.Equal(6L, Scalar("GData", "SELECT COUNT(*) FROM Ticket WHERE Valid AND ExternalRef LIKE ?", "WIN|%"))
         Assert.Equal("00000 True", Scalar("GData", "SELECT AutomatCaskDeskModelCode || ' ' || CASE WHEN AutomatForceDeposit THEN 'True' ELSE 'False' END FROM CashDesk WHERE Central"))
         Assert.Equal(GDTAConfigurator.CheckImportNeededEnum.UpToDate, GDTAConfigurator.CheckImportNeeded())
 

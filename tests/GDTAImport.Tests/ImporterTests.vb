@@ -14,8 +14,8 @@ Public Class ImporterTests
         Return db
     End Function
 
-    Private Shared Function Count(ByVal db As GMDB, ByVal sql As String) As Integer
-        Return CInt(db.Query(sql, New Object() {}).Rows(0)(0))
+    Private Shared Function Count(ByVal db As GMDB, ByVal sql As String, ByVal ParamArray values() As Object) As Integer
+        Return CInt(db.Query(sql, values).Rows(0)(0))
     End Function
 
     ''' <summary>
@@ -77,19 +77,19 @@ Public Class ImporterTests
         Assert.True(imp.Importer.ImportContractors(True), imp.Error.ToString() & String.Join(vbLf, Messages))
 
         Dim gd As GMDB = Open("GData")
-        Dim q = Function(sql As String) Count(gd, sql)
-        Assert.Equal(2, q("SELECT COUNT(*) FROM PriceGroup WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE '%PC_'"))
-        Assert.Equal(2, q("SELECT COUNT(*) FROM CustomerType WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE '%CC_' AND AgeMin > 0"))
-        Assert.Equal(1, q("SELECT COUNT(*) FROM ProductType WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE '%SKI'"))
-        Assert.Equal(3, q("SELECT COUNT(*) FROM Unit WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE 'WIN%'"))
-        Assert.Equal(3, q("SELECT COUNT(*) FROM Validity WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE 'WIN%'"))
-        Assert.Equal(1, q("SELECT COUNT(*) FROM Support WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE '%BC'"))
-        Assert.Equal(1, q("SELECT COUNT(*) FROM MoreInfo WHERE CompanyCode = 'ALPS' AND ExternalRef LIKE '%Holder'"))
-        Assert.True(q("SELECT COUNT(*) FROM PrintingFormat WHERE CompanyCode = 'ALPS'") >= 1)
-        Assert.Equal(1, q("SELECT COUNT(*) FROM CashDesk WHERE CompanyCode = 'ALPS' AND Label = 'Kiosk Valley'"))
-        Assert.Equal(6, q("SELECT COUNT(*) FROM Ticket WHERE CompanyCode = 'ALPS' AND Valid AND (ExternalRef LIKE '%DAY' OR ExternalRef LIKE '%WEEK' OR ExternalRef LIKE '%HALF')"))
+        Dim q = Function(sql As String, values As Object()) Count(gd, sql, values)
+        Assert.Equal(2, q("SELECT COUNT(*) FROM PriceGroup WHERE CompanyCode = ? AND ExternalRef LIKE ?", {COMPANY, "%PC_"}))
+        Assert.Equal(2, q("SELECT COUNT(*) FROM CustomerType WHERE CompanyCode = ? AND ExternalRef LIKE ? AND AgeMin > 0", {COMPANY, "%CC_"}))
+        Assert.Equal(1, q("SELECT COUNT(*) FROM ProductType WHERE CompanyCode = ? AND ExternalRef LIKE ?", {COMPANY, "%SKI"}))
+        Assert.Equal(3, q("SELECT COUNT(*) FROM Unit WHERE CompanyCode = ? AND ExternalRef LIKE ?", {COMPANY, "WIN%"}))
+        Assert.Equal(3, q("SELECT COUNT(*) FROM Validity WHERE CompanyCode = ? AND ExternalRef LIKE ?", {COMPANY, "WIN%"}))
+        Assert.Equal(1, q("SELECT COUNT(*) FROM Support WHERE CompanyCode = ? AND ExternalRef LIKE ?", {COMPANY, "%BC"}))
+        Assert.Equal(1, q("SELECT COUNT(*) FROM MoreInfo WHERE CompanyCode = ? AND ExternalRef LIKE ?", {COMPANY, "%Holder"}))
+        Assert.True(q("SELECT COUNT(*) FROM PrintingFormat WHERE CompanyCode = ?", {COMPANY}) >= 1)
+        Assert.Equal(1, q("SELECT COUNT(*) FROM CashDesk WHERE CompanyCode = ? AND Label = ?", {COMPANY, "Kiosk Valley"}))
+        Assert.Equal(6, q("SELECT COUNT(*) FROM Ticket WHERE CompanyCode = ? AND Valid AND (ExternalRef LIKE ? OR ExternalRef LIKE ? OR ExternalRef LIKE ?)", {COMPANY, "%DAY", "%WEEK", "%HALF"}))
         gd.Dispose()
-        Assert.Equal(1, Count(Open("GACDTA"), "SELECT COUNT(*) FROM TicketAttributes WHERE CatalogId = 'WIN' AND AttrKey = 'Zone' AND StrValue = 'Valley'"))
+        Assert.Equal(1, Count(Open("GACDTA"), "SELECT COUNT(*) FROM TicketAttributes WHERE CatalogId = ? AND AttrKey = ? AND StrValue = ?", "WIN", "Zone", "Valley"))
         Assert.Equal("1", GACDTA.GContractorCatalogue.GetContractor(New GBString(COMPANY), New GBString("WIN")).CatalogVersion.Value)
 
         imp = Connect()
