@@ -10,7 +10,7 @@
 Public Class KioskFixture
     Public Shared ReadOnly Aut As New GAut
     Public Shared ReadOnly Config As New GConfigAutomat
-    Public Shared ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "gautomat-tests")
+    Public Shared ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "gautomat-tests" & Environment.GetEnvironmentVariable("PGPORT"))
 
     Shared Sub New()
         Dim root As String = AppDomain.CurrentDomain.BaseDirectory

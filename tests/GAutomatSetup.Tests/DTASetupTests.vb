@@ -10,7 +10,7 @@
 Public Class DTASetupTests
     Implements IDisposable
 
-    Private ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "gautomat-setup-tests")
+    Private ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "gautomat-setup-tests" & Environment.GetEnvironmentVariable("PGPORT"))
     Private ReadOnly CatalogueFile As String = Path.Combine(Work, "Devices", "catalogue.xml")
     Private ReadOnly Devices As New DeviceConfig With {.PrinterType = EAutPrinterType.EPTVirtualPrinter}
     Private ReadOnly Channel As New SaleChannelConfig("RES", "kiosk", "secret", CatalogueFile, False, "Kiosk 1", "", False)

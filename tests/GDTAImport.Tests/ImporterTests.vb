@@ -5,7 +5,7 @@
 ''' </summary>
 Public Class ImporterTests
     Private Const COMPANY As String = "ALPS"
-    Private ReadOnly CatalogueFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "dta004-catalogue.xml")
+    Private ReadOnly CatalogueFile As String = IO.Path.Combine(IO.Path.GetTempPath(), "dta004-catalogue" & Environment.GetEnvironmentVariable("PGPORT") & ".xml")
     Private ReadOnly Messages As New List(Of String)
 
     Private Shared Function Open(ByVal dsn As String) As GMDB
