@@ -351,7 +351,7 @@ Public Class GConfigAutomat
         End Get
     End Property
 
-    Public ReadOnly Property DisplayMode() As GDeclaration.EAutDisplayMode
+    Public ReadOnly Property DisplayMode() As GData.GDeclaration.EAutDisplayMode
         Get
             DisplayMode = mvarDisplayMode
         End Get
