@@ -89,7 +89,14 @@ Public Class GAccessControlSD
         Return New CardStack(CStr(printer.Code)).TakeCard()
     End Function
 
-    Public Function Encode(ByVal printer As GDevice.GPrinter, ByVal request As GDevice.GRequest) As Boolean Implements GDevice.IEncoder.Encode
+    ''' <summary>
+    ''' Encodes a request on the key card at the printer's source: takes the card, checks that it
+    ''' is the one read and not a used single-use card, has WriteTickets give each ticket its
+    ''' permission (and the card its layers), gives the card back (from a key detector written
+    ''' only when bWrite) and sets the request's serial number. False (the request's error status)
+    ''' when it fails.
+    ''' </summary>
+    Public Shared Function EncodeKeyCard(ByVal printer As GDevice.GPrinter, ByVal request As GDevice.GRequest, ByVal WriteTickets As Action(Of RFDataCarrier, String), Optional ByVal bWrite As Boolean = True) As Boolean
         Dim detector As BLLKDLib = Nothing
         Try
             Dim card As RFDataCarrier
@@ -111,40 +118,13 @@ Public Class GAccessControlSD
                 request.StatusText = "Single-use key card already used"
                 Return False
             End If
-            Dim ticketNumber As Integer
-            Dim parts() As String = request.Code.Value.Split("-"c)
-            If parts.Length > 1 Then Integer.TryParse(parts(1), ticketNumber)
-            For Each rt As GDevice.GRTicketCode In request.RTicketsCodes
-                Dim p As SDControlServer.ServerPermission = If(rt.PermissionUPID <> "", mServer.FindPermission(rt.PermissionUPID), Nothing)
-                If p IsNot Nothing Then
-                    ' The permission read on the card: units for its pay-later account, or else
-                    ' extended to the new end of validity.
-                    If rt.NumberOfUnit > 0 Then
-                        p.Units += rt.NumberOfUnit
-                        p.Credit += rt.NumberOfUnit
-                    Else
-                        p.ValidTo = rt.EndValidity
-                    End If
-                    mServer.UpdatePermission(p)
-                Else
-                    Dim key As New GBasic.GTicketCodeUsage(request.CompanyCode.Value, rt.TicketCode)
-                    p = mServer.AddPermission(New SDControlServer.ServerPermission With {.DataCarrierId = id, .CompanyCode = request.CompanyCode.Value,
-                        .TicketCode = key.Code, .TicketUsage = key.Usage, .TicketNumber = ticketNumber, .Label = rt.TicketCode,
-                        .CashDeskCode = request.CashDeskCode.Value, .PriceGroupCode = request.PriceGroupCode.Value,
-                        .PriceGroupCompanyCode = request.CompanyCode.Value, .B2BCustomerCode = request.ContractCustomerCode.Value,
-                        .B2BCustomerCompanyCode = If(request.ContractCustomerCode.Value = "", "", request.CompanyCode.Value),
-                        .ValidFrom = rt.StartValidity, .ValidTo = rt.EndValidity, .Units = rt.NumberOfUnit, .Deposit = request.IsDeposit})
-                    card.AddLayer(New RFLayer With {.ApplicationNumber = KDHelper.SkiApplication, .Data = p.Id})
-                End If
-                rt.PermissionUPID = p.Id
-                rt.PermissionSerialNumber = p.SerialNumber
-            Next
-            If detector IsNot Nothing Then
+            WriteTickets(card, id)
+            If detector Is Nothing Then
+                Call New CardStack(CStr(printer.Code)).Issue(card)
+            ElseIf bWrite Then
                 For Each l As RFLayer In card.Layers
                     detector.WriteLayer(card, l)
                 Next
-            Else
-                Call New CardStack(CStr(printer.Code)).Issue(card)
             End If
             request.SerialNumber.Value = id
             Return True
@@ -156,4 +136,43 @@ Public Class GAccessControlSD
             If detector IsNot Nothing Then detector.Dispose()
         End Try
     End Function
+
+    Public Function Encode(ByVal printer As GDevice.GPrinter, ByVal request As GDevice.GRequest) As Boolean Implements GDevice.IEncoder.Encode
+        Return EncodeKeyCard(printer, request, Sub(card, id) WritePermissions(request, card, id))
+    End Function
+
+    ''' <summary>
+    ''' Each ticket of the request as a permission on the server: the one read on the card updated,
+    ''' or a new one on the card's id, written as a layer on the card.
+    ''' </summary>
+    Private Sub WritePermissions(ByVal request As GDevice.GRequest, ByVal card As RFDataCarrier, ByVal id As String)
+        Dim ticketNumber As Integer
+        Dim parts() As String = request.Code.Value.Split("-"c)
+        If parts.Length > 1 Then Integer.TryParse(parts(1), ticketNumber)
+        For Each rt As GDevice.GRTicketCode In request.RTicketsCodes
+            Dim p As SDControlServer.ServerPermission = If(rt.PermissionUPID <> "", mServer.FindPermission(rt.PermissionUPID), Nothing)
+            If p IsNot Nothing Then
+                ' The permission read on the card: units for its pay-later account, or else
+                ' extended to the new end of validity.
+                If rt.NumberOfUnit > 0 Then
+                    p.Units += rt.NumberOfUnit
+                    p.Credit += rt.NumberOfUnit
+                Else
+                    p.ValidTo = rt.EndValidity
+                End If
+                mServer.UpdatePermission(p)
+            Else
+                Dim key As New GBasic.GTicketCodeUsage(request.CompanyCode.Value, rt.TicketCode)
+                p = mServer.AddPermission(New SDControlServer.ServerPermission With {.DataCarrierId = id, .CompanyCode = request.CompanyCode.Value,
+                    .TicketCode = key.Code, .TicketUsage = key.Usage, .TicketNumber = ticketNumber, .Label = rt.TicketCode,
+                    .CashDeskCode = request.CashDeskCode.Value, .PriceGroupCode = request.PriceGroupCode.Value,
+                    .PriceGroupCompanyCode = request.CompanyCode.Value, .B2BCustomerCode = request.ContractCustomerCode.Value,
+                    .B2BCustomerCompanyCode = If(request.ContractCustomerCode.Value = "", "", request.CompanyCode.Value),
+                    .ValidFrom = rt.StartValidity, .ValidTo = rt.EndValidity, .Units = rt.NumberOfUnit, .Deposit = request.IsDeposit})
+                card.AddLayer(New RFLayer With {.ApplicationNumber = KDHelper.SkiApplication, .Data = p.Id})
+            End If
+            rt.PermissionUPID = p.Id
+            rt.PermissionSerialNumber = p.SerialNumber
+        Next
+    End Sub
 End Class
