@@ -5,7 +5,6 @@ Public Class GDeclaration
 
     ''' <summary>Kind of an invoice (Invoice.IType).</summary>
     Public Enum EInvoiceType
-        EITCommission = 0
         EITBedFee = 1
     End Enum
 
