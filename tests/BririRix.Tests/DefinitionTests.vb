@@ -92,6 +92,19 @@ Public Class DefinitionTests
     End Sub
 
     <Fact>
+    Public Sub Line_print_fills_the_report_table_with_its_columns_and_reaches_the_renderer()
+        Dim L As GLine = NewLine(EExportType.EETSale, ERefInfoCode.ERI_Ticket_ShortCode, EOperation.EOGroup, "", ERefInfoCode.ERIAmount, EOperation.EOSum, "")
+        Assert.True(L.GetAllColExp())
+
+        Assert.True(GGlobal.MLine.PrintReport(L), GGlobal.ErrMessage())
+
+        Dim Rows As DataTable = GGlobal.WMDB.Query("SELECT RefInfo_Code, Operation_Label FROM ReportLine ORDER BY NumOrder", New Object() {})
+        Assert.Equal({CInt(ERefInfoCode.ERI_Ticket_ShortCode), CInt(ERefInfoCode.ERIAmount)}, Rows.Rows.Cast(Of DataRow)().Select(Function(R) CInt(R(0))))
+        Assert.Equal(GGlobal.MMessage.FindMessage(EMessageCategory.EMCOperation, EOperation.EOSum), CStr(Rows.Rows(1)(1)).Trim())
+        Assert.Contains(Application.OpenForms.Cast(Of Form)(), Function(F) F.Text.EndsWith(L.Code.Value & " - " & L.Label.Value))
+    End Sub
+
+    <Fact>
     Public Sub Limit_criteria_are_replaced_on_save_and_give_the_query_its_conditions()
         Dim Limit As New GLimit
         Limit.CompanyCode.Value = Company.Value

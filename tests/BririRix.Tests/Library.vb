@@ -1,6 +1,3 @@
-Imports System.Net
-Imports System.Net.Sockets
-
 ' The tests share the process's one export library (as a host does), so they run one at a time.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
