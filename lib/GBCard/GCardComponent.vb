@@ -4,12 +4,10 @@
 ''' a company with their price groups.
 ''' </summary>
 Public Class GCardComponent
-    Public ReadOnly CardType As GData.GDeclaration.ECardType
     Private ReadOnly mDB As New GMDB
     Private ReadOnly mDSN As String
 
-    Public Sub New(ByVal CardType As GData.GDeclaration.ECardType, ByVal DSN As String)
-        Me.CardType = CardType
+    Public Sub New(ByVal DSN As String)
         mDSN = DSN
     End Sub
 
@@ -26,13 +24,11 @@ Public Class GCardComponent
         If Models Is Nothing Then Models = New Collection
         For Each Row As DataRow In ModelRows.Rows
             Dim Model As New GFreeTime.GManagementModel
-            Model.CompanyCode.Value = CompanyCode
             Model.Code.Value = CStr(Row("Code")).Trim()
             Model.Label.Value = If(IsDBNull(Row("Label")), "", CStr(Row("Label")))
             For Each GroupRow As DataRow In GroupRows.Rows
                 If CStr(GroupRow("ManagementModel_Code")).Trim() = Model.Code.Value Then
                     Dim Group As New GFreeTime.GContractPriceGroup
-                    Group.ManagementModel_Code.Value = Model.Code.Value
                     Group.PriceGroup_Code.Value = CStr(GroupRow("PriceGroup_Code")).Trim()
                     Model.ContractPriceGroups.Add(Group)
                 End If

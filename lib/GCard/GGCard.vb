@@ -46,7 +46,7 @@ Public Class GGCard
     ''' <summary>The component of a kind of card, or Nothing before a company is allowed.</summary>
     Public Function GetCardComponent(ByVal CardType As GData.GDeclaration.ECardType) As GBCard.GCardComponent
         If mCompanyCode Is Nothing Then Return Nothing
-        Return New GBCard.GCardComponent(CardType, GGCLient.GGGCLient.DSN)
+        Return New GBCard.GCardComponent(GGCLient.GGGCLient.DSN)
     End Function
 
     ''' <summary>

@@ -3,7 +3,6 @@
 ''' tickets of its price groups (ContractPriceGroups, of GContractPriceGroup).
 ''' </summary>
 Public Class GManagementModel
-    Public CompanyCode As New GBString
     Public Code As New GBString
     Public Label As New GBString
     Public ContractPriceGroups As New Collection
