@@ -671,7 +671,7 @@ SuiteTraitement:
 	
 	''' <summary>
 	''' Builds a path from columns that need no database. A column with any other reference info
-	''' records ERefInfoNotAllowed and leaves FilePath empty. A failed Translate or FormatVal stops
+	''' records EFieldNotValid and leaves FilePath empty. A failed Translate or FormatVal stops
 	''' with the part built so far.
 	''' </summary>
 	Public Function RunToFilePath(ByRef Line As GLine, ByRef FilePath As String) As Boolean
