@@ -98,6 +98,21 @@ Public Class BatchRunTests
     End Sub
 
     <Fact>
+    Public Sub Batch_file_named_by_a_file_path_line_takes_the_running_batch_code()
+        WriteFigures(58)
+        Dim B As GBatch = TwoExports(58, 57, NewCounter(1))
+        Dim Out As String = IO.Path.Combine(B.ArchivePath.Value, B.Code.Value & "_named") & IO.Path.DirectorySeparatorChar
+        Dim PathLine As GLine = NewLine(EExportType.EETFilePath, ERefInfoCode.ERIFixedText, EOperation.EONone, Out & "out_",
+                                        ERefInfoCode.ERI_RunningBatch_Code, EOperation.EONone, "", ERefInfoCode.ERIFixedText, EOperation.EONone, ".txt")
+        B.BatchPathLine.Value = PathLine.Code.Value
+        Assert.True(B.Update(True))
+
+        Run(B)
+
+        Assert.Equal({"1;AD;4;120", "2;CH;2;40", "CARD;60", "CASH;100"}, IO.File.ReadAllLines(Out & "out_" & B.Code.Value & ".txt"))
+    End Sub
+
+    <Fact>
     Public Sub Batch_over_days_without_data_writes_an_empty_file_and_says_its_period()
         Dim B As GBatch = TwoExports(60, 60, NewCounter(1))
         Dim Archive As String = Run(B)
