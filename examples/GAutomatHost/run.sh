@@ -35,4 +35,4 @@ echo "== contractor's orders"; cat "$work/Devices/catalogue.xml.sales.xml"
 
 bash "$here/setup.sh" "$work" setup
 echo; echo "== setup"; mono "$exe" - setup "$work/Devices/catalogue.xml"
-echo "== sale of the imported catalogue"; mono "$exe" 00001 sale || echo "(the kiosk does not sell the imported products yet: README, 001 set-up)"
+echo "== sale of the imported catalogue"; mono "$exe" 00001 sale

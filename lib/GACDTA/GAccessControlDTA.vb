@@ -4,6 +4,7 @@
 ''' </summary>
 Public Class GAccessControlDTA
     Inherits GSDControl.GAccessControl
+    Implements GDevice.IEncoder
 
     ''' <summary>
     ''' The company-wide ticket groups that the importer files each product into.
@@ -265,5 +266,24 @@ Public Class GAccessControlDTA
         Catch ex As Exception
             Return New GSDControl.ValidationView(False, ex.Message)
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Encodes the request's tickets on the key card at the printer's source, as the ski area's
+    ''' access control does: each ticket gets a new permission (id and serial number), which the
+    ''' contractor's order books, held in a layer of the card unless the coder only reads cards.
+    ''' </summary>
+    Public Function Encode(ByVal printer As GDevice.GPrinter, ByVal request As GDevice.GRequest) As Boolean Implements GDevice.IEncoder.Encode
+        Dim readOnlyCoder As Boolean = New GSDControl.GSDGlobal().GGSDC.CommonConfig.ReadOnlyModeForCoder
+        Return GSDControl.GAccessControlSD.EncodeKeyCard(printer, request,
+            Sub(card, id)
+                Dim n As Integer = 0
+                For Each rt As GDevice.GRTicketCode In request.RTicketsCodes
+                    n += 1
+                    rt.PermissionUPID = Guid.NewGuid().ToString()
+                    rt.PermissionSerialNumber = String.Join("-", request.CashDeskCode.Value, request.Code.Value.Split("-"c)(1), n)
+                    If Not readOnlyCoder Then card.AddLayer(New GKDLibCS.RFLayer With {.ApplicationNumber = GKDLibCS.KDHelper.SkiApplication, .Data = rt.PermissionUPID})
+                Next
+            End Sub, Not readOnlyCoder)
     End Function
 End Class

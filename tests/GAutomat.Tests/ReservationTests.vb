@@ -6,8 +6,8 @@ Public Class ReservationTests
 
     <Fact>
     Public Sub WebShopOrderIsPickedUpAndItsPartMarkedPrinted()
-        KioskFixture.Query("GGCLient", "UPDATE TOrder SET WorkTable = 0 WHERE CompanyCode = 'SKI' AND Code = 'ORD1'")
-        KioskFixture.Query("GGCLient", "UPDATE SOOrder SET WorkTable = 0, RealNumberOfPrinted = 0, NumFirstTicket = 0, NumControlTicket = 0 WHERE CompanyCode = 'SKI' AND Order_Code = 'ORD1'")
+        KioskFixture.Query("GGCLient", "UPDATE TOrder SET WorkTable = 0 WHERE CompanyCode = ? AND Code = ?", "SKI", "ORD1")
+        KioskFixture.Query("GGCLient", "UPDATE SOOrder SET WorkTable = 0, RealNumberOfPrinted = 0, NumFirstTicket = 0, NumControlTicket = 0 WHERE CompanyCode = ? AND Order_Code = ?", "SKI", "ORD1")
         Assert.True(Aut.InitSale(), Aut.GetLastError())
         Assert.Equal(GetReservationsStatus.ErrNoExist, Aut.GetReservations(EReservationNumberType.WebShopReservationNumber, "NOPE"))
         Assert.Equal(GetReservationsStatus.Success, Aut.GetReservations(EReservationNumberType.WebShopReservationNumber, "WEB-1"))
@@ -15,7 +15,7 @@ Public Class ReservationTests
         KioskFixture.Issue()
         Assert.True(Aut.WriteTransactionEx(EWriteTransactionMode.EWTM_CreditCard, ""), Aut.GetLastError())
         Aut.EndSale()
-        Dim part As DataRow = KioskFixture.Query("GGCLient", "SELECT WorkTable, RealNumberOfPrinted FROM SOOrder WHERE CompanyCode = 'SKI' AND Order_Code = 'ORD1'").Rows(0)
+        Dim part As DataRow = KioskFixture.Query("GGCLient", "SELECT WorkTable, RealNumberOfPrinted FROM SOOrder WHERE CompanyCode = ? AND Order_Code = ?", "SKI", "ORD1").Rows(0)
         Assert.Equal(CInt(GGCLient.GDeclaration.EOrderWorkTable.EOrderW_TransferedFromWeb), CInt(part("WorkTable")))
         Assert.Equal(1, CInt(part("RealNumberOfPrinted")))
     End Sub
