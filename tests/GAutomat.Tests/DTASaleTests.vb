@@ -58,7 +58,8 @@ Public Class DTASaleTests
 
     ''' <summary>
     ''' A key card day pass of the contractor: the key card taken from the printer's stack holds
-    ''' the permission that the contractor's order books for it.
+    ''' the permission that the contractor's order books for it; with a coder that only reads,
+    ''' none.
     ''' </summary>
     <Fact>
     Public Sub KeyCardSoldIsEncodedAndItsPermissionBooked()
@@ -84,5 +85,13 @@ Public Class DTASaleTests
         Dim item As Xml.XmlNode = store.SelectSingleNode("//Order[@State='Booked']//TicketItem")
         Assert.Equal(permission, item.SelectSingleNode("PermissionId").InnerText)
         Assert.Equal(main.UTIDs(0), item.SelectSingleNode("Identifications/Identification/DataCarrierId").InnerText)
+
+        ' A coder that only reads key cards: the next card is issued as it was taken.
+        Dim access As New GSDControl.GSDGlobal
+        access.GGSDC.CommonConfig.ReadOnlyModeForCoder = True
+        Assert.True(Aut.InitSale(), Aut.GetLastError())
+        KioskFixture.Sell(product)
+        Dim blank As String = Directory.GetFiles(Path.GetDirectoryName(card), "*.card").Single(Function(c) c <> card)
+        Assert.DoesNotContain(File.ReadAllLines(blank), Function(l) l.StartsWith("Layer="))
     End Sub
 End Class
