@@ -1,5 +1,3 @@
-Imports System.IO
-
 ' The automat is one per process: its tests run one after the other.
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
@@ -12,7 +10,7 @@ Imports System.IO
 Public Class KioskFixture
     Public Shared ReadOnly Aut As New GAut
     Public Shared ReadOnly Config As New GConfigAutomat
-    Public Shared ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "gautomat-tests")
+    Public Shared ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "gautomat-tests" & Environment.GetEnvironmentVariable("PGPORT"))
 
     Shared Sub New()
         Dim root As String = AppDomain.CurrentDomain.BaseDirectory
