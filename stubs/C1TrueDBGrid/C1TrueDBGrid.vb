@@ -596,14 +596,6 @@ Public Class C1TrueDBGrid
     Private Sub View_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles View.DoubleClick
         OnDoubleClick(e)
     End Sub
-
-    Private Sub View_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles View.KeyDown
-        OnKeyDown(e)
-    End Sub
-
-    Private Sub View_Click(ByVal sender As Object, ByVal e As EventArgs) Handles View.Click
-        OnClick(e)
-    End Sub
 #End Region
 
     Public Sub BeginInit() Implements ISupportInitialize.BeginInit
