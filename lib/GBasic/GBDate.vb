@@ -84,10 +84,6 @@ Public Class GBDate
         Return "'" & DateTimeFormatStringDB & "'"
     End Function
 
-    Public Function VBtoSQL(Optional ByVal BaseType As GDeclaration.EDBDriverType = GDeclaration.EDBDriverType.EDBPostgreSQL) As String
-        Return DateTimeVBtoSQL(BaseType)
-    End Function
-
     Public Sub SQLToVB(ByVal v As Object)
         v = FromSQL(v)
         If v Is Nothing Then SetDateNull() Else Value = CDate(v)

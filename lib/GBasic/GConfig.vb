@@ -12,12 +12,6 @@ Public Class GConfig
     ''' <summary>Kept for the callers that set it; every read and write opens the file anew.</summary>
     Public Property bUseOpenFile() As Boolean
 
-    Public ReadOnly Property FileName() As String
-        Get
-            Return mFileName
-        End Get
-    End Property
-
     ''' <summary>
     ''' Names the file; it need not exist yet. False when the name is empty.
     ''' </summary>

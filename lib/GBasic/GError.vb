@@ -12,13 +12,6 @@ Public Class GError
     Public Property ErrNumber() As Integer
     Public Property Description() As String = String.Empty
 
-    ''' <summary>The error's number, as ErrNumber.</summary>
-    Public ReadOnly Property Number() As Integer
-        Get
-            Return ErrNumber
-        End Get
-    End Property
-
     ''' <summary>
     ''' Records an error whose text is message Code of Domain in MMessage.
     ''' </summary>

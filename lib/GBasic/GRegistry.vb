@@ -5,9 +5,6 @@ Imports Microsoft.Win32
 ''' </summary>
 Public Class GRegistry
     Public Enum HKEY_REGISTRY
-        HKEY_CLASSES_ROOT = 0
-        HKEY_CURRENT_USER = 1
-        HKEY_LOCAL_MACHINE = 2
         HKEY_USERS = 3
     End Enum
 
@@ -15,12 +12,7 @@ Public Class GRegistry
     Private mKeyPath As String = String.Empty
 
     Public Function Init(ByVal Root As HKEY_REGISTRY, ByVal KeyPath As String) As Boolean
-        Select Case Root
-            Case HKEY_REGISTRY.HKEY_CLASSES_ROOT : mRoot = Registry.ClassesRoot
-            Case HKEY_REGISTRY.HKEY_CURRENT_USER : mRoot = Registry.CurrentUser
-            Case HKEY_REGISTRY.HKEY_LOCAL_MACHINE : mRoot = Registry.LocalMachine
-            Case Else : mRoot = Registry.Users
-        End Select
+        If Root = HKEY_REGISTRY.HKEY_USERS Then mRoot = Registry.Users
         mKeyPath = KeyPath
         Return True
     End Function

@@ -27,12 +27,6 @@ Public Class GGSale
         Return mConnected
     End Function
 
-    Public ReadOnly Property BaseType() As GBasic.GDeclaration.EDBDriverType
-        Get
-            Return mDB.BaseType
-        End Get
-    End Property
-
     ''' <summary>Whether the sale database answered the last time it was opened or tested.</summary>
     Public ReadOnly Property IsConnected() As Boolean
         Get

@@ -29,7 +29,7 @@ Public Class Recordset
             Dim col As DataColumn
             If TypeOf index Is String Then col = mTable.Columns(CStr(index)) Else col = mTable.Columns(CInt(index))
             If col Is Nothing Then Throw New ArgumentException("Item not found in this collection: " & CStr(index))
-            Return New Field(col.ColumnName, If(EOF, DBNull.Value, mTable.Rows(mRow)(col)))
+            Return New Field(If(EOF, DBNull.Value, mTable.Rows(mRow)(col)))
         End Get
     End Property
 
@@ -42,11 +42,9 @@ End Class
 ''' One field of the current row of a Recordset.
 ''' </summary>
 Public Class Field
-    Public ReadOnly Name As String
     Public ReadOnly Value As Object
 
-    Public Sub New(ByVal name As String, ByVal value As Object)
-        Me.Name = name
+    Public Sub New(ByVal value As Object)
         Me.Value = value
     End Sub
 End Class
