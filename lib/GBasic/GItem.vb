@@ -7,9 +7,6 @@ Public Class GItem
     Public Property Suffix() As String
     Public Property Label() As String
 
-    Public Sub New()
-    End Sub
-
     Public Sub New(ByVal Code As String, ByVal Suffix As String, ByVal Label As String)
         Me.Code = Code
         Me.Suffix = Suffix

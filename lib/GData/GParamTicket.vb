@@ -24,10 +24,6 @@ Public Class GParamTicket
         Return New Object() {PriceGroup_CompanyCode.Value, PriceGroup_Code.Value}
     End Function
 
-    Public Shared Function FindByExternalRef(ByVal Ref As GBString) As GGenericCollection(Of GParamTicket)
-        Return ByExternalRef(Of GParamTicket)(Ref)
-    End Function
-
     ''' <summary>The rows of one price group that carry an external reference.</summary>
     Public Shared Function FindByExternalRef(ByVal Ref As String, ByVal PriceGroupCode As String) As GGenericCollection(Of GParamTicket)
         Dim Found As List(Of GParamTicket) = ListOf(Of GParamTicket)("ExternalRef=? AND PriceGroup_Code=?", "", Ref, PriceGroupCode)
