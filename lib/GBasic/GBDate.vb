@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 ''' <summary>
 ''' A date and time with its display and SQL forms. A new GBDate holds the current time; a null
 ''' date (SetDateNull, or NULL read from the database) holds Date.MinValue and is written to

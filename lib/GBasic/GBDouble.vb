@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 ''' <summary>
 ''' A number with its SQL forms. A value that was set to null is written as NULL.
 ''' </summary>

@@ -1,6 +1,3 @@
-Imports System.Globalization
-Imports System.IO
-
 ''' <summary>
 ''' Settings of an INI file: [Section] then Key=Value lines, section and key names in any
 ''' letter case. A read gives the default, and returns False, when the key is missing; a write

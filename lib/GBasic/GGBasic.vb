@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>
 ''' The base services of the programs: install paths, the user, the last error, file and folder
 ''' helpers, SQL helpers, keys and the licence dongle. One instance is shared (GBGlobal.GB).

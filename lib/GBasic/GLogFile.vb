@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>
 ''' A log file of dated lines: Init names it, Log appends a line, Reset empties it.
 ''' </summary>

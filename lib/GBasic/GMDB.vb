@@ -1,6 +1,3 @@
-Imports System.Data.Odbc
-Imports System.Text
-
 ''' <summary>
 ''' One database connection, opened by DSN through ODBC (the project's odbc.ini). The SQL that
 ''' the code gives is run as written, after a small translation of what PostgreSQL spells

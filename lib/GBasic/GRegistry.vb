@@ -1,5 +1,3 @@
-Imports Microsoft.Win32
-
 ''' <summary>
 ''' Reads values of one key of the registry (on Mono, its own registry store).
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>
 ''' Trace file of one program or library: GPATH\Trace\&lt;source&gt;.log, one line per Print with
 ''' time, level and text.

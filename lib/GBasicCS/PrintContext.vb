@@ -1,5 +1,3 @@
-Imports System.Drawing
-
 ''' <summary>
 ''' Measures text as it will be printed.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports System.Data.Odbc
-
 ''' <summary>
 ''' The library's own SQL on the main database: statements with ? parameters on an ODBC connection
 ''' to GD.DSN, and the conversions between the GBasic values of the data classes and the columns.

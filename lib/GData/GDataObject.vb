@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' Base of the data classes kept in the main database. Each public field of the class whose name
 ''' is a column of its table (GBString, GBDate, GBDouble, GBBoolean, GBLong, numbers, booleans and

@@ -1,5 +1,3 @@
-Imports GBasic
-
 ''' <summary>
 ''' The programs of the suite: their titles, read by Init from [Titles] of
 ''' GPath\ini\GPLApplication.ini (key: the ApplicationEnum value), and their icon.

@@ -1,5 +1,3 @@
-Imports System.Security.Cryptography
-
 ''' <summary>
 ''' The logon that the accounting hands the cash-desk program when it opens a shift there
 ''' ("autologon:" argument): company, cashier, password, mode and the shift's file, encrypted so

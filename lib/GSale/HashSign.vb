@@ -1,5 +1,3 @@
-Imports System.Security.Cryptography
-
 ''' <summary>
 ''' The signature of a shift's data: its SHA-256 digest in hexadecimal. Data changed after it was
 ''' signed no longer verifies.

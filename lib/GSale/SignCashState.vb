@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 ''' <summary>
 ''' The data that certifies a shift under the French fiscal rule: its internal reference, then,
 ''' for each signed operation in the order written, quantity, amount and tax rate. The sale side

@@ -1,7 +1,3 @@
-Imports GBasic
-Imports GUI
-Imports GUI.GDeclaration
-
 ''' <summary>The dialogs of the ski-resort programs: the choice of a period.</summary>
 Public Class GGUIGeski
 

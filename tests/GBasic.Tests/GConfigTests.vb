@@ -1,5 +1,3 @@
-Imports System.IO
-
 ''' <summary>
 ''' The INI files that the parts read their settings from.
 ''' </summary>
