@@ -1,5 +1,3 @@
-Imports System.Globalization
-
 ''' <summary>
 ''' A date and time with its display and SQL forms. A new GBDate holds the current time; a null
 ''' date (SetDateNull, or NULL read from the database) holds Date.MinValue and is written to
@@ -82,10 +80,6 @@ Public Class GBDate
     Public Function DateTimeVBtoSQL(Optional ByVal BaseType As GDeclaration.EDBDriverType = GDeclaration.EDBDriverType.EDBPostgreSQL) As String
         If DateIsNull Then Return "NULL"
         Return "'" & DateTimeFormatStringDB & "'"
-    End Function
-
-    Public Function VBtoSQL(Optional ByVal BaseType As GDeclaration.EDBDriverType = GDeclaration.EDBDriverType.EDBPostgreSQL) As String
-        Return DateTimeVBtoSQL(BaseType)
     End Function
 
     Public Sub SQLToVB(ByVal v As Object)

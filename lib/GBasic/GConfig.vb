@@ -1,6 +1,3 @@
-Imports System.Globalization
-Imports System.IO
-
 ''' <summary>
 ''' Settings of an INI file: [Section] then Key=Value lines, section and key names in any
 ''' letter case. A read gives the default, and returns False, when the key is missing; a write
@@ -11,12 +8,6 @@ Public Class GConfig
 
     ''' <summary>Kept for the callers that set it; every read and write opens the file anew.</summary>
     Public Property bUseOpenFile() As Boolean
-
-    Public ReadOnly Property FileName() As String
-        Get
-            Return mFileName
-        End Get
-    End Property
 
     ''' <summary>
     ''' Names the file; it need not exist yet. False when the name is empty.
