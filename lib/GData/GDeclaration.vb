@@ -41,7 +41,6 @@ Public Module GDeclaration
         PRODUCT = 4
         Price_Group = 5
         ENTRYCARD = 7
-        EInvoicingGroup = 6
     End Enum
 
     ''' <summary>InfoList.Type of the system lists (GD.GetSystemInfoList).</summary>
@@ -51,7 +50,6 @@ Public Module GDeclaration
         EProductFamily = 2
         ECustomerContract = 3
         EBankVerification = 4
-        EClientType = 7
     End Enum
 
     ''' <summary>MoreInfo.Type: the kind of value a more-info holds. 3 (binary) is never edited as text.</summary>
