@@ -60,6 +60,8 @@ Friend Module Station
         Assert.True(Main.ExecuteQuery("INSERT INTO MoreInfo (CompanyCode, Code, Label, Type, PersonalData) VALUES (?, 'CTNUM', 'Serial', 0, true)", Company))
         GGlobal.UI = New GGUIAccount()
         Assert.True(GGlobal.UI.Init(False), GBGlobal.GB.Error.ToString())
+        ' Accounting, as a login opens it: the tests read it before any login.
+        Assert.True(UpgradeSupport.GAccountGAGlobal_definst.GA.Init(New GBString(Company)), GBGlobal.GB.Error.ToString())
         Started = True
     End Sub
 
