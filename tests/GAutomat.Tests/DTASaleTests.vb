@@ -25,13 +25,7 @@ Public Class DTASaleTests
 
     Private Sub Restart(ByVal Mode As String)
         Assert.True(Aut.StopCashDesk(), Aut.GetLastError())
-        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
-        While Not File.Exists(Path.Combine(root, "All.sln"))
-            root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar))
-        End While
-        Dim setup As Process = Process.Start(New ProcessStartInfo("bash", String.Format("""{0}"" ""{1}"" {2}", Path.Combine(root, "examples", "GAutomatHost", "setup.sh"), KioskFixture.Work, Mode)) With {.UseShellExecute = False})
-        setup.WaitForExit()
-        Assert.Equal(0, setup.ExitCode)
+        KioskFixture.Setup(Mode)
         Assert.True(Aut.Init(False, True, KioskFixture.Config), Aut.GetLastError())
         If Mode = "cards" Then Assert.True(Aut.InitPrivilegeCards(True, True), Aut.GetLastError())
         Assert.True(Aut.OpenCashDesk(), Aut.GetLastError())

@@ -13,18 +13,25 @@ Public Class KioskFixture
     Public Shared ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "gautomat-tests" & Environment.GetEnvironmentVariable("PGPORT"))
 
     Shared Sub New()
-        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
-        While Not File.Exists(Path.Combine(root, "All.sln"))
-            root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar))
-        End While
-        Dim setup As Process = Process.Start(New ProcessStartInfo("bash", String.Format("""{0}"" ""{1}"" cards", Path.Combine(root, "examples", "GAutomatHost", "setup.sh"), Work)) With {.UseShellExecute = False})
-        setup.WaitForExit()
-        Assert.Equal(0, setup.ExitCode)
+        Setup("cards")
         Environment.SetEnvironmentVariable("GPATH", Work)
         Aut.SetSpecialFlags("K1", False, False, False)
         Assert.True(Aut.Init(False, True, Config), Aut.GetLastError())
         Assert.True(Aut.InitPrivilegeCards(True, True), Aut.GetLastError())
         Assert.True(Aut.OpenCashDesk(), Aut.GetLastError())
+    End Sub
+
+    ''' <summary>
+    ''' Makes the example's try data of that mode (setup.sh) in the scratch install folder.
+    ''' </summary>
+    Public Shared Sub Setup(ByVal Mode As String)
+        Dim root As String = AppDomain.CurrentDomain.BaseDirectory
+        While Not File.Exists(Path.Combine(root, "All.sln"))
+            root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar))
+        End While
+        Dim run As Process = Process.Start(New ProcessStartInfo("bash", String.Format("""{0}"" ""{1}"" {2}", Path.Combine(root, "examples", "GAutomatHost", "setup.sh"), Work, Mode)) With {.UseShellExecute = False})
+        run.WaitForExit()
+        Assert.Equal(0, run.ExitCode)
     End Sub
 
     ''' <summary>
