@@ -480,6 +480,7 @@ okey:
         item.LinkedOperations = New List(Of GOrderItem)
 
         item.Operation = so
+        item.TicketUsage = so.TicketUsage
         item.Client = GetClient(so.ClientCompanyCode, so.Client_Code)
         If item.Client IsNot Nothing Then
             ' The photo is PathPhoto\<client code>.jpg, so client 42 gives "...\42.jpg". PhotoPath

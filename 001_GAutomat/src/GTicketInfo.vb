@@ -300,6 +300,7 @@ Public Class GTicketInfo
         End If
         _DtaPrice = orderItem.DtaUnitPrice
         _UnitPrice = orderItem.Operation.TicketPrice.Value
+        InitTaxRate()
         _PriceWithLT = Me._UnitPrice
         ' Price, start date and quantity come from the reservation as recorded; no new price
         ' lookup is made.
@@ -352,6 +353,7 @@ Public Class GTicketInfo
 
                 ._DtaPrice = operation.DtaUnitPrice
                 ._UnitPrice = operation.Operation.TicketPrice.Value
+                .InitTaxRate()
                 ' The reservation total is the main unit price plus each link's unit price
                 ' times its link quantity. Example: 20 + 5 × 2 = 30. The main price is not
                 ' multiplied by the order quantity here.
