@@ -139,7 +139,10 @@ Module KioskHost
         For Each p As GPermission In kc.Permissions
             Console.WriteLine("  permission {0} '{1}' to {2:yyyy-MM-dd}", p.TicketCode, p.TicketLabel, p.EndValidity)
         Next
-        If kc.CanReload Then Sell(Catalogue(Aut.GetPriceCategoriesFromContext(EContext.EContextReload)).FindAll(Function(p) p.TicketCode = kc.Permissions(0).TicketCode)) Else Aut.EndSale()
+        ' The product of the card's first permission, or the reload context's first one when the card holds none.
+        Dim reload As List(Of GTicketInfo) = If(kc.CanReload, Catalogue(Aut.GetPriceCategoriesFromContext(EContext.EContextReload)), New List(Of GTicketInfo))
+        reload = If(kc.Permissions.Length > 0, reload.FindAll(Function(p) p.TicketCode = kc.Permissions(0).TicketCode), reload.GetRange(0, Math.Min(1, reload.Count)))
+        If reload.Count > 0 Then Sell(reload) Else Console.WriteLine("nothing to reload") : Aut.EndSale()
 
         Check(Aut.InitSale(), "InitSale")
         kc = Aut.ReadKC(ELanguageAutomat.en)
