@@ -13,8 +13,11 @@ Friend Class ContractorCatalogue
         Me.CatalogName = catalogName
         Me.contractor = contractor
         ' Needs at least one entry in contractor.Name. E.g. contractor name "Alpine" and
-        ' catalogue "Winter" give "[Alpine-Winter]".
-        Me.Name = "[" & contractor.Name(0).Text & "-" & catalogName & "]"
+        ' catalogue "Winter" give "[Alpine-Winter]". Without a contractor (one the inventory
+        ' service does not know) it stays Nothing.
+        If contractor IsNot Nothing Then
+            Me.Name = "[" & contractor.Name(0).Text & "-" & catalogName & "]"
+        End If
         Me.MasterCatalogId = masterCatalogId
     End Sub
 End Class

@@ -38,7 +38,8 @@ Public Class GGDTAImport
 
     ''' <summary>
     ''' Connects to the inventory service at the configured address and lists its catalogues,
-    ''' each with its contractor. False, with Error set, when the service can't be reached.
+    ''' each with its contractor (Nothing when the service does not know it). False, with Error
+    ''' set, when the service can't be reached.
     ''' </summary>
     Public Function ConnectInventory() As Boolean
         Try

@@ -492,6 +492,10 @@ Partial Public Class GImporter
     If Not GGlobal.catalogInfoList Is Nothing Then
 
       For Each ctInfo As ContractorCatalogue In GGlobal.catalogInfoList
+        ' A catalogue without contractor is skipped, as ImportContractors skips it.
+        If ctInfo.contractor Is Nothing Then
+          Continue For
+        End If
 
         ' calculate the number of Contractors  to import
         Dim ContractorId As String = ctInfo.contractor.Id

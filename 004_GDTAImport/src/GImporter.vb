@@ -70,7 +70,9 @@ Partial Public Class GImporter
                For Each catcat As ContractorCatalogue In GGlobal.catalogInfoList
                    Dim catinfo As New CatalogInfo
                    catinfo.CatalogId = catcat.CatalogId
-                   catinfo.ContractorId = catcat.contractor.Id
+                   If catcat.contractor IsNot Nothing Then
+                       catinfo.ContractorId = catcat.contractor.Id
+                   End If
                    catinfo.Name = catcat.CatalogName
                    res.Add(catinfo)
                Next
@@ -166,6 +168,8 @@ Partial Public Class GImporter
 	End Sub
 
 	Private Sub UpdateSeasonBorder(ByVal contractor As GACDTA.InventoryService.Contractor)
+		' A last catalogue without contractor gives no season dates.
+		If contractor Is Nothing Then Exit Sub
 		Dim doUpdate As Boolean = False
 		' Season dates are copied only when exactly one contractor is counted. With several,
 		' the configured dates stay as they are.
