@@ -70,8 +70,10 @@ Partial Public Class GGData
         End With
     End Sub
 
+    ''' <summary>Records the library's error, also as GBasic's error, which the callers log.</summary>
     Friend Sub SetError(ByVal ClassName As String, ByVal Method As String, ByVal Text As String)
         [Error].InitWithString(Text, GBasic.GDeclaration.EErrorLevel.ELError, ClassName, Method, "", "", 0, "")
+        GBGlobal.GB.Error.InitWithString(Text, GBasic.GDeclaration.EErrorLevel.ELError, ClassName, Method, "", "", 0, "")
     End Sub
 
     ''' <summary>
