@@ -205,8 +205,8 @@ Error_Renamed:
 
         SQL = " SELECT Ticket_Code,Ticket_MinUnit FROM GroupTicket "
         SQL = SQL & "WHERE CompanyCode" & CC.PaymentGroup_CompanyCode.VBtoSQLEgal
-        SQL = SQL & " AND Group_Type" & CC.PaymentGroup_Type.VBtoSQLEgal
-        SQL = SQL & " AND Group_Code" & CC.PaymentGroup_Code.VBtoSQLEgal
+        SQL = SQL & "AND Group_Type" & CC.PaymentGroup_Type.VBtoSQLEgal
+        SQL = SQL & "AND Group_Code" & CC.PaymentGroup_Code.VBtoSQLEgal
         Dim rs As GBasic.GMDBResultSet = Nothing
         If Not UpgradeSupport.GD.ExecuteQueryWithResult(SQL, rs, Nbr) Then Exit Sub
         While Not rs.EOF
