@@ -10,6 +10,7 @@
 '''   GAutomatHost &lt;cash desk&gt; dta     the same start (a DTA access control), then the
 '''                                    contractor's notifications, a DTA reservation picked up
 '''                                    and a day pass sold at the contractor's price
+'''   GAutomatHost - setup &lt;file&gt;, GAutomatHost - channel: see KioskSetup
 ''' </summary>
 Module KioskHost
     Private Aut As New GAut
@@ -18,11 +19,12 @@ Module KioskHost
 
     Function Main(ByVal args As String()) As Integer
         If args.Length < 2 Then
-            Console.WriteLine("usage: GAutomatHost <cash desk> sale|cards|dta, GAutomatHost - setup <catalogue file>")
+            Console.WriteLine("usage: GAutomatHost <cash desk> sale|cards|dta, GAutomatHost - setup <catalogue file>, GAutomatHost - channel")
             Return 2
         End If
         Try
             If args(1) = "setup" Then KioskSetup.Run(args(2)) : Return 0
+            If args(1) = "channel" Then KioskSetup.ShowChannel() : Return 0
             Aut.SetSpecialFlags(args(0), False, False, False)
             Check(Aut.Init(False, True, Cfg), "Init")
             Console.WriteLine("init: cash desk {0}, season {1}, languages {2}", Aut.GetCashDeskCode(), Aut.GetSeasonCode(), Cfg.Languages.Length)

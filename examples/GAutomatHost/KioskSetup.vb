@@ -31,6 +31,14 @@ Module KioskSetup
         For Each c As Catalog In GDTAConfigurator.GetCatalogs()
             Console.WriteLine("catalogue {0} on sale: {1}", c, c.SaleEnabled)
         Next
+        ShowChannel()
+    End Sub
+
+    ''' <summary>
+    ''' The sale channel read back (GAutomatHost - channel): only a company that holds the DTA
+    ''' control option (a CompanyOption row "SDTAControl") gets it.
+    ''' </summary>
+    Sub ShowChannel()
         Dim read As SaleChannelConfig = GDTAConfigurator.GetSaleChannelConfig()
         Console.WriteLine("sale channel: {0}", If(read Is Nothing, "none (the company does not hold the DTA control option)", read.ToExtendedString()))
     End Sub

@@ -6,6 +6,7 @@
 #   cards  key card reload, extension and pay-later, a privilege card sale, a web shop order
 #   dta    (the contractor's access control) a DTA reservation and a sale at the contractor's price
 #   setup  a new DTA kiosk set up from the contractor's catalogue (catalogue.xml), then a sale of it
+#   channel  the sale channel read back once the kiosk's company holds the DTA control option
 # Printed tickets: PRINT/PRINTED; key cards, the access control's permissions and the
 # contractor's orders: Devices; fiscal journal: fiscal-journal.txt; traces: Trace.
 # Needs PostgreSQL up (db/up.sh) and the build (dotnet build All.sln); PGPORT as for them.
@@ -36,3 +37,6 @@ echo "== contractor's orders"; cat "$work/Devices/catalogue.xml.sales.xml"
 bash "$here/setup.sh" "$work" setup
 echo; echo "== setup"; mono "$exe" - setup "$work/Devices/catalogue.xml"
 echo "== sale of the imported catalogue"; mono "$exe" 00001 sale
+# The kiosk's company given the DTA control option (a right of the company): its sale channel.
+"${psql[@]}" -d gdata -c "INSERT INTO CompanyOption (CompanyCode, Code) VALUES ('00001', 'SDTAControl')"
+echo "== sale channel"; mono "$exe" - channel
