@@ -248,8 +248,8 @@ Public Class GDeclaration
         EDTSign
         EDTAmount
         EDTBoolean
-        ''' <summary>The names GRefInfo.IsNumeric tests.</summary>
-        ITDate = EDTDate
+        ''' <summary>The names GRefInfo.IsNumeric tests, for a number and an amount (a date is no number).</summary>
+        ITDate = EDTAmount
         ITInteger = EDTNum
     End Enum
 

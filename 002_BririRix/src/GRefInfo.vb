@@ -63,7 +63,7 @@ Friend Class GRefInfo
 	End Function
 
 	''' <summary>
-	''' Dates count as numeric here. Only ITDate and ITInteger return True.
+	''' Numbers and amounts count as numeric, dates do not: only ITInteger and ITDate return True.
 	''' </summary>
 	Public Function IsNumeric() As Boolean
 		' *********************************************************************
