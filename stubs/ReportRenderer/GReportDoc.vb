@@ -3,8 +3,8 @@
 ' formulas, parameters, and the rows a report library hands it) and, when Action is set, shows
 ' them in GReportViewer: the title, the formulas' texts as header lines and the rows, or for a
 ' graphic type a chart of the figures beside their table. The viewer can save them to a text
-' file (SaveText). A report file named in ReportFileName is not read: its layout and queries are
-' the renderer's.
+' file (SaveText). When ReportFileName names a report file, its rows are read from it: the
+' file's query runs on Connect with the parameters' values (format in GReportFile.vb).
 
 ''' <summary>A report to show: see the note at the top of this file.</summary>
 Public Class GReportDoc
@@ -55,6 +55,7 @@ Public Class GReportDoc
     ''' <summary>Setting 1 shows the report.</summary>
     Public WriteOnly Property Action() As Integer
         Set(ByVal Value As Integer)
+            If Value = 1 AndAlso File.Exists(ReportFileName) Then DataSource = GReportFile.ReadRows(Me)
             If Value = 1 Then GReportViewer.Display(Me)
         End Set
     End Property

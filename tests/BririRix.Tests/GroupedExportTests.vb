@@ -10,7 +10,7 @@ Public Class GroupedExportTests
 
     <Fact>
     Public Sub Grouped_export_interleaves_the_sales_and_vouchers_by_date_with_quantities_and_amounts()
-        For Each Row As Object() In {New Object() {"SaleOperation", 51, "AD", 2, 60.5}, New Object() {"OrderOperation", 52, "CH", 1, 20.25}, New Object() {"SaleOperation", 53, "AD", 3, 90}}
+        For Each Row As Object() In {New Object() {"SaleOperation", 63, "AD", 2, 60.5}, New Object() {"OrderOperation", 64, "CH", 1, 20.25}, New Object() {"SaleOperation", 65, "AD", 3, 90}}
             Dim Ref As String = Library.Code("CS").Value
             Dim Day As Date = Today.AddDays(-CInt(Row(1)))
             Assert.True(Library.Accounting.ExecuteQuery("INSERT INTO CashState (CompanyCode, InternalRef, UserCode, CashDeskCode, CashDeskModelCode, AccountingDate) VALUES (?, ?, 'ADM', 'D1', 'M1', ?)", Company, Ref, Day))
@@ -26,6 +26,6 @@ Public Class GroupedExportTests
         Assert.True(E.Update(True), GBGlobal.GB.Error.ToString())
 
         Dim D As Func(Of Integer, String) = Function(Ago) Today.AddDays(-Ago).ToString("dd/MM/yyyy")
-        Assert.Equal({D(53) & ";S;3;90", D(52) & ";V;1;20.25", D(51) & ";S;2;60.5"}, Lines(NewBatch(53, 51, E)))
+        Assert.Equal({D(65) & ";S;3;90", D(64) & ";V;1;20.25", D(63) & ";S;2;60.5"}, Lines(NewBatch(65, 63, E)))
     End Sub
 End Class
