@@ -5,8 +5,18 @@
 Public Class GAdmissionControlService
   Inherits GService
 
+  ''' <summary>
+  ''' The back-end of the session's contractor company: its store is permissions.xml in the
+  ''' company's folder under the web.config setting ACStorePath (empty = the temp folder's
+  ''' GWSDTAService\AccessControl).
+  ''' </summary>
+  Private ReadOnly backend As ACServer
+
   Public Sub New(ByVal session As GSession)
     MyBase.New(session)
+    Dim storePath As String = System.Configuration.ConfigurationManager.AppSettings("ACStorePath")
+    If String.IsNullOrEmpty(storePath) Then storePath = Path.Combine(Path.GetTempPath(), "GWSDTAService", "AccessControl")
+    backend = New ACServer(Path.Combine(storePath, session.pc.Partner_CompanyCode.Value, "permissions.xml"))
   End Sub
 
   ''' <summary>
@@ -24,7 +34,7 @@ Public Class GAdmissionControlService
         Dim validFrom As Date = If(toi.ValidFromSpecified, toi.ValidFrom.Date, Today)
         For Each ti As GDta.GDTAPersist.TicketItem In toi.TicketItems
           Dim p As ACPermission = Nothing
-          Dim msg As String = ACServer.Book(pt.ACProductCode.Value, validFrom, validFrom.AddDays(pt.ValidityDays.Value - 1), GetIdentification(ti.Identification), ti.PermissionSerialNumber, p)
+          Dim msg As String = backend.Book(pt.ACProductCode.Value, validFrom, validFrom.AddDays(pt.ValidityDays.Value - 1), GetIdentification(ti.Identification), ti.PermissionSerialNumber, p)
           If msg = "" Then
             ti.PermissionSerialNumber = p.SerialNumber
             SetConfirmation(ti, GetErrorInfo(ErrorCodeEnum.OK), p.ReservationNumber)
@@ -39,7 +49,7 @@ Public Class GAdmissionControlService
   Protected Overrides Function CancelTicketOrderItem_Implementation(ByVal requestId As String, ByVal ticketOrderItem As GDta.GDTAPersist.TicketOrderItem) As CancelationError()
     Dim errors As New List(Of CancelationError)
     For Each ti As GDta.GDTAPersist.TicketItem In ticketOrderItem.TicketItems
-      Dim msg As String = ACServer.Cancel(ti.ACReservationNumber)
+      Dim msg As String = backend.Cancel(ti.ACReservationNumber)
       If msg <> "" Then errors.Add(New CancelationError(ti.Id, ti.ReservationNumber, ErrorCodeEnum.UndefinedError, msg))
     Next
     Return errors.ToArray
@@ -70,14 +80,14 @@ Public Class GAdmissionControlService
   End Function
 
   Protected Overrides Function GetPermission_Implementation(ByVal requestId As String, ByVal PermissionSerialNumber As String) As Permission
-    Dim p As ACPermission = ACServer.GetPermission(PermissionSerialNumber)
+    Dim p As ACPermission = backend.GetPermission(PermissionSerialNumber)
     If p Is Nothing Then Return Nothing
     Return GetPermission(p)
   End Function
 
   Protected Overrides Function GetPermissions_Implementation(ByVal requestId As String, ByVal Identification As Identification, ByVal StartDate As Date, ByVal StartDateSpecified As Boolean, ByVal EndDate As Date, ByVal EndDateSpecified As Boolean, ByVal OnlyValidOnes As Boolean) As Permission()
     Dim permissions As New List(Of Permission)
-    For Each p As ACPermission In ACServer.GetPermissions(Identification.ToString, If(StartDateSpecified, StartDate, Date.MinValue), If(EndDateSpecified, EndDate, Date.MaxValue), OnlyValidOnes)
+    For Each p As ACPermission In backend.GetPermissions(Identification.ToString, If(StartDateSpecified, StartDate, Date.MinValue), If(EndDateSpecified, EndDate, Date.MaxValue), OnlyValidOnes)
       permissions.Add(GetPermission(p))
     Next
     Return permissions.ToArray
@@ -86,14 +96,14 @@ Public Class GAdmissionControlService
   Protected Overrides Function CheckIdentifiersConsumptionStatus_Implementation(ByVal requestId As String, ByVal identifiers As List(Of GDta.GDTAPersist.ConsumptionIdentifier)) As ConsumptionItem()
     Dim items As New List(Of ConsumptionItem)
     For Each ci As GDta.GDTAPersist.ConsumptionIdentifier In identifiers
-      items.Add(New ConsumptionItem(ci.TicketItemId, ci.ReservationId, GetStatus(ACServer.GetReservationStatus(ci.ACReservationId))))
+      items.Add(New ConsumptionItem(ci.TicketItemId, ci.ReservationId, GetStatus(backend.GetReservationStatus(ci.ACReservationId))))
     Next
     Return items.ToArray
   End Function
 
   Protected Overrides Function CheckOnlineStatus_Implementation(ByVal requestId As String) As AccessLocationItem()
     Dim items As New List(Of AccessLocationItem)
-    For Each location As ACLocation In ACServer.GetAccessLocations()
+    For Each location As ACLocation In backend.GetAccessLocations()
       items.Add(New AccessLocationItem With {.AccessLocationId = location.Id, .Name = location.Name, .SystemOnlineFlag = location.IsOnline})
     Next
     Return items.ToArray
@@ -104,7 +114,7 @@ Public Class GAdmissionControlService
   Private Function BlockPermissions(ByVal serialNumbers As IEnumerable(Of String), ByVal block As Boolean) As PermissionError()
     Dim errors As New List(Of PermissionError)
     For Each serialNumber As String In serialNumbers
-      Dim msg As String = ACServer.BlockPermission(serialNumber, block)
+      Dim msg As String = backend.BlockPermission(serialNumber, block)
       If msg <> "" Then errors.Add(New PermissionError With {.PermissionSerialNumber = serialNumber, .ErrorMessage = msg})
     Next
     Return errors.ToArray
@@ -113,7 +123,7 @@ Public Class GAdmissionControlService
   Private Function BlockIdentifications(ByVal identifications As IEnumerable(Of Identification), ByVal block As Boolean) As IdentificationError()
     Dim errors As New List(Of IdentificationError)
     For Each identification As Identification In identifications
-      Dim msg As String = ACServer.BlockIdentification(identification.ToString, block)
+      Dim msg As String = backend.BlockIdentification(identification.ToString, block)
       If msg <> "" Then errors.Add(New IdentificationError With {.Identification = identification, .ErrorMessage = msg})
     Next
     Return errors.ToArray
@@ -129,7 +139,7 @@ Public Class GAdmissionControlService
   End Function
 
   Private Function GetPermission(ByVal p As ACPermission) As Permission
-    Return New Permission With {.PermissionSerialNumber = p.SerialNumber, .ProductId = p.ProductCode, .ValidFrom = p.ValidFrom, .ValidTo = p.ValidTo, .Status = GetStatus(ACServer.GetStatus(p))}
+    Return New Permission With {.PermissionSerialNumber = p.SerialNumber, .ProductId = p.ProductCode, .ValidFrom = p.ValidFrom, .ValidTo = p.ValidTo, .Status = GetStatus(p.Status)}
   End Function
 
   Private Function GetStatus(ByVal status As ACStatus) As PermissionStatusEnum

@@ -8,8 +8,7 @@ Public Class ACPermission
     Public ValidFrom As Date
     Public ValidTo As Date
     Public Identification As String
-    Public IsBlocked As Boolean
-    Public IsCancelled As Boolean
+    Public Status As ACStatus
 End Class
 
 Public Enum ACStatus

@@ -2,6 +2,8 @@
 ' cards and barcodes and that the gates ask), which can't be had here. It keeps its permissions
 ' in one XML file, the store: a try prepares the permissions of its cards there, and the sale
 ' point adds the permissions it encodes. The server is online while the store's folder exists.
+' The web service's access-control back-end (stubs/AccessControlBackend) keeps its permissions,
+' their cancellation and the blocked data carriers in the same store.
 
 ''' <summary>
 ''' A permission the server holds: a ticket (code and usage) valid on a data carrier for a period.
@@ -29,11 +31,13 @@ Public Class ServerPermission
     Public Credit As Integer
     Public Deposit As Boolean
     Public Blocked As Boolean
+    Public Cancelled As Boolean
 End Class
 
 Public Class ServerStore
     Public LastNumber As Integer
     Public Permissions As New List(Of ServerPermission)
+    Public BlockedDataCarriers As New List(Of String)
 End Class
 
 ''' <summary>
@@ -54,7 +58,7 @@ Public Class PermissionServer
         End Get
     End Property
 
-    Private Function Load() As ServerStore
+    Public Function Load() As ServerStore
         If Not IsOnline Then Throw New IOException("Access-control server unreachable: " & mStore)
         If Not File.Exists(mStore) Then Return New ServerStore
         Using s As New FileStream(mStore, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
@@ -62,7 +66,7 @@ Public Class PermissionServer
         End Using
     End Function
 
-    Private Sub Save(ByVal store As ServerStore)
+    Public Sub Save(ByVal store As ServerStore)
         Using s As New FileStream(mStore, FileMode.Create)
             Serializer.Serialize(s, store)
         End Using

@@ -22,6 +22,7 @@ Public Class GServiceTests
             Assert.True(mdb.ExecuteQuery(CStr(row(0)), row.Skip(1).ToArray()), GBasic.GBGlobal.GB.Error.ToString())
         Next
         CType(New GApplication, IApplication).Start(GDta.GGDta.GetConfigs(mdb), mdb, New GLogMaker("", True))
+        IO.Directory.CreateDirectory(IO.Path.Combine(IO.Path.GetTempPath(), "GWSDTAService", "AccessControl", Company))
     End Sub
 
 #Region "Helpers"

@@ -8,6 +8,8 @@ set -euo pipefail
 here=$(cd "$(dirname "$0")" && pwd)
 url=http://127.0.0.1:${GWS_PORT:-8445}/GWS.asmx
 psql -q -h 127.0.0.1 -p "${PGPORT:-5432}" -U postgres -d gdta -f "$here/partner.sql"
+# RES's access-control back-end: its folder under web.config's ACStorePath (empty: the temp folder's).
+mkdir -p "${TMPDIR:-/tmp}/GWSDTAService/AccessControl/RES"
 
 # call <Operation> <password> [<body>]: one SOAP call with the partner's header.
 call() {
