@@ -956,14 +956,14 @@ Friend Class frmCriteria
 	
 	''' <summary>
 	''' Another criterion takes the edited one's place: its value starts empty and the editor of
-	''' its kind is shown.
+	''' its kind is shown. A dialog opened for one criterion (the five-argument Init, e.g. the
+	''' more-info criterion, whose combo holds more-info codes) keeps that criterion.
 	''' </summary>
 	Private Sub cmbCriteria_SelectedIndexChanged(sender As System.Object, e As System.EventArgs)
 		Dim item As OneToOneRelationStruct = TryCast(cmbCriteria.SelectedItem, OneToOneRelationStruct)
 		If item Is Nothing OrElse Criteria Is Nothing OrElse Trim(CStr(item.Value)) = Criteria.Criteria.Value Then Exit Sub
 		Criteria.Criteria.Value = Trim(CStr(item.Value))
 		Criteria.Value.Value = String.Empty
-		_useSpecificReportCriteria = False
 		Criteria = Criteria
 		_modify = True
 		UpdateContext()
