@@ -17,7 +17,7 @@ Public Class GReportCancelBook
                          ByVal TCCS As GCollectionGCriteria, ByVal TCS As GCollectionGCriteria, ByVal CS As GCollectionGCriteria, ByVal Amounts As GCollectionGCriteria, ByVal Supers As GCollectionGCriteria,
                          ByVal OperationTypes As GCollectionGCriteria, ByVal ExternalRefs As GCollectionGCriteria, ByVal StartDate As GBDate, ByVal EndDate As GBDate, ByVal CalendarCode As GBString,
                          ByVal Grp1 As ESaleBookGrpCriteria, ByVal Grp2 As ESaleBookGrpCriteria, ByVal Grp3 As ESaleBookGrpCriteria, ByVal DetailByDay As Boolean, ByVal Check As Boolean, ByVal StatusBar As GUI.GStatusBar) As Boolean
-        If Not Load("SaleOperation", Company.Value, StartDate, EndDate, StatusBar, " AND O.OperationType = " & CInt(GsaleNS.EOperationType.EOPSaleCancel)) Then Return False
+        If Not Load("SaleOperation", Company.Value, StartDate, EndDate, StatusBar, " AND O.OperationType = ?", {CInt(GsaleNS.EOperationType.EOPSaleCancel)}) Then Return False
         KeepAll(Stats:=Stats, Shifts:=Shifts, Users:=Users, PVs:=PVs, CDs:=CDs, Tickets:=Tickets, Units:=Units, ProductTypes:=ProductTypes, CustomerTypes:=CustomerTypes,
                 Validities:=Validities, Types:=Types, Accs:=Accs, PGs:=PGs, CCS:=CCS, TCCS:=TCCS, TCS:=TCS, CS:=CS, Amounts:=Amounts, Supers:=Supers, OperationTypes:=OperationTypes, ExternalRefs:=ExternalRefs)
         Return Build({Grp1, Grp2, Grp3}, DetailByDay, Check, {"Day", "Shift", "TicketCode", "TicketLabel", "ExternalRef"}, {"Quantity", "SAmount"})
