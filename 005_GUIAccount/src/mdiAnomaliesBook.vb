@@ -342,17 +342,17 @@ L0:
 	Private Sub LoadGRPList()
         lstGrp1.DatabaseName = UI.MDataBaseName
         lstGrp1.Language = GBasicGBGlobal_definst.GB.Language
-        ' All three grouping lists share domain 85 and start on (none).
+        ' All three grouping lists share domain 85 and start at 11.
         lstGrp1.Domain = 85
-        lstGrp1.BoundText = CStr(GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone)
+        lstGrp1.BoundText = 11
         lstGrp2.DatabaseName = UI.MDataBaseName
         lstGrp2.Language = GBasicGBGlobal_definst.GB.Language
         lstGrp2.Domain = 85
-        lstGrp2.BoundText = CStr(GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone)
+        lstGrp2.BoundText = 11
         lstGrp3.DatabaseName = UI.MDataBaseName
         lstGrp3.Language = GBasicGBGlobal_definst.GB.Language
         lstGrp3.Domain = 85
-        lstGrp3.BoundText = CStr(GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone)
+        lstGrp3.BoundText = 11
 	End Sub
 	
     Private Sub cmdReport_Click(sender As Object, e As EventArgs) Handles cmdReport.Click

@@ -343,14 +343,14 @@ Partial Friend Class mdiMIPaymentBook
             .Language = GBasicGBGlobal_definst.GB.Language
             .DatabaseName = GGlobal.UI.MDataBaseName
             .Domain = GDeclaration.EDomain.EDCumul
-            .BoundText = CStr(GReport.GDeclaration.ESaleBookGrpCriteria.ESBGContractCustomer)
+            .BoundText = CStr(GDeclaration.EReportCriteria.ERCContractCustomer)
         End With
 
         With lstGrp2
             .Language = GBasicGBGlobal_definst.GB.Language
             .DatabaseName = GGlobal.UI.MDataBaseName
             .Domain = GDeclaration.EDomain.EDCumul
-            .BoundText = CStr(GReport.GDeclaration.ESaleBookGrpCriteria.ESBGContractCustomer)
+            .BoundText = CStr(GDeclaration.EReportCriteria.ERCContractCustomer)
         End With
 
     End Sub

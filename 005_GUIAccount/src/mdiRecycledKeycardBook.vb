@@ -481,19 +481,19 @@ L0:
 
         lstGrp1.DatabaseName = GGlobal.UI.MDataBaseName
         lstGrp1.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
-        ' All three grouping lists share the same domain and start on (none).
+        ' All three grouping lists share the same domain and the same starting value.
         lstGrp1.Domain = "81"
-        lstGrp1.BoundText = CStr(GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone)
+        lstGrp1.BoundText = CStr(9)
 
         lstGrp2.DatabaseName = GGlobal.UI.MDataBaseName
         lstGrp2.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
         lstGrp2.Domain = "81"
-        lstGrp2.BoundText = CStr(GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone)
+        lstGrp2.BoundText = CStr(9)
 
         lstGrp3.DatabaseName = GGlobal.UI.MDataBaseName
         lstGrp3.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
         lstGrp3.Domain = "81"
-        lstGrp3.BoundText = CStr(GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone)
+        lstGrp3.BoundText = CStr(9)
 
     End Sub
 

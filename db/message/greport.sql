@@ -75,6 +75,7 @@ INSERT INTO gmgreport.Message (Domain, Code, Message) VALUES
 (2, 25, 'Motif de gratuité'),
 (2, 26, 'Info complémentaire'),
 (2, 27, 'Echantillon'),
+(2, 28, 'Commande'),
 (3, 0, 'Journal des ventes'),
 (3, 1, 'Bordereaux des règlements'),
 (3, 2, 'Journal des clients en compte'),
@@ -173,7 +174,8 @@ INSERT INTO gmgreport.Message (Domain, Code, Message) VALUES
 -- EUIAccountDomain that the report windows read (005's guiaccount.sql holds the others): the
 -- books and their model lists, 14 the new model, 15 the criteria, 21 equal / not equal, 26 the
 -- criteria editor, 72-73 the chart dialog, and the grouping lists (codes of GReport's
--- ESaleBookGrpCriteria; 30 and 58 share their codes with the criteria, 77 the sample units).
+-- ESaleBookGrpCriteria; 30, 58 and 60 share their codes with the criteria, 81 and 85 hold 9 for
+-- the day and 11 for the anomaly, 77 the sample units).
 SELECT message_source('gmguiaccount');
 INSERT INTO gmguiaccount.Message (Domain, Code, Message) VALUES
 (7, 0, 'Journal des ventes'),
@@ -511,9 +513,9 @@ INSERT INTO gmguiaccount.Message (Domain, Code, Message) VALUES
 (32, 4, '&Nouveau'),
 (32, 5, '&Supprimer'),
 (32, 6, 'Société'),
-(32, 7, 'Regroupements'),
-(32, 8, 'Critères'),
-(32, 9, 'Options'),
+(32, 7, 'Unités de référence'),
+(32, 8, 'Regroupements'),
+(32, 9, 'Critères'),
 (32, 10, 'Période'),
 (32, 11, 'Du'),
 (32, 12, 'Au'),
@@ -755,15 +757,18 @@ INSERT INTO gmguiaccount.Message (Domain, Code, Message) VALUES
 (52, 22, 'Carte'),
 (53, 0, 'Code'),
 (53, 1, 'Libellé'),
-(53, 2, 'Modèles : Journal des cartes'),
+(53, 2, 'Modèles : Journal'),
 (53, 3, 'modèle(s)'),
 (53, 4, '&Ouvrir'),
 (53, 6, '&Supprimer'),
 (53, 7, '&Fermer'),
 (53, 8, '&Afficher'),
-(53, 10, 'Journal des cartes'),
 (53, 11, 'Ce modèle n''existe plus'),
 (53, 12, 'La liste est rechargée'),
+(53, 20, 'des contremarques'),
+(53, 23, 'des cartes club'),
+(53, 24, 'des cartes actionnaires'),
+(53, 28, 'des cartes multiloisirs'),
 (54, 0, 'Bordereaux de fond de caisse'),
 (54, 1, '&Fermer'),
 (54, 2, 'Critère'),
@@ -837,10 +842,9 @@ INSERT INTO gmguiaccount.Message (Domain, Code, Message) VALUES
 (60, 1, 'Utilisateur'),
 (60, 2, 'Point de vente'),
 (60, 3, 'Caisse'),
-(60, 8, 'Date'),
-(60, 14, 'Client en compte'),
-(60, 15, 'Session de caisse'),
-(60, 19, 'Mode de règlement'),
+(60, 7, 'Mode de règlement'),
+(60, 8, 'Client en compte'),
+(60, 19, 'Session de caisse'),
 (61, 0, 'Code'),
 (61, 1, '&Ouvrir'),
 (61, 2, 'Modèles : Infos complémentaires sur règlement'),
@@ -1020,7 +1024,7 @@ INSERT INTO gmguiaccount.Message (Domain, Code, Message) VALUES
 (81, 1, 'Utilisateur'),
 (81, 2, 'Point de vente'),
 (81, 3, 'Caisse'),
-(81, 8, 'Date'),
+(81, 9, 'Date'),
 (81, 15, 'Session de caisse'),
 (81, 24, 'Numéro de série'),
 (82, 0, 'Code'),
@@ -1064,5 +1068,5 @@ INSERT INTO gmguiaccount.Message (Domain, Code, Message) VALUES
 (85, 2, 'Point de vente'),
 (85, 3, 'Caisse'),
 (85, 8, 'Date'),
-(85, 15, 'Session de caisse'),
-(85, 23, 'Anomalie');
+(85, 11, 'Anomalie'),
+(85, 15, 'Session de caisse');

@@ -153,6 +153,22 @@ Public Module GDeclaration
         ESKGCustomerType = 7
     End Enum
 
+    ''' <summary>
+    ''' Groupings of the anomalies book: its list (message group 85) holds the codes of
+    ''' ESaleBookGrpCriteria, but 11, which its window starts on, for the anomaly.
+    ''' </summary>
+    Public Enum EAnomaliesBookGrpCriteria As Integer
+        EABGAnomaly = 11
+    End Enum
+
+    ''' <summary>
+    ''' Groupings of the recycled keycards book: its list (message group 81) holds the codes of
+    ''' ESaleBookGrpCriteria, but 9, which its window starts on, for the day.
+    ''' </summary>
+    Public Enum ERecycledKeycardGrpCriteria As Integer
+        ERKGDate = 9
+    End Enum
+
     ''' <summary>Grouping of the term payments (codes of ESaleBookGrpCriteria).</summary>
     Public Enum EListPayGrpCriteria As Integer
         ELPGContractCustomer = 14

@@ -179,6 +179,19 @@ Public Class GGReport
         Return Papers
     End Function
 
+    ''' <summary>
+    ''' The more-info codes under which the company's sale points record the card a sale was made
+    ''' on (table CardMoreInfo of the client database), by what they hold: OwnerCompanyCode,
+    ''' CardType, CardNumber. Nothing (and GB.Error) when they can't be read.
+    ''' </summary>
+    Friend Function CardMoreInfos() As Dictionary(Of String, String)
+        Using DB As New GMDB
+            Dim Rows As DataTable = If(DB.Init(GGCLient.GGGCLient.DSN, False), DB.Query("SELECT CardMoreInfo, MoreInfoCode FROM CardMoreInfo WHERE CompanyCode=?", {mCompanyCode.Value}), Nothing)
+            If Rows Is Nothing Then Return Nothing
+            Return Rows.Rows.Cast(Of DataRow)().ToDictionary(Function(R) Str(R(0)), Function(R) Str(R(1)), StringComparer.OrdinalIgnoreCase)
+        End Using
+    End Function
+
 #End Region
 
 #Region "Operations"
@@ -301,8 +314,15 @@ Public Class GGReport
         Select Case Criterion
             Case EReportCriteria.ERCShift
                 SQL = "SELECT DISTINCT O.CashDeskCode, O.CashDeskModelCode, O.UserCode, O.PositionNumber FROM CashState O WHERE O.CompanyCode=? AND O.AccountingDate>=? AND O.AccountingDate<?"
-            Case EReportCriteria.ERCCardCompany : SQL = "SELECT DISTINCT O.ClientCompanyCode FROM SaleOperation O" & Period
-            Case EReportCriteria.ERCCardNumber : SQL = "SELECT DISTINCT O.ClientCode FROM SaleOperation O" & Period
+            Case EReportCriteria.ERCCardCompany, EReportCriteria.ERCCardNumber
+                ' The customers of the sales, and the cards the sale points recorded on them (GReportBook.AddCards).
+                Dim OfCompany As Boolean = Criterion = EReportCriteria.ERCCardCompany
+                Dim Cards As Dictionary(Of String, String) = If(CardMoreInfos(), New Dictionary(Of String, String))
+                Dim Code As String = String.Empty
+                Cards.TryGetValue(If(OfCompany, "OwnerCompanyCode", "CardNumber"), Code)
+                SQL = "SELECT DISTINCT O." & If(OfCompany, "ClientCompanyCode", "ClientCode") & " FROM SaleOperation O" & Period & " UNION SELECT M.Info FROM SaleMoreInfo" & InfoPeriod & " AND M.MoreInfoCode=?"
+                Values.AddRange(Values.ToArray())
+                Values.Add(Code)
             Case EReportCriteria.ERCTicketNumber : SQL = "SELECT DISTINCT O.NumFirstTicket FROM SaleOperation O" & Period & " AND O.NumFirstTicket > 0"
             Case EReportCriteria.ERCVoucher : SQL = "SELECT DISTINCT O.Voucher FROM SaleOperation O" & Period
             Case EReportCriteria.ERCExternalref : SQL = "SELECT DISTINCT O.ExternalRef FROM SaleOperation O" & Period

@@ -7,6 +7,12 @@
 Public Class GReportAnomaliesBook
     Inherits GReportBook
 
+    ''' <summary>The codes of its grouping list (EAnomaliesBookGrpCriteria): the level each gives.</summary>
+    Private Shared ReadOnly Groupings As New Dictionary(Of Integer, ESaleBookGrpCriteria) From {
+        {ESaleBookGrpCriteria.ESBGUser, ESaleBookGrpCriteria.ESBGUser}, {ESaleBookGrpCriteria.ESBGCashDeskModel, ESaleBookGrpCriteria.ESBGCashDeskModel},
+        {ESaleBookGrpCriteria.ESBGCashDesk, ESaleBookGrpCriteria.ESBGCashDesk}, {ESaleBookGrpCriteria.ESBGDate, ESaleBookGrpCriteria.ESBGDate},
+        {ESaleBookGrpCriteria.ESBGShift, ESaleBookGrpCriteria.ESBGShift}, {EAnomaliesBookGrpCriteria.EABGAnomaly, ESaleBookGrpCriteria.ESBGAnomaly}}
+
     Protected Overrides ReadOnly Property ReportType() As Integer
         Get
             Return EReportType.ERTAnomaliesBook
@@ -39,7 +45,7 @@ Public Class GReportAnomaliesBook
         KeepAll(Users:=Users, PVs:=PVs, CDs:=CDs)
         Keep(TNs, "NumFirstTicket")
         KeepWhere(Errs, Function(Row, C) C.Values().Contains(Text(Row("Anomaly")).Split(" "c)(0)))
-        Return Build({Grp1, Grp2, Grp3}, True, False, {"Day", "Shift", "TicketCode", "NumFirstTicket", "Anomaly"}, {"Count", "Missing"})
+        Return Build(ToLevels(Groupings, Grp1, Grp2, Grp3), True, False, {"Day", "Shift", "TicketCode", "NumFirstTicket", "Anomaly"}, {"Count", "Missing"})
     End Function
 
     Private Sub Add(ByVal Found As DataTable, ByVal Row As DataRow, ByVal Kind As EAnomaly, ByVal Missing As Double)

@@ -77,9 +77,13 @@ Public MustInherit Class GReportBook
     ''' <summary>Keeps the operations that Match tells to match each criterion, as GCollectionGCriteria.Pass.</summary>
     Protected Sub KeepWhere(ByVal Criteria As GCollectionGCriteria, ByVal Match As Func(Of DataRow, GCriteria, Boolean))
         If Criteria Is Nothing OrElse Criteria.Count = 0 Then Exit Sub
+        KeepRows(Function(Row) GCollectionGCriteria.Pass(Criteria, Function(C) Match(Row, C)))
+    End Sub
+
+    ''' <summary>Keeps the operations that Match keeps.</summary>
+    Protected Sub KeepRows(ByVal Match As Func(Of DataRow, Boolean))
         For i As Integer = mRows.Rows.Count - 1 To 0 Step -1
-            Dim Row As DataRow = mRows.Rows(i)
-            If Not GCollectionGCriteria.Pass(Criteria, Function(C) Match(Row, C)) Then mRows.Rows.RemoveAt(i)
+            If Not Match(mRows.Rows(i)) Then mRows.Rows.RemoveAt(i)
         Next
     End Sub
 
@@ -98,7 +102,7 @@ Public MustInherit Class GReportBook
         Keep(Tickets, "TicketCode") : Keep(Units, "Unit") : Keep(ProductTypes, "ProductType") : Keep(CustomerTypes, "CustomerType") : Keep(Validities, "Validity")
         Keep(Types, "TicketType") : Keep(Accs, "TicketAcc") : Keep(PGs, "PriceGroupCode") : Keep(CCS, "ContractCustomerCode") : Keep(TCCS, "ContractCustomerType")
         Keep(TCS, "ContractType") : Keep(CS, "Contract") : Keep(OperationTypes, "OperationKind") : Keep(Supers, "SupervisorCode") : Keep(ExternalRefs, "ExternalRef")
-        Keep(Pays, "PaymentTypeCode") : Keep(CardCompanys, "ClientCompanyCode") : Keep(CardNumbers, "ClientCode")
+        Keep(Pays, "PaymentTypeCode") : Keep(CardCompanys, "CardCompany") : Keep(CardNumbers, "CardCode")
         KeepNumber(Amounts, "Amount") : KeepNumber(VATs, "RateTax") : KeepNumber(TicketPrices, "TicketPrice")
         ' A deposit criterion keeps the deposits ("1") or the others ("0"), or the deposits taken ("A",
         ' entries) or given back ("I", exits).
@@ -148,6 +152,32 @@ Public MustInherit Class GReportBook
             KeepWhere(OfCode, Function(Row, C) mRows.Columns.Contains(Column) AndAlso Text(Row(Column)).Split(","c).Any(Function(V) C.Values().Contains(V.Trim(), StringComparer.OrdinalIgnoreCase)))
         Next
     End Sub
+
+    ''' <summary>
+    ''' Adds the card each kept sale was made on, as the sale point records it in the sale's
+    ''' more-infos (those GR.CardMoreInfos names): CardType (empty: no card), CardCompany and CardCode
+    ''' (the card's owner company and number, else the sale's customer), and CardNumber (both).
+    ''' </summary>
+    Protected Function AddCards(ByVal StartDate As GBDate, ByVal EndDate As GBDate) As Boolean
+        Dim Codes As Dictionary(Of String, String) = GR.CardMoreInfos()
+        If Codes Is Nothing OrElse Not AddMoreInfo("Card", Codes.Values, "SaleMoreInfo", StartDate, EndDate) Then Return False
+        Dim Card As Func(Of DataRow, String, String) = Function(Row, Kind) If(Codes.ContainsKey(Kind) AndAlso mRows.Columns.Contains("MI|" & Codes(Kind)), Text(Row("MI|" & Codes(Kind))).Split(","c)(0), String.Empty)
+        For Each Name As String In {"CardType", "CardCompany", "CardCode", "CardNumber"}
+            mRows.Columns.Add(Name, GetType(String))
+        Next
+        For Each Row As DataRow In mRows.Rows
+            Row("CardType") = Card(Row, "CardType")
+            Row("CardCompany") = If(Text(Row("CardType")) = String.Empty, Text(Row("ClientCompanyCode")), Card(Row, "OwnerCompanyCode"))
+            Row("CardCode") = If(Text(Row("CardType")) = String.Empty, Text(Row("ClientCode")), Card(Row, "CardNumber"))
+            Row("CardNumber") = Text(Row("CardCompany")) & " " & Text(Row("CardCode"))
+        Next
+        Return True
+    End Function
+
+    ''' <summary>The levels a book's own grouping codes (those of its window's list) stand for; a code Codes lacks groups nothing.</summary>
+    Protected Shared Function ToLevels(ByVal Codes As Dictionary(Of Integer, ESaleBookGrpCriteria), ByVal ParamArray Grp As Integer()) As Integer()
+        Return Grp.Select(Function(G) If(Codes.ContainsKey(G), CInt(Codes(G)), 0)).ToArray()
+    End Function
 
     ''' <summary>
     ''' Adds the column RefUnits: the reference units each sale gives (quantity x usage x the

@@ -1,7 +1,7 @@
 ''' <summary>
 ''' The card books (counter-mark, club, shareholder, multi-leisure cards): the sales of the period
-''' made on a customer's card (its company and number on the operation), grouped by up to three
-''' levels, the operations shown when asked.
+''' made on a card of the book's type (the card the sale point recorded on the sale, see AddCards),
+''' grouped by up to three levels, the operations shown when asked.
 ''' </summary>
 Public Class GReportCardBook
     Inherits GReportBook
@@ -20,13 +20,10 @@ Public Class GReportCardBook
                          ByVal CardNumbers As GCollectionGCriteria, ByVal StartDate As GBDate, ByVal EndDate As GBDate, ByVal CardType As Short, ByVal Grp1 As ESaleBookGrpCriteria, ByVal Grp3 As ESaleBookGrpCriteria,
                          ByVal Grp2 As ESaleBookGrpCriteria, ByVal Detail As Boolean, ByVal StatusBar As GUI.GStatusBar) As Boolean
         mCardType = CardType
-        If Not Load("SaleOperation", Company.Value, StartDate, EndDate, StatusBar, GReportSaleBook.SaleWhere & " AND COALESCE(O.ClientCode, '') <> ''") Then Return False
+        If Not Load("SaleOperation", Company.Value, StartDate, EndDate, StatusBar, GReportSaleBook.SaleWhere) OrElse Not AddCards(StartDate, EndDate) Then Return False
+        KeepRows(Function(Row) Text(Row("CardType")) = CStr(CardType))
         KeepAll(Users:=Users, PVs:=PVs, CDs:=CDs, Tickets:=Tickets, Units:=Units, ProductTypes:=ProductTypes, CustomerTypes:=CustomerTypes, Validities:=Validities, Types:=Types,
                 Accs:=Accs, PGs:=PGs, CCS:=CCS, CardCompanys:=CardCompanys, CardNumbers:=CardNumbers)
-        mRows.Columns.Add("CardNumber", GetType(String))
-        For Each Row As DataRow In mRows.Rows
-            Row("CardNumber") = Text(Row("ClientCompanyCode")) & " " & Text(Row("ClientCode"))
-        Next
         Return Build({Grp1, Grp2, Grp3}, Detail, False, {"Day", "Shift", "CardNumber", "TicketCode", "TicketLabel"}, {"Quantity", "SAmount"})
     End Function
 

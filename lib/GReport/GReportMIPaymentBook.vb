@@ -20,7 +20,8 @@ Public Class GReportMIPaymentBook
         If Not AddMoreInfo("Info", Codes, "PaymentMoreInfo", StartDate, EndDate) Then Return False
         KeepInfos(Infos)
         KeepAll(Shifts:=Shifts, Users:=Users, CDs:=CDs, PVs:=PVs, CCS:=CCS, TCCS:=TCCS, TCS:=TCS, CS:=CS, Pays:=PTypes)
-        Return Build({ESaleBookGrpCriteria.ESBGMoreInfo, Grp1, Grp2}, Detail, False, {"Day", "Shift", "PaymentTypeCode", "ContractCustomerCode", "Info"}, {"Quantity", "SAmount"})
+        ' Its grouping list (message group EDCumul) holds criterion codes, as the more-info book's.
+        Return Build(ToLevels(GReportMoreInfoBook.CriterionLevels, EReportCriteria.ERCMoreInfo, Grp1, Grp2), Detail, False, {"Day", "Shift", "PaymentTypeCode", "ContractCustomerCode", "Info"}, {"Quantity", "SAmount"})
     End Function
 
     Public Function Header(ByVal Company As GData.GCompany, ByVal Infos As GCollectionGCriteria, ByVal Shifts As GCollectionGCriteria, ByVal Users As GCollectionGCriteria, ByVal CDs As GCollectionGCriteria,

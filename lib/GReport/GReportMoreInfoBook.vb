@@ -7,8 +7,8 @@ Public Class GReportMoreInfoBook
     Inherits GReportBook
 
     ''' <summary>Its grouping list holds criterion codes (the list shares its message group with the criterion names): the level each gives.</summary>
-    Private Shared ReadOnly CriterionLevels As New Dictionary(Of Integer, ESaleBookGrpCriteria) From {
-        {EReportCriteria.ERCUser, ESaleBookGrpCriteria.ESBGUser}, {EReportCriteria.ERCCashDeskModel, ESaleBookGrpCriteria.ESBGCashDeskModel}, {EReportCriteria.ERCCashDesk, ESaleBookGrpCriteria.ESBGCashDesk},
+    Friend Shared ReadOnly CriterionLevels As New Dictionary(Of Integer, ESaleBookGrpCriteria) From {
+        {EReportCriteria.ERCUser, ESaleBookGrpCriteria.ESBGUser}, {EReportCriteria.ERCPaymentType, ESaleBookGrpCriteria.ESBGPaymentType}, {EReportCriteria.ERCCashDeskModel, ESaleBookGrpCriteria.ESBGCashDeskModel}, {EReportCriteria.ERCCashDesk, ESaleBookGrpCriteria.ESBGCashDesk},
         {EReportCriteria.ERCTicket, ESaleBookGrpCriteria.ESBGTicket}, {EReportCriteria.ERCGRPTicketType, ESaleBookGrpCriteria.ESBGTicketType}, {EReportCriteria.ERCGRPTicketAcc, ESaleBookGrpCriteria.ESBGTicketAcc},
         {EReportCriteria.ERCContractCustomer, ESaleBookGrpCriteria.ESBGContractCustomer}, {EReportCriteria.ERCMoreInfo, ESaleBookGrpCriteria.ESBGMoreInfo}, {EReportCriteria.ERCPriceGroup, ESaleBookGrpCriteria.ESBGPriceGroup},
         {EReportCriteria.ERCUnit, ESaleBookGrpCriteria.ESBGUnit}, {EReportCriteria.ERCShift, ESaleBookGrpCriteria.ESBGShift}, {EReportCriteria.ERCStatGroup, ESaleBookGrpCriteria.ESBGStatGroup},
@@ -38,7 +38,7 @@ Public Class GReportMoreInfoBook
             AddRefUnits(-1)
             Measures.Add("RefUnits")
         End If
-        Dim Grp As List(Of Integer) = {Grp1, Grp2, Grp3}.Select(Function(G) If(CriterionLevels.ContainsKey(G), CInt(CriterionLevels(G)), 0)).ToList()
+        Dim Grp As List(Of Integer) = ToLevels(CriterionLevels, Grp1, Grp2, Grp3).ToList()
         If Not Grp.Contains(ESaleBookGrpCriteria.ESBGMoreInfo) Then Grp.Insert(If(RefInfoBefore, 0, 3), ESaleBookGrpCriteria.ESBGMoreInfo)
         Return Build(Grp.ToArray(), Detail, False, {"Day", "Shift", "TicketCode", "TicketLabel", "Info"}, Measures.ToArray())
     End Function

@@ -5,6 +5,12 @@
 Public Class GReportRecycledKeycard
     Inherits GReportBook
 
+    ''' <summary>The codes of its grouping list (ERecycledKeycardGrpCriteria): the level each gives.</summary>
+    Private Shared ReadOnly Groupings As New Dictionary(Of Integer, ESaleBookGrpCriteria) From {
+        {ESaleBookGrpCriteria.ESBGUser, ESaleBookGrpCriteria.ESBGUser}, {ESaleBookGrpCriteria.ESBGCashDeskModel, ESaleBookGrpCriteria.ESBGCashDeskModel},
+        {ESaleBookGrpCriteria.ESBGCashDesk, ESaleBookGrpCriteria.ESBGCashDesk}, {ERecycledKeycardGrpCriteria.ERKGDate, ESaleBookGrpCriteria.ESBGDate},
+        {ESaleBookGrpCriteria.ESBGShift, ESaleBookGrpCriteria.ESBGShift}, {ESaleBookGrpCriteria.ESBGSerialNumber, ESaleBookGrpCriteria.ESBGSerialNumber}}
+
     Protected Overrides ReadOnly Property ReportType() As Integer
         Get
             Return EReportType.ERTRecycledKeycardBook
@@ -19,7 +25,7 @@ Public Class GReportRecycledKeycard
         KeepAll(Users:=Users, CDs:=CDs, PVs:=PVs)
         Keep(SerialNumbers, "SerialNumber")
         KeepWhere(RecycledDates, Function(Row, C) C.Values().Any(Function(V) IsDay(V) AndAlso Day(V) = CDate(Row("Day"))))
-        Return Build({Grp1, Grp2, Grp3}, True, False, {"Day", "Shift", "TicketCode", "SerialNumber"}, {"Quantity", "SAmount"})
+        Return Build(ToLevels(Groupings, Grp1, Grp2, Grp3), True, False, {"Day", "Shift", "TicketCode", "SerialNumber"}, {"Quantity", "SAmount"})
     End Function
 
     Public Function Header(ByVal Company As GData.GCompany, ByVal SCompanies As String, ByVal Users As GCollectionGCriteria, ByVal PVs As GCollectionGCriteria, ByVal CDs As GCollectionGCriteria,

@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The tempo book: the sales of the period made on a customer's card (pay-later cards), per card,
-''' grouped by up to three levels.
+''' grouped by up to three levels; a sale made on a card of a card book (GReportCardBook) is not one.
 ''' </summary>
 Public Class GReportTempoBook
     Inherits GReportBook
@@ -14,12 +14,10 @@ Public Class GReportTempoBook
     Public Function Make(ByVal Company As GBString, ByVal Users As GCollectionGCriteria, ByVal PVs As GCollectionGCriteria, ByVal CDs As GCollectionGCriteria, ByVal CardCompanys As GCollectionGCriteria,
                          ByVal CardNumbers As GCollectionGCriteria, ByVal StartDate As GBDate, ByVal EndDate As GBDate, ByVal Grp1 As ESaleBookGrpCriteria, ByVal Grp2 As ESaleBookGrpCriteria,
                          ByVal Grp3 As ESaleBookGrpCriteria, ByVal Detail As Boolean) As Boolean
-        If Not Load("SaleOperation", Company.Value, StartDate, EndDate, Nothing, GReportSaleBook.SaleWhere & " AND COALESCE(O.ClientCode, '') <> ''") Then Return False
+        If Not Load("SaleOperation", Company.Value, StartDate, EndDate, Nothing, GReportSaleBook.SaleWhere & " AND COALESCE(O.ClientCode, '') <> ''") OrElse Not AddCards(StartDate, EndDate) Then Return False
+        ' A sale made on a card of a card book is that book's.
+        KeepRows(Function(Row) Text(Row("CardType")) = String.Empty)
         KeepAll(Users:=Users, PVs:=PVs, CDs:=CDs, CardCompanys:=CardCompanys, CardNumbers:=CardNumbers)
-        mRows.Columns.Add("CardNumber", GetType(String))
-        For Each Row As DataRow In mRows.Rows
-            Row("CardNumber") = Text(Row("ClientCompanyCode")) & " " & Text(Row("ClientCode"))
-        Next
         Return Build({Grp1, Grp2, Grp3}, Detail, False, {"Day", "Shift", "CardNumber", "TicketCode", "TicketLabel"}, {"Quantity", "SAmount"})
     End Function
 

@@ -71,12 +71,12 @@ Public Class AccountingData
         Done = True
     End Sub
 
-    Private Shared Sub Shift(ByVal Acc As GMDB, ByVal Ref As String, ByVal Day As Date, ByVal User As String, ByVal Desk As String)
+    Friend Shared Sub Shift(ByVal Acc As GMDB, ByVal Ref As String, ByVal Day As Date, ByVal User As String, ByVal Desk As String)
         Assert.True(Acc.ExecuteQuery("INSERT INTO CashState (CompanyCode, InternalRef, UserCode, CashDeskCode, CashDeskModelCode, AccountingDate, PositionNumber) VALUES (?, ?, ?, ?, 'M1', ?, 1)",
                                      Company.Value, Company.Value & Ref, User, Desk, Day), GBGlobal.GB.Error.ToString())
     End Sub
 
-    Private Shared Sub Sale(ByVal Acc As GMDB, ByVal Shift As String, ByVal Ref As Integer, ByVal Type As Integer, ByVal Main As Integer, ByVal Ticket As String, ByVal Quantity As Integer,
+    Friend Shared Sub Sale(ByVal Acc As GMDB, ByVal Shift As String, ByVal Ref As Integer, ByVal Type As Integer, ByVal Main As Integer, ByVal Ticket As String, ByVal Quantity As Integer,
                             ByVal Price As Double, ByVal Amount As Double, ByVal FirstNumber As Integer, ByVal Customer As String, ByVal Card As String, ByVal Order As String, ByVal Deposit As Boolean)
         Assert.True(Acc.ExecuteQuery("INSERT INTO SaleOperation (CompanyCode, CashState_InternalRef, InternalRef, MSaleOperation_InternalRef, OperationType, OperationDate, TicketCode, TicketLabel, TicketMinUnit, TicketUsage, " &
                                      "TicketQuantity, TicketPrice, Amount, RateTax, TaxAmount, NumFirstTicket, ContractCustomerCode, ClientCompanyCode, ClientCode, OrderCode, Deposit) VALUES (?, ?, ?, ?, ?, ?, ?, ?, 1, 1, ?, ?, ?, 20, ?, ?, ?, ?, ?, ?, ?)",
@@ -89,7 +89,7 @@ Public Class AccountingData
                                      Company.Value, Company.Value & Shift, Ref, If(Shift = "S1", Day1, Day2).AddHours(18), Type, Amount, Customer), GBGlobal.GB.Error.ToString())
     End Sub
 
-    Private Shared Sub MoreInfo(ByVal Acc As GMDB, ByVal Table As String, ByVal Shift As String, ByVal Ref As Integer, ByVal Code As String, ByVal Info As String)
+    Friend Shared Sub MoreInfo(ByVal Acc As GMDB, ByVal Table As String, ByVal Shift As String, ByVal Ref As Integer, ByVal Code As String, ByVal Info As String)
         Dim Prefix As String = If(Table = "SaleMoreInfo", "SaleOperation", "PaymentOperation")
         Assert.True(Acc.ExecuteQuery("INSERT INTO " & Table & " (" & Prefix & "_CompanyCode, " & Prefix & "_CashStateRef, " & Prefix & "_InternalRef, MoreInfoCompanyCode, MoreInfoCode, Info) VALUES (?, ?, ?, ?, ?, ?)",
                                      Company.Value, Company.Value & Shift, Ref, Company.Value, Code, Info), GBGlobal.GB.Error.ToString())

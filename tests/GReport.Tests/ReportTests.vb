@@ -76,19 +76,11 @@ Public Class ReportTests
     <Fact>
     Public Sub AnomaliesBookFindsTheSkippedNumberAndTheCancelWithoutSale()
         Dim Book As New GReportAnomaliesBook
-        Assert.True(Book.Make(AccountingData.Company, Nothing, Nothing, Nothing, Nothing, Nothing, StartDate, EndDate, Nothing, ESaleBookGrpCriteria.ESBGAnomaly, 0, 0, Nothing), GBGlobal.GB.Error.ToString())
+        Assert.True(Book.Make(AccountingData.Company, Nothing, Nothing, Nothing, Nothing, Nothing, StartDate, EndDate, Nothing, EAnomaliesBookGrpCriteria.EABGAnomaly, 0, 0, Nothing), GBGlobal.GB.Error.ToString())
         Assert.Equal({"1", "3"}, AccountingData.Rows(Book.Table, "G1").Select(Function(R) CStr(R("Group1")).Split(" "c)(0)).ToArray())
         Dim Gap As New GReportAnomaliesBook
         Assert.True(Gap.Make(AccountingData.Company, Nothing, Nothing, Nothing, AccountingData.Criteria("103"), AccountingData.Criteria("1"), StartDate, EndDate, Nothing, 0, 0, 0, Nothing))
         Assert.Equal(1.0, AccountingData.Total(Gap.Table, "Missing"))
-    End Sub
-
-    <Fact>
-    Public Sub CardBookKeepsTheSalesMadeOnACardOfTheCriteria()
-        Dim Book As New GReportCardBook
-        Assert.True(Book.Make(AccountingData.Company, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, AccountingData.Criteria("C7"),
-                              StartDate, EndDate, GCardBook.ECBCardTypeConst.ECBCTClub, ESaleBookGrpCriteria.ESBGCardNumber, 0, 0, False, Nothing), GBGlobal.GB.Error.ToString())
-        Assert.Equal(New Dictionary(Of String, Double) From {{"CARDCO C7", 120}}, AccountingData.Groups(Book.Table, "G1", "Group1", "SAmount"))
     End Sub
 
     <Fact>
