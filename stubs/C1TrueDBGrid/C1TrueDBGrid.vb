@@ -7,6 +7,7 @@
 ' column's index). The grid holds the source, so Refresh/Rebind show what it holds now.
 ' Columns come from the PropBag layout (its C1DataColumn elements: Caption, DataField, and
 ' C1DisplayColumn elements: Visible, FetchStyle, Width), else from the source's fields at binding. Bookmark is the index of the current row in the source.
+' A column whose values are Boolean (and not translated) shows check boxes that a click toggles.
 
 Public Class C1TrueDBGrid
     Inherits Control
@@ -238,6 +239,9 @@ Public Class C1TrueDBGrid
                 Dim cc As New DataGridViewComboBoxColumn With {.DisplayStyleForCurrentCellOnly = True}
                 cc.Items.AddRange(texts.ToArray())
                 vc = cc
+            ElseIf IsCheckBox(col) Then
+                ' A Boolean column: a check box that a click toggles.
+                vc = New DataGridViewCheckBoxColumn
             End If
             vc.SortMode = DataGridViewColumnSortMode.NotSortable
             View.Columns.Add(vc)
@@ -245,6 +249,10 @@ Public Class C1TrueDBGrid
         Next
         If View.Columns.Count > 0 Then View.RowCount = RowCount
     End Sub
+
+    Private Function IsCheckBox(ByVal col As C1DataColumn) As Boolean
+        Return RowCount > 0 AndAlso Not col.ValueItems.Translate AndAlso TypeOf GetCellValue(0, mColumns.IndexOf(col)) Is Boolean
+    End Function
 
     Private Shared Function IsComboBox(ByVal col As C1DataColumn) As Boolean
         Return col.ValueItems.Presentation = PresentationEnum.ComboBox OrElse col.ValueItems.Presentation = PresentationEnum.SortedComboBox
@@ -382,7 +390,7 @@ Public Class C1TrueDBGrid
     End Sub
 
     Public Sub Rebind(Optional ByVal holdFields As Boolean = True)
-        If View.Columns.Count <> mColumns.Count OrElse mColumns.Any(AddressOf IsComboBox) Then ColumnsChanged()
+        If View.Columns.Count <> mColumns.Count OrElse mColumns.Any(Function(c) IsComboBox(c) OrElse IsCheckBox(c) <> TypeOf View.Columns(c.Index) Is DataGridViewCheckBoxColumn) Then ColumnsChanged()
         Refresh()
     End Sub
 
@@ -519,7 +527,13 @@ Public Class C1TrueDBGrid
     End Sub
 
     Private Sub View_CellValueNeeded(ByVal sender As Object, ByVal e As DataGridViewCellValueEventArgs) Handles View.CellValueNeeded
-        If e.ColumnIndex < mColumns.Count Then e.Value = mColumns(e.ColumnIndex).CellText(e.RowIndex)
+        If e.ColumnIndex >= mColumns.Count Then Exit Sub
+        e.Value = If(TypeOf View.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn, mColumns(e.ColumnIndex).CellValue(e.RowIndex), mColumns(e.ColumnIndex).CellText(e.RowIndex))
+    End Sub
+
+    ''' <summary>A click on a check box is its new value at once.</summary>
+    Private Sub View_CellContentClick(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs) Handles View.CellContentClick
+        If e.RowIndex >= 0 AndAlso TypeOf View.Columns(e.ColumnIndex) Is DataGridViewCheckBoxColumn Then View.EndEdit()
     End Sub
 
     Private Sub View_CellValuePushed(ByVal sender As Object, ByVal e As DataGridViewCellValueEventArgs) Handles View.CellValuePushed
