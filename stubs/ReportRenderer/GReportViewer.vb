@@ -22,7 +22,7 @@ Public Class GReportViewer
         Text = If(Doc.WindowTitle <> String.Empty, Doc.WindowTitle, Doc.ReportTitle)
         WindowState = Doc.WindowState
         Size = New Size(760, 540)
-        Dim Header As New Label With {.Dock = DockStyle.Top, .AutoSize = True, .Padding = New Padding(6), .Text = Doc.ReportTitle & vbNewLine & String.Join(vbNewLine, Doc.HeaderLines())}
+        Dim Header As New Label With {.Dock = DockStyle.Top, .AutoSize = True, .Padding = New Padding(6), .Text = Doc.ReportTitle & vbLf & String.Join(vbLf, Doc.HeaderLines())}
         Header.Font = New Font(Font.FontFamily, 10)
         Dim Save As New Button With {.Text = "Save", .Dock = DockStyle.Bottom}
         AddHandler Save.Click, AddressOf Save_Click
