@@ -1,15 +1,17 @@
-''' <summary>The certification control (frmCertificationList, frmCashStateIncident) on loaded shifts.</summary>
+''' <summary>The certification control (frmCertificationList and its print, frmCashStateIncident) on loaded shifts.</summary>
 Public Class CertificationTests
 
-    ''' <summary>The shifts of Day that the list shows as not certified.</summary>
-    Private Shared Function NotCertified(ByVal Day As Date) As Integer
+    ''' <summary>The shifts of Day that the list shows as not certified, as it prints them.</summary>
+    Private Shared Function NotCertified(ByVal Day As Date) As DataRow()
         Dim List As New frmCertificationList()
         List.Show()
         List.mskDateDeb.Text = New GBDate(Day).DateFormatString()
         List.mskDateEnd.Text = New GBDate(Day).DateFormatString()
         List.chkNotCertified.Checked = True
         List.cmdList.PerformClick()
-        NotCertified = List.List.RowCount
+        List.cmdPrint.PerformClick()
+        NotCertified = Report().Select()
+        Assert.Equal(List.List.RowCount, NotCertified.Length)
         List.Close()
     End Function
 
@@ -20,12 +22,12 @@ Public Class CertificationTests
                 MainWindow()
                 Dim Ref As String = SaleShift(Day)
                 LoadDay(Day)
-                Assert.Equal(0, NotCertified(Day))
+                Assert.Empty(NotCertified(Day))
 
                 Dim Accounting As New GMDB
                 Assert.True(Accounting.Init("GAccount"))
                 Assert.True(Accounting.ExecuteQuery("UPDATE SaleOperation SET Amount=25 WHERE CompanyCode=? AND CashState_InternalRef=?", Company, Ref))
-                Assert.Equal(1, NotCertified(Day))
+                Assert.Equal(New GBDate(Day).DateFormatString(), NotCertified(Day).Single()("AccountingDate"))
             End Sub)
     End Sub
 

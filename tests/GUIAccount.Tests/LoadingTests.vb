@@ -45,7 +45,7 @@ Public Class LoadingTests
         Try
             Log = RunUnattended(Company, "accdate=-3")
         Finally
-            Main.ExecuteQuery(If(N = 0, "DELETE FROM Config WHERE Id=1", "UPDATE Config SET FrenchFiscalRule=" & Before.ToString().ToLower() & " WHERE Id=1"))
+            If N = 0 Then Main.ExecuteQuery("DELETE FROM Config WHERE Id=1") Else Main.ExecuteQuery("UPDATE Config SET FrenchFiscalRule=? WHERE Id=1", Before)
         End Try
         Assert.Contains("Journée validée", Log)
         Run(Sub() Assert.DoesNotContain(Late, Loaded(Day)))

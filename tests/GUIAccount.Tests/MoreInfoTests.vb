@@ -6,8 +6,9 @@ Public Class MoreInfoTests
 
     ''' <summary>The loaded serial numbers (more-info CTNUM) of the company with that value.</summary>
     Private Shared Function Serials(ByVal Value As String) As Integer
-        Dim RS As GMDBResultSet = Nothing, N As Integer
-        Assert.True(UpgradeSupport.GAccountGAGlobal_definst.GA.ExecuteQueryWithResult("SELECT COUNT(*) FROM SaleMoreInfo WHERE MoreInfoCompanyCode='" & Company & "' AND MoreInfoCode='CTNUM' AND Info='" & Value & "'", RS, N))
+        Dim Accounting As New GMDB, RS As GMDBResultSet = Nothing, N As Integer
+        Assert.True(Accounting.Init("GAccount"))
+        Assert.True(Accounting.ExecuteQueryWithResult("SELECT COUNT(*) FROM SaleMoreInfo WHERE MoreInfoCompanyCode=? AND MoreInfoCode='CTNUM' AND Info=?", RS, N, Company, Value))
         Return CInt(RS.rdoColumns(0).Value)
     End Function
 

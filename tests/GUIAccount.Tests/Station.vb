@@ -96,9 +96,10 @@ Friend Module Station
     ''' <summary>Does Action while answering each message box or dialog it opens; how many it opened.</summary>
     Public Function Answering(ByVal Action As Action, Optional ByVal Answer As DialogResult = DialogResult.Yes) As Integer
         Dim Count As Integer
+        Dim Open As List(Of Form) = Application.OpenForms.Cast(Of Form)().ToList()
         Using Tick As New System.Windows.Forms.Timer With {.Interval = 200}
             AddHandler Tick.Tick, Sub()
-                                      For Each Box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(F) F.Modal).ToList()
+                                      For Each Box As Form In Application.OpenForms.Cast(Of Form)().Where(Function(F) F.Modal AndAlso Not Open.Contains(F)).ToList()
                                           Box.DialogResult = Answer
                                           Count += 1
                                       Next
@@ -212,5 +213,31 @@ Friend Module Station
         Finally
             Directory.Delete(Install, True)
         End Try
+    End Function
+
+    ''' <summary>Does Open while Act answers the first dialog of type T that it opens.</summary>
+    Public Sub OnDialog(Of T As Form)(ByVal Act As Action(Of T), ByVal Open As Action)
+        Using Tick As New System.Windows.Forms.Timer With {.Interval = 200}
+            AddHandler Tick.Tick, Sub()
+                                      Dim Dialog As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(F) F.Visible)
+                                      If Dialog Is Nothing Then Exit Sub
+                                      Tick.Stop()
+                                      Act(Dialog)
+                                      If Dialog.Visible Then Dialog.Close()
+                                  End Sub
+            Tick.Start()
+            Open()
+        End Using
+    End Sub
+
+    ''' <summary>Raises the form's Activated, as a window manager does when it gets the focus (Xvfb runs none).</summary>
+    Public Sub Activated(ByVal Window As Form)
+        GetType(Form).GetMethod("OnActivated", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Window, {EventArgs.Empty})
+    End Sub
+
+    ''' <summary>The rows of the report the renderer showed last.</summary>
+    Public Function Report() As DataTable
+        Dim Viewer As GUI.GReportViewer = Application.OpenForms.OfType(Of GUI.GReportViewer)().Last()
+        Return CType(Viewer.Controls.OfType(Of DataGridView)().Single().DataSource, DataTable)
     End Function
 End Module

@@ -1,0 +1,134 @@
+''' <summary>
+''' The report windows and the loading calendar as the main window's menus open them: a book run
+''' and its model saved and opened again from the model list, a single-shot report, the Test
+''' menu's self-test, and the month calendar's validations.
+''' </summary>
+Public Class WindowTests
+
+    ''' <summary>
+    ''' Does Body with the station's season (its configuration) on the month of Day, the active
+    ''' season running from that month to today, and the French fiscal rule as given; then puts them back.
+    ''' </summary>
+    Private Shared Sub InSeason(ByVal Day As Date, ByVal FrenchFiscalRule As Boolean, ByVal Body As Action)
+        Dim Config As GData.GDConfig = UpgradeSupport.GDataGDGlobal_definst.GD.GDConfig, GB As GGBasic = UpgradeSupport.GBasicGBGlobal_definst.GB
+        Dim Before() As Date = {Config.StartDate.Value, Config.EndDate.Value, GB.SeasonStartDate, GB.SeasonEndDate}, Rule As Boolean = Config.FrenchFiscalRule
+        Config.StartDate.Value = New Date(Day.Year, Day.Month, 1)
+        Config.EndDate.Value = Config.StartDate.Value.AddMonths(1).AddDays(-1)
+        Config.FrenchFiscalRule = FrenchFiscalRule
+        GB.SeasonStartDate = Config.StartDate.Value
+        GB.SeasonEndDate = If(Today > Config.EndDate.Value, Today, Config.EndDate.Value)
+        Try
+            Body()
+        Finally
+            Config.StartDate.Value = Before(0)
+            Config.EndDate.Value = Before(1)
+            GB.SeasonStartDate = Before(2)
+            GB.SeasonEndDate = Before(3)
+            Config.FrenchFiscalRule = Rule
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub ASaleBookRunsFromItsWindowAndItsModelOpensFromTheModelList()
+        Dim Day As Date = Today.AddDays(-12)
+        Run(Sub()
+                Dim Main As frmAccount = MainWindow()
+                SaleShift(Day)
+                LoadDay(Day)
+                InSeason(Day, False, Sub()
+                                         Main.mnuSaleBookNew.PerformClick()
+                                         Dim Book As mdiSaleBook = Application.OpenForms.OfType(Of mdiSaleBook)().Last()
+                                         Book.mskDateDeb.Text = New GBDate(Day).DateFormatString()
+                                         Book.mskDateEnd.Text = Book.mskDateDeb.Text
+                                         Book.lstGrp1.BoundText = CStr(GReport.GDeclaration.ESaleBookGrpCriteria.ESBGUser)
+                                         Book.cmdReport.PerformClick()
+                                         Assert.Equal(24.0, CDbl(Report().Select("RowType='G1' AND Group1='USR User'").Single()("SAmount")))
+                                         OnDialog(Of frmNewModel)(Sub(Dialog)
+                                                                      Dialog.mskCode.Text = "USERS"
+                                                                      Dialog.mskLabel.Text = "By user"
+                                                                      Dialog.cmdOK.PerformClick()
+                                                                  End Sub, Sub() Book.cmdSave.PerformClick())
+                                         Book.Close()
+
+                                         OnDialog(Of frmSaleBookList)(Sub(List)
+                                                                          Activated(List)
+                                                                          List.cmdOpen.PerformClick()
+                                                                      End Sub, Sub() Main.mnuModelSaleBook.PerformClick())
+                                         Dim Model As mdiSaleBook = Application.OpenForms.OfType(Of mdiSaleBook)().Last()
+                                         Assert.EndsWith(" - USERS", Model.Text)
+                                         Model.cmdReport.PerformClick()
+                                         Assert.Equal(24.0, CDbl(Report().Select("RowType='G1' AND Group1='USR User'").Single()("SAmount")))
+                                         Model.Close()
+                                     End Sub)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheTicketNumberCheckFindsTheNumberSkippedBetweenTwoShifts()
+        Dim Day As Date = Today.AddDays(-14), Accounting As New GMDB
+        Assert.True(Accounting.Init("GAccount"))
+        Run(Sub()
+                Dim Main As frmAccount = MainWindow()
+                For Each First As Integer In {1, 4}
+                    Dim Ref As String = SaleShift(Day)
+                    LoadDay(Day)
+                    Assert.True(Accounting.ExecuteQuery("UPDATE SaleOperation SET NumFirstTicket=? WHERE CompanyCode=? AND CashState_InternalRef=?", First, Company, Ref))
+                Next
+                InSeason(Day, False, Sub()
+                                         Main.mnuCheckTicketNumber.PerformClick()
+                                         Dim Check As mdiCheckTicketNumber = Application.OpenForms.OfType(Of mdiCheckTicketNumber)().Last()
+                                         Check.mskDateDeb.Text = New GBDate(Day).DateFormatString()
+                                         Check.mskDateEnd.Text = Check.mskDateDeb.Text
+                                         Check.cmdReport.PerformClick()
+                                         Check.Close()
+                                     End Sub)
+                ' Tickets 1-2 and 4-5: number 3 is missing.
+                Assert.Equal(1.0, CDbl(Report().Select("RowType='T'").Single()("Missing")))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub TheTestMenuChecksTheGroupingsOfTheBooksOnTheirTestSeason()
+        Dim Day As New Date(2005, 1, 15)
+        Dim Log As String = Path.GetFullPath("TestGReport.log")
+        Run(Sub()
+                Dim Main As frmAccount = MainWindow()
+                SaleShift(Day)
+                LoadDay(Day)
+                Assert.Equal(1, Answering(Sub() Main.mnuTest.PerformClick()))
+            End Sub)
+        ' The sale book, the payment list and the cancel book, each checked in every grouping.
+        Dim Lines As String() = File.ReadAllLines(Log)
+        Assert.Equal({"24", "24", "0"}, Lines.Where(Function(L) L.Contains(" = ")).Select(Function(L) L.Split("="c).Last().Trim()))
+        Assert.All(Lines.Where(Function(L) Not L.Contains(" = ")), Sub(L) Assert.EndsWith(" OK", L))
+    End Sub
+
+    <Fact>
+    Public Sub TheMonthCalendarValidatesADayAndItsMonthThenUnvalidatesTheDay()
+        Dim Day As Date = Today.AddMonths(-3), Journal As New GMDB
+        Run(Sub()
+                Dim Main As frmAccount = MainWindow()
+                SaleShift(Day)
+                LoadDay(Day)
+                InSeason(Day, True, Sub() OnDialog(Of mdiLoading)(Sub(Calendar)
+                                                                      Calendar.fpCalendar.CurrentDate = Day.ToString("yyyyMMdd")
+                                                                      Assert.Equal(1, Answering(Sub() Calendar.cmdValidateDay.PerformClick()))
+                                                                      Assert.Equal(1, Answering(Sub() Calendar.cmdValidateSeasonMonth.PerformClick()))
+                                                                      Calendar.Close()
+                                                                  End Sub, Sub() Main.mnuLoading.PerformClick()))
+                Assert.True(Journal.Init("GAccount"))
+                Dim RS As GMDBResultSet = Nothing, N As Integer
+                Assert.True(Journal.ExecuteQueryWithResult("SELECT StartDate FROM ValidationJournal WHERE CompanyCode=? AND ValidationType=?", RS, N, Company, CInt(GAccount.GDeclaration.EValidationJournalType.EMonthValidation)))
+                Assert.Equal(1, N)
+                Assert.Equal(New Date(Day.Year, Day.Month, 1), CDate(RS.rdoColumns("StartDate").Value))
+
+                InSeason(Day, False, Sub() OnDialog(Of mdiLoading)(Sub(Calendar)
+                                                                       Calendar.fpCalendar.CurrentDate = Day.ToString("yyyyMMdd")
+                                                                       Assert.True(Calendar.cmdUnvalidateDay.Enabled)
+                                                                       Calendar.cmdUnvalidateDay.PerformClick()
+                                                                       Assert.False(Calendar.cmdUnvalidateDay.Enabled)
+                                                                       Calendar.Close()
+                                                                   End Sub, Sub() Main.mnuLoading.PerformClick()))
+            End Sub)
+    End Sub
+End Class
