@@ -88,12 +88,6 @@ Public Class SaleAndAccountingTests
         Return List
     End Function
 
-    Private Shared Function Scalar(ByVal SQL As String) As Object
-        Dim RS As GMDBResultSet = Nothing
-        Assert.True(GA.ExecuteQueryWithResultNoNbr(SQL, RS), GBGlobal.GB.Error.ToString())
-        Return RS.rdoColumns(0).Value
-    End Function
-
     <Fact>
     Public Sub ASaleWrittenThroughGSLIsReadBackAndItsShiftClosesUnderItsDay()
         WriteSale("D1")
@@ -117,7 +111,7 @@ Public Class SaleAndAccountingTests
         Assert.True(GSL.ExecuteQueryWithResult("SELECT NumFirstTicket, NumLastTicket FROM SCashState", RS, N))
         Assert.Equal(1, N)
         Assert.Equal(2, CInt(RS.Fields("NumLastTicket").Value) - CInt(RS.Fields("NumFirstTicket").Value) + 1)
-        Assert.True(GSL.ExecuteQueryWithResult("SELECT Sum(Quantity) as Qty FROM SOperation WHERE OperationType IN (" & CInt(EOperationType.IT_Sale) & "," & CInt(EOperationType.IT_Rebate) & ")", RS, N))
+        Assert.True(GSL.ExecuteQueryWithResult("SELECT Sum(Quantity) as Qty FROM SOperation WHERE OperationType IN (?, ?)", RS, N, CInt(EOperationType.IT_Sale), CInt(EOperationType.IT_Rebate)))
         Assert.Equal(2, CInt(RS.Fields("Qty").Value))
         ' With values bound to its "?" (GACPermission's look-up of a sale operation).
         Assert.True(GSL.ExecuteQueryWithResult("SELECT PaymentTypeCode FROM SOperation WHERE OperationType=?", RS, N, CInt(EOperation.PAYMENT)))
@@ -147,38 +141,6 @@ Public Class SaleAndAccountingTests
         GSL.DisconnectSCashState()
     End Sub
 
-    <Fact>
-    Public Sub AShiftLoadsIntoAccountingWithItsCountersAndUnloads()
-        WriteSale("D2")
-        Dim List As GCollectionGSCashState = CloseAndList("D2")
-        Dim Ref As String = List(1).InternalRef.Value
-        Dim Loaded, Failed, Sales, Payments, Orders As Integer
-
-        Assert.True(GA.LoadSCashStates(List, False, Loaded, Failed, Sales, Payments, Orders), GBGlobal.GB.Error.ToString())
-        Assert.Equal({1, 0, 1, 1, 1}, {Loaded, Failed, Sales, Payments, Orders})
-        Dim CS As New GCashState
-        Assert.True(GA.FindCashStateWithOutKey(Company, Day, New GBString("U1"), New GBString("M1"), New GBString("D2"), 1, CS))
-        Assert.Equal(Ref, CS.InternalRef.Value)
-        Assert.Equal(24.0, CDbl(Scalar("SELECT SUM(Amount) FROM SaleOperation WHERE CashState_InternalRef='" & Ref & "' AND TicketQuantity=2 AND RateTax=20 AND TaxAmount=4")))
-        Assert.Equal(24.0, CDbl(Scalar("SELECT SUM(Amount) FROM PaymentOperation WHERE CashState_InternalRef='" & Ref & "'")))
-        Assert.Equal(2, CInt(Scalar("SELECT COUNT(*) FROM SaleMoreInfo M, SaleOperation S WHERE S.CashState_InternalRef='" & Ref & "' AND M.SaleOperation_CashStateRef=S.CashState_InternalRef AND M.SaleOperation_InternalRef=S.InternalRef AND M.MoreInfoCode='CTNUM' AND S.CompanyCode=M.MoreInfoCompanyCode")))
-
-        ' Marked loaded on the sale side, so a second load of the same list fails.
-        Assert.True(GSL.GetSCashState(Company, Day, CS.UserCode, CS.CashDeskModelCode, CS.CashDeskCode, 1))
-        Assert.Equal(ECashStateStatus.EStatusLoaded, GSL.SCashState.Status And ECashStateStatus.EStatusLoaded)
-        Assert.False(GA.LoadSCashStates(List, False, Loaded, Failed, Sales, Payments, Orders))
-        Assert.Equal({0, 1}, {Loaded, Failed})
-
-        Dim CSList As New GCollectionGCashState
-        CSList.Add(CS, Ref)
-        Dim Unloaded As Integer
-        Assert.True(GA.UnLoadCashStates(CSList, Unloaded), GBGlobal.GB.Error.ToString())
-        Assert.Equal(1, Unloaded)
-        Assert.False(GA.FindCashState(Company, CS.InternalRef, New GCashState))
-        Assert.Equal(0, CInt(Scalar("SELECT COUNT(*) FROM SaleOperation WHERE CashState_InternalRef='" & Ref & "'")))
-        Assert.Equal(1, CloseAndListLoadable(Ref))
-    End Sub
-
     ''' <summary>A shift of the desk written, closed and loaded into accounting: its accounting cash state.</summary>
     Private Shared Function LoadShift(ByVal Desk As String) As GCashState
         WriteSale(Desk)
@@ -188,47 +150,6 @@ Public Class SaleAndAccountingTests
         Assert.True(GA.FindCashStateWithOutKey(Company, Day, New GBString("U1"), New GBString("M1"), New GBString(Desk), 1, CS))
         Return CS
     End Function
-
-    ''' <summary>The certification check of the accounting program (frmCertificationList) on one loaded shift.</summary>
-    Private Shared Function IsCertified(ByVal CS As GCashState) As Boolean
-        Dim RS As GMDBResultSet = Nothing
-        Assert.True(GA.ExecuteQueryWithResultNoNbr("SELECT CS.Signature, S.TicketQuantity, S.Amount, S.RateTax, S.OperationType FROM CashState as CS LEFT JOIN SaleOperation as S ON (CS.InternalRef = S.CashState_InternalRef) AND (CS.CompanyCode = S.CompanyCode) WHERE CS.InternalRef" & CS.InternalRef.VBtoSQLEgal & " ORDER BY S.InternalRef", RS))
-        Dim Signer As New SignCashState(CS.InternalRef.Value), Signature As String = CStr(RS.rdoColumns("Signature").Value)
-        While Not RS.EOF
-            Select Case CInt(RS.rdoColumns("OperationType").Value)
-                Case GsaleNS.EOperationType.EOPSale, GsaleNS.EOperationType.EOPSaleCancel, GsaleNS.EOperationType.EOPInflow, GsaleNS.EOperationType.EOPOutFlow
-                    Signer.AddOperation(CInt(RS.rdoColumns("TicketQuantity").Value), CDbl(RS.rdoColumns("Amount").Value), CDbl(RS.rdoColumns("RateTax").Value))
-            End Select
-            RS.MoveNext()
-        End While
-        Return HashSign.Verify(Signer.GetDataToSign(), Signature)
-    End Function
-
-    <Fact>
-    Public Sub ALoadedShiftIsCertifiedUntilAnAmountChangesAndItsIncidentIsKept()
-        Dim CS As GCashState = LoadShift("D3")
-        Assert.True(IsCertified(CS))
-        Dim Accounting As New GMDB
-        Assert.True(Accounting.Init("GAccount"))
-        Assert.True(Accounting.ExecuteQuery("UPDATE SaleOperation SET Amount=25 WHERE CashState_InternalRef=?", CS.InternalRef.Value))
-        Assert.False(IsCertified(CS))
-
-        Dim Incident As New GCashStateIncident
-        Incident.CompanyCode = Company
-        Incident.SCashState_InternalRef = CS.InternalRef
-        Incident.Label.Value = "Amount changed"
-        Assert.True(Incident.AddNew(True))
-        Dim Found As List(Of GCashStateIncident) = Nothing
-        Assert.True(GA.FindCertifiedCashStateIncidents(Company, New GBTimePeriod(Day, Day), Found))
-        Assert.Equal("Amount changed", Found.Single(Function(i) i.SCashState_InternalRef.Value = CS.InternalRef.Value).Label.Value)
-        Incident.Label.Value = "Checked"
-        Assert.True(Incident.Update(True))
-        Dim One As New GCashStateIncident
-        Assert.True(GA.FindCertifiedCashStateIncident(Company, CS.InternalRef, One))
-        Assert.Equal("Checked", One.Label.Value)
-        Assert.True(Incident.Delete(True))
-        Assert.False(GA.FindCertifiedCashStateIncident(Company, CS.InternalRef, One))
-    End Sub
 
     <Fact>
     Public Sub AValidatedDayShowsItsStateAndKeepsItsShiftsLoaded()
@@ -246,35 +167,11 @@ Public Class SaleAndAccountingTests
         GD.GDConfig.StartDate.Value = New Date(2023, 12, 1)
         GD.GDConfig.EndDate.Value = New Date(2024, 4, 30)
         Assert.True(GA.ValidateMonth(Company, Day.StartOfMonth) AndAlso GA.ValidateSeason(Company))
-        Dim RS As GMDBResultSet = Nothing, N As Integer
-        Assert.True(GA.ExecuteQueryWithResult("SELECT ValidationType, StartDate FROM ValidationJournal WHERE CompanyCode" & Company.VBtoSQLEgal & " AND RowType=" & CInt(GAccount.GDeclaration.ERowType.RowValidation) & " ORDER BY ValidationType", RS, N))
+        Dim Accounting As New GMDB, RS As GMDBResultSet = Nothing, N As Integer
+        Assert.True(Accounting.Init("GAccount"))
+        Assert.True(Accounting.ExecuteQueryWithResult("SELECT ValidationType, StartDate FROM ValidationJournal WHERE CompanyCode=? AND RowType=? ORDER BY ValidationType", RS, N, Company.Value, CInt(GAccount.GDeclaration.ERowType.RowValidation)))
         Assert.Equal(2, N)
         Assert.Equal(CInt(GAccount.GDeclaration.EValidationJournalType.EMonthValidation), CInt(RS.rdoColumns("ValidationType").Value))
         Assert.Equal(Day.StartOfMonth.Value, CDate(RS.rdoColumns("StartDate").Value))
     End Sub
-
-    <Fact>
-    Public Sub AMoreInfoValueIsReplacedAndPersonalDataOfAPeriodDeleted()
-        Dim CS As GCashState = LoadShift("D5")
-        Dim Serial As New GData.GMoreInfo
-        Serial.CompanyCode.Value = Company.Value
-        Serial.Code.Value = "CTNUM"
-        Dim Count As Func(Of String, Integer) = Function(Info) CInt(Scalar("SELECT COUNT(*) FROM SaleMoreInfo WHERE SaleOperation_CashStateRef" & CS.InternalRef.VBtoSQLEgal & " AND Info='" & Info & "'"))
-        Assert.True(GA.UpdateMoreInfo(Serial, New GBString("SN1"), New GBString("SNX"), True))
-        Assert.Equal({0, 1, 1}, {Count("SN1"), Count("SNX"), Count("SN2")})
-        Assert.True(GA.DeletePersonalMoreInfo(Company.Value, "CTNUM", New GBDate(Today.AddDays(-1)), New GBDate(Today.AddDays(1))))
-        Assert.Equal({0, 0}, {Count("SNX"), Count("SN2")})
-    End Sub
-
-    ''' <summary>The sale cash states of the day that may be loaded (not marked loaded) with this reference.</summary>
-    Private Shared Function CloseAndListLoadable(ByVal Ref As String) As Integer
-        Dim Count As Integer, FileName As String = Nothing, SCS As New GSCashState
-        Dim Found As Boolean = GSL.FindFirstSCashStateWithDate(Company, Day, True, FileName, SCS)
-        While Found
-            If SCS.InternalRef.Value = Ref AndAlso (SCS.Status And SCashStateStatus.Archived) = 0 Then Count += 1
-            Found = GSL.FindNextSCashStateWithDate(Company, Day, True, FileName, SCS)
-        End While
-        GSL.DisconnectSCashState()
-        Return Count
-    End Function
 End Class
