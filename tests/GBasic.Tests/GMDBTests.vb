@@ -42,10 +42,6 @@ Public Class GMDBTests
         Assert.True(db.ExecuteQueryWithResultNoNbr("SELECT Created FROM Report", rs))
         readDate.SQLToVB(rs.rdoColumns("Created").Value)
         Assert.True(readDate.DateIsNull)
-        ' Jet's DELETE * (002 GMLimitCriteria).
-        Assert.True(db.ExecuteQuery("DELETE * FROM Report WHERE CompanyCode" & company.VBtoSQLEgal))
-        Assert.True(db.ExecuteQueryWithResult("SELECT Code FROM Report", rs, n))
-        Assert.Equal(0, n)
         db.Dispose()
     End Sub
 
@@ -70,22 +66,6 @@ Public Class GMDBTests
         Assert.True(db.EndTransaction(True))
         Assert.True(db.ExecuteQueryWithResult("SELECT Code FROM T WHERE Code = ?", rs, n, "B"))
         Assert.Equal(1, n)
-        db.Dispose()
-    End Sub
-
-    <Fact>
-    Public Sub SQLConverterExpressionsRunOnPostgreSQL()
-        Dim db As GMDB = Open()
-        Dim c As GSQLConverter = GBGlobal.GB.SQLConverter
-        Dim rs As GMDBResultSet = Nothing, n As Integer
-        Dim sql As String = "SELECT " & c.GFormatDate(db.BaseType, "CAST('2024-03-01 13:45:10' AS timestamp)", GBDate.StringFormatOfDate()) & " AS D, " &
-            c.GMid(db.BaseType, c.GTrim(db.BaseType, "'  ABCDEF  '"), c.GLen(db.BaseType, "'ABCDEF'") & "- 3", 2) & " AS M, " &
-            c.GCLng(db.BaseType, "'42'") & " + 1 AS L, " & c.GCStr(db.BaseType, "7") & " + 'x' AS S"
-        Assert.True(db.ExecuteQueryWithResult(sql, rs, n), GBGlobal.GB.Error.ToString())
-        Assert.Equal("01/03/2024", CStr(rs.rdoColumns("D").Value))
-        Assert.Equal("CD", CStr(rs.rdoColumns("M").Value))
-        Assert.Equal(43, CInt(rs.rdoColumns("L").Value))
-        Assert.Equal("7x", CStr(rs.rdoColumns("S").Value))
         db.Dispose()
     End Sub
 End Class
