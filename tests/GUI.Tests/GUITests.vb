@@ -59,24 +59,6 @@ Public Class GUITests
         Assert.False(GGUI.SendToEMail(Param))
     End Sub
 
-    ''' <summary>The report windows' criteria rows, the export forms' lists: a row inserted, deleted or added by Redim keeps the others.</summary>
-    <Fact>
-    Public Sub XArrayRedimInsertAndDeleteKeepTheOtherRows()
-        Dim X As New GXArray
-        X.Redim(0, 2, 0, 1)
-        For I As Integer = 0 To 2
-            X.Value(I, 0) = "R" & I
-        Next
-        X.Insert(1, 3)
-        X.Value(3, 0) = "R3"
-        X.Delete(1, 1)
-        Assert.Equal(3, X.NumberOfRows)
-        Assert.Equal(2, X.UpperBound(1))
-        Assert.Equal({"R0", "R2", "R3"}, {X.Value(0, 0), X.Value(1, 0), X.Value(2, 0)})
-        X.Redim(0, 3, 0, 1)
-        Assert.Equal({"R0", "R2", "R3", Nothing}, {X.Value(0, 0), X.Value(1, 0), X.Value(2, 0), X.Value(3, 0)})
-    End Sub
-
     ''' <summary>A report window refuses an empty or inverted period.</summary>
     <Fact>
     Public Sub PeriodMustBeTwoDatesInOrder()

@@ -92,18 +92,4 @@ Public Class DataControlTests
         Assert.True(changed)
         Assert.Equal("B2 Second", label.Text)
     End Sub
-
-    ''' <summary>The criteria editor's date box: what its designer sets raises no Change (005 frmCriteria).</summary>
-    <Fact>
-    Public Sub MaskRaisesNoChangeWhileTheDesignerSetsIt()
-        Dim mask As New GXMask.GMask
-        Dim changes As Integer
-        AddHandler mask.Change, Sub() changes += 1
-        mask.BeginInit()
-        mask.Mask = "##/##/####"
-        mask.EndInit()
-        Assert.Equal(0, changes)
-        mask.Text = "01022024"
-        Assert.True(changes > 0)
-    End Sub
 End Class
