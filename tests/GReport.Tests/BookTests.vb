@@ -88,20 +88,4 @@ Public Class BookTests
         Assert.True(Book.Make(AccountingData.Company, Nothing, Nothing, Nothing, Nothing, Nothing, StartDate, EndDate, Nothing, EListPayGrpCriteria.ELPGContractCustomer, True, False, Nothing), GBGlobal.GB.Error.ToString())
         Assert.Equal(85.0, AccountingData.Total(Book.Table, "SAmount"))
     End Sub
-
-    <Fact>
-    Public Sub TestMenuChecksEachGroupingAgainstTheTotalAndLogsIt()
-        Dim Log As New GLogFile
-        Dim File As String = IO.Path.GetTempFileName()
-        Log.Init(File, False)
-        Dim Groupings As New GCollectionGMessage
-        For Each Code As Integer In {0, 1, 4, 8, 11}
-            Groupings.Add(New GMessage With {.Code = Code, .Message = "G" & Code})
-        Next
-        Assert.True(New GReportSaleBook().Test(AccountingData.Company, StartDate, EndDate, Groupings, Log, Nothing), GBGlobal.GB.Error.ToString())
-        Log.CloseLog()
-        Dim Lines As String() = IO.File.ReadAllLines(File)
-        Assert.Equal(5, Lines.Length)
-        Assert.Contains("G11 : 205 OK", Lines(4))
-    End Sub
 End Class

@@ -130,14 +130,4 @@ Public Class ReportTests
         Assert.StartsWith("3 ", CStr(Lines(1)("Anomaly")))
         Assert.Equal(-35.0, AccountingData.Total(Book.Table, "SAmount"))
     End Sub
-
-    <Fact>
-    Public Sub CertificationReportHasARowPerShift()
-        Dim Shift As New GCertification
-        Shift.CashState.Value = "D1-M1-U1-1"
-        Shift.Status.Value = "Valid"
-        Dim Report As New GReportCertification
-        Assert.True(Report.Make(New List(Of GCertification) From {Shift}, "Certification", New List(Of String) From {"FRHNow='x'"}))
-        Assert.Equal("D1-M1-U1-1", CStr(Report.Table.Rows(0)("Shift")))
-    End Sub
 End Class

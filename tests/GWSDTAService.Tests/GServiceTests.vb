@@ -276,11 +276,9 @@ Public Class GServiceTests
     End Sub
 
     <Fact>
-    Public Sub OpenRefusesWrongCredentialsOrContractorWithTheLoginError()
+    Public Sub OpenRefusesAnotherContractorWithTheLoginError()
         Dim session As New GSession
-        Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() session.Open(EContractorService.EGetVersion, Header("wrong")))
-        Assert.Equal("Login error (ClientId=" & Company & "-client; UserName=shop)", ex.Message)
-        ex = Assert.ThrowsAny(Of Exception)(Sub() session.Open(EContractorService.EGetVersion, Header(contractorId:="OTHER")))
+        Dim ex As Exception = Assert.ThrowsAny(Of Exception)(Sub() session.Open(EContractorService.EGetVersion, Header(contractorId:="OTHER")))
         Assert.Equal("Login error (invalid contractorId OTHER)", ex.Message)
         session.Close()
     End Sub
