@@ -215,7 +215,7 @@ Friend Module Station
         End Try
     End Function
 
-    ''' <summary>Does Open while Act answers the first dialog of type T that it opens.</summary>
+    ''' <summary>Does Open while Act answers the first dialog of type T that it opens, then closes that dialog if Act left it open.</summary>
     Public Sub OnDialog(Of T As Form)(ByVal Act As Action(Of T), ByVal Open As Action)
         Using Tick As New System.Windows.Forms.Timer With {.Interval = 200}
             AddHandler Tick.Tick, Sub()
