@@ -55,21 +55,27 @@ Public Class GReportDoc
     ''' <summary>Setting 1 shows the report.</summary>
     Public WriteOnly Property Action() As Integer
         Set(ByVal Value As Integer)
-            If Value = 1 AndAlso File.Exists(ReportFileName) Then DataSource = GReportFile.ReadRows(Me)
-            If Value = 1 Then GReportViewer.Display(Me)
+            If Value <> 1 Then Exit Property
+            If File.Exists(ReportFileName) Then DataSource = GReportFile.ReadRows(Me)
+            GReportViewer.Display(Me)
         End Set
     End Property
 
+    ''' <summary>The text of a formula: "Name='a ''b'''" gives "a 'b'".</summary>
+    Friend Shared Function FormulaText(ByVal Formula As String) As String
+        Dim Text As String = Formula.Substring(Formula.IndexOf("="c) + 1).Trim()
+        If Text.Length >= 2 AndAlso Text.StartsWith("'") AndAlso Text.EndsWith("'") Then Text = Text.Substring(1, Text.Length - 2).Replace("''", "'")
+        Return Text
+    End Function
+
     ''' <summary>
-    ''' The header lines: the text of each formula, in slot order ("Name='a ''b'''" gives
-    ''' "a 'b'"), and of each parameter ("Name: value").
+    ''' The header lines: the text of each formula, in slot order, and of each parameter
+    ''' ("Name: value").
     ''' </summary>
     Friend Function HeaderLines() As List(Of String)
         Dim Lines As New List(Of String)
         For Each Formula As String In mFormulas.Values
-            Dim At As Integer = Formula.IndexOf("="c)
-            Dim Text As String = Formula.Substring(At + 1).Trim()
-            If Text.Length >= 2 AndAlso Text.StartsWith("'") AndAlso Text.EndsWith("'") Then Text = Text.Substring(1, Text.Length - 2).Replace("''", "'")
+            Dim Text As String = FormulaText(Formula)
             If Text <> String.Empty Then Lines.Add(Text)
         Next
         For Each Parameter As String In mParameters.Values

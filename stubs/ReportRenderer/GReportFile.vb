@@ -50,13 +50,11 @@ Friend Module GReportFile
         Return Rows
     End Function
 
-    ''' <summary>The text of Doc's formula Name ("Name='a ''b'''" gives "a 'b'"); Nothing without one.</summary>
+    ''' <summary>The text of Doc's formula Name (GReportDoc.FormulaText); Nothing without one.</summary>
     Private Function FormulaText(ByVal Doc As GReportDoc, ByVal Name As String) As String
         For Each Formula As String In Doc.FFormulas.Values
             Dim At As Integer = Formula.IndexOf("="c)
-            If At < 0 OrElse Not Formula.Substring(0, At).Trim().Equals(Name, StringComparison.OrdinalIgnoreCase) Then Continue For
-            Dim Text As String = Formula.Substring(At + 1).Trim()
-            Return If(Text.Length >= 2 AndAlso Text.StartsWith("'") AndAlso Text.EndsWith("'"), Text.Substring(1, Text.Length - 2).Replace("''", "'"), Text)
+            If At >= 0 AndAlso Formula.Substring(0, At).Trim().Equals(Name, StringComparison.OrdinalIgnoreCase) Then Return GReportDoc.FormulaText(Formula)
         Next
         Return Nothing
     End Function
