@@ -66,9 +66,9 @@ Public Class GSerializer(Of T)
         Dim serial = New System.Xml.Serialization.XmlSerializer(GetType(T))
         ' FileMode.Create truncates any earlier file, so a save never leaves stale content after
         ' shorter XML.
-        Dim fileStr As New System.IO.FileStream(fileUrl, System.IO.FileMode.Create)
-        serial.Serialize(fileStr, request)
-        fileStr.Close()
+        Using fileStr As New System.IO.FileStream(fileUrl, System.IO.FileMode.Create)
+            serial.Serialize(fileStr, request)
+        End Using
     End Sub
 
     Public Function LoadObject(code As String) As T
@@ -78,10 +78,11 @@ Public Class GSerializer(Of T)
         If Not System.IO.File.Exists(fileUrl) Then
             Return Nothing
         Else
-            Dim fileStr As New System.IO.FileStream(fileUrl, System.IO.FileMode.Open)
-            Dim serial = New System.Xml.Serialization.XmlSerializer(GetType(T))
-            Dim res = DirectCast(serial.Deserialize(fileStr), T)
-            fileStr.Close()
+            Dim res As T
+            Using fileStr As New System.IO.FileStream(fileUrl, System.IO.FileMode.Open)
+                Dim serial = New System.Xml.Serialization.XmlSerializer(GetType(T))
+                res = DirectCast(serial.Deserialize(fileStr), T)
+            End Using
             Return res
         End If
     End Function
