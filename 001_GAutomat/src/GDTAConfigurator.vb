@@ -68,15 +68,18 @@ Public Class GDTAConfigurator
 
         If Not InitGData() Then
             GGlobal.LogGError("InitGData failed")
+            DisconnectDatabases()
             Return False
         End If
 
         If Not GD.InitSkibadgeDTA Then
             GGlobal.LogGError("Error InitSkibadgeDTA")
+            DisconnectDatabases()
             Return False
         End If
 
 
+        DisconnectDatabases()
         Return True
 
     End Function
@@ -251,13 +254,13 @@ Public Class GDTAConfigurator
 
         ' CompanyCode comes from GD, so InitGData must succeed first.
         If String.IsNullOrWhiteSpace(GD.CompanyCode.Value) Then
-            Return Nothing
+            GoTo L_ERR
         End If
         Dim c As GCompany = GDataProxy.GetCompany(GD.CompanyCode)
         ' A company without the "SDTAControl" right gets Nothing, the same as a missing company
         ' code.
         If Not c.Allow("SDTAControl") Then
-            Return Nothing
+            GoTo L_ERR
         End If
 
         If Not InitControl() Then
@@ -266,12 +269,12 @@ Public Class GDTAConfigurator
 
         Dim accessControl As GAccessControlDTA = TryCast(GSDControl.GAccessControl.CurrentAccessControl, GACDTA.GAccessControlDTA)
         If accessControl Is Nothing Then
-            Return Nothing
+            GoTo L_ERR
         End If
 
         Dim cfg As GCConfig = accessControl.FindConfig()
         If cfg Is Nothing Then
-            Return Nothing
+            GoTo L_ERR
         End If
         ' EncodingMode is passed as a flag that is True for any mode other than StandAlone.
         ' ReadOnlyModeForCoder is read from the GSDControl common config.
@@ -332,6 +335,7 @@ L_ERR:
             If resetInventory Then
                 If Not GD.InitSkibadgeDTA Then
                     GGlobal.LogGError("Error InitSkibadgeDTA")
+                    DisconnectDatabases()
                     Return False
                 End If
             End If
@@ -513,7 +517,7 @@ L_ERR:
         Dim contractors As List(Of GContractorCatalogue) = GContractorCatalogue.GetAllContractors(GD.CompanyCode)
         If contractors Is Nothing Then
             GGlobal.LogGError("GetAllContractors failed")
-            Return Nothing
+            GoTo L_ERR
         End If
         For Each contractor As GContractorCatalogue In contractors
             ' Lists the local contractors with their stored SaleEnabled flag, whereas
@@ -560,7 +564,7 @@ L_ERR:
         Dim contractors As List(Of GContractorCatalogue) = GContractorCatalogue.GetAllContractors(GD.CompanyCode)
         If contractors Is Nothing Then
             GGlobal.LogGError("GetAllContractors failed")
-            Return False
+            GoTo L_ERR
         End If
         ' Every contractor is rewritten, with SaleEnabled True only if its CatalogId appears in
         ' catalogIds. Nothing or an empty array disables all of them, and duplicate ids change
