@@ -43,9 +43,9 @@ Friend Class GMTicket
         Dim DPrice As New GBDouble
         Dim strKey As String
         Dim result As Boolean
-        ' Key is the date text, the group code, "_", the ticket code and the usage, e.g. group
-        ' "G1", ticket "T5", usage 2 gives the date text followed by "G1_T5".
-        strKey = DateVal.Value & PriceGroup.Code.Value & "_" & Ticket.Code.Value & Usage
+        ' Key is the date text, the group code, "_", the ticket code, "_" and the usage, e.g. group
+        ' "G1", ticket "T5", usage 2 gives the date text followed by "G1_T5_2".
+        strKey = DateVal.Value & PriceGroup.Code.Value & "_" & Ticket.Code.Value & "_" & Usage
         ' A missing key raises an error. The error number is what separates a cache hit from a
         ' miss.
         On Error Resume Next
@@ -186,6 +186,7 @@ Friend Class GMTicket
 
             PriceGroup = New GData.GPriceGroup()
             If Not UpgradeSupport.GD.FindPriceGroup(GGlobal.UI.CompanyCode, PriceGroupCode, PriceGroup) Then
+                rs.Close()
                 Return Nothing
             End If
             ' Groups listed for sale can still be excluded here by GDTA.
