@@ -28,6 +28,7 @@ Public Class GNotification
             _name = .Name
             _validFrom = .ValidFrom
             _validTo = .ValidTo
+            _recipients = .Recipients
         End With
 
         Select Case notification.Severity

@@ -10,6 +10,7 @@ Namespace SalesMessageService
         Public Property Severity As SeverityTypeEnum
         Public Property ValidFrom As Date
         Public Property ValidTo As Date
+        Public Property Recipients As String()
     End Class
 
     Public Enum SeverityTypeEnum
