@@ -216,6 +216,7 @@ Friend Class GReload
         Try
             driver.Connect()
         Catch ex As Exception
+            driver.Dispose()
             Return New CheckKCView(CheckKCStatus.CommunicationDeviceError, ex.Message)
         End Try
 
