@@ -91,8 +91,9 @@ Friend Class GSaleAutomat
             ' is refused.
             If GD.GDConfig.FrenchFiscalRule AndAlso Not GSL.SCashState.VerifySignature() Then
                 GGlobal.LogGError("Error OpenCashDesk: shift is not certified and must be closed")
-                StopCashDesk_()
-                GGlobal.LogGError("Error OpenCashDesk: shift is not certified and has been closed") ' this message is used for restart process
+                If StopCashDesk_() Then
+                    GGlobal.LogGError("Error OpenCashDesk: shift is not certified and has been closed") ' this message is used for restart process
+                End If
                 Return (False)
             End If
         Else
@@ -414,8 +415,9 @@ Err:
         For i = 1 To 5
             If pos1 <= Len(res) Then
                 Dim pos2 As Integer = pos1
-                ' Grows the chunk line by line, breaking only after a line feed, while it stays
-                ' under 128 characters. The unterminated tail is taken only if it is at most 128
+                ' Grows the chunk line by line, breaking after a line feed, while it stays
+                ' under 128 characters; a first line too long to fit is cut at 128 characters.
+                ' The unterminated tail is taken only if it is at most 128
                 ' characters.
                 Do
                     ind = InStr(pos2, res, vbLf)
@@ -433,6 +435,7 @@ Err:
                     End If
                     pos2 = ind
                 Loop
+                If pos2 = pos1 Then pos2 = pos1 + 128
                 caption = Mid(res, pos1, pos2 - pos1)
                 pos1 = pos2
             Else
