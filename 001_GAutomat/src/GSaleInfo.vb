@@ -284,17 +284,18 @@ Public Class GSaleInfo
                     Dim NumControlTicket As Integer
                     Dim RTicketCode As GDevice.GRTicketCode
                     Dim SaleOpe As GSaleOpe
+                    Dim CarriedOpes As List(Of GSaleOpeLink) = LinkOpes.FindAll(Function(l) l.SOpe.NumberOfPrinted = -2)
                     For Each RTicketCode In Request.RTicketsCodes
                         NumControlTicket = Request.RTicketsCodes.IndexOf(RTicketCode)
                         SaleOpe = Nothing
                         ' Position 1 in RTicketsCodes is the main product's own ticket. Positions
-                        ' 2 and up map in order onto LinkOpes, and positions past the end of
-                        ' LinkOpes are skipped. This relies on InfoToEdit adding the link codes
-                        ' after the main code, in LinkOpes order.
+                        ' 2 and up map in order onto the carried links, and positions past the end
+                        ' of that list are skipped. This relies on InfoToEdit adding the carried
+                        ' link codes after the main code, in LinkOpes order.
                         If NumControlTicket = 1 Then
                             SaleOpe = MainOpe
-                        ElseIf NumControlTicket - 2 < LinkOpes.Count Then
-                            SaleOpe = LinkOpes(NumControlTicket - 2)
+                        ElseIf NumControlTicket - 2 < CarriedOpes.Count Then
+                            SaleOpe = CarriedOpes(NumControlTicket - 2)
                         End If
                         If Not SaleOpe Is Nothing Then
                             SaveUTID_UPID(Request, RTicketCode, SaleOpe)
@@ -1316,9 +1317,9 @@ Public Class GSaleInfo
         Dim Order As Short
 
         For Order = 1 To SOpe.Quantity
-            BasicAddMoreInfoCard(SOpe, "OwnerCompanyCode", Me.OwnerCompanyCode, Order)
-            BasicAddMoreInfoCard(SOpe, "CardType", Me.CardType, Order)
-            BasicAddMoreInfoCard(SOpe, "CardNumber", Me.CardNumber, Order)
+            If Not BasicAddMoreInfoCard(SOpe, "OwnerCompanyCode", Me.OwnerCompanyCode, Order) Then Return False
+            If Not BasicAddMoreInfoCard(SOpe, "CardType", Me.CardType, Order) Then Return False
+            If Not BasicAddMoreInfoCard(SOpe, "CardNumber", Me.CardNumber, Order) Then Return False
         Next
 
         Return True
