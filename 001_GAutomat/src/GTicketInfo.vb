@@ -494,7 +494,7 @@ Public Class GTicketInfo
         End If
         Dim support As GData.GPrintSupport = GData.GPrintSupport.FindValidPrintSupport(ticket.Support_CompanyCode.Value, ticket.Support_Code.Value, GDevice.GDeclaration.SupportTypeEnum.SupportTypeNone)
         If support Is Nothing Then
-            Return True
+            Return False
         End If
         Return support.PrinterSource.IsContactless
     End Function
@@ -795,8 +795,10 @@ Public Class GTicketInfo
             ' replacing the code and its mandatory flag.
             If Not bFound AndAlso mi.MIType = GData.GDeclaration.EMoreInfoType.EMoreInfoTypeMoreInfo Then
                 bFound = (mi.Code.Value = UpgradeSupport.GGSDC.MoreInfoPhotoControl)
-                CodeMoreInfo = mi.Code.Value
-                mandatory = bControl.Value
+                If bFound Then
+                    CodeMoreInfo = mi.Code.Value
+                    mandatory = bControl.Value
+                End If
             End If
             vResult = Ticket.FindNextLinkMoreInfoInPG(mi,
                                                          bPrompt,
