@@ -170,6 +170,7 @@ Friend Class GMBatch
            Else
                GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, 8, EGMBatch.EBatchNotFound, GBasic.GDeclaration.EErrorLevel.ELNone, "GMBatch", "Find", Code.Value, "", 0, "")
            End If
+           If Not rs Is Nothing Then Call rs.Close()
        End Function
 
        Function FindFirstBatchUsingLine(ByVal Line As GLine, ByRef Batch As GBatch) As Boolean
