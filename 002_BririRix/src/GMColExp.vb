@@ -263,6 +263,7 @@ Friend Class GMColExp
                 Line.ColExpList.Add(pColExp, Nothing, Nothing, Nothing)
                 myResult.MoveNext()
             Loop
+            myResult.Close()
         End If
         Return returnValue
     End Function
@@ -391,7 +392,12 @@ L0:
     Private Function FormatWithCulture(ByVal Col As GColExp, ByVal SFormat As String, ByRef FormatedVal As String) As Boolean
         ' With useUserOverride False, the culture's standard formats are used and the machine
         ' user's regional overrides are ignored.
-        Dim coltoformat As New System.Globalization.CultureInfo(GGlobal.MBatch.RunningBatch.CultureName.Value, False)
+        Dim coltoformat As System.Globalization.CultureInfo = Nothing
+        Try
+            coltoformat = New System.Globalization.CultureInfo(GGlobal.MBatch.RunningBatch.CultureName.Value, False)
+        Catch ex As Exception
+            Return False
+        End Try
 
         Select Case Col.RefInfo.DataType
             Case ERefInfoType.ERIT_DOUBLE
@@ -558,6 +564,9 @@ L0:
         If RefUnitList Is Nothing Then
             RefUnitList = New GCollectionGBDouble
             returnValue = MakeRefUnitList(GGEXPI.Company.Code)
+            If Not returnValue Then
+                RefUnitList = Nothing
+            End If
         End If
 
         'decode the ticketstring: TicketValue ; ProductTypeCode ; CustomerTypeCode ; duration
@@ -635,6 +644,7 @@ L0:
                 ' Reusing one instance would leave all keys sharing the last row's value.
                 pRefUnit = New GBDouble
             Loop
+            myResult.Close()
         End If
         Return returnValue
     End Function
@@ -896,6 +906,7 @@ L0:
         returnValue = MDB.ExecuteQueryWithResultNoNbr(mySQL, myResult)
         If returnValue Then
             nbr = myResult.rdoColumns("nbr").Value
+            myResult.Close()
         End If
 
         Return returnValue
