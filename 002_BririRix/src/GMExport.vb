@@ -221,6 +221,7 @@ Friend Class GMExport
         Else
             Call GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, 13, 0, 0, "GMExport", "Find", Code.Value, "", 0, "")
         End If
+        If Not Result Is Nothing Then Call Result.Close()
 
     End Function
 
@@ -457,6 +458,7 @@ Friend Class GMExport
                             SqlBalance = SqlBalance & ColLabel.Item(J) & GB.VBtoSQLEgal
                         Next
                         SqlBalance = SqlBalance & " GROUP BY " & SqlGroupBy
+                        If Not BaseLineRs Is Nothing Then Call BaseLineRs.Close()
                         BalanceExport = GGlobal.WMDB.ExecuteQueryWithResultNoNbr(SqlBalance, BaseLineRs)
 
                         'Si différent de 0
