@@ -148,6 +148,7 @@ Friend Class GMTableExp
         Else
             GGEXPI.Error.Init(MMessage, 9, 1, 0, "GMGMTableExp", "Find", Code.Value, "", 0, "")
         End If
+        If Result IsNot Nothing Then Result.Close()
     End Function
 
     Public Function FindFirstTableExpFromExport(ByVal Export As GExport, ByRef TableExp As GTableExp) As Boolean
@@ -333,6 +334,7 @@ Friend Class GMTableExp
                 GroupList.Add(Group, Trim(Result.rdoColumns("Code").Value) & Trim(Result.rdoColumns("MinUnit").Value))
                 Result.MoveNext()
             Loop
+            Result.Close()
             On Error GoTo 0
         End If
 
@@ -405,6 +407,7 @@ Friend Class GMTableExp
                     Ts.Add(T, Trim(Result.rdoColumns("CompanyCode").Value) & Trim(Result.rdoColumns("Code").Value) & Trim(Result.rdoColumns("MinUnit").Value))
                     Result.MoveNext()
                 Loop
+                Result.Close()
             End If
         End If
 
@@ -437,6 +440,7 @@ Friend Class GMTableExp
                     CCs.Add(CC, Trim(Result.rdoColumns("Code").Value))
                     Result.MoveNext()
                 Loop
+                Result.Close()
             End If
         End If
 
