@@ -168,6 +168,7 @@ Friend Class GMTranslation
 		If RC Then
 			InitWithResult(Result, Translation)
 		End If
+		If Not Result Is Nothing Then Result.Close()
 
 		Find = RC
 	End Function
