@@ -27,7 +27,7 @@ Friend Class GWTFreeTimeTickets
             If Line.ColExpList.Count = 0 Then GoTo EndRun
         End If
 
-        If Not GGlobal.MExport.RunningExport.GroupTableExp.Value And TableExp.HeadLineType Then
+        If Result And Not GGlobal.MExport.RunningExport.GroupTableExp.Value And TableExp.HeadLineType Then
             Result = GGlobal.MTableExp.WriteHeadLine(TableExp.HeadLineType, Line)
         End If
 
