@@ -32,6 +32,7 @@ Partial Friend Class GWTStandard
                     CCs.Add(CC, Trim(RS.rdoColumns("Code").Value), Nothing, Nothing)
                     RS.MoveNext()
                 Loop
+                RS.Close()
             End If
         End If
     End Function
