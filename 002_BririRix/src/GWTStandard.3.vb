@@ -113,6 +113,7 @@ Partial Class GWTStandard
                         ClientNeeded = True
                     Case ERefInfoCode.ERI_Client_BirthDate
                         req = req & ", C.BirthDate"
+                        ClientNeeded = True
                     Case ERefInfoCode.ERI_Client_Address1
                         req = req & ", C.Address1"
                         ClientNeeded = True
