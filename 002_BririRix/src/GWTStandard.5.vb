@@ -217,7 +217,7 @@ Partial Friend Class GWTStandard
                     ' Every contract customer field selects the same code column. Only ERI_CC_Code
                     ' uses it as is. The others are marked NeedExpandCC so the requested detail is
                     ' looked up from this code.
-                    req = req + ", C.ContractCustomer_Code"
+                    req = req + ", SO.ContractCustomerCode"
 
                     If ColExp.RefInfo_Code <> GDeclaration.ERefInfoCode.ERI_CC_Code Then
 
