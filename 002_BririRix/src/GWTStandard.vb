@@ -48,7 +48,7 @@ Partial Friend Class GWTStandard
         End If
         ' The head line is written here, before any data row, and only when the export is not
         ' grouped and a head line type is set.
-        If Not GGlobal.MExport.RunningExport.GroupTableExp.Value And TableExp.HeadLineType <> GDeclaration.EHeadLineType.EmptyType Then
+        If Run And Not GGlobal.MExport.RunningExport.GroupTableExp.Value And TableExp.HeadLineType <> GDeclaration.EHeadLineType.EmptyType Then
             Run = GGlobal.MTableExp.WriteHeadLine(TableExp.HeadLineType, Line1)
         End If
 
@@ -613,6 +613,7 @@ X:
             Loop
             On Error GoTo 0
         End If
+        If Not RS Is Nothing Then Call RS.Close()
 
     End Function
 
@@ -687,6 +688,7 @@ X:
 
             Loop
         End If
+        If Not RS Is Nothing Then Call RS.Close()
 X:
     End Function
 
