@@ -183,6 +183,9 @@ Friend Class GMLine
 		Else
 			GGEXPI.Error.Init(MMessage, EMessageCategory.EMCGGError, GMLine.EGMLine.ELineNotFound, EErrorLevel.ELError, "GMLine", "Find", Code.Value, "", 0, "")
 		End If
+		If Not Rs Is Nothing Then
+			Rs.Close()
+		End If
 		Find = SQLErr
 	End Function
 	
@@ -701,6 +704,7 @@ SuiteTraitement:
 					GGEXPI.Error.Init(MMessage, EMessageCategory.EMCGGError, GMLine.EGMLine.EFieldNotValid, EErrorLevel.ELError, "GMLine", "RunToFilePath", MMessage.FindMessage(EMessageCategory.EMCRefInfo, Line.ColExpList.Item(ColNum).RefInfo_Code), "", 0, "")
 					Line.Trace(ErrMessage)
 					PathToRun = ""
+					Valid = False
 					GoTo SuiteTraitement
 			End Select
 			Valid = Line.ColExpList.Item(ColNum).Translate()
