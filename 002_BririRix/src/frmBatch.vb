@@ -101,6 +101,7 @@ Friend Class frmBatch
 	
 	Private AllowUpd As Boolean
 	Private formLoaded As Boolean
+	Private mailSaveOK As Boolean
 	
 	'*******************************************************************************
 	' Name:      Private Sub LoadMessage
@@ -318,6 +319,7 @@ Friend Class frmBatch
 		
 		'Mail section
 		SaveMailSetting()
+		bRes = bRes And mailSaveOK
 		
 		GGlobal.MDB.EndTransaction(bRes)
 		
@@ -1083,6 +1085,7 @@ Failed:
 	''' </summary>
 	Private Sub SaveMailSetting()
 		Dim iIndex As Integer
+		mailSaveOK = True
 		For iIndex = XMail.LowerBound(1) To XMail.UpperBound(1)
 			
 			Dim Mail As New GMail
@@ -1093,7 +1096,10 @@ Failed:
 			Mail.MailUsage = XMail.Value(iIndex, CMAIL)
 			Mail.MailResult = XMail.Value(iIndex, CMRESULT)
 			
-			Mail.Save(False)
+			If Not Mail.Save(False) Then
+				mailSaveOK = False
+				Exit For
+			End If
 		Next 
 	End Sub
 End Class
