@@ -189,6 +189,7 @@ Friend Class frmBatchList
 			OK = T.Find(GGLOBAL.GGEXPI.Company.Code, Code)
 			
 			If OK Then Call GGLOBAL.MBatch.RunNotAutomatic(T)
+			If Not OK Then Call GUI.GErrorMessage.Display(GGLOBAL.GGEXPI.Error, True, "", "", Nothing)
 			
 		End Sub
 		
