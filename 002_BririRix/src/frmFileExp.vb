@@ -90,8 +90,8 @@ Friend Class frmFileExp
             End If
 
             Me.cmdSaveAs.Enabled = (lLength > 0)
-            ' Print needs both text and at least one installed printer.
-            Me.cmdPrint.Enabled = ((lLength > 0) And (System.Drawing.Printing.PrinterSettings.InstalledPrinters.Count > 0))
+            ' Print needs the file's text in the box (under the limit) and at least one installed printer.
+            Me.cmdPrint.Enabled = ((lLength > 0) And (lLength < 32000) And (System.Drawing.Printing.PrinterSettings.InstalledPrinters.Count > 0))
 
             ' The box is still empty here only when a non-empty file reached the 32000-character
             ' limit, so the notice replaces the text and the file opens in Write instead.
@@ -100,7 +100,7 @@ Friend Class frmFileExp
                 Shell("Write.exe """ & Me.FilePath & """", AppWinStyle.MaximizedFocus)
             End If
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation)
         End Try
     End Sub
 End Class
