@@ -65,6 +65,7 @@ Friend Class frmLimitCriteria
 		
 		loadGEComparison()
 		GEComparison.BoundText = CStr(2)
+		BoundVal = ""
 		UpdateContext()
 		
 		txtVal.Text = ""
@@ -182,6 +183,7 @@ Friend Class frmLimitCriteria
 				End If
 			End If
 		End If
+		frmVal.Dispose()
 		
 		If Not Ret Then
 			GUI.GErrorMessage.Display(GGlobal.GGEXPI.Error, True, "", "", Nothing)
