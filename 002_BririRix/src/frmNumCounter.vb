@@ -150,15 +150,15 @@ Friend Class frmNumCounter
 		GNumStepValue.Text = CStr(NumCounter.StepValue.Value)
 		GNumCurrentValue.Text = CStr(NumCounter.CurrentValue.Value)
 		
+		frmLoaded = True
+		UpdateContext()
+		
 		If IsCurrentValueExceeded Then
 			
 			lblExceeding.Visible = True
 			picExceeded.Visible = True
 			
 		End If
-		
-		frmLoaded = True
-		UpdateContext()
 		
 		Me.MinimumSize = Me.Size
 		Modify = False
@@ -253,7 +253,7 @@ Friend Class frmNumCounter
 		GCStatus = GCStatus And UpgradeSupport.GUIGUIGlobal_definst.GU.IsFieldValid(Not (txtLabel.Text = ""), lblLabel)
 		
 		' An empty end value fails AllValidValues, so it is allowed separately here.
-		cmdOK.Enabled = GCStatus And AllowUpd And (AllValidValues Or GNumEndValue.Text = "")
+		cmdOK.Enabled = GCStatus And AllowUpd And (AllValidValues Or (GNumEndValue.Text = "" And IsNumeric(GNumCurrentValue.Text) And IsNumeric(GNumStepValue.Text)))
 		
 		' Any edit hides the warning, so it only reflects load time or the last OK click.
 		lblExceeding.Visible = False
