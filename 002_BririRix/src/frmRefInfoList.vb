@@ -216,7 +216,7 @@ Friend Class frmRefInfoList
                 ' is called directly to rebuild the item list.
                 Me.lstTypes_SelectedIndexChanged(Me.lstTypes, New System.EventArgs())
             Case TABALPHA
-                For i = 0 To Me.lstAlpha.Items.Count
+                For i = 0 To Me.lstAlpha.Items.Count - 1
                     If VB6.GetItemString(Me.lstAlpha, i) = Me.RI.Label Then
                         Me.lstAlpha.SetSelected(i, True)
                         Exit For
@@ -251,7 +251,7 @@ Friend Class frmRefInfoList
             Case TABALPHA
                 Nbr = Me.lstAlpha.Items.Count
             Case TABDOMAINS
-                Nbr = Me.lstDomains.Items.Count
+                Nbr = Me.lstRefInfoDomains.Items.Count
         End Select
         ' OK and Search are enabled only when the list on the shown tab has items.
         Me.cmdOK.Enabled = Nbr > 0
