@@ -394,7 +394,7 @@ Friend Class frmTableExp
 
             ' The offset is editable only when the selected working date is not EWDNone, which
             ' matches the 0 written in cmdOK_Click.
-            If GcmbWorkingDate.Items.Count > 0 Then
+            If GcmbWorkingDate.SelectedIndex <> -1 Then
                 updOffset.Enabled = VB6.GetItemData(GcmbWorkingDate, GcmbWorkingDate.SelectedIndex) <> GDeclaration.EWorkingDate.EWDNone
                 GNumOffset.GEnabled = VB6.GetItemData(GcmbWorkingDate, GcmbWorkingDate.SelectedIndex) <> GDeclaration.EWorkingDate.EWDNone
                 GNumOffset.BackColor = System.Drawing.ColorTranslator.FromOle(IIf(GNumOffset.GEnabled, System.Drawing.ColorTranslator.ToOle(System.Drawing.SystemColors.Window), System.Drawing.ColorTranslator.ToOle(System.Drawing.SystemColors.Control)))
