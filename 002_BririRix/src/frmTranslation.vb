@@ -257,6 +257,7 @@ Friend Class frmTranslation
 		BRefInfoInvoicing = False
 		
 		XTab = New GUI.GXArray
+		nbList = 0
 		
 		If RefInfo.DataType = GDeclaration.ERefCType.ETypeBoolean Then
 			nbList = 2
