@@ -250,6 +250,8 @@ Friend Class frmTranslationList
 		' of raising.
 		On Error Resume Next
 		MyList.Refresh()
+		' A failed query leaves the grid as it was, with RowCount -1: its error is shown.
+		If MyList.RowCount = -1 Then GUI.GErrorMessage.Display(GGlobal.GGEXPI.Error, True, "", "", Nothing)
 		' With a single row the grid goes to the first row rather than to the remembered bookmark.
 		If TL.VisibleRows = 1 Then
 			TDBGrid1.MoveFirst()
