@@ -353,6 +353,11 @@ Friend Class frmValue
         End If
     End Sub
 
+    Private Sub txtSearch_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtSearch.Leave
+        ' Once the search box loses focus, Enter confirms with OK again.
+        AcceptButton = cmdOK
+    End Sub
+
     Private Sub AddItemInList(ByRef Code As String, ByRef DisplayCode As String, ByRef Label As String)
         ListNotSorted.Items.Add(Formatlst(DisplayCode, Label))
         ' Must stay paired with the Items.Add above and in the same order, or OK stores the code
