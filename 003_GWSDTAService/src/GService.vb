@@ -228,11 +228,15 @@ Public MustInherit Class GService
                                   GetErrorInfo(ErrorCodeEnum.NoItemFoundWithReservationId, itemIdentifier.ReservationNumber))
     End If
 
+    Dim bookedQuantity As Integer = orderItem.Quantity
+
     If Not CancelOrderItem(orderItem, itemIdentifier.Quantity, cancelationError) Then
       Return cancelationError
     End If
 
+    orderItem.Quantity = bookedQuantity
     CancelSubItems(orderItem, itemIdentifier.Quantity)
+    orderItem.Quantity = itemIdentifier.Quantity
 
     StoreCancelation(order, orderItem)
 
@@ -262,8 +266,8 @@ Public MustInherit Class GService
     Else
 
       ' Quantity is overwritten with the amount being cancelled, because this object becomes the
-      ' cancellation record that StoreCancelation persists. It also becomes the main quantity that
-      ' CancelSubItems divides by afterwards.
+      ' cancellation record that StoreCancelation persists. CancelItem restores the booked
+      ' quantity while CancelSubItems divides by it.
       orderItem.Quantity = canceledQuantity
 
     End If
