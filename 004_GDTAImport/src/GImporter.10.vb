@@ -391,7 +391,7 @@ Partial Public Class GImporter
             If Not prod.Attributes Is Nothing AndAlso prod.Attributes.Length > 0 Then
                 For Each attr In prod.Attributes
                     ' The attribute key is compared in lower case, so "IsDeposit" also matches.
-                    If attr.Value.Attribute.Key.ToLower = "isdeposit" Then
+                    If attr.Value.Attribute.Key.ToLower = "isdeposit" AndAlso Not (TypeOf attr.Value.Attribute.Value Is InventoryService.BooleanAttributeValue AndAlso Not CType(attr.Value.Attribute.Value, InventoryService.BooleanAttributeValue).Value) Then
                         Dim dp As New DepositProd
                         If String.IsNullOrEmpty(attr.Key.ConsumerCategoryId) Then
                             dp.Consumer = String.Empty
