@@ -210,8 +210,7 @@ Partial Public Class GImporter
       'Get the media linked to this product
       If Not String.IsNullOrEmpty(ProdTicket.DefaultTicketMediaId) Then
         'get the media entry fromId
-        pId = New GBasic.GBString(GBasic.GGBasic.FormatId(New GBasic.GBString(ContCat.CatalogId), New GBasic.GBString(ProdTicket.DefaultTicketMediaId)))
-        productMediaInfo = GetMedium(pId)
+        productMediaInfo = GetMedium(New GBasic.GBString(GBasic.GGBasic.FormatId(New GBasic.GBString(ContCat.CatalogId), New GBasic.GBString(ProdTicket.DefaultTicketMediaId))))
       End If
     ElseIf TypeOf Prod Is GACDTA.InventoryService.PackageProduct Then
       pId = New GBasic.GBString(GBasic.GGBasic.FormatId(New GBasic.GBString(ContCat.CatalogId), New GBasic.GBString(Prod.Id)))
