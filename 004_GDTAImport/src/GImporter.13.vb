@@ -325,12 +325,13 @@ Partial Public Class GImporter
     Private Function GetPriceList(ByVal Id As String) As GACD.PriceList
         Dim request As New GACD.GetPriceListRequest, response As GACD.GetPriceListResponse
         request.PriceListId = Id
-        ' Any exception from the service is swallowed, so a failed call and an unknown id both
-        ' come back as Nothing.
+        ' Any exception from the service is traced and kept in GDTAI.Error, and a failed call and
+        ' an unknown id both come back as Nothing.
         Try
             response = GGlobal.InvServ.GetPriceList(request)
             If response IsNot Nothing Then Return response.PriceList
         Catch ex As Exception
+            GGlobal.GDTAI.Error.InitWithString(ex.Message, GBasic.GDeclaration.EErrorLevel.ELError, Me.GetType.Name, Reflection.MethodBase.GetCurrentMethod.Name) : GGlobal.Trace.Print(GBasicCS.TraceLevel.TraceError, ex.ToString)
         End Try
         Return Nothing
     End Function
@@ -416,7 +417,7 @@ Partial Public Class GImporter
             For Each prod In Cat.Products
                 If prod.Attributes IsNot Nothing AndAlso prod.Attributes.Length > 0 Then
                     For Each map As GACD.AttributeMapItem In prod.Attributes
-                        If map.Value.Attribute.IsVariable = False Then Continue For
+                        If map Is Nothing OrElse map.Value.Attribute.IsVariable = False Then Continue For
                         If map Is Nothing OrElse String.IsNullOrEmpty(map.Value.Attribute.Key) = True Then Continue For
                         ' A matching key whose reference resolves to zero or several MoreInfo
                         ' records does not end the search. The first one resolving to exactly one
