@@ -236,6 +236,11 @@ Partial Public Class GImporter
                 pt.CompanyCode.Value = cal.CompanyCode.Value
                 pt.ExternalRef.Value = cal.ExternalRef.Value
                 pt.Label.Value = "GESKI"
+                If Not pt.AddNew() Then
+                    GGlobal.Trace.Print(TraceLevel.Error, GDTAI.Error.message.Message)
+                    Call RaiseErrorEvent()
+                    Return False
+                End If
                 For Each p As TmpPeriod In dayList
                     p.Calendar_Code.Value = cal.Code.Value
                     p.Calendar_Type = cal.CType
