@@ -54,6 +54,7 @@ Partial Public Class GImporter
                     ' More than one group with this reference matches neither branch, so no group
                     ' is created or updated for it.
                     If gg.Count = 0 Then
+                        NewGroup = New GGroup
                         If GCodeGenerator.GetNextGroupCode(GDTAI.Company, GData.GDeclaration.EGroupTypeCode.Price_Group, NewGroup.Code.Value) Then
                             NewGroup.CompanyCode.Value = GDTAI.Company.Code.Value
                             NewGroup.ExternalRef.Value = exref.Value
@@ -228,6 +229,11 @@ Partial Public Class GImporter
         Dim mg As New GData.GGroup
 
         gr = GPriceGroup.FindByExternalRef(exref)
+        If gr Is Nothing Then
+            Trace.Print(GBasicCS.TraceLevel.Error, MyGdata.GD.Error.message.Message)
+            RaiseErrorEvent()
+            Return False
+        End If
         If gr.Count = 0 Then
             PriGroup = New GPriceGroup
             PriGroup.CompanyCode.Value = GDTAI.Company.Code.Value
@@ -269,7 +275,7 @@ Partial Public Class GImporter
             End If
             Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 43) + " " + PriGroup.Label.Value + " ==> " + done.ToString)
         End If
-        ' Only a failed code allocation returns False. The result of AddNew is only logged, and
+        ' Only a failed lookup or code allocation returns False. The result of AddNew is only logged, and
         ' more than one match returns True without changes.
         Return True
     End Function
@@ -543,6 +549,11 @@ Partial Public Class GImporter
             ' Without consumer categories, one artificial customer type per catalogue is created
             ' once. An existing one is left untouched and not relabelled.
             gct = GCustomerType.FindByExternalRef(GGBasic.FormatId(ContCat.CatalogId, CONSCAT))
+            If gct Is Nothing Then
+                Trace.Print(GBasicCS.TraceLevel.Error, MyGdata.GD.Error.message.Message)
+                RaiseErrorEvent()
+                Return False
+            End If
             If gct.Count = 0 Then
                 ' A failure here is not passed on, and the function still returns True.
                 done = CreateCustomerType(ContCat)
