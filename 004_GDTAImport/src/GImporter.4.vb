@@ -36,6 +36,7 @@ Partial Public Class GImporter
                     Me.RaiseErrorEvent()
                     Return False
                 ElseIf (Unis.Count = 0) Then
+                    Uni = New GData.GUnit
                     If (Not GData.GCodeGenerator.GetNextUnitCode(GDTAI.Company, Uni.Code.Value)) Then
                         Trace.Print(GBasicCS.TraceLevel.ImportantMessage, GDTAI.Error.message.Message)
                         Me.RaiseErrorEvent()
@@ -397,7 +398,7 @@ Partial Public Class GImporter
     Private Function ImportTicketMedias(ByVal ContCat As ContractorCatalogue, _
     ByVal Cat As ACDTA.InventoryService.Catalog) As Boolean
         Dim Sup As GData.GSupport = New GData.GSupport
-        Dim Sups As GBasic.GGenericCollection(Of GData.GSupport)
+        Dim Sups As GBasic.GGenericCollection(Of GData.GSupport) = Nothing
         Dim retval As Boolean
         Dim ExtRef As New GBasic.GBString
 
@@ -468,7 +469,7 @@ Partial Public Class GImporter
                 MakeMediaList(Sup, tikmed)
             Next
             ' Without an erasable medium, the last medium handled becomes the default.
-            If DefaultSupport Is Nothing Then
+            If DefaultSupport Is Nothing AndAlso Sups IsNot Nothing Then
                 DefaultSupport = Sup
             End If
         End If
