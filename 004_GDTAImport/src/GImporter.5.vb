@@ -383,6 +383,8 @@ Partial Public Class GImporter
 				End If
 				If String.IsNullOrEmpty(uMap.Key.PriceCategoryId) OrElse (dt.PriceGroup_ExternalRef.EndsWith(uMap.Key.PriceCategoryId)) Then
 					Found = Found And True
+				Else
+					Found = False
 				End If
 				If Found = True Then
 					If uMap.Value.Attribute.Key = "ContactRequired" Then
@@ -414,6 +416,8 @@ Partial Public Class GImporter
 					End If
 					If String.IsNullOrEmpty(uMap.Key.PriceCategoryId) OrElse (dt.PriceGroup_ExternalRef.EndsWith(uMap.Key.PriceCategoryId)) Then
 						Found = Found And True
+					Else
+						Found = False
 					End If
 					If Found = True Then
 						If uMap.Value.Attribute.Key = "PhotoRequired" Then
