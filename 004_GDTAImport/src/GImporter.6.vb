@@ -136,7 +136,9 @@ Partial Public Class GImporter
                 Dim infl As New GData.GInfoList
                 ' The list must exist before its company code and code can be copied onto the
                 ' more info.
-                ImportReferenceList(ContCat, at, infl)
+                If Not ImportReferenceList(ContCat, at, infl) Then
+                    Return False
+                End If
                 mi.InfoList_CompanyCode.Value = infl.CompanyCode.Value
                 mi.InfoListCode.Value = infl.Code.Value
                 mi.FreeEdit.Value = False
@@ -215,7 +217,7 @@ Partial Public Class GImporter
 
             ' This runs after the type switch because the type name is the label fallback when
             ' the attribute has no name.
-            If Attr.Name Is Nothing Then
+            If Attr.Name Is Nothing AndAlso AtType IsNot Nothing Then
                 mi.Label.Value = Me.GetLocText(AtType.Name)
                 If Me.NumberOfContractors > 1 Then
                     'if there are more than 1 contractor we add the contractor name in the more info label
@@ -528,6 +530,11 @@ Partial Public Class GImporter
 
             NewPrintMask = pf.AddNew
             GGlobal.Trace.Print(TraceLevel.Info, GGlobal.MMessage.FindMessage(4, 32) & " " & pf.Label.Value & "[" & pf.Code.Value & "] ==> " & NewPrintMask.ToString)
+            If Not NewPrintMask Then
+                Me.RaiseErrorEvent()
+                Me.ErrCpt += 1
+                Return False
+            End If
         ElseIf MIList.Count = 1 Then
             ' The existing format keeps its code and is re-labelled. Its old backgrounds and
             ' fields are then deleted so that re-importing does not duplicate them. Each
@@ -552,7 +559,9 @@ Partial Public Class GImporter
             End If
 
             NewPrintMask = pf.Update
-            NewPrintMask = pf.DeleteAllBackground
+            If NewPrintMask Then
+                NewPrintMask = pf.DeleteAllBackground
+            End If
             If NewPrintMask Then
                 NewPrintMask = pf.DeleteAllBarCodeField
             End If
@@ -563,6 +572,15 @@ Partial Public Class GImporter
                 NewPrintMask = pf.DeleteAllTextField
             End If
             GGlobal.Trace.Print(TraceLevel.Info, "Printing layout already exists " & pf.Label.Value & "[" & pf.Code.Value & "]")
+            If Not NewPrintMask Then
+                Me.RaiseErrorEvent()
+                Me.ErrCpt += 1
+                Return False
+            End If
+        Else
+            GGlobal.Trace.Print(TraceLevel.Error, "ERROR: Printing Layout " & tempBStr.Value & " found more than once, NOT IMPORTED")
+            Me.ErrCpt += 1
+            Return False
         End If
 
         Return Me.ImportBasePrintMasks(ContCat, Cat, pm, product, ConsumerId, PriceCatId, TicketMediaId, Use, Tick, pf)
