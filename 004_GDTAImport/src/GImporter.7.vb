@@ -85,6 +85,8 @@ Partial Public Class GImporter
 
                         For zone As Integer = 0 To pit.TextPrintItems.Length - 1
 
+                            FixedText = False
+
                             If TypeOf (pit.TextPrintItems(zone)) Is TextPrintItemPlaceHolder Then
                                 Dim itemp As TextPrintItemPlaceHolder = pit.TextPrintItems(zone)
                                 If itemp.PlaceHolder <> TextPlaceHolderEnum.Id AndAlso itemp.PlaceHolder <> TextPlaceHolderEnum.Description Then
