@@ -310,7 +310,8 @@ Partial Public Class GImporter
 
     ''' <summary>
     ''' Finds or creates the single default printing format for a catalog and stores it in
-    ''' DefaultPrintingFormat. Returns False only when the lookup or the code generation fails.
+    ''' DefaultPrintingFormat. Returns False only when the lookup, the code generation or storing
+    ''' the new format fails.
     ''' </summary>
     Private Function ImportPrintMasks(ContCat As ContractorCatalogue, cat As InventoryService.Catalog) As Boolean
         Dim pfi As New GPrintingFormat
@@ -342,9 +343,14 @@ Partial Public Class GImporter
             pfi.YDim = 54
 
             Dim _v As Boolean
-            ' The result is only traced; the default field is added whether or not this succeeded.
+            ' The result is traced; if storing fails, no default field is added and False is returned.
             _v = pfi.AddNew(False)
             GGlobal.Trace.Print(GBasicCS.TraceLevel.Verbose, GGlobal.MMessage.FindMessage(4, 32) & " " & pfi.Label.Value & " ==> " & _v.ToString)
+            If Not _v Then
+                GGlobal.Trace.Print(GBasicCS.TraceLevel.Error, GGlobal.MyGdata.GD.Error.message.Message)
+                RaiseErrorEvent()
+                Return False
+            End If
 
             'Default field
             Dim tf As New GTextField
