@@ -238,8 +238,11 @@ Partial Public Class GImporter
                    ' after the separator is "05", and the format gets two zeros.
                    Dim inv As CultureInfo = System.Globalization.CultureInfo.InvariantCulture
                    Dim decs As String = DTACurrency.RoundingPrecision.ToString(inv)
-                   decs = decs.Substring(decs.IndexOf(inv.NumberFormat.NumberDecimalSeparator) + 1)
-                   .CFormat.Value &= "." & New String("0"c, decs.Length)
+                   Dim sepPos As Integer = decs.IndexOf(inv.NumberFormat.NumberDecimalSeparator)
+                   If sepPos >= 0 Then
+                       decs = decs.Substring(sepPos + 1)
+                       .CFormat.Value &= "." & New String("0"c, decs.Length)
+                   End If
                End If
 
                .CodeIso.Value = DTACurrency.CurrencyCode.ToString
@@ -478,6 +481,7 @@ Partial Public Class GImporter
 
            'Unvalid these tickets
            Found = True
+           Dim AllTicketsFound As Boolean = True
            For Each Ticket In ListOfTicket
                If Not (String.IsNullOrEmpty(Ticket.ExternalRef.Value)) Then
                    Contractor = GGBasic.GetCodeFromId(Ticket.ExternalRef.Value)
@@ -505,7 +509,9 @@ Partial Public Class GImporter
                End If
 
                GGlobal.Trace.Print(TraceLevel.INF, GGlobal.MMessage.FindMessage(4, 21) & " " & Ticket.Label.Value & " [" & Contractor.Value & "] ==> " & Found.ToString)
+               AllTicketsFound = AllTicketsFound AndAlso Found
            Next
+           Found = AllTicketsFound
 
            ' Tickets are unlinked from the four groups in turn. The first failure stops the rest.
            If Found Then
@@ -559,11 +565,12 @@ Partial Public Class GImporter
            Dim SuppCol As New List(Of GData.GSupport)
            Found = GGlobal.MyGdata.GD.FindFirstSupport(GGlobal.GDTAI.Company.Code, Supp)
            While Found
-               ' A support is removed when its external reference merely contains the catalogue
-               ' id anywhere.
-               If Supp.ExternalRef.Value.Contains(contcat.CatalogId) Then
+               ' A support is removed when its external reference maps to this catalogue id.
+               If Not String.IsNullOrEmpty(Supp.ExternalRef.Value) AndAlso _
+                       GGBasic.GetCompanyCodeFromId(Supp.ExternalRef.Value).Value = contcat.CatalogId Then
                    SuppCol.Add(Supp)
                End If
+               Supp = New GData.GSupport
                Found = GGlobal.MyGdata.GD.FindNextSupport(Supp)
            End While
            ' Deletion happens after the scan so the FindFirst/FindNext loop runs over unchanged
