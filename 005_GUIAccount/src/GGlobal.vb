@@ -566,7 +566,7 @@ Module GGlobal
         Else
             For j = i To Infos.Count
 
-                If Infos.Item(j).Criteria.Value = crit.Criteria.Value And Not Infos.Item(i).Egality.Value Then
+                If Infos.Item(j).Criteria.Value = crit.Criteria.Value Then
                     FoundI = j
 
                 Else
