@@ -296,6 +296,7 @@ Friend Class frmCertificationList
         LoadMessage()
 
         Me.Cursor = Cursors.Default
+        GGlobal.mdiMainForm.Cursor = Cursors.Default
     End Sub
 
     Private Sub frmCertificationList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
@@ -653,7 +654,7 @@ Friend Class frmCertificationList
 
         ' Each criterion is a report field assignment whose text is enclosed in single quotes,
         ' with values passed through VBtoCR first.
-        criterions.Add("FGH1Company='" & GB.VBtoCR(GGlobal.UI.company.Name.VBtoCR()) & " (" & GGlobal.UI.company.Code.VBtoCR() & ")'")
+        criterions.Add("FGH1Company='" & GGlobal.UI.company.Name.VBtoCR() & " (" & GGlobal.UI.company.Code.VBtoCR() & ")'")
         criterions.Add("FRHNow='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(88, ELabel.EReportEditionDate)) & " " & Now & " - " & GB.VBtoCR(GB.ActiveSeasonLabel) & "'")
 
         Dim startDate As New GBDate(CDate(mskDateDeb.Text))
