@@ -101,7 +101,7 @@ Friend Class frmConfig
                 Else
                     Index = 1
                 End If
-                Res = Config.WriteInteger("Report", "ReportName", Index)
+                If Res = True Then Res = Config.WriteInteger("Report", "ReportName", Index)
 
             End If
 
