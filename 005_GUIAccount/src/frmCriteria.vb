@@ -774,8 +774,10 @@ Friend Class frmCriteria
 				
 				' selectedItems
 				For Each code As String In codes
-					selectedItems.Add(itemByCode(code))
-					itemByCode.Remove(code)
+					If itemByCode.ContainsKey(code) Then
+						selectedItems.Add(itemByCode(code))
+						itemByCode.Remove(code)
+					End If
 				Next
 				
 				' itemsToSelect
