@@ -485,7 +485,7 @@ Friend Class frmDateLoading
                 Case Else
                     s1 = s2
             End Select
-            result = s1.CompareTo(s2)
+            result = If(colOrder = CPOSITION, c1.PositionNumber.CompareTo(c2.PositionNumber), s1.CompareTo(s2))
         End If
         If descOrder Then
             result *= -1
