@@ -531,7 +531,7 @@ L0:
     End Sub
 
     Private Sub List_DoubleClick(sender As Object, e As EventArgs) Handles List.DoubleClick
-        cmdEdit_Click(Me, EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, EventArgs.Empty)
     End Sub
 
     Private Sub LoadGcmbCalendar()
@@ -644,9 +644,16 @@ L0:
             End If
         End If
         MDB.EndTransaction(result)
-        ' CDate fails if either masked field does not hold a valid date.
-        StartDate.Value = CDate(mskDateDeb.Text)
-        EndDate.Value = CDate(mskDateEnd.Text)
+        If Not result Then
+            mdiMainForm.Cursor = Cursors.Default
+            GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
+            Return
+        End If
+        ' The period is remembered only when both masked fields hold a valid date.
+        If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+            StartDate.Value = CDate(mskDateDeb.Text)
+            EndDate.Value = CDate(mskDateEnd.Text)
+        End If
         mdiMainForm.Cursor = Cursors.Default
         Me.Create = False
         Me.Text = FindMessage(84, 0) & " - " & Report.Code.Value
