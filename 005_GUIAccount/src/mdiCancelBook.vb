@@ -631,6 +631,7 @@ L0:
         STCCS = String.Empty
         STCS = String.Empty
         SCS = String.Empty
+        SAmounts = String.Empty
         SSupers = String.Empty
         SOperationTypes = String.Empty
         SExternalRefs = String.Empty
@@ -849,7 +850,7 @@ L0:
     ''' Double-clicking a row edits it, like the Edit button.
     ''' </summary>
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles List.DoubleClick
-        cmdEdit_Click(Me, EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, EventArgs.Empty)
     End Sub
     Private Sub cmdPeriod_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPeriod.Click
         Dim DateD As New GBasic.GBDate
@@ -1306,6 +1307,11 @@ L0:
         ' whatever the save returned.
         GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
+
+        If Not OK Then
+            GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True)
+            Exit Sub
+        End If
 
         ' From here on the form works on the stored model: the next Save calls Update, and the
         ' title shows its code.
