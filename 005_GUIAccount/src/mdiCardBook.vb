@@ -744,7 +744,7 @@ NextCrit:
     End Sub
 
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
-        cmdEdit_Click(Me, EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, EventArgs.Empty)
     End Sub
 
     Private Sub cmdPeriod_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPeriod.Click
@@ -938,6 +938,11 @@ NextCrit:
 
         End If
         MDB.EndTransaction(Res)
+        If Not Res Then
+            mdiMainForm.Cursor = Cursors.Default
+            GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True)
+            Exit Sub
+        End If
 
         UI.StartDate.Value = CDate(mskDateDeb.Text)
         UI.EndDate.Value = CDate(mskDateEnd.Text)
