@@ -341,7 +341,7 @@ Friend Class mdiCheckTicketNumber
     End Sub
 
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
-        cmdEdit_Click(Me, EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, EventArgs.Empty)
     End Sub
 
 	Private Sub LoadGRPList()
