@@ -579,10 +579,15 @@ Err_CmdDeleteTvaCode:
                 End If
             End If
         End If
-        ' From here on the form treats the model as existing, so a later save updates it instead
-        ' of adding it again.
-        Create = False
+        ' After a successful save the form treats the model as existing, so a later save updates
+        ' it instead of adding it again.
+        If Ok Then Create = False
         MDB.EndTransaction(Ok)
+        If Not Ok Then
+            GGlobal.mdiMainForm.Cursor = Cursors.Default
+            GUI.GErrorMessage.Display(UpgradeSupport.GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
+            Exit Sub
+        End If
 
         ' The period typed on this screen becomes the default period held in GGlobal.UI.
         GGlobal.UI.StartDate.Value = mskDateDeb.Text
@@ -625,7 +630,7 @@ Err_CmdDeleteTvaCode:
 
     'UPGRADE_WARNING: Event List.DoubleClick may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
     Private Sub List_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles List.DoubleClick
-        cmdEdit_Click(Me, System.EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, System.EventArgs.Empty)
     End Sub
 
     'UPGRADE_WARNING: Event cmdPeriod.Click may fire when form is initialized. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="88B12AE1-6DE0-48A0-86F1-60C0686C026A"'
