@@ -792,7 +792,7 @@ L0:
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
 
         ' Double-clicking a row edits the selected row.
-        cmdEdit_Click(Me, System.EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, System.EventArgs.Empty)
 
     End Sub
 
@@ -1247,6 +1247,12 @@ L0:
 
         MDB.EndTransaction(bo)
 
+        If Not bo Then
+            GGlobal.mdiMainForm.Cursor = Cursors.Default
+            GUI.GErrorMessage.Display(UpgradeSupport.GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
+            Exit Sub
+        End If
+
         ' From here on, the form treats the model as existing, so the next Save updates it instead
         ' of adding it.
         Create = False
@@ -1294,10 +1300,10 @@ L0:
 
   Private Sub InitFrmCriteriaForDate(ByVal criteria As GReport.GCriteria, ByRef criteriaForm As frmCriteria)
 
-    Dim StartDate As New GBasic.GBDate(CDate(mskDateDeb.Text).Date)
+    Dim StartDate As New GBasic.GBDate(CDate(IIf(IsDate(mskDateDeb.Text), mskDateDeb.Text, UI.StartDate.Value)).Date)
     ' This uses the same end-of-day rule as DisplayReport, so the criteria dialog gets D 23:59:59
-    ' for an end day D. CDate requires both masks to hold valid dates, and it raises otherwise.
-    Dim EndDate As New GBasic.GBDate(CDate(mskDateEnd.Text).Date.AddDays(1).AddSeconds(-1))
+    ' for an end day D. A mask that holds no valid date gives the period last used (UI).
+    Dim EndDate As New GBasic.GBDate(CDate(IIf(IsDate(mskDateEnd.Text), mskDateEnd.Text, UI.EndDate.Value)).Date.AddDays(1).AddSeconds(-1))
 
     criteriaForm.Init(criteria, List.Columns(CCRIT).ValueItems, StartDate, EndDate)
 
