@@ -632,7 +632,7 @@ NextRow:
     End Sub
     Private Sub List_DoubleClick(sender As Object, e As System.EventArgs) Handles List.DoubleClick
         ' A double click does the same as the Edit button.
-        cmdEdit_Click(Me, EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, EventArgs.Empty)
     End Sub
 
     Private Sub cmdPeriod_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPeriod.Click
@@ -913,9 +913,14 @@ NextRow:
         End If
 	
         'Le report n'est plus en création : il est créé
-        Create = False
+        If ret Then Create = False
 	
         MDB.EndTransaction(ret)
+        If Not ret Then
+            GGlobal.mdiMainForm.Cursor = Cursors.Default
+            GUI.GErrorMessage.Display(UpgradeSupport.GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
+            Exit Sub
+        End If
 	
         'Met à jour les informations de la barre de statut (les dernières dates d'impression)
         UI.StartDate.Value = CDate(mskDateDeb.Text)
@@ -966,11 +971,11 @@ NextRow:
 	
     End Sub
     Private Sub InitFrmCriteriaForDate(criteria As GReport.GCriteria, ByRef frmCriteria As frmCriteria)
-        Dim beginningDate As GBasic.GBDate = New GBasic.GBDate(CDate(mskDateDeb.Text).Date)
+        Dim beginningDate As GBasic.GBDate = New GBasic.GBDate(CDate(IIf(IsDate(mskDateDeb.Text), mskDateDeb.Text, UI.StartDate.Value)).Date)
         ' This uses the same whole-day rule as DisplayReport: the start is at midnight and the end
         ' is at 23:59:59 of the end date, so the criteria dialog sees the same range as the
         ' report.
-        Dim endDate As GBasic.GBDate = New GBasic.GBDate(CDate(mskDateEnd.Text).Date.AddDays(1).AddSeconds(-1))
+        Dim endDate As GBasic.GBDate = New GBasic.GBDate(CDate(IIf(IsDate(mskDateEnd.Text), mskDateEnd.Text, UI.EndDate.Value)).Date.AddDays(1).AddSeconds(-1))
         frmCriteria.Init(criteria, List.Columns(CCRIT).ValueItems, beginningDate, endDate)
     End Sub
 
