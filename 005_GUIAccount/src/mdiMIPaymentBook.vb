@@ -439,7 +439,7 @@ Partial Friend Class mdiMIPaymentBook
     End Sub
 
 	Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
-		cmdEdit_Click(Me, New System.EventArgs())
+		If Me.nbList > 0 Then cmdEdit_Click(Me, New System.EventArgs())
 	End Sub
     Private Sub ListInfo_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListInfo.DoubleClick
         cmdEditInfo_Click(Me, New System.EventArgs())
@@ -793,10 +793,15 @@ Partial Friend Class mdiMIPaymentBook
             End If
         End If
 
-        ' Create is cleared whatever found is, so the next save goes through Update.
-        Me.Create = False
+        ' Create is cleared once the save succeeds, so the next save goes through Update.
+        If found Then Me.Create = False
         ' The transaction is closed with the combined result of all the steps above.
         MDB.EndTransaction(found)
+        If Not found Then
+            GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
+            GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True)
+            Exit Sub
+        End If
 
         ' ecrire le titre dans la barre de titre
         Me.Text = MMessage.FindMessage(59, EMIPaymentBook.ETitle) & " - " & Report.Code.Value
@@ -965,7 +970,7 @@ Partial Friend Class mdiMIPaymentBook
 
         ' creation d'un objet criteria
         Dim criteria As New GReport.GCriteria
-        criteria.Criteria.Value = CStr(ListInfo.Columns(Me.CCRIT).ValueItems.Values.Item(1).Value)
+        criteria.Criteria.Value = CStr(ListInfo.Columns(Me.CCRIT).ValueItems.Values.Item(0).Value)
 
         criteria.Egality.Value = True
         criteria.Value.Value = vbNullString
@@ -982,7 +987,7 @@ Partial Friend Class mdiMIPaymentBook
 
         ' Same create-or-append rule as in cmdNew_Click, applied to XInfo.
         If Me.nbListInfo <> 1 Then
-            Me.List.UpdateData()
+            Me.ListInfo.UpdateData()
             Me.XInfo.Insert(1, Me.nbListInfo - 1)
         Else
             Me.XInfo.Redim(0, Me.nbListInfo - 1, 0, 4)
@@ -1020,7 +1025,7 @@ Partial Friend Class mdiMIPaymentBook
 		
 		' maj de la liste des critères
 		Me.List.UpdateData()
-		Me.ListInfo.Update()
+		Me.ListInfo.UpdateData()
 
 		
 		' Est-ce que la date de début est inférieure à la date de fin 
@@ -1220,12 +1225,12 @@ lCancel:
         Me.cmdDeleteInfo.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdDeleteInfo)
         Me.cmdEditInfo.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGUICmdEdit)
 
-        Me.List.Columns(Me.CCRIT).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListInfoCol1)
-        Me.List.Columns(Me.CVALUE).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListInfoCol3)
+        Me.List.Columns(Me.CCRIT).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListCol1)
+        Me.List.Columns(Me.CVALUE).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListCol3)
         Me.List.Columns(Me.CNAME).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListCol4)
 
-        Me.ListInfo.Columns(Me.CCRIT).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListCol1)
-        Me.ListInfo.Columns(Me.CVALUE).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListCol3)
+        Me.ListInfo.Columns(Me.CCRIT).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListInfoCol1)
+        Me.ListInfo.Columns(Me.CVALUE).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListInfoCol3)
         Me.ListInfo.Columns(Me.CNAME).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListCol4)
 	End Sub
 
