@@ -178,7 +178,7 @@ Partial Friend Class mdiMoreInfoBook
     Private Sub CmdNewInfo_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdNewInfo.Click
         Dim criteria As GReport.GCriteria = New GReport.GCriteria
         ' Alimentation des valeurs par défaut
-        criteria.Criteria.Value = ListInfo.Columns(CCRIT).ValueItems.Values.Item(1).Value
+        criteria.Criteria.Value = ListInfo.Columns(CCRIT).ValueItems.Values.Item(0).Value
         criteria.Egality.Value = True
         criteria.Value.Value = String.Empty
         criteria.Name.Value = String.Empty
@@ -188,7 +188,7 @@ Partial Friend Class mdiMoreInfoBook
 
             nbListInfo = nbListInfo + 1
             If nbListInfo <> 1 Then
-                List.UpdateData()
+                ListInfo.UpdateData()
                 XInfo.Insert(1, nbListInfo - 1)
             Else
                 XInfo.Redim(0, nbListInfo - 1, 0, 4)
@@ -1211,10 +1211,15 @@ Error_Renamed:
             End If
 
         End If
-        ' From here on the form treats the model as existing, so the next save takes the update
-        ' path.
-        Create = False
+        ' After a successful save the form treats the model as existing, so the next save takes
+        ' the update path.
+        If Ok Then Create = False
         MDB.EndTransaction(Ok)
+        If Not Ok Then
+            mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
+            GUI.GErrorMessage.Display(GA.Error, True)
+            Exit Sub
+        End If
         Me.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.ETitle))
         Me.Text = Me.Text & " - " & Report.Code.Value
         mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
