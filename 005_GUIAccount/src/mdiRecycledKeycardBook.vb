@@ -546,7 +546,7 @@ L0:
 
 
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
-        cmdEdit_Click(Me, System.EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, System.EventArgs.Empty)
     End Sub
 
     Private Sub LoadList()
@@ -767,6 +767,11 @@ L0:
         GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
 
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
+
+        If Not lOK Then
+            GUI.GErrorMessage.Display(UpgradeSupport.GAccountGAGlobal_definst.GA.Error, True)
+            Exit Sub
+        End If
 
         ' After a save, later saves update this model instead of adding a new one.
         Create = False
