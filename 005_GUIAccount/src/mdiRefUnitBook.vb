@@ -613,7 +613,7 @@ L0:
     End Sub
 
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
-        cmdEdit_Click(Me, System.EventArgs.Empty)
+        If Me.nbList > 0 Then cmdEdit_Click(Me, System.EventArgs.Empty)
     End Sub
 
     Private Sub cmdReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReport.Click
