@@ -770,6 +770,7 @@ L0:
         SAmounts = String.Empty
         SDeposits = String.Empty
         sShifts = String.Empty
+        SSupers = String.Empty
         SExternalRefs = String.Empty
 
         List.UpdateData()
@@ -1223,8 +1224,12 @@ L0:
         GGlobal.UI.StartDate.Value = CDate(mskDateDeb.Text)
         GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
         GGlobal.mdiMainForm.Cursor = Cursors.Default
-        ' Also runs whatever ok is. From here on the window treats the model as existing, so the
-        ' next save goes through Update.
+        If Not ok Then
+            GUI.GErrorMessage.Display(UpgradeSupport.GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
+            Exit Sub
+        End If
+        ' From here on the window treats the model as existing, so the next save goes through
+        ' Update.
         Create = False
         Me.Text = GGlobal.MMessage.FindMessage(7, ELabel.ETitle) & " - " & Report.Code.Value
     End Sub
