@@ -627,7 +627,7 @@ L0:
         Res = True
         If Res Then
             Res = Report.LoadCriteria(EReportCriteria.ERCCompany, RCrit)
-            If Res Then
+            If Res AndAlso RCrit.Count <> 0 Then
                 ' Only the first company criterion is used. Collections here are indexed from 1.
                 company.Value = RCrit.Item(1).Value.Value
             End If
@@ -800,7 +800,7 @@ L0:
             ' The unit choice is saved as three ERCAMPM criteria in the order morning, afternoon,
             ' season, with "*" for an empty combo. LoadReport reads them back by position as
             ' Item(1), Item(2) and Item(3), so this order must not change.
-            If ChkAMPM.CheckState = System.Windows.Forms.CheckState.Checked Then
+            If Confirm AndAlso ChkAMPM.CheckState = System.Windows.Forms.CheckState.Checked Then
                 CAmpm = New GReport.GCriteria
                 CAmpm.Egality.Value = True
                 If GComboAM.Text <> String.Empty Then
@@ -816,7 +816,7 @@ L0:
                 Else
                     CAmpm.Value.Value = "*"
                 End If
-                Confirm = Report.AddLinkCriteria(EReportCriteria.ERCAMPM, CAmpm, ECriteriaType.ECTGeneral, False)
+                Confirm = Confirm AndAlso Report.AddLinkCriteria(EReportCriteria.ERCAMPM, CAmpm, ECriteriaType.ECTGeneral, False)
 
                 CAmpm.Egality.Value = True
                 If GComboSeason.Text <> String.Empty Then
@@ -824,7 +824,7 @@ L0:
                 Else
                     CAmpm.Value.Value = "*"
                 End If
-                Confirm = Report.AddLinkCriteria(EReportCriteria.ERCAMPM, CAmpm, ECriteriaType.ECTGeneral, False)
+                Confirm = Confirm AndAlso Report.AddLinkCriteria(EReportCriteria.ERCAMPM, CAmpm, ECriteriaType.ECTGeneral, False)
             End If
 
             ' Each criteria loop stops at the first failed insert. Later loops are skipped because
