@@ -226,6 +226,7 @@ L0:
         Call GGlobal.LoadCriteria(X, nbList, GDeclaration.EReportCriteria.ERCCashDesk, CDs)
 
         cmdDelete.Enabled = nbList > 0
+        cmdEdit.Enabled = nbList > 0
         X.BindToGrid(List)
     End Sub
 	
@@ -408,7 +409,7 @@ L0:
 	End Sub
 	
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
-        Me.cmdEdit_Click(Me, System.EventArgs.Empty)
+        If nbList > 0 Then Me.cmdEdit_Click(Me, System.EventArgs.Empty)
     End Sub
 	
     Private Sub cmdPeriod_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPeriod.Click
@@ -489,6 +490,11 @@ L0:
 		End If
 		
 		MDB.EndTransaction(bresult)
+		If Not bresult Then
+			mdiMainForm.Cursor = Cursors.Default
+			GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
+			Exit Sub
+		End If
 		Create = False
 		
 		' The dates are remembered in UI so the next opening of this window starts with them.
