@@ -503,7 +503,7 @@ suite:
 	 End Sub
 
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
-        cmdEdit_Click(Me, EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, EventArgs.Empty)
     End Sub
 #End Region
 
@@ -721,14 +721,17 @@ suite:
 
 
         'Change Form Caption & Code
-        Me.Text = GGlobal.MMessage.FindMessage(44, ELabel.ETitle)
-        Me.Text = Me.Text & " - " & Report.Code.Value
+        If ret Then
+            Me.Text = GGlobal.MMessage.FindMessage(44, ELabel.ETitle)
+            Me.Text = Me.Text & " - " & Report.Code.Value
 
-        Create = False
+            Create = False
+        End If
         'end of transaction
         GGlobal.MDB.EndTransaction(ret)
 
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
+        If Not ret Then Call GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
     End Sub
 
 
