@@ -545,7 +545,7 @@ L0:
     End Sub
 
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
-        cmdEdit_Click(Me, System.EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, System.EventArgs.Empty)
     End Sub
 
     Private Sub cmdPeriod_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPeriod.Click
@@ -678,6 +678,11 @@ L0:
         End If
 		
 		MDB.EndTransaction(success)
+		If Not success Then
+			GGlobal.mdiMainForm.Cursor = Windows.Forms.Cursors.Default
+			GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
+			Exit Sub
+		End If
 		' From here on the form is treated as an existing model, so the next Save updates instead
 		' of adding.
 		Create = False
