@@ -806,7 +806,7 @@ ErrorHandler: 'Traitement sur erreur
     End Sub
 
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As EventArgs) Handles List.DoubleClick
-        cmdEdit_Click(Me, System.EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, System.EventArgs.Empty)
     End Sub
 
     Private Sub cmdPeriod_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPeriod.Click
@@ -1157,6 +1157,11 @@ ErrorHandler: 'Traitement sur erreur
         End If
 
         MDB.EndTransaction(Success)
+        If Not Success Then
+            mdiMainForm.Cursor = Cursors.Default
+            GUI.GErrorMessage.Display(UpgradeSupport.GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
+            Exit Sub
+        End If
 
         ' After saving, the form works on an existing model, so a second Save updates it. The
         ' typed period is also kept in UI.
@@ -1174,8 +1179,7 @@ ErrorHandler: 'Traitement sur erreur
         Dim book As Short
         Dim frmCriteria As frmCriteria
 
-        ' Edits the selected row. List_DoubleClick calls this handler directly, so the Enabled
-        ' state of cmdEdit does not apply on that path.
+        ' Edits the selected row. List_DoubleClick calls this handler only while rows exist.
         book = List.Bookmark
 
         criteria = New GReport.GCriteria
