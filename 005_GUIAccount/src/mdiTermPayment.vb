@@ -509,7 +509,7 @@ L0:
     End Sub
 	
 	Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
-		cmdEdit_Click(Me, System.EventArgs.Empty)
+		If nbList > 0 Then cmdEdit_Click(Me, System.EventArgs.Empty)
 		
 	End Sub
 	
@@ -752,7 +752,13 @@ L0:
 		End If
 		GGlobal.MDB.EndTransaction(Result)
 		
-		' Create is cleared whatever Result is, so the next save takes the Update path.
+		If Not Result Then
+			GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
+			GUI.GErrorMessage.Display(UpgradeSupport.GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
+			Exit Sub
+		End If
+		
+		' Create is cleared once the model is saved, so the next save takes the Update path.
 		Create = False
         GGlobal.UI.StartDate.Value = CDate(mskDateDeb.Text)
         GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
@@ -792,10 +798,10 @@ L0:
     Private Sub InitFrmCriteriaForDate(ByVal criteria As GReport.GCriteria, ByRef frmCriteria As frmCriteria)
         Dim dateLimit1 As GBasic.GBDate
         Dim dateLimit2 As GBasic.GBDate
-        dateLimit1 = New GBasic.GBDate(CDate(mskDateDeb.Text).Date)
+        dateLimit1 = New GBasic.GBDate(CDate(IIf(IsDate(mskDateDeb.Text), mskDateDeb.Text, GGlobal.UI.StartDate.Value)).Date)
         ' Same bounds the report uses: start at midnight, end at 23:59:59 of the end day, so
         ' criteria dialogs limit dates to the report period.
-        dateLimit2 = New GBasic.GBDate(CDate(mskDateEnd.Text).Date.AddDays(1).AddSeconds(-1))
+        dateLimit2 = New GBasic.GBDate(CDate(IIf(IsDate(mskDateEnd.Text), mskDateEnd.Text, GGlobal.UI.EndDate.Value)).Date.AddDays(1).AddSeconds(-1))
         frmCriteria.Init(criteria, List.Columns(0).ValueItems, dateLimit1, dateLimit2)
     End Sub
 End Class
