@@ -464,7 +464,7 @@ eError:
         ' Reset so LoadCriteria can use it as the next free row while appending each collection in
         ' turn.
         nbList = 0
-        LoadCriteria(X, nbList, GDeclaration.EReportCriteria.ERCUser, shifts)
+        LoadCriteria(X, nbList, GDeclaration.EReportCriteria.ERCShift, shifts)
         LoadCriteria(X, nbList, GDeclaration.EReportCriteria.ERCUser, Users)
         LoadCriteria(X, nbList, GDeclaration.EReportCriteria.ERCCashDeskModel, PVs)
         LoadCriteria(X, nbList, GDeclaration.EReportCriteria.ERCCashDesk, CDs)
@@ -927,7 +927,7 @@ eError:
     End Sub
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
         ' A double-click edits the selected row the same way as the Edit button.
-        cmdEdit_Click(Me, System.EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, System.EventArgs.Empty)
     End Sub
     Private Sub cmdPeriod_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPeriod.Click
         Dim StartDate As GBasic.GBDate
@@ -1353,6 +1353,11 @@ eError:
 
         ' commitTrans
         MDB.EndTransaction(i)
+        If Not i Then
+            mdiMainForm.Cursor = Cursors.Default
+            GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
+            Exit Sub
+        End If
 
         ' From here on the form works on the saved model, so the next save updates it.
         Create = False
@@ -1413,9 +1418,9 @@ eError:
 
         ' The dialog gets the same range as the report: from midnight of the start day to the last
         ' second of the end day.
-        Dim debut As New GBasic.GBDate(CDate(Me.mskDateDeb.Text).Date)
+        Dim debut As New GBasic.GBDate(CDate(IIf(IsDate(Me.mskDateDeb.Text), Me.mskDateDeb.Text, UI.StartDate.Value)).Date)
 
-        Dim fin As New GBasic.GBDate(CDate(Me.mskDateEnd.Text).Date.AddDays(1).AddSeconds(-1))
+        Dim fin As New GBasic.GBDate(CDate(IIf(IsDate(Me.mskDateEnd.Text), Me.mskDateEnd.Text, UI.EndDate.Value)).Date.AddDays(1).AddSeconds(-1))
 
         ' The dialog offers the same criterion kinds as grid column 0.
         frmCriteria.Init(criteria, List.Columns(CCRIT).ValueItems, debut, fin)
