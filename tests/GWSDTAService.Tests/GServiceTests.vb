@@ -201,6 +201,19 @@ Public Class GServiceTests
     End Sub
 
     <Fact>
+    Public Sub CancelItemsCancelsTheSubItemsInProportionToThePartCancelled()
+        Dim order As OrderInformation = NewOrder(1)
+        Dim main As GWSDTACommon.OrderItem = order.Order.OrderItems(1)
+        main.Quantity = 3
+        main.OrderItems = {New GWSDTACommon.OrderItem With {.Id = order.Order.Id & "-U", .ProductId = "LOCKER", .Quantity = 2, .UnitPrice = main.UnitPrice}}
+        Dim service As OrderItemConfirmation = CType(Book(order).OrderItemConfirmations(1), OrderItemConfirmation)
+        Dim item As New ItemIdentifier With {.OrderItemID = service.OrderItemID, .ReservationNumber = service.ReservationNumber, .Quantity = 2}
+
+        Assert.Empty(RunService(EContractorService.ECancelItems, Function(s) s.CancelItems({item})))
+        Assert.Equal(4, CInt(Query("SELECT CanceledQuantity FROM DTAOrderItem WHERE Partner_CompanyCode = ? AND Id = ?", Company, order.Order.Id & "-U").Rows(0)(0)))
+    End Sub
+
+    <Fact>
     Public Sub CancelTicketItemsNeedsEveryTicketAndCancelsThemAtTheAccessControl()
         Dim order As OrderInformation = NewOrder(2)
         Dim oc As OrderConfirmation = Book(order)
