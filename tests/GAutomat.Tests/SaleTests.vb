@@ -32,6 +32,25 @@ Public Class SaleTests
     End Sub
 
     ''' <summary>
+    ''' A day pass that asks for a more-info other than the control photo asks for no photo.
+    ''' </summary>
+    <Fact>
+    Public Sub ProductWithAnotherMoreInfoThanThePhotoAsksNoPhoto()
+        KioskFixture.Query("GData", "INSERT INTO MoreInfo (Code, CompanyCode, Label, Type) VALUES ('BIRTH', 'SKI', 'Birth date', 0)")
+        KioskFixture.Query("GData", "INSERT INTO TicketMoreInfo (PriceGroup_CompanyCode, PriceGroup_Code, Ticket_CompanyCode, Ticket_Code, Ticket_MinUnit, MoreInfo_CompanyCode, MoreInfo_Code, Prompt, Control) VALUES ('SKI', 'LOW', 'SKI', 'DAY', 1, 'SKI', 'BIRTH', true, true)")
+        Assert.True(Aut.InitSale(), Aut.GetLastError())
+        Try
+            Dim day As GTicketInfo = KioskFixture.Product(KioskFixture.Category("LOW"), "DAY")
+            Assert.False(day.IsWithPhoto())
+            Assert.False(day.IsPhotoMandatory)
+        Finally
+            Aut.EndSale()
+            KioskFixture.Query("GData", "DELETE FROM TicketMoreInfo WHERE Ticket_CompanyCode = 'SKI' AND MoreInfo_Code = 'BIRTH'")
+            KioskFixture.Query("GData", "DELETE FROM MoreInfo WHERE CompanyCode = 'SKI' AND Code = 'BIRTH'")
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' A customer buys a day pass (with its insurance) and an insurance, pays cash: both are
     ''' printed, the sale and its payment are in the shift, the fiscal receipt in the journal.
     ''' </summary>
