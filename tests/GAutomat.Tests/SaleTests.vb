@@ -86,6 +86,23 @@ Public Class SaleTests
     End Sub
 
     ''' <summary>
+    ''' An insurance paid by bank card: the terminal's receipt, one line longer than an entry
+    ''' holds, is kept with the payment.
+    ''' </summary>
+    <Fact>
+    Public Sub CardPaymentKeepsTheTerminalsReceipt()
+        Assert.True(Aut.InitSale(), Aut.GetLastError())
+        Assert.True(KioskFixture.Product(KioskFixture.Category("LOW"), "INS").PrepareSale().ValidateSale(1, ""), Aut.GetLastError())
+        KioskFixture.Issue()
+        Dim receipt As String = "VISA CONTACTLESS  CARD ************1234  TERMINAL 00012345  MERCHANT 987654  AUTH 123456  AMOUNT EUR 3.00  DATE 17/12/2026 10:15  THANK YOU FOR YOUR VISIT"
+        Dim transaction As Integer
+        Assert.True(Aut.WriteTransactionEx(EWriteTransactionMode.EWTM_CreditCard, receipt, Nothing, transaction), Aut.GetLastError())
+        Aut.EndSale()
+        Dim rows As DataTable = KioskFixture.Query("GSale", "SELECT m.Info FROM ""SKI-AUT-KIOSK-K1"".SPaymentMoreInfo m JOIN ""SKI-AUT-KIOSK-K1"".SOperation o ON o.InternalRef = m.SOperation_InternalRef WHERE o.TransactionCode = ? AND m.Code IN ('SBRE1', 'SBRE2') ORDER BY m.Code", transaction)
+        Assert.Equal(receipt, String.Concat(From r As DataRow In rows.Rows Select CStr(r("Info"))))
+    End Sub
+
+    ''' <summary>
     ''' Closing a shift whose control record was lost makes one with the shift's turnover.
     ''' </summary>
     <Fact>
