@@ -212,9 +212,9 @@ Error_Renamed:
         While Not rs.EOF
             TicketCode = New GBasic.GBString
             TicketCode.SQLToVB(rs.rdoColumns("Ticket_Code").Value)
-            ' Key is the ticket code followed by the min unit, e.g. "AB" and 2 give "AB2".
+            ' Key is the ticket code, "_" and the min unit, e.g. "AB" and 2 give "AB_2".
             ' IsCashTicket must build the same key.
-            collCashTickets.Add(TicketCode, TicketCode.Value & CStr(rs.rdoColumns("Ticket_MinUnit").Value))
+            collCashTickets.Add(TicketCode, TicketCode.Value & "_" & CStr(rs.rdoColumns("Ticket_MinUnit").Value))
             rs.MoveNext()
         End While
         rs.Close()
@@ -225,7 +225,7 @@ Error_Renamed:
 
         ' Without a contract customer every ticket counts as a cash ticket.
         If GGlobal.ContractCustomer Is Nothing Then Return True
-        Return collCashTickets.ExistItem(TicketCode & MinUnit)
+        Return collCashTickets.ExistItem(TicketCode & "_" & MinUnit)
 
     End Function
 End Class
