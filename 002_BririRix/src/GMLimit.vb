@@ -153,6 +153,7 @@ Friend Class GMLimit
 			GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, 7, 0, GBasic.GDeclaration.EErrorLevel.EFatal, "GMLimit", "Find", Code.Value, "", 0, "")
 			
 		End If
+		If Not Result Is Nothing Then Result.Close()
 	End Function
 	
 	Private Sub InitWithResult(ByVal result As GBasic.GMDBResultSet, ByRef Limit As GLimit)

@@ -100,6 +100,7 @@ Friend Class GMLimitCriteria
 				
 				Result.MoveNext()
 			Loop 
+			Result.Close()
 		End If
 	End Function
 	

@@ -150,6 +150,7 @@ Friend Class GMNumCounter
         Else
             GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, 44, 0, , "GMNumCounter", "Find", Code.Value)
         End If
+        If Not RdoResult Is Nothing Then RdoResult.Close()
     End Function
 
     'Function GetFieldList

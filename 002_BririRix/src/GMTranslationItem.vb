@@ -97,6 +97,7 @@ Friend Class GMTranslationItem
 				List.Add(TranslationItem, TranslationItem.Val.Value)
 				Result.MoveNext()
 			Loop
+			Result.Close()
 		End If
 
 		GetAllItemFromTranslation = RC

@@ -39,8 +39,10 @@ Public Class GMail
         If MDB.ExecuteQueryWithResult(sql, result, EnregNbr) Then
             If EnregNbr > 0 Then
                 Init(result)
+                result.Close()
                 Return True
             End If
+            result.Close()
         End If
         Return False
     End Function
@@ -110,6 +112,7 @@ Public Class GMail
         Dim result As GMDBResultSet = Nothing
         Dim EnregNbr As Integer = 0
         Dim b As Boolean = MDB.ExecuteQueryWithResult(sql, result, EnregNbr)
+        If b Then result.Close()
         If Not b OrElse EnregNbr = 0 Then
             Return Nothing
         End If
@@ -134,6 +137,7 @@ Public Class GMail
             l.Add(st)
             result.MoveNext()
         End While
+        result.Close()
         Return l
     End Function
 
@@ -159,6 +163,7 @@ Public Class GMail
             l.Add(st)
             result.MoveNext()
         End While
+        result.Close()
         Return l
     End Function
 End Class
