@@ -137,6 +137,16 @@ Public Class RunTests
     End Sub
 
     <Fact>
+    Public Sub Client_sales_give_the_contract_customer_of_the_sale()
+        Exec(Library.Client, "INSERT INTO Client (CompanyCode, Code, Name, ContractCustomer_Code) VALUES (?, 'K47', 'Noir', 'CC1')", Company)
+        Exec(Library.Client, "INSERT INTO ClientSaleOperation (CompanyCode, CashState_InternalRef, InternalRef, OperationType, OperationDate, AccountingDate, TicketCompanyCode, TicketCode, TicketMinUnit, TicketUsage, TicketQuantity, Amount, ClientCompanyCode, ClientCode, ContractCustomerCode) VALUES " &
+             "(?, 'CS47', 1, 1, ?, ?, ?, 'AD', 1, 1, 1, 30, ?, 'K47', 'CC2')", Company, Day(47), Day(47), Company, Company)
+
+        Assert.Equal({"K47;CC2"}, Export(47, 47, EExportType.EEClientSale, EWorkingDate.EWDAccountingDate,
+            ERefInfoCode.ERI_Client_Code, G, "", Sep, G, ";", ERefInfoCode.ERI_CC_Code, G, ""))
+    End Sub
+
+    <Fact>
     Public Sub Client_payments_by_client()
         Exec(Library.Client, "INSERT INTO Client (CompanyCode, Code, Name) VALUES (?, 'K34', 'Grand')", Company)
         Exec(Library.Client, "INSERT INTO ClientPaymentOperation (CompanyCode, CashState_InternalRef, InternalRef, OperationType, OperationDate, AccountingDate, PaymentTypeCode, Amount, ClientCompanyCode, ClientCode) VALUES " &
@@ -173,6 +183,15 @@ Public Class RunTests
     End Sub
 
     <Fact>
+    Public Sub Miles_of_the_period_by_birth_date_of_the_client()
+        Exec(Library.Client, "INSERT INTO Client (CompanyCode, Code, Name, BirthDate) VALUES (?, 'K48', 'Vert', ?)", Company, New Date(1990, 5, 17))
+        Exec(Library.Client, "INSERT INTO MileHisto (CompanyCode, ClientCode, OperationDate, Quantity) VALUES (?, 'K48', ?, 70)", Company, Day(48))
+
+        Assert.Equal({"17/05/1990;70"}, Export(48, 48, EExportType.EETMileHisto, EWorkingDate.EWDOperationDate,
+            ERefInfoCode.ERI_Client_BirthDate, G, "", Sep, G, ";", ERefInfoCode.ERI_MH_Quantity, S, ""))
+    End Sub
+
+    <Fact>
     Public Sub Free_time_tickets_list_each_usage_of_the_models_price_groups()
         Dim Main As New GBasic.GMDB
         Assert.True(Main.Init("GData"))
@@ -184,5 +203,20 @@ Public Class RunTests
 
         Assert.Equal({"MM1;FT;1", "MM1;FT;2", "MM1;FT;3"}, Export(0, 0, EExportType.EEFreeTimeTickets, EWorkingDate.EWDNone,
             ERefInfoCode.ERI_Contract_Code, G, "", Sep, G, ";", ERefInfoCode.ERI_Ticket_ShortCode, G, "", Sep, G, ";", ERefInfoCode.ERI_Ticket_Usage, G, ""))
+    End Sub
+
+    <Fact>
+    Public Sub Table_export_with_a_head_line_whose_line_was_deleted_fails()
+        For Each Type As EExportType In {EExportType.EETSale, EExportType.EEFreeTimeTickets}
+            Dim L As GLine = NewLine(Type, ERefInfoCode.ERI_Ticket_ShortCode, G, "")
+            Dim T As GTableExp = NewTableExp(Type, EWorkingDate.EWDNone, L)
+            T.HeadLineType = EHeadLineType.EHLTRefInfoLabel
+            Assert.True(T.Update(True))
+            Assert.True(L.Delete(True))
+
+            Dim Archive As String = Run(NewBatch(0, 0, NewExport(T)), False)
+            Assert.Empty(IO.File.ReadAllLines(IO.Path.Combine(Archive, "Batch.txt")))
+            Assert.Contains("Line not found", IO.File.ReadAllText(IO.Path.Combine(Archive, "Summary.txt")))
+        Next
     End Sub
 End Class
