@@ -478,6 +478,13 @@ Public Class C1TrueDBGrid
             If mPos >= 0 AndAlso mPos < View.RowCount AndAlso View.Columns.Count > 0 Then
                 Dim c As Integer = If(View.CurrentCell Is Nothing, FirstVisibleColumn(), View.CurrentCell.ColumnIndex)
                 If c >= 0 Then View.CurrentCell = View(c, mPos)
+                ' Mono's view doesn't scroll to a cell made current by code: the row is brought into view here.
+                Dim shown As Integer = Math.Max(1, View.DisplayedRowCount(False))
+                If mPos < TopRow() Then
+                    View.FirstDisplayedScrollingRowIndex = mPos
+                ElseIf mPos >= TopRow() + shown Then
+                    View.FirstDisplayedScrollingRowIndex = mPos - shown + 1
+                End If
             Else
                 View.CurrentCell = Nothing
             End If
