@@ -233,6 +233,7 @@ Friend Class frmBatchList
 			
 			On Error Resume Next
 			Call MyList.Refresh()
+			If MyList.RowCount = -1 Then Call GUI.GErrorMessage.Display(GGLOBAL.GGEXPI.Error, True, "", "", Nothing)
 			If TL.VisibleRows = 1 Then
 				Call TDBGrid1.MoveFirst()
 			Else

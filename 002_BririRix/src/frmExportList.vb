@@ -164,9 +164,11 @@ Friend Class frmExportList
 	End Function
 	
 	Private Sub RefreshList()
-		' Any failing step is skipped, including CInt of an empty CurRow on first load.
+		' A failed query shows its error; any other failing step is skipped, including CInt of an
+		' empty CurRow on first load.
 		On Error Resume Next
 		MyList.Refresh()
+		If MyList.RowCount = -1 Then GUI.GErrorMessage.Display(GGlobal.GGEXPI.Error, True, "", "", Nothing)
 		If TL.VisibleRows = 1 Then
             TDBGrid1.MoveFirst()
         Else

@@ -174,6 +174,7 @@ Friend Class frmLineList
         ' load, leaves the grid where the refresh put it.
         On Error Resume Next
         MyList.Refresh()
+        If MyList.RowCount = -1 Then GUI.GErrorMessage.Display(GGlobal.GGEXPI.Error, True, "", "", Nothing)
         If TL.VisibleRows = 1 Then
             TDBGrid1.MoveFirst()
         Else

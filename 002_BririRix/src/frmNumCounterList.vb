@@ -170,6 +170,7 @@ Friend Class frmNumCounterList
 		' not stop the form.
 		On Error Resume Next
 		MyList.Refresh()
+		If MyList.RowCount = -1 Then GUI.GErrorMessage.Display(GGlobal.GGEXPI.Error, True, "", "", Nothing)
 		If TL.VisibleRows = 1 Then
 			TDBGrid1.MoveFirst()
 		Else

@@ -88,7 +88,8 @@ Friend Class frmTableExpList
     Private Sub RefreshList()
         On Error Resume Next
         MyList.Refresh()
-        ' Errors from the refresh and the move are ignored. With exactly one visible row the grid
+        If MyList.RowCount = -1 Then GUI.GErrorMessage.Display(GGlobal.GGEXPI.Error, True, "", "", Nothing)
+        ' Errors of the move are ignored. With exactly one visible row the grid
         ' goes to the top; otherwise it returns to the last bookmark in CurRow.
         If TL.VisibleRows = 1 Then
             TDBGrid1.MoveFirst()
