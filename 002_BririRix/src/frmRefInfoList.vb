@@ -303,6 +303,11 @@ Friend Class frmRefInfoList
         If Me.cmdSearch.Enabled Then Me.AcceptButton = Me.cmdSearch
     End Sub
 
+    Private Sub txtSearch_Leave(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtSearch.Leave
+        ' Once the search box loses focus, Enter confirms with OK again.
+        Me.AcceptButton = Me.cmdOK
+    End Sub
+
 
     ''' <summary>
     ''' All three labels are set so the description is current on whichever tab is shown.
