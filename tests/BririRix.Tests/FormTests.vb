@@ -88,4 +88,68 @@ Public Class FormTests
         Assert.Equal(GGlobal.MMessage.FindMessage(51, 0), Viewer.Text)
         Assert.Contains(B.Code.Value, String.Join(vbLf, Viewer.Controls.OfType(Of Label)().Select(Function(L) L.Text)))
     End Sub
+
+    <Fact>
+    Public Sub Table_export_opens_in_its_form_when_its_type_offers_not_its_working_date()
+        Dim T As GTableExp = NewTableExp(EExportType.EETPayment, EWorkingDate.EWDNone, NewLine(EExportType.EETPayment, ERefInfoCode.ERIAmount, EOperation.EOSum, ""))
+        Dim Shown As Boolean
+        ' Mono closes a window whose load fails, and the window asks whether to quit: Yes.
+        Dim Answer As New Timer With {.Interval = 100}
+        AddHandler Answer.Tick, Sub() Application.OpenForms.OfType(Of Form)().Where(Function(F) F.Modal AndAlso TypeOf F IsNot frmTableExp).ToList().ForEach(Sub(F) F.DialogResult = DialogResult.Yes)
+        Answer.Start()
+        InWindow(Of frmTableExp)(AddressOf T.Show,
+            Sub(Form)
+                Shown = True
+                Assert.Equal(-1, Form.GcmbWorkingDate.SelectedIndex)
+                Assert.False(Form.cmdOK.Enabled)
+            End Sub)
+        Answer.Dispose()
+        Assert.True(Shown)
+    End Sub
+
+    ''' <summary>A counter past its end is shown so at once; with no end, OK waits for a step that is a number.</summary>
+    <Fact>
+    Public Sub Counter_form_shows_it_is_exceeded_and_takes_no_step_that_is_no_number()
+        Dim Counter As New GNumCounter
+        Counter.CompanyCode.Value = Library.Company
+        Counter.Code = Library.Code("N")
+        Counter.Label.Value = "Counter"
+        Counter.CurrentValue.Value = 12
+        Counter.EndValue.Value = 10
+        Counter.StepValue.Value = 1
+        Assert.True(Counter.AddNew(True), GBGlobal.GB.Error.ToString())
+        Dim Found As New GNumCounter
+        Assert.True(Found.Find(Company, Counter.Code))
+        InWindow(Of frmNumCounter)(Sub() Found.Show(), Sub(Form) Assert.True(Form.lblExceeding.Visible))
+
+        Found.EndValue.SetNull()
+        InWindow(Of frmNumCounter)(Sub() Found.Show(),
+            Sub(Form)
+                Assert.True(Form.cmdOK.Enabled)
+                Form.GNumStepValue.Text = ""
+                Assert.False(Form.cmdOK.Enabled)
+                ' Saved with an end, so that the window closes without asking.
+                Form.GNumStepValue.Text = "2"
+                Form.GNumEndValue.Text = "20"
+                Form.cmdOK.PerformClick()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub Limit_criterion_changed_to_another_date_criterion_drops_the_date_it_held()
+        Dim Criterion As New GLimitCriteria
+        Criterion.CompanyCode.Value = Library.Company
+        Criterion.Criteria = ERefCriteria.ERCEndValidityDate
+        Criterion.Comparison = 2
+        Criterion.Val.Value = "SYS_LIMIT1"
+        Criterion.RefCriteria = New GRefCriteria
+        Assert.True(Criterion.RefCriteria.Find(ERefCriteria.ERCEndValidityDate))
+        InWindow(Of frmLimitCriteria)(AddressOf Criterion.Show,
+            Sub(Form)
+                Assert.True(Form.cmdOK.Enabled)
+                Form.cmbCriteria.SelectedIndex = Form.cmbCriteria.FindStringExact(GGlobal.MMessage.FindMessage(3, ERefCriteria.ERCStartValidityDate))
+                Assert.Equal("", Form.txtVal.Text)
+                Assert.False(Form.cmdOK.Enabled)
+            End Sub)
+    End Sub
 End Class
