@@ -113,4 +113,43 @@ Public Class ImporterTests
         Assert.Equal(6, tickets.Rows.Count)
         Assert.Equal("2", GACDTA.GContractorCatalogue.GetContractor(New GBString(COMPANY), New GBString("WIN")).CatalogVersion.Value)
     End Sub
+
+    <Fact>
+    Public Sub AReimportDeletesOnlyThisCataloguesMedia()
+        ' A medium of another catalogue whose id begins with this one's, coded after the imported ones.
+        Assert.True(Open("GData").ExecuteQuery("INSERT INTO Support (Code, CompanyCode, Label, ExternalRef) VALUES ('ZZ', ?, 'Summer card', 'WINTER|KC')", New Object() {COMPANY}))
+        Dim imp As GDTAImport.GGDTAImport = Connect()
+        Dim upToDate As Boolean
+        Assert.True(imp.Importer.CheckContractors(True, upToDate))
+        Assert.True(imp.Importer.ImportContractors(True), imp.Error.ToString())
+        IO.File.WriteAllText(CatalogueFile, IO.File.ReadAllText(CatalogueFile).Replace("<Version>1</Version>", "<Version>2</Version>"))
+
+        imp = Connect()
+        Assert.True(imp.Importer.CheckContractors(True, upToDate))
+        Assert.True(imp.Importer.ImportContractors(True), imp.Error.ToString())
+        Dim media As DataTable = Open("GData").Query("SELECT ExternalRef FROM Support WHERE CompanyCode = ? ORDER BY Code", New Object() {COMPANY})
+        Assert.Equal("WIN|BC;WIN|KC;WINTER|KC", String.Join(";", media.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)))))
+    End Sub
+
+    <Fact>
+    Public Sub AnAttributeTakesItsValueAndPriceCategoryAndAWholeRoundingGivesNoDecimals()
+        ' A photo for the online price category only, a product that is said to be no deposit,
+        ' and a currency rounded to whole units.
+        Dim photo As String = "<AttributeMapItem><Key><PriceCategoryId>PC2</PriceCategoryId></Key><Value><Attribute><Key>PhotoRequired</Key><AttributeTypeId>STR</AttributeTypeId><IsVariable>false</IsVariable><Value xsi:type=""StringAttributeValue""><Value>mandatory</Value></Value></Attribute></Value></AttributeMapItem>"
+        Dim noDeposit As String = "<AttributeMapItem><Key /><Value><Attribute><Key>IsDeposit</Key><AttributeTypeId>BOOL</AttributeTypeId><IsVariable>false</IsVariable><Value xsi:type=""BooleanAttributeValue""><Value>false</Value></Value></Attribute></Value></AttributeMapItem>"
+        IO.File.WriteAllText(CatalogueFile, IO.File.ReadAllText(CatalogueFile) _
+            .Replace("</AttributeTypes>", "<AttributeType xsi:type=""BooleanAttributeType""><Id>BOOL</Id></AttributeType></AttributeTypes>") _
+            .Replace("<Value>Valley</Value></Value></Attribute></Value></AttributeMapItem>", "<Value>Valley</Value></Value></Attribute></Value></AttributeMapItem>" & photo & noDeposit) _
+            .Replace("<DigitsAfterDecimalPoint>2</DigitsAfterDecimalPoint><RoundingPrecision>0.05</RoundingPrecision>", "<RoundingPrecision>1</RoundingPrecision>"))
+        Dim imp As GDTAImport.GGDTAImport = Connect()
+        Dim upToDate As Boolean
+        Assert.True(imp.Importer.CheckContractors(True, upToDate))
+        Assert.True(imp.Importer.ImportContractors(True), imp.Error.ToString())
+
+        Dim gd As GMDB = Open("GData")
+        Dim photos As DataTable = gd.Query("SELECT g.ExternalRef FROM TicketMoreInfo m JOIN PriceGroup g ON g.CompanyCode = m.PriceGroup_CompanyCode AND g.Code = m.PriceGroup_Code WHERE m.MoreInfo_Code = 'PHOTO' AND m.Control AND m.Ticket_CompanyCode = ?", New Object() {COMPANY})
+        Assert.Equal("WIN|PC2;WIN|PC2", String.Join(";", photos.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)))))
+        Assert.Equal(0, Count(gd, "SELECT COUNT(*) FROM Support WHERE CompanyCode = ? AND Ticket_Code <> ''", COMPANY))
+        Assert.Equal("###,###,##0", gd.Query("SELECT t.CFormat FROM TCurrency t JOIN Config c ON t.Code = c.MainCurrency_Code AND t.CompanyCode = c.MainCurrency_CompanyCode", New Object() {}).Rows(0)(0))
+    End Sub
 End Class
