@@ -21,4 +21,23 @@ Public Class ReportCriteriaTests
                 Dialog.Close()
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub AUserCodeTypedTwiceOpensAgainAsOneSelectedUser()
+        Run(Sub()
+                MainWindow()
+                ' A sale book's user criterion, its value typed as free text with a code twice.
+                Dim Criterion As New GReport.GCriteria
+                Criterion.Criteria.Value = CStr(CInt(GUIAccount.GDeclaration.EReportCriteria.ERCUser))
+                Criterion.Value.Value = "USR, USR"
+                Dim Codes As New C1.Win.C1TrueDBGrid.ValueItems
+                Codes.Values.Add(New C1.Win.C1TrueDBGrid.ValueItem(Criterion.Criteria.Value, "User"))
+                Dim Dialog As New frmCriteria
+                Dialog.Init(Criterion, Codes)
+                ' It opens without a message (answered No, so that the program stays), the user selected.
+                Assert.Equal(0, Answering(Sub() Dialog.Show(), DialogResult.No))
+                Assert.False(Dialog.TextBoxValueText.Enabled)
+                Dialog.Close()
+            End Sub)
+    End Sub
 End Class
