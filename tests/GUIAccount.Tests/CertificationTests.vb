@@ -54,4 +54,29 @@ Public Class CertificationTests
                 Assert.Equal("Amount corrected", Found.Label.Value)
             End Sub)
     End Sub
+
+    <Fact>
+    Public Sub TheListGivesTheMainWindowItsCursorBackAndPrintsTheCompanyAsNamed()
+        Dim Day As Date = Today.AddDays(-9)
+        Dim Main As New GMDB
+        Run(Sub()
+                Assert.True(Main.Init("GData"))
+                Assert.True(Main.ExecuteQuery("UPDATE Company SET Name='Station d''Aval' WHERE Code=?", Company))
+                Try
+                    Dim Window As frmAccount = MainWindow()
+                    Dim List As New frmCertificationList()
+                    List.Show()
+                    Assert.Equal(Cursors.Default, Window.Cursor)
+                    List.mskDateDeb.Text = New GBDate(Day).DateFormatString()
+                    List.mskDateEnd.Text = List.mskDateDeb.Text
+                    List.cmdList.PerformClick()
+                    List.cmdPrint.PerformClick()
+                    Dim Viewer As GUI.GReportViewer = Application.OpenForms.OfType(Of GUI.GReportViewer)().Last()
+                    Assert.Contains("Station d'Aval (" & Company & ")", Viewer.Controls.OfType(Of Label)().Single().Text)
+                    List.Close()
+                Finally
+                    Main.ExecuteQuery("UPDATE Company SET Name=? WHERE Code=?", "Station " & Company, Company)
+                End Try
+            End Sub)
+    End Sub
 End Class
