@@ -442,7 +442,7 @@ Partial Friend Class mdiMIPaymentBook
 		If Me.nbList > 0 Then cmdEdit_Click(Me, New System.EventArgs())
 	End Sub
     Private Sub ListInfo_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListInfo.DoubleClick
-        cmdEditInfo_Click(Me, New System.EventArgs())
+        If Me.nbListInfo > 0 Then cmdEditInfo_Click(Me, New System.EventArgs())
     End Sub
 
     Private Sub InitCollections()

@@ -778,11 +778,11 @@ Error_Renamed:
     End Sub
 
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
-        cmdEdit_Click(Me, System.EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, System.EventArgs.Empty)
     End Sub
 
     Private Sub ListInfo_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListInfo.DoubleClick
-        cmdEditInfo_Click(Me, System.EventArgs.Empty)
+        If nbListInfo > 0 Then cmdEditInfo_Click(Me, System.EventArgs.Empty)
     End Sub
 
     ''' <summary>

@@ -454,7 +454,7 @@ L0:
 
     Private Sub List_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles List.DoubleClick
         ' A double click edits the selected row the same way as the Edit button.
-        cmdEdit_Click(Me, System.EventArgs.Empty)
+        If nbList > 0 Then cmdEdit_Click(Me, System.EventArgs.Empty)
     End Sub
 
     Private Sub cmdReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReport.Click
