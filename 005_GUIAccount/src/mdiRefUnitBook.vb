@@ -1214,6 +1214,11 @@ L0:
 
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
 
+        If Not retval Then
+            GUI.GErrorMessage.Display(UpgradeSupport.GAccountGAGlobal_definst.GA.Error, True)
+            Exit Sub
+        End If
+
         ' Later saves from this window update this model instead of adding a new one.
         Create = False
         ' The title is rebuilt from the message instead of appended to, so repeated saves do not

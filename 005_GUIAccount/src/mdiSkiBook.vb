@@ -911,17 +911,20 @@ L0:
             End If
         End If
 
-        ' After the first save the window edits that model, so later saves go through Update
-        ' instead of AddNew.
-        Create = False
-        Me.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ETitle)
-        Me.Text = Me.Text & " - " & Report.Code.Value
+        ' After the first successful save the window edits that model, so later saves go through
+        ' Update instead of AddNew.
+        If Confirm Then
+            Create = False
+            Me.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ETitle)
+            Me.Text = Me.Text & " - " & Report.Code.Value
+        End If
 
         ' Commits or rolls back everything written since BeginTransaction, based on the final
         ' value of Confirm.
         MDB.EndTransaction(Confirm)
 
         mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
+        If Not Confirm Then GUI.GErrorMessage.Display(GA.Error, True, "", "", Nothing)
     End Sub
 
     Private Sub mskDateDeb_Change(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mskDateDeb.Change
