@@ -1302,10 +1302,12 @@ L0:
         GGlobal.MDB.EndTransaction(OK)
 
         'Restoring the initialValue of DateE and DateD in order to black mask when entering it
-        GGlobal.UI.StartDate.Value = CDate(mskDateDeb.Text)
-        ' The masks go back into UI so that the next form opens with these dates. This runs
-        ' whatever the save returned.
-        GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
+        If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+            GGlobal.UI.StartDate.Value = CDate(mskDateDeb.Text)
+            ' The masks go back into UI so that the next form opens with these dates, when both
+            ' hold a valid date. This runs whatever the save returned.
+            GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
+        End If
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
 
         If Not OK Then

@@ -944,8 +944,10 @@ NextCrit:
             Exit Sub
         End If
 
-        UI.StartDate.Value = CDate(mskDateDeb.Text)
-        UI.EndDate.Value = CDate(mskDateEnd.Text)
+        If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+            UI.StartDate.Value = CDate(mskDateDeb.Text)
+            UI.EndDate.Value = CDate(mskDateEnd.Text)
+        End If
         ' From here on, the window works on the saved model, so a later Save updates it instead of
         ' asking for a name.
         Me.Create = False

@@ -1256,8 +1256,10 @@ L0:
         ' From here on, the form treats the model as existing, so the next Save updates it instead
         ' of adding it.
         Create = False
-        UI.StartDate.Value = mskDateDeb.Text
-        UI.EndDate.Value = mskDateEnd.Text
+        If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+            UI.StartDate.Value = mskDateDeb.Text
+            UI.EndDate.Value = mskDateEnd.Text
+        End If
         Me.Text = GGlobal.MMessage.FindMessage(27, 0)
         Text = Text & " - " & Report.Code.Value
         GGlobal.mdiMainForm.Cursor = Cursors.Default

@@ -923,8 +923,10 @@ NextRow:
         End If
 	
         'Met à jour les informations de la barre de statut (les dernières dates d'impression)
-        UI.StartDate.Value = CDate(mskDateDeb.Text)
-        UI.EndDate.Value = CDate(mskDateEnd.Text)
+        If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+            UI.StartDate.Value = CDate(mskDateDeb.Text)
+            UI.EndDate.Value = CDate(mskDateEnd.Text)
+        End If
 	
         Me.Text = MMessage.FindMessage(9, ELabel.ETitle)
         Me.Text = Me.Text & " - " & Report.Code.Value

@@ -672,9 +672,11 @@ Partial Friend Class mdiMIPaymentBook
 		
 		Dim found As Boolean = True
 		
-		' CDate raises an error if either mask does not hold a valid date.
-		GGlobal.UI.StartDate.Value = CDate(Me.mskDateDeb.Text)
-        UI.EndDate.Value = CDate(Me.mskDateEnd.Text)
+		' The period is remembered only when both masks hold a valid date.
+		If IsDate(Me.mskDateDeb.Text) And IsDate(Me.mskDateEnd.Text) Then
+			GGlobal.UI.StartDate.Value = CDate(Me.mskDateDeb.Text)
+            UI.EndDate.Value = CDate(Me.mskDateEnd.Text)
+		End If
 		
 		GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.WaitCursor
 		

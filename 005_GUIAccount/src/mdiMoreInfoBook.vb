@@ -1062,9 +1062,12 @@ Error_Renamed:
         Dim i As Short
         Dim TmpCrit As GReport.GCriteria
         Ok = True
-        ' The typed period is kept in UI whether or not the save succeeds.
-        UI.StartDate.Value = CDate(mskDateDeb.Text)
-        UI.EndDate.Value = CDate(mskDateEnd.Text)
+        ' The typed period is kept in UI whether or not the save succeeds, when both masks hold a
+        ' valid date.
+        If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+            UI.StartDate.Value = CDate(mskDateDeb.Text)
+            UI.EndDate.Value = CDate(mskDateEnd.Text)
+        End If
         mdiMainForm.Cursor = System.Windows.Forms.Cursors.WaitCursor
         InitCollections()
         MDB.BeginTransaction()

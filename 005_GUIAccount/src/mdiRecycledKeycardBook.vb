@@ -762,9 +762,11 @@ L0:
 
         GGlobal.MDB.EndTransaction(lOK)
 
-        ' The masked texts are converted with CDate and stored as the session period.
-        GGlobal.UI.StartDate.Value = CDate(mskDateDeb.Text)
-        GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
+        ' The masked texts, when both hold a valid date, are stored as the session period.
+        If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+            GGlobal.UI.StartDate.Value = CDate(mskDateDeb.Text)
+            GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
+        End If
 
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
 

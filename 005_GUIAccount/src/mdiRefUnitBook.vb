@@ -1209,8 +1209,10 @@ L0:
 
         Call GGlobal.MDB.EndTransaction(retval)
 
-        GGlobal.UI.StartDate.Value = CDate(Me.mskDateDeb.Text)
-        GGlobal.UI.EndDate.Value = CDate(Me.mskDateEnd.Text)
+        If IsDate(Me.mskDateDeb.Text) And IsDate(Me.mskDateEnd.Text) Then
+            GGlobal.UI.StartDate.Value = CDate(Me.mskDateDeb.Text)
+            GGlobal.UI.EndDate.Value = CDate(Me.mskDateEnd.Text)
+        End If
 
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
 

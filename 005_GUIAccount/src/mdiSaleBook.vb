@@ -1221,8 +1221,10 @@ L0:
         End If
         GGlobal.MDB.EndTransaction(ok)
         ' Runs whether or not ok is True.
-        GGlobal.UI.StartDate.Value = CDate(mskDateDeb.Text)
-        GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
+        If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+            GGlobal.UI.StartDate.Value = CDate(mskDateDeb.Text)
+            GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
+        End If
         GGlobal.mdiMainForm.Cursor = Cursors.Default
         If Not ok Then
             GUI.GErrorMessage.Display(UpgradeSupport.GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)

@@ -761,8 +761,10 @@ L0:
         RecName = New GBasic.GBString
         Confirm = True
 
-        UI.StartDate.Value = CDate(mskDateDeb.Text)
-        UI.EndDate.Value = CDate(mskDateEnd.Text)
+        If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+            UI.StartDate.Value = CDate(mskDateDeb.Text)
+            UI.EndDate.Value = CDate(mskDateEnd.Text)
+        End If
 
         mdiMainForm.Cursor = System.Windows.Forms.Cursors.WaitCursor
 

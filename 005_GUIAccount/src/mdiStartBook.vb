@@ -498,8 +498,10 @@ L0:
 		Create = False
 		
 		' The dates are remembered in UI so the next opening of this window starts with them.
-		UI.StartDate.Value = CDate(mskDateDeb.Text)
-		UI.EndDate.Value = CDate(mskDateEnd.Text)
+		If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+			UI.StartDate.Value = CDate(mskDateDeb.Text)
+			UI.EndDate.Value = CDate(mskDateEnd.Text)
+		End If
 		
 		Me.Text = MMessage.FindMessage(54, ELabel.ETitle)
 		Me.Text = Me.Text & " - " & Report.Code.Value

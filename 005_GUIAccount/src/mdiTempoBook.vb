@@ -686,8 +686,10 @@ L0:
 		' From here on the form is treated as an existing model, so the next Save updates instead
 		' of adding.
 		Create = False
-		UI.StartDate.Value = CDate(mskDateDeb.Text)
-		UI.EndDate.Value = CDate(mskDateEnd.Text)
+		If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+			UI.StartDate.Value = CDate(mskDateDeb.Text)
+			UI.EndDate.Value = CDate(mskDateEnd.Text)
+		End If
 		Me.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, 0)
 		Me.Text = Me.Text & " - " & Report.Code.Value
 		GGlobal.mdiMainForm.Cursor = Windows.Forms.Cursors.Default

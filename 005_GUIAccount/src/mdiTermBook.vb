@@ -1166,8 +1166,10 @@ ErrorHandler: 'Traitement sur erreur
         ' After saving, the form works on an existing model, so a second Save updates it. The
         ' typed period is also kept in UI.
         Create = False
-        UI.StartDate.VALUE = CDate(mskDateDeb.Text)
-        UI.EndDate.VALUE = CDate(mskDateEnd.Text)
+        If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+            UI.StartDate.VALUE = CDate(mskDateDeb.Text)
+            UI.EndDate.VALUE = CDate(mskDateEnd.Text)
+        End If
         Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.ETitle))
         Text = Text & " - " & Report.Code.Value
 

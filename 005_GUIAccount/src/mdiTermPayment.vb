@@ -760,8 +760,10 @@ L0:
 		
 		' Create is cleared once the model is saved, so the next save takes the Update path.
 		Create = False
-        GGlobal.UI.StartDate.Value = CDate(mskDateDeb.Text)
-        GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
+        If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+            GGlobal.UI.StartDate.Value = CDate(mskDateDeb.Text)
+            GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
+        End If
 		
 		Me.Text = GGlobal.MMessage.FindMessage(22, ELabel.ETitle)
 		Me.Text = Me.Text & " - " & Report.Code.Value

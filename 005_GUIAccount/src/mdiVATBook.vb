@@ -1361,10 +1361,12 @@ eError:
 
         ' From here on the form works on the saved model, so the next save updates it.
         Create = False
-        ' Store in UI the dates
-        UI.StartDate.Value = CType(mskDateDeb.Text, Date)
+        ' Store in UI the dates, when both masks hold a valid date
+        If IsDate(mskDateDeb.Text) And IsDate(mskDateEnd.Text) Then
+            UI.StartDate.Value = CType(mskDateDeb.Text, Date)
 
-        UI.EndDate.Value = CType(mskDateEnd.Text, Date)
+            UI.EndDate.Value = CType(mskDateEnd.Text, Date)
+        End If
 
         ' The title is rebuilt with the model code, as in Load for an existing model.
         Me.Text = MMessage.FindMessage(66, ELabel.ETitle)
