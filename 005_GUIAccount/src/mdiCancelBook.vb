@@ -1371,14 +1371,14 @@ L0:
     End Sub
     ''' <summary>
     ''' Builds the date range from the two masks and gives the dialog the criteria list of the
-    ''' grid's first column. CDate needs valid text in both masks here.
+    ''' grid's first column. A mask that holds no valid date gives the period last used (UI).
     ''' </summary>
     Private Sub InitFrmCriteriaForDate(ByVal criteria As GReport.GCriteria, ByRef frmCriteria As frmCriteria)
         Dim DateDeb, DateEnd As GBasic.GBDate
-        DateDeb = New GBasic.GBDate(CDate(mskDateDeb.Text).Date)
+        DateDeb = New GBasic.GBDate(CDate(IIf(IsDate(mskDateDeb.Text), mskDateDeb.Text, GGlobal.UI.StartDate.Value)).Date)
         ' This applies the same end-of-day rule as DisplayReport: day D becomes D at 23:59:59. The
         ' start keeps only its date part.
-        DateEnd = New GBasic.GBDate(CDate(mskDateEnd.Text).Date.AddDays(1).AddSeconds(-1))
+        DateEnd = New GBasic.GBDate(CDate(IIf(IsDate(mskDateEnd.Text), mskDateEnd.Text, GGlobal.UI.EndDate.Value)).Date.AddDays(1).AddSeconds(-1))
 
         frmCriteria.Init(criteria, List.Columns(0).ValueItems, DateDeb, DateEnd)
     End Sub

@@ -861,8 +861,8 @@ Partial Friend Class mdiMIPaymentBook
 		
         ' The end date is stretched to the last second of its day. For example, 31/01/2024 gives
         ' 31/01/2024 23:59:59, so payments made during that day fall inside the range.
-        Dim DateDeb As New GBasic.GBDate(CDate(mskDateDeb.Text).Date)
-        Dim DateFin As New GBasic.GBDate(CDate(mskDateEnd.Text).Date.AddDays(1).AddSeconds(-1))
+        Dim DateDeb As New GBasic.GBDate(CDate(IIf(IsDate(mskDateDeb.Text), mskDateDeb.Text, GGlobal.UI.StartDate.Value)).Date)
+        Dim DateFin As New GBasic.GBDate(CDate(IIf(IsDate(mskDateEnd.Text), mskDateEnd.Text, GGlobal.UI.EndDate.Value)).Date.AddDays(1).AddSeconds(-1))
 
 		
 		frmCriteria.Init(criteria, Me.List.Columns(CCRIT).ValueItems, DateDeb, DateFin)
@@ -900,8 +900,8 @@ Partial Friend Class mdiMIPaymentBook
 
 	Private Sub InitFrmCriteriaForPaymentMoreInfo(ByVal criteria As GReport.GCriteria, ByRef frmCriteria As frmCriteria)
 		
-        Dim DateDeb As New GBasic.GBDate(CDate(mskDateDeb.Text).Date)
-        Dim DateFin As New GBasic.GBDate(CDate(mskDateEnd.Text).Date.AddDays(1).AddSeconds(-1))
+        Dim DateDeb As New GBasic.GBDate(CDate(IIf(IsDate(mskDateDeb.Text), mskDateDeb.Text, GGlobal.UI.StartDate.Value)).Date)
+        Dim DateFin As New GBasic.GBDate(CDate(IIf(IsDate(mskDateEnd.Text), mskDateEnd.Text, GGlobal.UI.EndDate.Value)).Date.AddDays(1).AddSeconds(-1))
 		
         frmCriteria.Init(GDeclaration.EReportCriteria.ERCMoreInfo, criteria, ListInfo.Columns(CCRIT).ValueItems, DateDeb, DateFin)
 		

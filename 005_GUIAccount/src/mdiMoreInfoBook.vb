@@ -1275,8 +1275,8 @@ Error_Renamed:
     ''' 23:59:59.
     ''' </summary>
     Private Sub InitFrmCriteriaForDate(ByVal criteria As GReport.GCriteria, ByRef frmCriteria As frmCriteria)
-        Dim StartDate As New GBasic.GBDate(CDate(mskDateDeb.Text).Date)
-        Dim EndDate As New GBasic.GBDate(CDate(mskDateEnd.Text).Date.AddDays(1).AddSeconds(-1))
+        Dim StartDate As New GBasic.GBDate(CDate(IIf(IsDate(mskDateDeb.Text), mskDateDeb.Text, UI.StartDate.Value)).Date)
+        Dim EndDate As New GBasic.GBDate(CDate(IIf(IsDate(mskDateEnd.Text), mskDateEnd.Text, UI.EndDate.Value)).Date.AddDays(1).AddSeconds(-1))
         frmCriteria.Init(criteria, List.Columns(CCRIT).ValueItems, StartDate, EndDate)
     End Sub
 
@@ -1310,8 +1310,8 @@ Error_Renamed:
     ''' items, within the typed period.
     ''' </summary>
     Private Sub InitFrmCriteriaForMoreInfoPerDate(ByVal criteria As GReport.GCriteria, ByRef frmCriteria As frmCriteria)
-        Dim StartDate As New GBasic.GBDate(CDate(mskDateDeb.Text).Date)
-        Dim EndDate As New GBasic.GBDate(CDate(mskDateEnd.Text).Date.AddDays(1).AddSeconds(-1))
+        Dim StartDate As New GBasic.GBDate(CDate(IIf(IsDate(mskDateDeb.Text), mskDateDeb.Text, UI.StartDate.Value)).Date)
+        Dim EndDate As New GBasic.GBDate(CDate(IIf(IsDate(mskDateEnd.Text), mskDateEnd.Text, UI.EndDate.Value)).Date.AddDays(1).AddSeconds(-1))
         frmCriteria.Init(EReportCriteria.ERCMoreInfo, criteria, ListInfo.Columns(CCRIT).ValueItems, StartDate, EndDate)
     End Sub
 

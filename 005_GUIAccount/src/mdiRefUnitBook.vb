@@ -1272,6 +1272,6 @@ L0:
         ' The criterion editor gets the period as whole days: the start at midnight and the end at
         ' the last second of the end day, the same widening cmdReport applies before Make. It also
         ' receives the grid's criterion value list as its choices.
-        frmCriteria.Init(criteria, List.Columns(CCRIT).ValueItems, New GBasic.GBDate(CDate(mskDateDeb.Text).Date), New GBasic.GBDate(CDate(mskDateEnd.Text).Date.AddDays(1).AddSeconds(-1)))
+        frmCriteria.Init(criteria, List.Columns(CCRIT).ValueItems, New GBasic.GBDate(CDate(IIf(IsDate(mskDateDeb.Text), mskDateDeb.Text, GGlobal.UI.StartDate.Value)).Date), New GBasic.GBDate(CDate(IIf(IsDate(mskDateEnd.Text), mskDateEnd.Text, GGlobal.UI.EndDate.Value)).Date.AddDays(1).AddSeconds(-1)))
     End Sub
 End Class

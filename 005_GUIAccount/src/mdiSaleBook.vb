@@ -188,10 +188,10 @@ Friend Class mdiSaleBook
 
     Private Sub InitFrmCriteriaForDate(ByVal criteria As GReport.GCriteria, ByRef frmCriteria As frmCriteria)
         Dim StartDate, EndDate As GBasic.GBDate
-        StartDate = New GBasic.GBDate(CDate(mskDateDeb.Text).Date)
+        StartDate = New GBasic.GBDate(CDate(IIf(IsDate(mskDateDeb.Text), mskDateDeb.Text, GGlobal.UI.StartDate.Value)).Date)
         ' Same inclusive end as in DisplayReport: the typed end day is extended to its last
         ' second.
-        EndDate = New GBasic.GBDate(CDate(mskDateEnd.Text).Date.AddDays(1).AddSeconds(-1))
+        EndDate = New GBasic.GBDate(CDate(IIf(IsDate(mskDateEnd.Text), mskDateEnd.Text, GGlobal.UI.EndDate.Value)).Date.AddDays(1).AddSeconds(-1))
         frmCriteria.Init(criteria, List.Columns(0).ValueItems, StartDate, EndDate)
     End Sub
 

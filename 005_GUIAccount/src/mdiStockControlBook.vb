@@ -765,11 +765,11 @@ suite:
         Dim dateDeb As GBasic.GBDate
         Dim dateEnd As GBasic.GBDate
 
-        dateDeb = New GBasic.GBDate(CDate(mskDateDeb.Text).Date)
-        Dim nextDate As Date = CDate(mskDateEnd.Text).Date
+        dateDeb = New GBasic.GBDate(CDate(IIf(IsDate(mskDateDeb.Text), mskDateDeb.Text, GGlobal.UI.StartDate.Value)).Date)
+        Dim nextDate As Date = CDate(IIf(IsDate(mskDateEnd.Text), mskDateEnd.Text, GGlobal.UI.EndDate.Value)).Date
         nextDate = nextDate.AddDays(1)
         ' This uses the same end-of-day rule as the report, so the criteria dialog sees D at
-        ' 23:59:59 for an end date D. CDate throws if either mask does not hold a valid date.
+        ' 23:59:59 for an end date D. A mask that holds no valid date gives the period last used.
         dateEnd = New GBasic.GBDate(nextDate.AddSeconds(-1))
 
         frmCriteria.Init(criteria, List.Columns(CCRIT).ValueItems, dateDeb, dateEnd)

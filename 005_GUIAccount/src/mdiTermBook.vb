@@ -1221,14 +1221,15 @@ ErrorHandler: 'Traitement sur erreur
 
     ''' <summary>
     ''' Gives frmCriteria the period in the same form DisplayReport uses: start at 00:00:00 of the
-    ''' first day, end at 23:59:59 of the last. Both masks must hold valid dates, or CDate throws.
+    ''' first day, end at 23:59:59 of the last. A mask that holds no valid date gives the period
+    ''' last used (UI).
     ''' </summary>
     Private Sub InitFrmCriteriaForDate(ByVal criteria As GReport.GCriteria, ByRef frmCriteria As frmCriteria)
         Dim StartDate As GBasic.GBDate
         Dim EndDate As GBasic.GBDate
 
-        StartDate = New GBasic.GBDate(CDate(mskDateDeb.Text).Date)
-        EndDate = New GBasic.GBDate(CDate(mskDateEnd.Text).Date.AddDays(1).AddSeconds(-1))
+        StartDate = New GBasic.GBDate(CDate(IIf(IsDate(mskDateDeb.Text), mskDateDeb.Text, UI.StartDate.Value)).Date)
+        EndDate = New GBasic.GBDate(CDate(IIf(IsDate(mskDateEnd.Text), mskDateEnd.Text, UI.EndDate.Value)).Date.AddDays(1).AddSeconds(-1))
 
         frmCriteria.Init(criteria, List.Columns(0).ValueItems, StartDate, EndDate)
     End Sub
