@@ -317,7 +317,7 @@ L0:
         If b Then
             myCollection = New GReport.GCollectionGCriteria
             b = Report.LoadCriteria(GDeclaration.EReportCriteria.ERCCompany, myCollection)
-            If b Then
+            If b AndAlso myCollection.Count <> 0 Then
                 ' Only the first company criterion is kept. The collection is 1-based.
                 companys.Value = myCollection.Item(1).Value.Value
             End If

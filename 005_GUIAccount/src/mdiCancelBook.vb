@@ -521,7 +521,7 @@ L0:
             ColComp = New GCollectionGCriteria()
             OK = Report.LoadCriteria(GDeclaration.EReportCriteria.ERCCompany, ColComp)
             ' Only the first company criterion of the model is used.
-            If OK Then company.Value = ColComp.Item(1).Value.Value
+            If OK AndAlso ColComp.Count <> 0 Then company.Value = ColComp.Item(1).Value.Value
         End If
         ' Each load runs only while the earlier ones succeeded. After a failure, the remaining
         ' collections stay as the empty ones created in LoadList.

@@ -423,7 +423,7 @@ L0:
         Res = True
         If Res Then
             Res = Report.LoadCriteria(EReportCriteria.ERCCompany, cs)
-            If Res Then
+            If Res AndAlso cs.Count <> 0 Then
                 ' Only the first stored company criterion is used. The collection index starts at
                 ' 1.
                 companys.Value = cs.Item(1).Value.Value

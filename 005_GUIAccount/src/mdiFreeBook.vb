@@ -457,7 +457,7 @@ L0:
         If bo Then
             bo = Report.LoadCriteria(GReport.GDeclaration.EReportCriteria.ERCCompany, lCriterias)
 
-            If bo Then
+            If bo AndAlso lCriterias.Count <> 0 Then
                 ' The company criterion is read from the first item of the collection, which is
                 ' indexed from 1.
                 companys.Value = lCriterias.Item(1).Value.Value

@@ -902,7 +902,7 @@ Error_Renamed:
         Ok = True
 
         ' Only the first saved company criterion (1-based Item(1)) is used.
-        If Ok Then Ok = Report.LoadCriteria(EReportCriteria.ERCCompany, Tmp) : If Ok Then _
+        If Ok Then Ok = Report.LoadCriteria(EReportCriteria.ERCCompany, Tmp) : If Ok AndAlso Tmp.Count <> 0 Then _
                         company.Value = Tmp.Item(1).Value.Value
 
         If Ok Then Ok = Report.LoadCriteria(EReportCriteria.ERCShift, shifts)

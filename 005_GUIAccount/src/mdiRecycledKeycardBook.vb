@@ -629,7 +629,7 @@ L0:
 
             lOK = Report.LoadCriteria(EReportCriteria.ERCCompany, ReportCriteria)
 
-            If lOK Then
+            If lOK AndAlso ReportCriteria.Count <> 0 Then
                 ' Collections are indexed from 1, so Item(1) is the first stored company.
                 Companies.Value = ReportCriteria.Item(1).Value.Value
             End If

@@ -888,7 +888,7 @@ L0:
             retcholix = New GReport.GCollectionGCriteria
             ' Only the first company criterion is used, and the collections are indexed from 1.
             retval = Me.Report.LoadCriteria(GDeclaration.EReportCriteria.ERCCompany, retcholix)
-            If retval Then
+            If retval AndAlso retcholix.Count <> 0 Then
                 company.Value = retcholix.Item(1).Value.Value
             End If
         End If

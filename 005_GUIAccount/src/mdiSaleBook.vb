@@ -531,7 +531,7 @@ L0:
         If ok Then
             Crits = New GReport.GCollectionGCriteria
             ok = Report.LoadCriteria(GDeclaration.EReportCriteria.ERCCompany, Crits)
-            If ok Then
+            If ok AndAlso Crits.Count <> 0 Then
                 ' Only the first company criterion is kept.
                 companys.Value = Crits(1).Value.Value
             End If

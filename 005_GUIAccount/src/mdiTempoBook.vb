@@ -330,7 +330,7 @@ L0:
         success = True
         If success Then
             success = Report.LoadCriteria(EReportCriteria.ERCCompany, MyColCriteria)
-            If (success) Then
+            If success AndAlso MyColCriteria.Count <> 0 Then
                 ' Only the first company criterion is used. The collection is indexed from 1.
                 Me.companys.Value = MyColCriteria.Item(1).Value.Value
             End If

@@ -492,7 +492,7 @@ ErrorHandler: 'Traitement sur erreur
         If succes = True Then
             criterias = New GReport.GCollectionGCriteria
             succes = Report.LoadCriteria(EReportCriteria.ERCCompany, criterias)
-            If succes = True Then
+            If succes = True AndAlso criterias.Count <> 0 Then
                 ' Only the first company criterion is kept; the collection is 1-based.
                 companys.VALUE = criterias.Item(1).Value.Value
             End If

@@ -455,7 +455,7 @@ L0:
 		Result = True
 		If Result Then
 			Result = Report.LoadCriteria(GDeclaration.EReportCriteria.ERCCompany, SResult)
-			If Result Then
+			If Result AndAlso SResult.Count <> 0 Then
 				' The collection is indexed from 1, and only the first company criterion is used.
 				companys.Value = SResult.Item(1).Value.Value
 			End If

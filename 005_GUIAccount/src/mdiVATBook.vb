@@ -528,7 +528,7 @@ eError:
             collComp = New GReport.GCollectionGCriteria
             i = Report.LoadCriteria(GDeclaration.EReportCriteria.ERCCompany, collComp)
             ' The company is a single value taken from the first item of the 1-based collection.
-            If i Then companys.Value = collComp.Item(1).Value.Value
+            If i AndAlso collComp.Count <> 0 Then companys.Value = collComp.Item(1).Value.Value
         End If
 
         ' User status
