@@ -574,6 +574,7 @@ L0:
         SUnits = String.Empty
         SValidities = String.Empty
         STypes = String.Empty
+        SPGs = String.Empty
 
         ' Commits any pending cell edit in the grid before X is read.
         List.UpdateData()
