@@ -1,7 +1,8 @@
 ''' <summary>
 ''' The report windows and the loading calendar as the main window's menus open them: a book run
 ''' and its model saved and opened again from the model list, a single-shot report, the Test
-''' menu's self-test, and the month calendar's validations.
+''' menu's self-test, the month calendar's validations, and the books' criteria grids and models
+''' on input that once failed them.
 ''' </summary>
 Public Class WindowTests
 
@@ -129,6 +130,63 @@ Public Class WindowTests
                                                                        Assert.False(Calendar.cmdUnvalidateDay.Enabled)
                                                                        Calendar.Close()
                                                                    End Sub, Sub() Main.mnuLoading.PerformClick()))
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ADoubleClickOnAnEmptyCriteriaGridOfABookEditsNothing()
+        Run(Sub()
+                Dim Main As frmAccount = MainWindow()
+                For Each Menu As MenuItem In {Main.mnuActionNew, Main.mnuAnomaliesNew, Main.mnuCrowdsBookNew, Main.mnuRecycledKeycardNew, Main.mnuVATBookNew,
+                                              Main.mnuStartCashNew, Main.mnuMIPaymentBookNew, Main.mnuSkiBookNew, Main.mnuPaymentNew, Main.mnuCancelNew,
+                                              Main.mnuCheckTicketNumber, Main.mnuFreeNew, Main.mnuMoreInfoBookNew, Main.mnuRefUnitBookNew,
+                                              Main.mnuStockControlNew, Main.mnuTempoNew, Main.mnuTermBookNew, Main.mnuTermPaymentNew}
+                    Menu.PerformClick()
+                    Dim Book As Form = Main.MdiChildren.Last()
+                    ' The more-info books have a second criteria grid, of the more-infos.
+                    For Each Grid As Control In Book.Controls.Find("List", True).Concat(Book.Controls.Find("ListInfo", True))
+                        GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(Grid, {EventArgs.Empty})
+                    Next
+                    Assert.Empty(Application.OpenForms.OfType(Of frmCriteria)())
+                    Book.Close()
+                Next
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub ABookModelIsSavedWhileADateOfItsPeriodIsBeingRetyped()
+        Run(Sub()
+                Dim Main As frmAccount = MainWindow()
+                Dim Remembered As Date = GGlobal.UI.EndDate.Value
+                Main.mnuVATBookNew.PerformClick()
+                Dim Book As mdiVATBook = Application.OpenForms.OfType(Of mdiVATBook)().Last()
+                Book.mskDateEnd.Text = ""
+                OnDialog(Of frmNewModel)(Sub(Dialog)
+                                             Dialog.mskCode.Text = "VAT"
+                                             Dialog.mskLabel.Text = "VAT"
+                                             Dialog.cmdOK.PerformClick()
+                                         End Sub, Sub() Book.cmdSave.PerformClick())
+                Assert.EndsWith(" - VAT", Book.Text)
+                Assert.Equal(Remembered, GGlobal.UI.EndDate.Value)
+                Book.Close()
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AMoreInfoCriterionOfABookStartsOnTheCompanysOnlyVisibleMoreInfo()
+        Dim Reference As New GMDB
+        Assert.True(Reference.Init("GData"))
+        Run(Sub()
+                Dim Main As frmAccount = MainWindow()
+                Assert.True(Reference.ExecuteQuery("INSERT INTO MoreInfo (CompanyCode, Code, Label, Type, Visible) VALUES (?, 'NAT', 'Nationality', 0, true)", Company))
+                For Each Menu As MenuItem In {Main.mnuMoreInfoBookNew, Main.mnuMIPaymentBookNew}
+                    Menu.PerformClick()
+                    Dim Book As Form = Main.MdiChildren.Last()
+                    Dim Picked As String = Nothing
+                    OnDialog(Of frmCriteria)(Sub(Dialog) Picked = Dialog.cmbCriteria.Text, Sub() CType(Book.Controls.Find("cmdNewInfo", True).Single(), Button).PerformClick())
+                    Assert.Equal("Nationality", Picked)
+                    Book.Close()
+                Next
             End Sub)
     End Sub
 End Class
