@@ -133,6 +133,15 @@ Public Class WindowTests
             End Sub)
     End Sub
 
+    ''' <summary>Does Save, answering the new-model dialog it opens with Code and Label.</summary>
+    Private Shared Sub SaveAsNewModel(ByVal Save As Action, ByVal Code As String, ByVal Label As String)
+        OnDialog(Of frmNewModel)(Sub(Dialog)
+                                     Dialog.mskCode.Text = Code
+                                     Dialog.mskLabel.Text = Label
+                                     Dialog.cmdOK.PerformClick()
+                                 End Sub, Save)
+    End Sub
+
     <Fact>
     Public Sub ADoubleClickOnAnEmptyCriteriaGridOfABookEditsNothing()
         Run(Sub()
@@ -161,15 +170,38 @@ Public Class WindowTests
                 Main.mnuVATBookNew.PerformClick()
                 Dim Book As mdiVATBook = Application.OpenForms.OfType(Of mdiVATBook)().Last()
                 Book.mskDateEnd.Text = ""
-                OnDialog(Of frmNewModel)(Sub(Dialog)
-                                             Dialog.mskCode.Text = "VAT"
-                                             Dialog.mskLabel.Text = "VAT"
-                                             Dialog.cmdOK.PerformClick()
-                                         End Sub, Sub() Book.cmdSave.PerformClick())
+                SaveAsNewModel(Sub() Book.cmdSave.PerformClick(), "VAT", "VAT")
                 Assert.EndsWith(" - VAT", Book.Text)
                 Assert.Equal(Remembered, GGlobal.UI.EndDate.Value)
                 Book.Close()
             End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub AVATBookModelKeepsItsShiftCriterionWhenOpenedAndSavedAgain()
+        Dim Models As New GMDB, RS As GMDBResultSet = Nothing
+        Assert.True(Models.Init("GUIAccount"))
+        Dim Shift As Integer = GUIAccount.GDeclaration.EReportCriteria.ERCShift
+        Run(Sub()
+                Dim Main As frmAccount = MainWindow()
+                Main.mnuVATBookNew.PerformClick()
+                Dim Book As mdiVATBook = Application.OpenForms.OfType(Of mdiVATBook)().Last()
+                SaveAsNewModel(Sub() Book.cmdSave.PerformClick(), "ASHFT", "By shift")
+                Book.Close()
+                Assert.True(Models.ExecuteQuery("INSERT INTO ReportCriteria (Report_CompanyCode, Report_Type, Report_Code, InternalRef, Criteria, Egality, CValue, CriteriaType) VALUES (?, ?, 'ASHFT', '1', ?, true, 'T1', 0)",
+                                                Company, CInt(GUIAccount.GDeclaration.EReportType.ERTVATBook), Shift))
+
+                OnDialog(Of frmVATBookList)(Sub(List)
+                                                Activated(List)
+                                                List.cmdOpen.PerformClick()
+                                            End Sub, Sub() Main.mnuModelVATBook.PerformClick())
+                Dim Model As mdiVATBook = Application.OpenForms.OfType(Of mdiVATBook)().Last()
+                Assert.EndsWith(" - ASHFT", Model.Text)
+                Model.cmdSave.PerformClick()
+                Model.Close()
+            End Sub)
+        Assert.True(Models.ExecuteQueryWithResult("SELECT Criteria FROM ReportCriteria WHERE Report_CompanyCode=? AND Report_Code='ASHFT' AND CValue='T1'", RS, 0, Company))
+        Assert.Equal(Shift, CInt(RS.rdoColumns("Criteria").Value))
     End Sub
 
     <Fact>
