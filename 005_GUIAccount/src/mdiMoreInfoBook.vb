@@ -231,7 +231,7 @@ Partial Friend Class mdiMoreInfoBook
         ' Pending grid edits have to reach X before InitCollections reads it.
         Refresh()
         List.UpdateData()
-        ListInfo.Update()
+        ListInfo.UpdateData()
         ' CDate throws on a masked text that is not a valid date. UpdateContext only enables
         ' cmdReport when GU.IsPeriodFieldValid accepts both fields.
         StartDate.Value = CDate(mskDateDeb.Text) : EndDate.Value = CDate(mskDateEnd.Text)
