@@ -610,6 +610,7 @@ L0:
         GGlobal.LoadCriteria(X, nbList, EReportCriteria.ERCRecycledDate, RecycledDates)
 
         cmdDelete.Enabled = (nbList <> 0)
+        cmdEdit.Enabled = (nbList <> 0)
 
         X.BindToGrid(List)
 
