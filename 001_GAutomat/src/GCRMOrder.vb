@@ -63,8 +63,8 @@ Friend Class GCRMOrder
         For Each Si As GSaleInfo In SaleInfos
             ' Any failed part jumps to the rollback, so no part of the batch is committed alone.
             If Not UpdateSOOrder(Si.MainOpe) Then GoTo bye
-            For Each znvo In Si.LinkOpes
-                If Not UpdateSOOrder(znvo) Then GoTo bye
+            For Each linkOpe In Si.LinkOpes
+                If Not UpdateSOOrder(linkOpe) Then GoTo bye
             Next
         Next
 
@@ -118,8 +118,8 @@ bye:
 
             ' Linked parts are checked after their main part. Every check runs before the
             ' transaction opens, so a refused part leaves CRM unchanged.
-            For Each znvo In Si.LinkOpes
-                If Not CheckSOOrder(znvo) Then Return False
+            For Each linkOpe In Si.LinkOpes
+                If Not CheckSOOrder(linkOpe) Then Return False
             Next
         Next
 
@@ -143,8 +143,8 @@ bye:
             ' main ope always first
             If Not LockSOOrder(Si.MainOpe) Then GoTo bye
 
-            For Each znvo In Si.LinkOpes
-                If Not LockSOOrder(znvo) Then GoTo bye
+            For Each linkOpe In Si.LinkOpes
+                If Not LockSOOrder(linkOpe) Then GoTo bye
             Next
         Next
 
