@@ -370,7 +370,7 @@ Err_IsModeReceived:
         ' Any False returned from here on comes after the transaction is already written, and the
         ' sale list is not reset.
         If GGlobal.bDTAMode And Not reservation Then
-            If Not GDTA.PrepareOrder(CInt(transactionCode), cardIssuer) Then
+            If Not GDTA.PrepareOrder(transactionCode, cardIssuer) Then
                 Return False
             End If
         End If

@@ -455,7 +455,7 @@ okey:
 
     Private Shared Function GetClient(ByVal clientCompanyCode As GBString, ByVal clientCode As GBString) As GClient
         ' The key is company and code joined by a dash, for example "C1-42".
-        Dim Key As String = clientCompanyCode.Value + "-" + CStr(clientCode.Value)
+        Dim Key As String = clientCompanyCode.Value + "-" + clientCode.Value
         Dim foundClient As GClient = Nothing
         ' A miss is cached as Nothing, and repeat lookups raise a "B2C not found" warning instead
         ' of asking CRM again.

@@ -136,7 +136,7 @@ Public Class GPermission
 
     Friend Property PReloadStatus() As PReloadStatusEnum
         Get
-            Return CType(_pReloadStatus, PReloadStatusEnum)
+            Return _pReloadStatus
         End Get
         Set(ByVal Value As PReloadStatusEnum)
             _pReloadStatus = Value

@@ -194,7 +194,7 @@ Public MustInherit Class GSaleOpe
     End Property
     Public ReadOnly Property StartValidityDate() As Date
         Get
-            Return CType(Me._TI._ValidityStartDate.Value, Date)
+            Return Me._TI._ValidityStartDate.Value
         End Get
     End Property
     ''' <summary>
