@@ -153,7 +153,7 @@ ErrorExit:
     End Function
 
     ''' <summary>
-    ''' Chooses the external ticket support in priority order: a Duo printer, then printer type 27,
+    ''' Chooses the external ticket support in priority order: a Duo printer, then a key detector gate,
     ''' then a USB printer with IsSwatchGloves, then any IsSwatchGloves source. Globals are reset
     ''' first because CheckReloadExtension calls this again on every InitSale.
     ''' </summary>
@@ -179,7 +179,7 @@ ErrorExit:
                 GGlobal.NumPortKd = CShort(Mid(Left(prtGSE.Printer.Param, InStr(prtGSE.Printer.Param, ",", CompareMethod.Binary) - 1), 4))
                 GGlobal.bKDDuoStandAlone = True
                 Exit Sub
-            ElseIf prtGSE.Printer.PrinterTypeCode = 27 Then
+            ElseIf prtGSE.Printer.PrinterTypeCode = GDevice.GDeclaration.EPrinterType.EPTKeyDetectorGate Then
                 GGlobal.PrintSupportForExternal = prtGSE
                 GGlobal.ViewSupportForExternal = FindViewSupportForExternal()
                 Exit Sub
