@@ -30,8 +30,7 @@ Public Class GAut
             ' A key detector counts as present when either a port number is set or an external
             ' support view exists.
             If GGlobal.NumPortKd > 0 Or GGlobal.ViewSupportForExternal IsNot Nothing Then
-                Dim checkKCView As CheckKCView = GReload.CheckKC()
-                Return New ReadKCView(checkKCView, datetimeCheckValid)
+                Return New ReadKCView(GReload.CheckKC(), datetimeCheckValid)
             Else
                 Return New ReadKCView(New CheckKCView(CheckKCStatus.KeyDetectorNotFound), datetimeCheckValid)
             End If
@@ -46,8 +45,7 @@ Public Class GAut
         GGlobal.CurrentLanguage = lang
 
         If GAccessControl.CurrentAccessControl Is Nothing Then
-            Dim checkView As CheckKCView = New CheckKCView(CheckKCStatus.InvalidOperation)
-            Return New ReadKCView(checkView, datetimeCheckValid)
+            Return New ReadKCView(New CheckKCView(CheckKCStatus.InvalidOperation), datetimeCheckValid)
         Else
             ' Barcode reading does not need a key detector, only access control.
             Return New ReadKCView(barcode, datetimeCheckValid)
@@ -125,8 +123,7 @@ Public Class GAut
         Dim registry As New GRegistry()
         Dim version As String = ""
         registry.Init(HKEY_REGISTRY.HKEY_USERS, ".Default\Software\Ixnorel\Installation")
-        Dim s As String = "Version"
-        registry.ReadString(s, version)
+        registry.ReadString("Version", version)
         Return version
     End Function
 

@@ -700,8 +700,7 @@ Partial Friend Class GDTA
     End If
     Dim l As New List(Of GNotification)
     For Each msg As GACDTA.SalesMessageService.Notification In msgs
-      Dim n As New GNotification(msg, lang)
-      l.Add(n)
+      l.Add(New GNotification(msg, lang))
     Next
     l.Sort()
     Return New GetNotificationsAnswer(l.ToArray())
