@@ -22,7 +22,7 @@ Friend Class GMColExp
         EExpandTTypesInvalid
         EEmptyZoneNotAllowed
         ENbRefUnitNotCalculated
-        EInvalidDataCarrier 'US1185
+        EInvalidDataCarrier
     End Enum
     Private Result As GMDBResultSet
     Private ResultUsingNumCounter As GMDBResultSet
@@ -253,7 +253,6 @@ Friend Class GMColExp
             Do While Not myResult.EOF
                 pColExp = New GColExp
 
-                'Add (US628)
                 pColExp.RefInfo = New GRefInfo()
                 InitWithResult(myResult, pColExp)
                 ' RefInfo can be found only after InitWithResult has set RefInfo_Code.

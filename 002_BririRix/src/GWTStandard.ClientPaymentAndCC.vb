@@ -79,7 +79,6 @@ Partial Friend Class GWTStandard
 				Case ERefInfoCode.ERI_Client_Mobile
 					req = req & ", C.MobilNumber"
 					
-					'Issue n°0007801
 					'Col Mailing dynamique
 					'Col CommercialMailing dynamique
 					'Col ThirdPartMailing dynamique
