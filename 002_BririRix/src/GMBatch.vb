@@ -330,12 +330,12 @@ Friend Class GMBatch
 	
 	Private Sub WriteSummary(ByRef Batch As GBatch, ByRef startRun As GBDate, ByRef endRun As GBDate, ByRef success As Boolean)
 		
-		Dim StrRunPeriod As String
+		Dim StrResult As String
 		Dim s1 As String
 		Dim s2 As String
 		Dim s3 As String
 		Dim len1 As Short
-		Dim StrRunMode As String = ""
+		Dim StrRunPeriod As String = ""
 		
 		GGlobal.SummaryFile.WriteLine_Renamed(GGlobal.MMessage.FindMessage(34, 0))
 		GGlobal.SummaryFile.WriteLine_Renamed(" " & GGlobal.MMessage.FindMessage(34, 1) & " " & IIf(GGlobal.Automatic = True, GGlobal.MMessage.FindMessage(34, 2), GGlobal.MMessage.FindMessage(34, 3)))
@@ -344,12 +344,12 @@ Friend Class GMBatch
 			GGlobal.SummaryFile.WriteLine_Renamed(" " & GGlobal.MMessage.FindMessage(34, 4) & " " & GGlobal.GGEXPI.Cashier.Code.Value)
 		End If
 		If Not StartDate Is Nothing Then
-			StrRunMode = " " & GGlobal.MMessage.FindMessage(34, 5) & " " & StartDate.DateFormatString
+			StrRunPeriod = " " & GGlobal.MMessage.FindMessage(34, 5) & " " & StartDate.DateFormatString
 		End If
 		If Not EndDate Is Nothing Then
-			StrRunMode = StrRunMode & " " & GGlobal.MMessage.FindMessage(34, 6) & " " & EndDate.DateFormatString
+			StrRunPeriod = StrRunPeriod & " " & GGlobal.MMessage.FindMessage(34, 6) & " " & EndDate.DateFormatString
 		End If
-		If StrRunMode <> "" Then GGlobal.SummaryFile.WriteLine_Renamed(StrRunMode)
+		If StrRunPeriod <> "" Then GGlobal.SummaryFile.WriteLine_Renamed(StrRunPeriod)
 		
 		s1 = GGlobal.MMessage.FindMessage(34, 7)
 		s2 = GGlobal.MMessage.FindMessage(34, 8)
@@ -364,11 +364,11 @@ Friend Class GMBatch
 		' run of 1h02m03s shows 01:02:03, while a run of 25 hours shows 01:00:00.
 		GGlobal.SummaryFile.WriteLine_Renamed(" " & GBasicGBGlobal_definst.GB.Tabul(s3, len1) & " : " & Date.FromOADate(endRun.Value.ToOADate - startRun.Value.ToOADate).ToString("HH:mm:ss"))
 		
-		StrRunPeriod = GGlobal.MMessage.FindMessage(34, 9)
+		StrResult = GGlobal.MMessage.FindMessage(34, 9)
 		If success = True Then
-			GGlobal.SummaryFile.WriteLine_Renamed(" " & StrRunPeriod & " " & GGlobal.MMessage.FindMessage(34, 10))
+			GGlobal.SummaryFile.WriteLine_Renamed(" " & StrResult & " " & GGlobal.MMessage.FindMessage(34, 10))
 		Else
-			GGlobal.SummaryFile.WriteLine_Renamed(" " & StrRunPeriod & " " & GGlobal.MMessage.FindMessage(34, 11))
+			GGlobal.SummaryFile.WriteLine_Renamed(" " & StrResult & " " & GGlobal.MMessage.FindMessage(34, 11))
 			GGlobal.SummaryFile.WriteLine_Renamed(" " & GGlobal.ErrMessage)
 		End If
 	End Sub
@@ -498,7 +498,7 @@ Friend Class GMBatch
                ' whole run succeeded.
                If usercodes IsNot Nothing AndAlso usercodes.Count > 0 Then
                    userList = makeToList(UserToCashiers(Batch.CompanyCode, usercodes))
-                   Dim resultMail As MSMailParam = InitMailParamForEsult(Batch, userList, s)
+                   Dim resultMail As MSMailParam = InitMailParamForResult(Batch, userList, s)
                    If resultMail IsNot Nothing Then GGUI.SendToEMail(resultMail)
                End If
            End If
@@ -565,7 +565,7 @@ Friend Class GMBatch
        ''' Returns Nothing, after tracing the reason, when the company has no sender address or
        ''' mail server, or when no recipient has an address. The caller then skips the mail.
        ''' </summary>
-       Private Function InitMailParamForEsult(ByVal Batch As GBatch, ByVal userList As String, ByVal filePath As String) As MSMailParam
+       Private Function InitMailParamForResult(ByVal Batch As GBatch, ByVal userList As String, ByVal filePath As String) As MSMailParam
            Dim res As New MSMailParam
            res.MSMail_AttachmentName = filePath
            res.MSMail_DeliveryNotification = False
@@ -905,7 +905,7 @@ L0:
        Sub PrintBatchTree(ByVal List As String)
            Dim IsOk As Boolean
            Dim IsThereSomething As Boolean
-           Dim IimageCount As Short
+           Dim FormulaNum As Short
            Dim Message As GMessage
            Dim Ifile As String = ""
            Dim company As GData.GCompany
@@ -938,21 +938,21 @@ L0:
            gbs.set_FFormulas(12, "FNo='" & GGlobal.MMessage.FindMessage(43, 0) & "'")
 
            'Paramétrage des noms de rapports
-           IimageCount = 13
+           FormulaNum = 13
            ' Formula slots 0 to 12 are fixed. Slots from 13 onward are filled in order from
            ' message groups 45 and 14, named FWD<code> and FTE<code>. The report must define
            ' formulas with those names.
            IsThereSomething = GGlobal.MMessage.FindFirstMessage(45, Message)
            Do While IsThereSomething = True
-               gbs.set_FFormulas(IimageCount, "FWD" & Message.Code & "='" & GBasicGBGlobal_definst.GB.VBtoCR(Message.Message) & "'")
-               IimageCount = IimageCount + 1
+               gbs.set_FFormulas(FormulaNum, "FWD" & Message.Code & "='" & GBasicGBGlobal_definst.GB.VBtoCR(Message.Message) & "'")
+               FormulaNum = FormulaNum + 1
                IsThereSomething = GGlobal.MMessage.FindNextMessage(Message)
            Loop
 
            IsThereSomething = GGlobal.MMessage.FindFirstMessage(14, Message)
            Do While IsThereSomething = True
-               gbs.set_FFormulas(IimageCount, "FTE" & Message.Code & "='" & GBasicGBGlobal_definst.GB.VBtoCR(Message.Message) & "'")
-               IimageCount = IimageCount + 1
+               gbs.set_FFormulas(FormulaNum, "FTE" & Message.Code & "='" & GBasicGBGlobal_definst.GB.VBtoCR(Message.Message) & "'")
+               FormulaNum = FormulaNum + 1
                IsThereSomething = GGlobal.MMessage.FindNextMessage(Message)
            Loop
            ' The report file name comes from configuration, with a default relative path. It is
