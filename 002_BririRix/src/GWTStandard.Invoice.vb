@@ -25,10 +25,10 @@ Partial Class GWTStandard
 		Dim Expr As GColExp
 		Dim UseInvoiceDetail As Boolean
 		Dim UseSalePaymentDetail As Boolean
-		Dim strSQL As String
+		Dim DateFormat As String
 		
 		' Date format string handed to GFormatDate for the invoice date columns below.
-		strSQL = GBDate.StringFormatOfDate
+		DateFormat = GBDate.StringFormatOfDate
 		
 		' These leading columns come before every export column and carry no Col alias.
 		req = "SELECT I.CompanyCode, I.ContractCustomer_Code as CCCode"
@@ -240,13 +240,13 @@ Partial Class GWTStandard
 					req = req & ", I.Code"
 					
 				Case ERefInfoCode.ERI_I_InvoiceDate
-					req = req & ", " & GBasicGBGlobal_definst.GB.SQLConverter.GFormatDate(GInvoicingGIGlobal_definst.GI.BaseType, "I.InvoiceDate", strSQL)
+					req = req & ", " & GBasicGBGlobal_definst.GB.SQLConverter.GFormatDate(GInvoicingGIGlobal_definst.GI.BaseType, "I.InvoiceDate", DateFormat)
 					
 				Case ERefInfoCode.ERI_I_CreationDate
-					req = req & ", " & GBasicGBGlobal_definst.GB.SQLConverter.GFormatDate(GInvoicingGIGlobal_definst.GI.BaseType, "I.CreationDate", strSQL)
+					req = req & ", " & GBasicGBGlobal_definst.GB.SQLConverter.GFormatDate(GInvoicingGIGlobal_definst.GI.BaseType, "I.CreationDate", DateFormat)
 					
 				Case ERefInfoCode.ERI_I_PaymentDate
-					req = req & ", " & GBasicGBGlobal_definst.GB.SQLConverter.GFormatDate(GInvoicingGIGlobal_definst.GI.BaseType, "I.PaymentDate", strSQL)
+					req = req & ", " & GBasicGBGlobal_definst.GB.SQLConverter.GFormatDate(GInvoicingGIGlobal_definst.GI.BaseType, "I.PaymentDate", DateFormat)
 					
 				' These codes add nothing to the SELECT; their values do not come from the invoice
 				' tables.

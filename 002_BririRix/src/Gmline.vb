@@ -80,12 +80,12 @@ Friend Class GMLine
 	Public Function IsDeleteValid(ByVal Line As GLine) As Boolean
 		Dim SQLErr As Boolean
 		Dim UsedBy As Collection
-		Dim L2DeleteList As GDeleteList
+		Dim DeleteList As GDeleteList
 		Dim TableExp As GTableExp
 		Dim Batch As GBatch
 		
 		UsedBy = New Collection
-		L2DeleteList = New GDeleteList
+		DeleteList = New GDeleteList
 		TableExp = New GTableExp
 		Batch = New GBatch
 		IsDeleteValid = True
@@ -101,9 +101,9 @@ Friend Class GMLine
 			SQLErr = MBatch.FindNextBatchUsingLine(Batch)
 		End While
 		If UsedBy.Count > 0 Then
-			L2DeleteList.EnableDelete = True
-			L2DeleteList.ObjectCode = Line.Code.Value
-			IsDeleteValid = (UpgradeSupport.GUIGUIGlobal_definst.GU.ShowDeleteList(L2DeleteList, UsedBy) = System.Windows.Forms.DialogResult.OK)
+			DeleteList.EnableDelete = True
+			DeleteList.ObjectCode = Line.Code.Value
+			IsDeleteValid = (UpgradeSupport.GUIGUIGlobal_definst.GU.ShowDeleteList(DeleteList, UsedBy) = System.Windows.Forms.DialogResult.OK)
 		End If
 	End Function
 	
