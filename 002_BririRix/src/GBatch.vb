@@ -271,7 +271,6 @@ Public Class GBatch
     End Sub
 	
     Public Function NeedDates() As Boolean
-        Dim myRunResult As Boolean
         Dim ExportTest As GExport
         ExportTest = New GExport
         ' Run the batch do not move on to next Export if dates are needed
@@ -280,8 +279,7 @@ Public Class GBatch
             ' The same GExport object is refilled by each FindNextExport, so the loop relies on
             ' FindFirstExport having filled it first.
             Do
-                myRunResult = ExportTest.NeedDates()
-                If myRunResult Then
+                If ExportTest.NeedDates() Then
                     ' Close all result file as this may be opened in MBatch.Run
                     GGlobal.MExport.CloseAllResults()
                     ' Stops at the first export that needs dates; the result stays False when no

@@ -26,7 +26,6 @@ Partial Friend Class GWTStandard
         Dim TmpBool As GBasic.GBBoolean = New GBasic.GBBoolean
         Dim Found As GBasic.GBString = New GBasic.GBString
         Dim ReferenceCurrent As GBasic.GBDate
-        Dim RefCodeCurrent As Short
         Dim TicketCode As String
 
         Line1 = New GLine
@@ -309,8 +308,7 @@ Partial Friend Class GWTStandard
                         ' One INSERT is made per accepted row, with the values in column-list
                         ' order.
                         SQL = "INSERT INTO Tmp VALUES ("
-                        RefCodeCurrent = Line1.ColExpList.Count
-                        For i = 1 To RefCodeCurrent
+                        For i = 1 To Line1.ColExpList.Count
                             ColExp = Line1.ColExpList(i)
                             If i > 1 Then SQL = SQL & ","
                             If GGlobal.MRefInfo.IsDBRefInfo(ColExp.RefInfo_Code) Then
