@@ -513,18 +513,18 @@ L0:
     End Function
 
     Public Function ExpandSDValidity(ByRef ColExp As GColExp) As Boolean
-        Dim myShort As Short
+        Dim myDuration As Short
         Dim myVal As GBString = New GBString
         Dim returnValue As Boolean
         Dim myTicket As GTicket = Nothing
-        Dim myinteger2 As Integer
-        myinteger2 = 0
+        Dim myCount As Integer
+        myCount = 0
         ' The leading "0;" fills the count field, so a three-part "product;customer;duration"
         ' value fits the four-field layout DecodeTicketString expects. The function always returns
         ' True and clears Val when the lookup fails.
-        returnValue = DecodeTicketString("0;" + ColExp.Val.Value, myTicket, myShort, myinteger2)
+        returnValue = DecodeTicketString("0;" + ColExp.Val.Value, myTicket, myDuration, myCount)
         If returnValue Then
-            returnValue = GetSDValidity(myTicket.Code.Value, myShort, myVal)
+            returnValue = GetSDValidity(myTicket.Code.Value, myDuration, myVal)
         End If
         ColExp.Val.Value = IIf(returnValue, myVal.Value, "")
         ExpandSDValidity = True
@@ -532,30 +532,30 @@ L0:
     End Function
 
     Public Function ExpandSDCustomerType(ByRef ColExp As GColExp) As Boolean
-        Dim myShort As Short
+        Dim myDuration As Short
         Dim myVal As GBString = New GBString
         Dim myTicket As GTicket = Nothing
         Dim returnValue As Boolean
-        Dim myinteger2 As Integer
-        myinteger2 = 0
+        Dim myCount As Integer
+        myCount = 0
         ' The prepended "0;" serves the same purpose as in ExpandSDValidity. The function always
         ' returns True and sets Val to "" on any failure.
-        returnValue = DecodeTicketString("0;" + ColExp.Val.Value, myTicket, myShort, myinteger2)
+        returnValue = DecodeTicketString("0;" + ColExp.Val.Value, myTicket, myDuration, myCount)
         If returnValue Then
-            returnValue = GetSDCustomerType(myTicket.Code.Value, myShort, myVal)
+            returnValue = GetSDCustomerType(myTicket.Code.Value, myDuration, myVal)
         End If
         ColExp.Val.Value = IIf(returnValue, myVal.Value, "")
         ExpandSDCustomerType = True
     End Function
 
     Public Function ExpandNbRefUnit(ByRef ColExp As GColExp) As Boolean
-        Dim myinteger As Integer
+        Dim myDuration As Integer
         Dim myDoubleElement As GBDouble = Nothing
         Dim returnValue As Boolean = True
 
         Dim myTicket As GTicket = Nothing
-        Dim myinteger2 As Integer
-        myinteger2 = 0
+        Dim myCount As Integer
+        myCount = 0
 
 
         On Error GoTo L0
@@ -570,9 +570,9 @@ L0:
 
         'decode the ticketstring: TicketValue ; ProductTypeCode ; CustomerTypeCode ; duration
         If returnValue Then
-            ' The ByRef Short duration field lands in myinteger and the leading count field in
-            ' myinteger2. For "3;P;C;2" with 1.5 ref units, the result is 2 * 3 * 1.5 = 9.
-            returnValue = DecodeTicketString(ColExp.Val.Value, myTicket, myinteger, myinteger2)
+            ' The ByRef Short duration field lands in myDuration and the leading count field in
+            ' myCount. For "3;P;C;2" with 1.5 ref units, the result is 2 * 3 * 1.5 = 9.
+            returnValue = DecodeTicketString(ColExp.Val.Value, myTicket, myDuration, myCount)
 
         End If
         If returnValue Then
@@ -581,11 +581,11 @@ L0:
             ' For this code only the sign of the count is kept, so "3;P;C;2" with 1.5 ref units
             ' gives 2 * 1 * 1.5 = 3. A count of 0 stays 0.
             If ColExp.RefInfo_Code = ERefInfoCode.ERI_NbTicketRefUnit Then
-                Select Case myinteger2
+                Select Case myCount
                     Case Is < 0
-                        myinteger2 = -1
+                        myCount = -1
                     Case Is > 0
-                        myinteger2 = 1
+                        myCount = 1
                 End Select
 
             End If
@@ -593,7 +593,7 @@ L0:
             returnValue = Not (myDoubleElement Is Nothing)
         End If
         If returnValue Then
-            ColExp.Val.Value = (myinteger * myinteger2) * myDoubleElement.Value
+            ColExp.Val.Value = (myDuration * myCount) * myDoubleElement.Value
         Else
             GGEXPI.Error.Init(MMessage, 2, EGMColExp.ENbRefUnitNotCalculated, EErrorLevel.ERR_LOG, "GMColExp", "ExpandNbRefUnit", ColExp.Val.Value, "", 0, "")
             ColExp.Trace(ErrMessage())
@@ -687,16 +687,16 @@ L0:
     Public Function ExpandCategory(ByRef ColExp As GColExp) As Boolean
         ' Cat Valeur is supposed never empty
         Dim returnValue As Boolean = True
-        Dim mytick As GTicket = Nothing
-        Dim myshort As Short
+        Dim myTicket As GTicket = Nothing
+        Dim myDuration As Short
         Dim NameTicket As String()
         NameTicket = ColExp.Val.Value.Split(";")
         ' Expects exactly three ";"-separated fields with a Short in the last one. Any other
         ' shape, or an unknown ticket, logs an error and returns False.
-        returnValue = NameTicket.Length = 3 AndAlso Short.TryParse(NameTicket(2), myshort)
+        returnValue = NameTicket.Length = 3 AndAlso Short.TryParse(NameTicket(2), myDuration)
         If returnValue Then
-            mytick = GDataProxy.GetTicket(New GBString(NameTicket(0)), New GBString(NameTicket(1)), myshort)
-            returnValue = mytick IsNot Nothing
+            myTicket = GDataProxy.GetTicket(New GBString(NameTicket(0)), New GBString(NameTicket(1)), myDuration)
+            returnValue = myTicket IsNot Nothing
         End If
 
         If returnValue Then
@@ -704,13 +704,13 @@ L0:
                 Case ERefInfoCode.ERIDuration
                     ' The duration is appended as two digits, so unit "D" with duration 7 gives
                     ' "D07".
-                    ColExp.Val.Value = mytick.Unit_Code.Value & myshort.ToString("00")
+                    ColExp.Val.Value = myTicket.Unit_Code.Value & myDuration.ToString("00")
                 Case ERefInfoCode.ERIProductType
-                    ColExp.Val.Value = mytick.ProductType_Code.Value
+                    ColExp.Val.Value = myTicket.ProductType_Code.Value
                 Case ERefInfoCode.ERICustomerType
-                    ColExp.Val.Value = mytick.CustomerType_Code.Value
+                    ColExp.Val.Value = myTicket.CustomerType_Code.Value
                 Case ERefInfoCode.ERIUnit
-                    ColExp.Val.Value = mytick.Unit_Code.Value
+                    ColExp.Val.Value = myTicket.Unit_Code.Value
                 Case Else
                     returnValue = False
             End Select
@@ -916,15 +916,15 @@ L0:
     ''' fields 1 and 2 used for the ticket lookup. Any other shape returns False without changing
     ''' ticket.
     ''' </summary>
-    Private Function DecodeTicketString(ByVal ticketValue As String, ByRef ticket As GTicket, ByRef myshort As Short, ByRef myinteger As Integer) As Boolean
+    Private Function DecodeTicketString(ByVal ticketValue As String, ByRef ticket As GTicket, ByRef duration As Short, ByRef count As Integer) As Boolean
 
         Dim NameTicket As String()
         Dim returnvalue As Boolean = True
 
         NameTicket = ticketValue.Split(";")
-        returnvalue = NameTicket.Length = 4 AndAlso Short.TryParse(NameTicket(3), myshort) AndAlso Integer.TryParse(NameTicket(0), myinteger)
+        returnvalue = NameTicket.Length = 4 AndAlso Short.TryParse(NameTicket(3), duration) AndAlso Integer.TryParse(NameTicket(0), count)
         If returnvalue Then
-            ticket = GDataProxy.GetTicket(New GBString(NameTicket(1)), New GBString(NameTicket(2)), myshort)
+            ticket = GDataProxy.GetTicket(New GBString(NameTicket(1)), New GBString(NameTicket(2)), duration)
             returnvalue = ticket IsNot Nothing
         End If
         Return returnvalue
