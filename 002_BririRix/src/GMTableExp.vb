@@ -350,7 +350,7 @@ Friend Class GMTableExp
         Accs = Nothing
 
         If Limit.UseCriteria(GDeclaration.ERefCriteria.ERCTicketAcc) OrElse Line.UseRefInfo(GDeclaration.ERefInfoCode.ERITicketAccGroup_Code) Then
-            Ok = BuildGroupList(Limit, GDeclaration.ERefCriteria.ERCTicketAcc, UpgradeSupport.GDataGDGlobal_definst.GD.GetGroupTypeCode(CType(0, GData.GDeclaration.EGroupTypeCode)), Accs)
+            Ok = BuildGroupList(Limit, GDeclaration.ERefCriteria.ERCTicketAcc, UpgradeSupport.GDataGDGlobal_definst.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.EGTTicketAcc), Accs)
         End If
 
         BuildAccs = Ok
@@ -363,7 +363,7 @@ Friend Class GMTableExp
         TTypes = Nothing
 
         If Limit.UseCriteria(GDeclaration.ERefCriteria.ERCTicketType) OrElse Line.UseRefInfo(GDeclaration.ERefInfoCode.ERITicketTypeGroup_Code) Then
-            Ok = BuildGroupList(Limit, GDeclaration.ERefCriteria.ERCTicketType, UpgradeSupport.GDataGDGlobal_definst.GD.GetGroupTypeCode(CType(3, GData.GDeclaration.EGroupTypeCode)), TTypes)
+            Ok = BuildGroupList(Limit, GDeclaration.ERefCriteria.ERCTicketType, UpgradeSupport.GDataGDGlobal_definst.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.EGTTicketType), TTypes)
         End If
 
         BuildTTypes = Ok

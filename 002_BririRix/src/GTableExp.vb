@@ -236,7 +236,7 @@ Public Class GTableExp
     End Function
 
     ''' <summary>
-    ''' Any WorkingDate other than 0 means dates are needed. The constructor starts it at EWDNone.
+    ''' Any WorkingDate other than EWDNone means dates are needed. The constructor starts it there.
     ''' </summary>
     Public Function NeedDates() As Boolean
         ' *********************************************************************
@@ -245,7 +245,7 @@ Public Class GTableExp
         '
         ' *********************************************************************
 
-        NeedDates = CType(mvarWorkingDate, Integer) <> 0
+        NeedDates = mvarWorkingDate <> GDeclaration.EWorkingDate.EWDNone
     End Function
     Private Sub Class_Initialize_Renamed()
         ' *********************************************************************
