@@ -168,7 +168,7 @@ Friend Class GMBatch
            If Find = True Then
                Call InitWithResult(rs, Batch)
            Else
-               GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, 8, EGMBatch.EBatchNotFound, GBasic.GDeclaration.EErrorLevel.ELNone, "GMBatch", "Find", Code.Value, "", 0, "")
+               GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, GDeclaration.EGGEXPDomain.EGGEXPDGMBatch, EGMBatch.EBatchNotFound, GBasic.GDeclaration.EErrorLevel.ELNone, "GMBatch", "Find", Code.Value, "", 0, "")
            End If
            If Not rs Is Nothing Then Call rs.Close()
        End Function

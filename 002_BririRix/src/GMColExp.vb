@@ -330,20 +330,20 @@ Friend Class GMColExp
             If ((ColExp.SizeMax > 0) And (Len(ColExp.Val.Value) > ColExp.SizeMax)) Then
                 Select Case ColExp.RefInfo.DataType
                     Case ERefInfoType.ERIT_TEXT
-                        GGEXPI.Error.Init(MMessage, 2, EGMColExp.ETextTruncated, EErrorLevel.ERR_LOG, "GMColExp", "FormatVal", ColExp.Val.Value, "", 0, "")
+                        GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.ETextTruncated, EErrorLevel.ERR_LOG, "GMColExp", "FormatVal", ColExp.Val.Value, "", 0, "")
                         ColExp.Val.Value = Left(ColExp.Val.Value, ColExp.SizeMax)
                         ColExp.Trace(ErrMessage())
                         returnValue = True
                     Case ERefInfoType.ERIT_LONG, ERefInfoType.ERIT_DOUBLE
-                        GGEXPI.Error.Init(MMessage, 2, EGMColExp.ENumberTruncated, EErrorLevel.ERR_ERROR, "GMColExp", "FormatVal", ColExp.Val.Value, "", 0, "")
+                        GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.ENumberTruncated, EErrorLevel.ERR_ERROR, "GMColExp", "FormatVal", ColExp.Val.Value, "", 0, "")
                         ColExp.Trace(ErrMessage())
                         returnValue = False
                     Case ERefInfoType.ERIT_DATE
-                        GGEXPI.Error.Init(MMessage, 2, EGMColExp.EDateTruncated, EErrorLevel.ERR_ERROR, "GMColExp", "FormatVal", ColExp.Val.Value, "", 0, "")
+                        GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.EDateTruncated, EErrorLevel.ERR_ERROR, "GMColExp", "FormatVal", ColExp.Val.Value, "", 0, "")
                         ColExp.Trace(ErrMessage())
                         returnValue = False
                     Case Else
-                        GGEXPI.Error.Init(MMessage, 2, EGMColExp.EDataTruncated, EErrorLevel.ERR_ERROR, "GMColExp", "FormatVal", ColExp.Val.Value, "", 0, "")
+                        GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.EDataTruncated, EErrorLevel.ERR_ERROR, "GMColExp", "FormatVal", ColExp.Val.Value, "", 0, "")
                         ColExp.Trace(ErrMessage())
                         returnValue = False
                 End Select
@@ -369,7 +369,7 @@ Friend Class GMColExp
             ' column with SizeMin > 0 is already spaces here and passes. Only columns without
             ' SizeMin padding can fail as empty.
             If Not (ColExp.AllowEmpty.Value) And (ColExp.Val.Value = "") Then
-                GGEXPI.Error.Init(MMessage, 2, EGMColExp.EEmptyZoneNotAllowed, EErrorLevel.ERR_ERROR, "GMLine", "Run", " " & MMessage.FindMessage(32, 4) & " " & ColExp.NumOrder & " [" & MMessage.FindMessage(0, ColExp.RefInfo_Code) & "]", "", 0, "")
+                GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.EEmptyZoneNotAllowed, EErrorLevel.ERR_ERROR, "GMLine", "Run", " " & MMessage.FindMessage(32, 4) & " " & ColExp.NumOrder & " [" & MMessage.FindMessage(0, ColExp.RefInfo_Code) & "]", "", 0, "")
                 returnValue = False
             End If
         End If
@@ -384,7 +384,7 @@ Friend Class GMColExp
         FormatedVal = VB6.Format(BasicVal, SFormat)
         Return True
 L0:
-        GGEXPI.Error.Init(MMessage, 2, EGMColExp.EFormatNotValid, EErrorLevel.ERR_ERROR, "GMColExp", "BasicFormat", SFormat, "", 0, "")
+        GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.EFormatNotValid, EErrorLevel.ERR_ERROR, "GMColExp", "BasicFormat", SFormat, "", 0, "")
         Return False
     End Function
 
@@ -468,7 +468,7 @@ L0:
             ColExp.Val.Value = myTs.Value
         End If
         If Not returnValue Then
-            GGEXPI.Error.Init(MMessage, 2, EGMColExp.EExpandTsInvalid, EErrorLevel.ERR_ERROR, "GMColExp", "ExpandTicket", ColExp.Val.Value, "", 0, "")
+            GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.EExpandTsInvalid, EErrorLevel.ERR_ERROR, "GMColExp", "ExpandTicket", ColExp.Val.Value, "", 0, "")
             ColExp.Trace(ErrMessage())
         End If
         Return returnValue
@@ -487,7 +487,7 @@ L0:
             ColExp.Val.Value = myAcc.Value
         End If
         If Not returnValue Then
-            GGEXPI.Error.Init(MMessage, 2, EGMColExp.EExpandAccsInvalid, EErrorLevel.ERR_ERROR, "GMColExp", "ExpandAccs", ColExp.Val.Value, "", 0, "")
+            GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.EExpandAccsInvalid, EErrorLevel.ERR_ERROR, "GMColExp", "ExpandAccs", ColExp.Val.Value, "", 0, "")
             ColExp.Trace(ErrMessage())
         End If
         Return returnValue
@@ -506,7 +506,7 @@ L0:
             ColExp.Val.Value = myTType.Value
         End If
         If Not returnValue Then
-            GGEXPI.Error.Init(MMessage, 2, EGMColExp.EExpandTTypesInvalid, EErrorLevel.ERR_ERROR, "GMColExp", "ExpandTTypes", ColExp.Val.Value, "", 0, "")
+            GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.EExpandTTypesInvalid, EErrorLevel.ERR_ERROR, "GMColExp", "ExpandTTypes", ColExp.Val.Value, "", 0, "")
             ColExp.Trace(ErrMessage())
         End If
         Return returnValue
@@ -595,7 +595,7 @@ L0:
         If returnValue Then
             ColExp.Val.Value = (myDuration * myCount) * myDoubleElement.Value
         Else
-            GGEXPI.Error.Init(MMessage, 2, EGMColExp.ENbRefUnitNotCalculated, EErrorLevel.ERR_LOG, "GMColExp", "ExpandNbRefUnit", ColExp.Val.Value, "", 0, "")
+            GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.ENbRefUnitNotCalculated, EErrorLevel.ERR_LOG, "GMColExp", "ExpandNbRefUnit", ColExp.Val.Value, "", 0, "")
             ColExp.Trace(ErrMessage())
             ColExp.Val.Value = 0
         End If
@@ -613,7 +613,7 @@ L0:
         ' Val must be exactly two numeric parts joined by "-". Otherwise the error is recorded
         ' without a trace and Val is left unchanged.
         If tDataCarrier.Length <> 2 OrElse Not IsNumeric(tDataCarrier(0)) OrElse Not IsNumeric(tDataCarrier(1)) Then
-            GGEXPI.Error.Init(MMessage, 2, EGMColExp.EInvalidDataCarrier, EErrorLevel.ERR_ERROR, "GMColExp", "ExpandLuhnKey", ColExp.Val.Value, "", 0, "")
+            GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.EInvalidDataCarrier, EErrorLevel.ERR_ERROR, "GMColExp", "ExpandLuhnKey", ColExp.Val.Value, "", 0, "")
             Return False
         End If
         ColExp.Val.Value = GGBasic.LuhnCheck(tDataCarrier(0), tDataCarrier(1))

@@ -219,7 +219,7 @@ Friend Class GMExport
         If Find Then
             Call InitWithResult(Result, Export)
         Else
-            Call GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, 13, 0, 0, "GMExport", "Find", Code.Value, "", 0, "")
+            Call GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, GDeclaration.EGGEXPDomain.EGGEXPDGMExport, EGMexport.EExportNotFound, 0, "GMExport", "Find", Code.Value, "", 0, "")
         End If
         If Not Result Is Nothing Then Call Result.Close()
 

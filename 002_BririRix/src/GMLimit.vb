@@ -150,7 +150,7 @@ Friend Class GMLimit
 			
 			' Any miss, including zero rows or duplicates, is reported at fatal level with the
 			' requested code.
-			GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, 7, 0, GBasic.GDeclaration.EErrorLevel.EFatal, "GMLimit", "Find", Code.Value, "", 0, "")
+			GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, GDeclaration.EGGEXPDomain.EGGEXPDGMLimit, EGMLimit.ELimitNotFound, GBasic.GDeclaration.EErrorLevel.EFatal, "GMLimit", "Find", Code.Value, "", 0, "")
 			
 		End If
 		If Not Result Is Nothing Then Result.Close()

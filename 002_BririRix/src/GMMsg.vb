@@ -9,19 +9,15 @@ Friend Class GMMsg
     '****************
     Public Function GetGlobalErrMessage(ByRef Code As ERunGlobalErrMsg, Optional ByRef CleanMsg As Boolean = True) As String
         'Specific to /DG Version
-        Dim Domain2 As Short = 54
         ' Error messages sit in message domain 54. CShort raises an overflow for any enum value
         ' outside the Short range.
-        Dim Code2 As Short = CShort(Code)
-        GetGlobalErrMessage = GetMessage(Domain2, Code2, CleanMsg)
+        GetGlobalErrMessage = GetMessage(EGGEXPDomain.EGGEXPDRunGlobalErrMsg, CShort(Code), CleanMsg)
     End Function
     Public Function GetGlobalMessage(ByRef Code As EGlobalMessage, Optional ByRef CleanMsg As Boolean = False) As String
         'day 20161003 - export universel
-        Dim Domain2 As Short = 56
         ' General messages sit in domain 56 and, unlike error messages, come back uncleaned unless
         ' the caller asks for cleaning.
-        Dim Code2 As Short = CShort(Code)
-        GetGlobalMessage = GetMessage(Domain2, Code2, CleanMsg)
+        GetGlobalMessage = GetMessage(EGGEXPDomain.EGGEXPDGlobalMessage, CShort(Code), CleanMsg)
     End Function
     Private Function GetMessage(ByRef domain As Short, ByRef Code As Short, ByRef CleanMsg As Boolean) As String
         GetMessage = GGlobal.MMessage.FindMessage(domain, Code)

@@ -148,7 +148,7 @@ Friend Class GMNumCounter
         If Find Then
             Call InitWithResult(RdoResult, NumCounter)
         Else
-            GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, 44, 0, , "GMNumCounter", "Find", Code.Value)
+            GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, GDeclaration.EGGEXPDomain.EGGEXPDGMNumCounter, EGMNumCounter.ENumCounterNotFound, , "GMNumCounter", "Find", Code.Value)
         End If
         If Not RdoResult Is Nothing Then RdoResult.Close()
     End Function
@@ -249,7 +249,7 @@ Friend Class GMNumCounter
         Exit Function
 ErrorHandler:
         'dayG7 - 20120119
-        GGEXPI.Error.Init(MMessage, 44, 2, , "GMNumCounter", "Calculate", NumCounter.Code.Value)
+        GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMNumCounter, EGMNumCounter.ENumCounterOverFlow, , "GMNumCounter", "Calculate", NumCounter.Code.Value)
 
         SetNextValue = False
     End Function
@@ -266,7 +266,7 @@ ErrorHandler:
         GetCurrentValue = Not NumCounter.IsExceeded()
         If Not GetCurrentValue Then
             'dayG7 - 20120119
-            GGEXPI.Error.Init(MMessage, 44, 1, , "GMNumCounter", "GetCurrentValue", NumCounter.Code.Value & "=" & NumCounter.CurrentValue.Value)
+            GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMNumCounter, EGMNumCounter.ENumCounterExceeded, , "GMNumCounter", "GetCurrentValue", NumCounter.Code.Value & "=" & NumCounter.CurrentValue.Value)
 
             ' In interactive runs the counter is shown so the user can correct it, then checked
             ' again. In automatic mode the call fails at once.

@@ -146,7 +146,7 @@ Friend Class GMTableExp
         If (Find) Then
             InitWithResult(Result, TableExp)
         Else
-            GGEXPI.Error.Init(MMessage, 9, 1, 0, "GMGMTableExp", "Find", Code.Value, "", 0, "")
+            GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMTableExp, EGMTableExp.ETableExpNotFound, 0, "GMGMTableExp", "Find", Code.Value, "", 0, "")
         End If
         If Result IsNot Nothing Then Result.Close()
     End Function

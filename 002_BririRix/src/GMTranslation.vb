@@ -312,7 +312,7 @@ Friend Class GMTranslation
 				' A miss logs warning 36 as "code value->?" and returns False. ValTrans is not
 				' modified.
 				If Not RC Then
-					GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, 36, 0, GBasic.GDeclaration.EErrorLevel.ECLWarning, "GMTranslation", "Translate", Translation.Code.Value & " " & Val & "->?")
+					GGlobal.GGEXPI.Error.Init(GGlobal.MMessage, GDeclaration.EGGEXPDomain.EGGEXPDGMTranslation, EGMTranslation.EValTransNotFound, GBasic.GDeclaration.EErrorLevel.ECLWarning, "GMTranslation", "Translate", Translation.Code.Value & " " & Val & "->?")
 				End If
 			End If
 			If RC Then
