@@ -232,7 +232,7 @@ Public Class GBatch
     Public Sub Trace(ByRef s As String)
         ' Each line is prefixed with message 32 and the batch code, and is written at the batch
         ' trace level.
-        Call GGlobal.TraceFile.TraceLine(GGlobal.MMessage.FindMessage(32, 0) & " " & mvarCode.Value & " - " & s, GDeclaration.ETraceLevel.ETLBatch)
+        Call GGlobal.TraceFile.TraceLine(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONBatch) & " " & mvarCode.Value & " - " & s, GDeclaration.ETraceLevel.ETLBatch)
     End Sub
 	
     Public Function FindFirstExport(ByRef Export As GExport) As Boolean

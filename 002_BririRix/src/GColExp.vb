@@ -202,7 +202,7 @@ Private Translation As GTranslation
     End Property
     Public Sub Trace(ByRef s As String)
         ' The order number is padded to two digits: 7 gives "07", while 123 stays "123".
-        TraceFile.TraceLine("     " & MMessage.FindMessage(32, 4) & " " & mvarNumOrder.ToString("00") & " - " & s, ETraceLevel.ETLLine)
+        TraceFile.TraceLine("     " & MMessage.FindMessage(EGGEXPDomain.EGGEXPDObjectNames, EObjectName.EONColExp) & " " & mvarNumOrder.ToString("00") & " - " & s, ETraceLevel.ETLLine)
     End Sub
     Public Function FormatVal() As Boolean
         Return MColExp.FormatVal(Me)

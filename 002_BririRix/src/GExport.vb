@@ -59,7 +59,7 @@ Public Class GExport
     ''' The line is written only when the trace file's maximum level is ETLExport or higher.
     ''' </summary>
     Public Sub Trace(ByRef s As String)
-        GGlobal.TraceFile.TraceLine(" " & GGlobal.MMessage.FindMessage(32, 1) & " " & mvarCode.Value & " - " & s, GDeclaration.ETraceLevel.ETLExport)
+        GGlobal.TraceFile.TraceLine(" " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONExport) & " " & mvarCode.Value & " - " & s, GDeclaration.ETraceLevel.ETLExport)
     End Sub
 
     Public Function Run() As Boolean

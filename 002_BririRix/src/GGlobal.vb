@@ -107,18 +107,18 @@ Module GGlobal
         ' First line of the error message
 
         If GGEXPI.Error.Level = GBasic.GDeclaration.EErrorLevel.EEL_NoError Then
-            ErrMessage = MMessage.FindMessage(33, 10) '  No error
+            ErrMessage = MMessage.FindMessage(EGGEXPDomain.EGGEXPDTrace, 10) '  No error
         Else
-            ErrMessage = MMessage.FindMessage(33, 11) '  Error
+            ErrMessage = MMessage.FindMessage(EGGEXPDomain.EGGEXPDTrace, 11) '  Error
         End If
 
         ErrMessage = ErrMessage & ": " & GGEXPI.Error.message.Message
 
-        If GGEXPI.Error.Info <> "" Then ErrMessage = ErrMessage & ", " & MMessage.FindMessage(33, 15) & ":" & GGEXPI.Error.Info
-        If GGEXPI.Error.Class <> "" Then ErrMessage = ErrMessage & ", " & MMessage.FindMessage(33, 12) & ":" & GGEXPI.Error.Class
-        If GGEXPI.Error.Method <> "" Then ErrMessage = ErrMessage & ", " & MMessage.FindMessage(33, 13) & ":" & GGEXPI.Error.Method
+        If GGEXPI.Error.Info <> "" Then ErrMessage = ErrMessage & ", " & MMessage.FindMessage(EGGEXPDomain.EGGEXPDTrace, 15) & ":" & GGEXPI.Error.Info
+        If GGEXPI.Error.Class <> "" Then ErrMessage = ErrMessage & ", " & MMessage.FindMessage(EGGEXPDomain.EGGEXPDTrace, ETraceMessage.ETMClass) & ":" & GGEXPI.Error.Class
+        If GGEXPI.Error.Method <> "" Then ErrMessage = ErrMessage & ", " & MMessage.FindMessage(EGGEXPDomain.EGGEXPDTrace, ETraceMessage.ETMMethod) & ":" & GGEXPI.Error.Method
         If GGEXPI.Error.ErrNumber <> 0 Then ErrMessage = ErrMessage & ", N°:" & GGEXPI.Error.ErrNumber
-        If GGEXPI.Error.System <> "" Then ErrMessage = ErrMessage & ", " & MMessage.FindMessage(33, 14) & ":" & GGEXPI.Error.System
+        If GGEXPI.Error.System <> "" Then ErrMessage = ErrMessage & ", " & MMessage.FindMessage(EGGEXPDomain.EGGEXPDTrace, 14) & ":" & GGEXPI.Error.System
 
     End Function
 

@@ -62,7 +62,7 @@ Class GLine
 
     Public Sub Trace(ByRef s As String)
         ' Format: three-space indent, label, line code, " - ", text, written at line trace level.
-        TraceFile.TraceLine("   " & MMessage.FindMessage(32, 3) & " " & mvarCode.Value & " - " & s, GDeclaration.ETraceLevel.ETLLine)
+        TraceFile.TraceLine("   " & MMessage.FindMessage(EGGEXPDomain.EGGEXPDObjectNames, EObjectName.EONLine) & " " & mvarCode.Value & " - " & s, GDeclaration.ETraceLevel.ETLLine)
     End Sub
 
     Public Sub Show()

@@ -337,23 +337,23 @@ Friend Class GMBatch
 		Dim len1 As Short
 		Dim StrRunPeriod As String = ""
 		
-		GGlobal.SummaryFile.WriteLine_Renamed(GGlobal.MMessage.FindMessage(34, 0))
-		GGlobal.SummaryFile.WriteLine_Renamed(" " & GGlobal.MMessage.FindMessage(34, 1) & " " & IIf(GGlobal.Automatic = True, GGlobal.MMessage.FindMessage(34, 2), GGlobal.MMessage.FindMessage(34, 3)))
+		GGlobal.SummaryFile.WriteLine_Renamed(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMResultTitle))
+		GGlobal.SummaryFile.WriteLine_Renamed(" " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMRunMode) & " " & IIf(GGlobal.Automatic = True, GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMAutomatic), GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMManual)))
 		' The operator is shown only for manual runs that have a logged-in cashier.
 		If (Not GGlobal.Automatic) And (Not GGlobal.GGEXPI.Cashier Is Nothing) Then
-			GGlobal.SummaryFile.WriteLine_Renamed(" " & GGlobal.MMessage.FindMessage(34, 4) & " " & GGlobal.GGEXPI.Cashier.Code.Value)
+			GGlobal.SummaryFile.WriteLine_Renamed(" " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMUser) & " " & GGlobal.GGEXPI.Cashier.Code.Value)
 		End If
 		If Not StartDate Is Nothing Then
-			StrRunPeriod = " " & GGlobal.MMessage.FindMessage(34, 5) & " " & StartDate.DateFormatString
+			StrRunPeriod = " " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMStartDate) & " " & StartDate.DateFormatString
 		End If
 		If Not EndDate Is Nothing Then
-			StrRunPeriod = StrRunPeriod & " " & GGlobal.MMessage.FindMessage(34, 6) & " " & EndDate.DateFormatString
+			StrRunPeriod = StrRunPeriod & " " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMEndDate) & " " & EndDate.DateFormatString
 		End If
 		If StrRunPeriod <> "" Then GGlobal.SummaryFile.WriteLine_Renamed(StrRunPeriod)
 		
-		s1 = GGlobal.MMessage.FindMessage(34, 7)
-		s2 = GGlobal.MMessage.FindMessage(34, 8)
-		s3 = GGlobal.MMessage.FindMessage(34, 12)
+		s1 = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMStartRun)
+		s2 = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMEndRun)
+		s3 = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMDRunDuration)
 		' The width of the longest of the three labels, so that the colons line up.
 		len1 = IIf(Len(s1) > Len(s2), Len(s1), Len(s2))
 		len1 = IIf(len1 > Len(s3), len1, Len(s3))
@@ -364,11 +364,11 @@ Friend Class GMBatch
 		' run of 1h02m03s shows 01:02:03, while a run of 25 hours shows 01:00:00.
 		GGlobal.SummaryFile.WriteLine_Renamed(" " & GBasicGBGlobal_definst.GB.Tabul(s3, len1) & " : " & Date.FromOADate(endRun.Value.ToOADate - startRun.Value.ToOADate).ToString("HH:mm:ss"))
 		
-		StrResult = GGlobal.MMessage.FindMessage(34, 9)
+		StrResult = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMResult)
 		If success = True Then
-			GGlobal.SummaryFile.WriteLine_Renamed(" " & StrResult & " " & GGlobal.MMessage.FindMessage(34, 10))
+			GGlobal.SummaryFile.WriteLine_Renamed(" " & StrResult & " " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMSuccess))
 		Else
-			GGlobal.SummaryFile.WriteLine_Renamed(" " & StrResult & " " & GGlobal.MMessage.FindMessage(34, 11))
+			GGlobal.SummaryFile.WriteLine_Renamed(" " & StrResult & " " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSummary, GDeclaration.ESummaryMessage.ESMFail))
 			GGlobal.SummaryFile.WriteLine_Renamed(" " & GGlobal.ErrMessage)
 		End If
 	End Sub
@@ -398,7 +398,7 @@ Friend Class GMBatch
            BatchLineNumber = 1
            AllIsOK = True
            With frmWorking.DefInstance
-               .DisplayStatus(GGlobal.MMessage.FindMessage(33, 0) & "...")
+               .DisplayStatus(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMArchiveCreating) & "...")
            End With
            ' The archive folder is named "<Code>-yyyymmddhhmmss" from the run start time, so each
            ' run gets its own folder. The trace file path inside it is set before the folder
@@ -425,18 +425,18 @@ Friend Class GMBatch
            Call GGlobal.SummaryFile.Init(PathArchive & "\Summary.txt", GDeclaration.EFileType.EFTSummary, Batch.EncodingMode, GDeclaration.ETraceLevel.ETLNone)
 
            ' Copier le fichier Batch de base dans le répertoire d'archivage
-           Batch.Trace(GGlobal.MMessage.FindMessage(33, 1))
+           Batch.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMStartWork))
            If AllIsOK = True Then
                ' With AppendFile, the current file at BatchPath is the starting content of the
                ' archived Batch.txt. When that file is missing, or AppendFile is off, the run
                ' starts from an empty file.
                If Batch.AppendFile.Value = True Then
-                   Batch.Trace(GGlobal.MMessage.FindMessage(33, 2))
+                   Batch.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMFindPrevious))
                    GBasicGBGlobal_definst.GB.AnalyzePath(Batch.BatchPath.Value, Directory, BatchDirectory)
                    AllIsOK = GBasicGBGlobal_definst.GB.DirIsAccessible(Directory, True)
                    If AllIsOK = True Then
                        If GBasicGBGlobal_definst.GB.ExistFile(Batch.BatchPath.Value, True) <> "" Then
-                           Batch.Trace(GGlobal.MMessage.FindMessage(33, 3))
+                           Batch.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMCopyPrevious))
                            AllIsOK = GBasicGBGlobal_definst.GB.CopyFile(Batch.BatchPath.Value, PathArchive & "\Batch.txt", True)
                        Else
                            AllIsOK = GGlobal.BatchFile.CreateEmptyFile
@@ -482,7 +482,7 @@ Friend Class GMBatch
 
            If AllIsOK = True Then
                If s <> "" Then
-                   Batch.Trace(GGlobal.MMessage.FindMessage(33, 4))
+                   Batch.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMCopyFile))
                    BatchFile.Path = s
                    GBasicGBGlobal_definst.GB.MakeDirectory(BatchFile.GetDirPath())
                    If AllIsOK = True Then AllIsOK = GBasicGBGlobal_definst.GB.CopyFile(PathArchive & "\Batch.txt", s, True)
@@ -532,7 +532,7 @@ Friend Class GMBatch
                p = InitMailParam(AllIsOK, Batch)
            End If
 
-           Batch.Trace(GGlobal.MMessage.FindMessage(33, 5))
+           Batch.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMEndWork))
 
            ' The dates and run state are cleared so that the next run, manual or automatic, does
            ' not reuse this run's period or counters.
@@ -571,24 +571,24 @@ Friend Class GMBatch
            res.MSMail_DeliveryNotification = False
            res.MSMail_From = GGlobal.GGEXPI.Company.Mail.Value
            If String.IsNullOrEmpty(res.MSMail_From) Then
-               Batch.Trace(GGlobal.MMessage.FindMessage(8, 1))
+               Batch.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDGMBatch, EGMBatch.ERRNoSender))
                Return Nothing
            End If
-           Dim m As String = GGlobal.MMessage.FindMessage(8, 5) & " "
+           Dim m As String = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDGMBatch, EGMBatch.ESubjectForResult) & " "
            m += Now.ToShortDateString & " " & Now.ToShortTimeString
            res.MSMail_Message = m & vbCrLf & "Export : " & Batch.Label.Value
            res.MSMail_Password = GGlobal.GGEXPI.Company.MailServerPwd.Value
            res.MSMail_Port = GGlobal.GGEXPI.Company.MailServerPort
            res.MSMail_Server = GGlobal.GGEXPI.Company.MailServerName.Value
            If String.IsNullOrEmpty(res.MSMail_Server) Then
-               Batch.Trace(GGlobal.MMessage.FindMessage(8, 3))
+               Batch.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDGMBatch, EGMBatch.ERRNoServer))
                Return Nothing
            End If
            res.MSMail_SSL = GGlobal.GGEXPI.Company.MailSSL.Value
            res.MSMail_Subject = m
            res.MSMail_ToList = userList
            If String.IsNullOrEmpty(res.MSMail_ToList) Then
-               Batch.Trace(GGlobal.MMessage.FindMessage(8, 4))
+               Batch.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDGMBatch, EGMBatch.ERRNoReceiver))
                Return Nothing
            End If
            res.MSMail_User = GGlobal.GGEXPI.Company.MailServerLogin.Value
@@ -604,24 +604,24 @@ Friend Class GMBatch
            res.MSMail_DeliveryNotification = False
            res.MSMail_From = GGlobal.GGEXPI.Company.Mail.Value
            If String.IsNullOrEmpty(res.MSMail_From) Then
-               Batch.Trace(GGlobal.MMessage.FindMessage(8, 1))
+               Batch.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDGMBatch, EGMBatch.ERRNoSender))
                Return Nothing
            End If
-           Dim m As String = GGlobal.MMessage.FindMessage(8, 2) & " "
+           Dim m As String = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDGMBatch, EGMBatch.ESubject) & " "
            m += Now.ToShortDateString & " " & Now.ToShortTimeString
            res.MSMail_Message = m & vbCrLf & "Export : " & Batch.Label.Value
            res.MSMail_Password = GGlobal.GGEXPI.Company.MailServerPwd.Value
            res.MSMail_Port = GGlobal.GGEXPI.Company.MailServerPort
            res.MSMail_Server = GGlobal.GGEXPI.Company.MailServerName.Value
            If String.IsNullOrEmpty(res.MSMail_Server) Then
-               Batch.Trace(GGlobal.MMessage.FindMessage(8, 3))
+               Batch.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDGMBatch, EGMBatch.ERRNoServer))
                Return Nothing
            End If
            res.MSMail_SSL = GGlobal.GGEXPI.Company.MailSSL.Value
            res.MSMail_Subject = m
            res.MSMail_ToList = GetMailToList(AllIsOK, Batch)
            If String.IsNullOrEmpty(res.MSMail_ToList) Then
-               Batch.Trace(GGlobal.MMessage.FindMessage(8, 4))
+               Batch.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDGMBatch, EGMBatch.ERRNoReceiver))
                Return Nothing
            End If
            res.MSMail_User = GGlobal.GGEXPI.Company.MailServerLogin.Value
@@ -918,38 +918,38 @@ L0:
            gbs.Reset()
            GDataGDGlobal_definst.GD.FindCompany(GGlobal.GGEXPI.Company.Code, company)
 
-           gbs.set_FFormulas(EBatchTreeList.ETitle, "FRHNow='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(51, 1)) & " " & Now & " - " & GBasicGBGlobal_definst.GB.ActiveSeasonLabel & "'")
+           gbs.set_FFormulas(EBatchTreeList.ETitle, "FRHNow='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDBatchTreeList, EBatchTreeList.EFRHNow)) & " " & Now & " - " & GBasicGBGlobal_definst.GB.ActiveSeasonLabel & "'")
            gbs.set_FFormulas(1, ("FRHEditComp='" & company.Name.VBtoCR & " (" & company.Code.VBtoCR & ")" & "'"))
-           gbs.ReportTitle = GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(51, 0))
+           gbs.ReportTitle = GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDBatchTreeList, EBatchTreeList.ETitle))
            gbs.WindowTitle = gbs.ReportTitle
            gbs.WindowState = System.Windows.Forms.FormWindowState.Maximized
            gbs.Destination = 0
            gbs.set_ParameterFields(0, "BatchCode;" & List & ";TRUE")
-           gbs.set_FFormulas(2, "FHBatch='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(32, 0)) & ":" & "'")
-           gbs.set_FFormulas(3, "FHExport='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(32, 1)) & ":" & "'")
-           gbs.set_FFormulas(4, "FHTableExp='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(32, 2)) & ":" & "'")
-           gbs.set_FFormulas(5, "FHLine='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(32, 3)) & ":" & "'")
-           gbs.set_FFormulas(6, "FHLimit='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(32, 5)) & ":" & "'")
-           gbs.set_FFormulas(7, "FHWorkingDate='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(51, 2)) & ":" & "'")
-           gbs.set_FFormulas(8, "FHTypeExp='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(51, 3)) & ":" & "'")
-           gbs.set_FFormulas(9, "FHOffset='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(51, 4)) & ":" & "'")
-           gbs.set_FFormulas(10, "FHGroupTableExp='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(51, 5)) & ":" & "'")
-           gbs.set_FFormulas(11, "FYes='" & GGlobal.MMessage.FindMessage(43, 1) & "'")
-           gbs.set_FFormulas(12, "FNo='" & GGlobal.MMessage.FindMessage(43, 0) & "'")
+           gbs.set_FFormulas(2, "FHBatch='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONBatch)) & ":" & "'")
+           gbs.set_FFormulas(3, "FHExport='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONExport)) & ":" & "'")
+           gbs.set_FFormulas(4, "FHTableExp='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONTableExp)) & ":" & "'")
+           gbs.set_FFormulas(5, "FHLine='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONLine)) & ":" & "'")
+           gbs.set_FFormulas(6, "FHLimit='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONLimit)) & ":" & "'")
+           gbs.set_FFormulas(7, "FHWorkingDate='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDBatchTreeList, EBatchTreeList.EFHWorkingDate)) & ":" & "'")
+           gbs.set_FFormulas(8, "FHTypeExp='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDBatchTreeList, EBatchTreeList.EFHTypeExp)) & ":" & "'")
+           gbs.set_FFormulas(9, "FHOffset='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDBatchTreeList, EBatchTreeList.EFHOffset)) & ":" & "'")
+           gbs.set_FFormulas(10, "FHGroupTableExp='" & GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDBatchTreeList, EBatchTreeList.EFHGroupTableExp)) & ":" & "'")
+           gbs.set_FFormulas(11, "FYes='" & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDBooleanValue, GDeclaration.EBooleanValue.EBVYes) & "'")
+           gbs.set_FFormulas(12, "FNo='" & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDBooleanValue, GDeclaration.EBooleanValue.EBVNo) & "'")
 
            'Paramétrage des noms de rapports
            FormulaNum = 13
            ' Formula slots 0 to 12 are fixed. Slots from 13 onward are filled in order from
            ' message groups 45 and 14, named FWD<code> and FTE<code>. The report must define
            ' formulas with those names.
-           IsThereSomething = GGlobal.MMessage.FindFirstMessage(45, Message)
+           IsThereSomething = GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDWorkingDate, Message)
            Do While IsThereSomething = True
                gbs.set_FFormulas(FormulaNum, "FWD" & Message.Code & "='" & GBasicGBGlobal_definst.GB.VBtoCR(Message.Message) & "'")
                FormulaNum = FormulaNum + 1
                IsThereSomething = GGlobal.MMessage.FindNextMessage(Message)
            Loop
 
-           IsThereSomething = GGlobal.MMessage.FindFirstMessage(14, Message)
+           IsThereSomething = GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDTypeExp, Message)
            Do While IsThereSomething = True
                gbs.set_FFormulas(FormulaNum, "FTE" & Message.Code & "='" & GBasicGBGlobal_definst.GB.VBtoCR(Message.Message) & "'")
                FormulaNum = FormulaNum + 1

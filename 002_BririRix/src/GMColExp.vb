@@ -369,7 +369,7 @@ Friend Class GMColExp
             ' column with SizeMin > 0 is already spaces here and passes. Only columns without
             ' SizeMin padding can fail as empty.
             If Not (ColExp.AllowEmpty.Value) And (ColExp.Val.Value = "") Then
-                GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.EEmptyZoneNotAllowed, EErrorLevel.ERR_ERROR, "GMLine", "Run", " " & MMessage.FindMessage(32, 4) & " " & ColExp.NumOrder & " [" & MMessage.FindMessage(0, ColExp.RefInfo_Code) & "]", "", 0, "")
+                GGEXPI.Error.Init(MMessage, EGGEXPDomain.EGGEXPDGMColExp, EGMColExp.EEmptyZoneNotAllowed, EErrorLevel.ERR_ERROR, "GMLine", "Run", " " & MMessage.FindMessage(EGGEXPDomain.EGGEXPDObjectNames, EObjectName.EONColExp) & " " & ColExp.NumOrder & " [" & MMessage.FindMessage(EGGEXPDomain.EGGEXPDRefInfo, ColExp.RefInfo_Code) & "]", "", 0, "")
                 returnValue = False
             End If
         End If

@@ -157,7 +157,7 @@ Friend Class GMExport
 		FirstFlag = GGlobal.MBatch.FindFirstBatchUsingExport(Export, Batch)
 		Ok = FirstFlag
 		Do While Ok
-			v_ReffersList.Add((GGlobal.MMessage.FindMessage(32, 0) & " " & Batch.Code.Value & " " & Batch.Label.Value))
+			v_ReffersList.Add((GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONBatch) & " " & Batch.Code.Value & " " & Batch.Label.Value))
 			Ok = GGlobal.MBatch.FindNextBatchUsingExport(Batch)
 		Loop 
 		
@@ -337,7 +337,7 @@ Friend Class GMExport
         RunningExport_LineNum = 1
         ' Public copy of the grouping flag, readable by other code while the run lasts.
         GroupTableExp = Export.GroupTableExp.Value
-        Call Export.Trace(GGlobal.MMessage.FindMessage(33, 1))
+        Call Export.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMStartWork))
 
         ' BalancingLine is only looked up for grouped exports. It is cleared at the end of every
         ' run, so otherwise it is Nothing and balancing is skipped.
@@ -368,7 +368,7 @@ Friend Class GMExport
         End If
 
         If Run And Not BalancingLine Is Nothing Then
-            Call Export.Trace(GGlobal.MMessage.FindMessage(33, 17))
+            Call Export.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMBalancingTableExp))
             Run = BalanceExport(Export)
         End If
 
@@ -376,7 +376,7 @@ Friend Class GMExport
         ' amounts are written.
         If Run And Export.GroupTableExp.Value Then
             'Trier
-            Call Export.Trace(GGlobal.MMessage.FindMessage(33, 16))
+            Call Export.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMSortingTableExp))
             Run = GGlobal.MLine.WriteFileFromSort(Export, FirstLine)
         End If
 
@@ -389,7 +389,7 @@ Friend Class GMExport
         BalancingLine = Nothing
 
         ' The closing trace is written whether the run succeeded or not.
-        Call Export.Trace(GGlobal.MMessage.FindMessage(33, 5))
+        Call Export.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMEndWork))
     End Function
 
     Function BalanceExport(ByRef Export As GExport) As Boolean
@@ -474,7 +474,7 @@ Friend Class GMExport
                                 If GGlobal.GGEXPI.Cashier.IsAdmin Then
                                     ' Admin-only trace of the record, its current value, its
                                     ' signed value and the difference added.
-                                    Call Export.Trace(GGlobal.MMessage.FindMessage(33, 17) _
+                                    Call Export.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMBalancingTableExp) _
                                             & " Enreg " & BalanceRs.rdoColumns("InternalRef").Value _
                                             & " : " & BalanceRs.rdoColumns("Col" & ColBaseColNum).Value _
                                             & "->" & BalanceRs.rdoColumns("Col" & ColBaseColNum & "Signed").Value _

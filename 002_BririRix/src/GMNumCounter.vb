@@ -209,9 +209,9 @@ Friend Class GMNumCounter
         ' Adds one line per export column that uses the counter. NumOrder is padded to two digits,
         ' so 7 gives "07".
         While ColExpFound
-            Lst.Add(MMessage.FindMessage(32, 3) & " " & _
+            Lst.Add(MMessage.FindMessage(EGGEXPDomain.EGGEXPDObjectNames, EObjectName.EONLine) & " " & _
                     ColExp.Line_Code.Value & " - " & _
-                    MMessage.FindMessage(32, 4) & " " & _
+                    MMessage.FindMessage(EGGEXPDomain.EGGEXPDObjectNames, EObjectName.EONColExp) & " " & _
                     ColExp.NumOrder.ToString("00"))
             ColExpFound = MColExp.FindNextColExpUsingNumCounter(ColExp)
         End While

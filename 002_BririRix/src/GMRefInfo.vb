@@ -246,7 +246,7 @@ Friend Class GMRefInfo
         ' The label is looked up in message domain 0 under the field code, so each code needs a
         ' message there. Flag arrives as Integer but is narrowed with CShort, so values above
         ' &H7FFF would overflow.
-        RefInfos.Add(New GRefInfo(CType(Code, ERefInfoCode), CType(DataType, EDataType), CShort(Flag), Translatable, GGlobal.MMessage.FindMessage(0, Code)), CInt(Code))
+        RefInfos.Add(New GRefInfo(CType(Code, ERefInfoCode), CType(DataType, EDataType), CShort(Flag), Translatable, GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, Code)), CInt(Code))
     End Sub
     Public Function Find(ByVal Code As ERefInfoCode, ByRef RefInfo As GRefInfo) As Boolean
         ' Fields are copied into the caller's object instead of returning the shared entry.

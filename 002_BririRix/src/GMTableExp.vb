@@ -62,7 +62,7 @@ Friend Class GMTableExp
                 ' the message table or from its comment, depending on HeadLineType.
                 Select Case HeadLineType
                     Case GDeclaration.EHeadLineType.EHLTRefInfoLabel
-                        ColValue = GGlobal.MMessage.FindMessage(0, ColExp.RefInfo_Code)
+                        ColValue = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, ColExp.RefInfo_Code)
                     Case GDeclaration.EHeadLineType.EHLTColExpComment
                         ColValue = ColExp.Comment.Value
                 End Select
@@ -459,7 +459,7 @@ Friend Class GMTableExp
 
         Find = MExport.FindFirstExportUsingTableExp(TableExp, Export)
         Do While Find
-            List.Add(MMessage.FindMessage(32, 1) & " " & Export.Code.Value & " " & Export.Label.Value)
+            List.Add(MMessage.FindMessage(EGGEXPDomain.EGGEXPDObjectNames, EObjectName.EONExport) & " " & Export.Code.Value & " " & Export.Label.Value)
             Find = MExport.FindNextExportUsingTableExp(Export)
         Loop
         ' With no export using this table the delete is allowed at once. Otherwise the user must

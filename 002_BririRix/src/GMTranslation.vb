@@ -54,7 +54,7 @@ Friend Class GMTranslation
 		EOFColExp = Not GGlobal.MColExp.FindFirstColExpUsingTranslation(Translation, ColExp)
 		Do While Not EOFColExp
 			' NumOrder is padded to two digits, so 5 shows as "05".
-			ColExpList.Add(GGlobal.MMessage.FindMessage(32, 3) & " " & ColExp.Line_Code.Value & " - " & GGlobal.MMessage.FindMessage(32, 4) & " " & ColExp.NumOrder.ToString("00"))
+			ColExpList.Add(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONLine) & " " & ColExp.Line_Code.Value & " - " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONColExp) & " " & ColExp.NumOrder.ToString("00"))
 			EOFColExp = Not GGlobal.MColExp.FindNextColExpUsingTranslation(ColExp)
 		Loop
 
@@ -358,20 +358,20 @@ Friend Class GMTranslation
 		RC = UpgradeSupport.GDataGDGlobal_definst.GD.FindCompany(GGlobal.GGEXPI.Company.Code, Company)
 		' The header formula combines message (40,0), the current time and the active season
 		' label, wrapped in single quotes.
-		Report.FFormulas(EReportTranslation.EFRHNow) = "FRHNow='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(40, 0)) & " " & CStr(Now) & " - " & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonLabel & "'"
+		Report.FFormulas(EReportTranslation.EFRHNow) = "FRHNow='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDReportTranslation, EReportTranslation.EFRHNow)) & " " & CStr(Now) & " - " & UpgradeSupport.GBasicGBGlobal_definst.GB.ActiveSeasonLabel & "'"
 		' Renders as company name followed by its code in parentheses.
 		Report.FFormulas(EReportTranslation.EFRHValTrans) = "FRHEditComp='" & Company.Name.VBtoCR & " (" & Company.Code.VBtoCR & ")'"
-		Report.ReportTitle = GGlobal.MMessage.FindMessage(32, 6) & " " & Translation.Code.Value & " - " & Translation.Label.Value
+		Report.ReportTitle = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONTranslation) & " " & Translation.Code.Value & " - " & Translation.Label.Value
 		Report.WindowTitle = Report.ReportTitle
 		' The column heading is message RefInfo_Code of group 0, so it follows the data item this
 		' translation applies to.
-		Report.FFormulas(EReportTranslation.EFRHValTrans + 1) = "FRHVal='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(0, Translation.RefInfo_Code)) & "'"
-		Report.FFormulas(EReportTranslation.EFRHValTrans + 2) = "FRHValTrans='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(40, 1)) & "'"
-		Report.FFormulas(EReportTranslation.EFRHValTrans + 3) = "FSTCOMM='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(37, 0)) & "'"
-		Report.FFormulas(EReportTranslation.EFRHValTrans + 4) = "FSTBED='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(37, 1)) & "'"
-		Report.FFormulas(EReportTranslation.EFRHValTrans + 5) = "FSTSepVal='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(37, 4)) & "'"
-		Report.FFormulas(EReportTranslation.EFRHValTrans + 6) = "FSTSignP='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(37, 2)) & "'"
-		Report.FFormulas(EReportTranslation.EFRHValTrans + 7) = "FSTSignN='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(37, 3)) & "'"
+		Report.FFormulas(EReportTranslation.EFRHValTrans + 1) = "FRHVal='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, Translation.RefInfo_Code)) & "'"
+		Report.FFormulas(EReportTranslation.EFRHValTrans + 2) = "FRHValTrans='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDReportTranslation, EReportTranslation.EFRHValTrans)) & "'"
+		Report.FFormulas(EReportTranslation.EFRHValTrans + 3) = "FSTCOMM='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSpecialTranslation, GDeclaration.EAccSystem.ESTComm)) & "'"
+		Report.FFormulas(EReportTranslation.EFRHValTrans + 4) = "FSTBED='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSpecialTranslation, GDeclaration.EAccSystem.ESTBed)) & "'"
+		Report.FFormulas(EReportTranslation.EFRHValTrans + 5) = "FSTSepVal='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSpecialTranslation, GDeclaration.EAccSystem.ESTSepVal)) & "'"
+		Report.FFormulas(EReportTranslation.EFRHValTrans + 6) = "FSTSignP='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSpecialTranslation, GDeclaration.EAccSystem.ESTSignP)) & "'"
+		Report.FFormulas(EReportTranslation.EFRHValTrans + 7) = "FSTSignN='" & UpgradeSupport.GBasicGBGlobal_definst.GB.VBtoCR(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSpecialTranslation, GDeclaration.EAccSystem.ESTSignN)) & "'"
 		Report.WindowState = System.Windows.Forms.FormWindowState.Maximized
 		Report.Destination = GUI.GReportViewer.DestinationEnum.RPTPreview
 		' The report file name comes from the Report/Translation configuration entry and is

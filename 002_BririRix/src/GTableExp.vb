@@ -149,7 +149,7 @@ Public Class GTableExp
         '
         ' *********************************************************************
 
-        GGlobal.TraceFile.TraceLine("  " & GGlobal.MMessage.FindMessage(32, 2) & " " & mvarCode.Value & " - " & s, GDeclaration.ETraceLevel.ETLTableExp)
+        GGlobal.TraceFile.TraceLine("  " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONTableExp) & " " & mvarCode.Value & " - " & s, GDeclaration.ETraceLevel.ETLTableExp)
 
     End Sub
 

@@ -15,7 +15,7 @@ Friend Class GWTFreeTimeTickets
         Dim i As Integer
         Dim UnitExp As String
 
-        TableExp.Trace(GGlobal.MMessage.FindMessage(33, 1))
+        TableExp.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMStartWork))
 
         UpgradeSupport.GCardGCGlobal_definst.GC.Allow(GGlobal.GGEXPI.Company.Code)
 
@@ -41,13 +41,13 @@ Friend Class GWTFreeTimeTickets
 
 
         If Result Then
-            TableExp.Trace(GGlobal.MMessage.FindMessage(33, 7))
+            TableExp.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMCreatingWorkTable))
             Result = GGlobal.MLine.CreateTmpTable(Line)
         End If
 
         If Not Result Then GoTo EndRun
 
-        TableExp.Trace(GGlobal.MMessage.FindMessage(33, 8))
+        TableExp.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMInsertingData))
 
         For Each ManagementModel In ManagementModels
             For Each ContractPriceGroup In ManagementModel.ContractPriceGroups
@@ -102,7 +102,7 @@ Friend Class GWTFreeTimeTickets
                                 Case Else
                                     ' A column kind this export cannot fill is an error for the
                                     ' whole run.
-                                    GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.EEErrorNoTrace, "GWTFreeTimeTickets", "Run", GGlobal.MMessage.FindMessage(0, ColExp.RefInfo_Code))
+                                    GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.EEErrorNoTrace, "GWTFreeTimeTickets", "Run", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, ColExp.RefInfo_Code))
                                     Result = False
                             End Select
                             ' Only the SD lookups and unknown columns set Result here, so any of
@@ -116,14 +116,14 @@ Friend Class GWTFreeTimeTickets
                         i = i + 1
                         ' Status is refreshed every 10 rows to keep the form from redrawing on
                         ' each insert.
-                        If i Mod 10 = 0 Then frmWorking.DefInstance.DisplayStatus(i & " " & GGlobal.MMessage.FindMessage(33, 9))
+                        If i Mod 10 = 0 Then frmWorking.DefInstance.DisplayStatus(i & " " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMInsertions))
 
                     Next Unit
                     TicketEnum = PriceGroup.FindNextTicket(Ticket)
                 Loop
             Next ContractPriceGroup
         Next ManagementModel
-        TableExp.Trace(GGlobal.MMessage.FindMessage(33, 8) & ": " & i & " " & GGlobal.MMessage.FindMessage(33, 9))
+        TableExp.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMInsertingData) & ": " & i & " " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMInsertions))
 
         ' The line runs only when at least one row was inserted. Otherwise Result keeps its last
         ' value, so an empty export still succeeds.
@@ -136,7 +136,7 @@ EndRun:
             TableExp.Trace(GGlobal.ErrMessage)
         End If
         ' The end message is traced on success and failure alike.
-        TableExp.Trace(GGlobal.MMessage.FindMessage(33, 5))
+        TableExp.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMEndWork))
         Return Result
     End Function
 

@@ -127,7 +127,7 @@ Partial Class GWTStandard
                 Case GDeclaration.ERefInfoCode.ERIFixedDate, GDeclaration.ERefInfoCode.ERIFixedText, GDeclaration.ERefInfoCode.ERIFixedNumber
                 Case Else
                     ' Any code not listed above is a critical error for the whole query.
-                    GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ECriticalLevel, "GWTStandard", "MakeQueryClient", GGlobal.MMessage.FindMessage(0, ColExp.RefInfo_Code), "", 0, "")
+                    GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ECriticalLevel, "GWTStandard", "MakeQueryClient", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, ColExp.RefInfo_Code), "", 0, "")
                     ' Leaves without setting the result, so the function returns False.
                     Exit Function
             End Select

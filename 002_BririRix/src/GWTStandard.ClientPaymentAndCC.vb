@@ -158,7 +158,7 @@ Partial Friend Class GWTStandard
 				Case Else 
 					
 					
-					GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ELError, "GWTStandard", "MakeQueryClientPayment", GGlobal.MMessage.FindMessage(0, ColExp.RefInfo_Code), "", 0, "")
+					GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ELError, "GWTStandard", "MakeQueryClientPayment", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, ColExp.RefInfo_Code), "", 0, "")
 					Return False
 			End Select
 			' The alias number is the column's 1-based position in the export line, not a count of
@@ -330,7 +330,7 @@ Partial Friend Class GWTStandard
 				' leaving req incomplete.
 				Case Else 
 					
-					GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ELError, "GWTStandard", "MakeQueryCC", GGlobal.MMessage.FindMessage(0, ColExp.RefInfo_Code), "", 0, "")
+					GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ELError, "GWTStandard", "MakeQueryCC", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, ColExp.RefInfo_Code), "", 0, "")
 					Return False
 			End Select
 			If GGlobal.MRefInfo.IsDBRefInfo(ColExp.RefInfo_Code) Then

@@ -286,7 +286,7 @@ Partial Class GWTStandard
 															 GBasic.GDeclaration.EErrorLevel.ERR_ERROR, _
 															 "GWTStandard", _
 															 "MakeQueryInvoice", _
-															 GGlobal.MMessage.FindMessage(0, Expr.RefInfo_Code), _
+															 GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, Expr.RefInfo_Code), _
 															 "", _
 															 0, _
 															 "")

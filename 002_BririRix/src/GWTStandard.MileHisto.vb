@@ -177,7 +177,7 @@ Partial Class GWTStandard
                     ' Any code not listed stops the build, so a new column code must be added to
                     ' this Select before it can be exported.
                     Case Else
-                        GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ELError, "GWTStandard", "MakeQueryMileHisto", GGlobal.MMessage.FindMessage(0, LineColExp.RefInfo_Code))
+                        GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ELError, "GWTStandard", "MakeQueryMileHisto", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, LineColExp.RefInfo_Code))
                         MakeQueryMileHisto = False
                         Exit Function
                 End Select

@@ -213,7 +213,7 @@ Partial Friend Class GWTStandard
 					
 				Case Else
 					' The error holds the code that cannot be queried, and the caller gets False.
-					GGEXPI.Error.InitWithString(MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.EErrInfo, "GWTStandard", "MakeQueryPayment", MMessage.FindMessage(0, ColExp.RefInfo_Code), "", 0, "")
+					GGEXPI.Error.InitWithString(MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.EErrInfo, "GWTStandard", "MakeQueryPayment", MMessage.FindMessage(EGGEXPDomain.EGGEXPDRefInfo, ColExp.RefInfo_Code), "", 0, "")
 					MakeQueryPayment = False
 					Exit Function
 					

@@ -135,7 +135,7 @@ Partial Friend Class GWTStandard
                     Case Else
                         ' An unknown field stops the build with False and leaves req partly built.
                         ' The caller must not run req in that case.
-                        GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ERPErrorR1, "GWTStandard", SourceName, GGlobal.MMessage.FindMessage(0, .RefInfo_Code), "", 0, "")
+                        GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ERPErrorR1, "GWTStandard", SourceName, GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, .RefInfo_Code), "", 0, "")
                         Return False
                 End Select
                 ' The alias is the column's position in ColExpList, not its position in the
@@ -323,7 +323,7 @@ Partial Friend Class GWTStandard
                     Case Else
                         ' An unknown field stops the build with False and leaves req partly built.
                         ' The caller must not run req in that case.
-                        GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ERPErrorR1, "GWTStandard", SourceName, GGlobal.MMessage.FindMessage(0, .RefInfo_Code), "", 0, "")
+                        GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ERPErrorR1, "GWTStandard", SourceName, GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, .RefInfo_Code), "", 0, "")
                         Return False
                 End Select
                 ' The alias is the column's position in ColExpList, not its position in the

@@ -234,7 +234,7 @@ Partial Class GWTStandard
                 ' returned.
                 Case Else
                     With GGlobal.GGEXPI.Error
-                        .InitWithString(GGlobal.MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ENoError, "GWTStandard", "MakeQuerySale", GGlobal.MMessage.FindMessage(0, ColExp.RefInfo_Code), "", 0, "")
+                        .InitWithString(GGlobal.MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ENoError, "GWTStandard", "MakeQuerySale", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, ColExp.RefInfo_Code), "", 0, "")
                     End With
                     Return False
             End Select

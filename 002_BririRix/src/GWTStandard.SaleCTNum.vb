@@ -144,7 +144,7 @@ Partial Friend Class GWTStandard
             Case ERefInfoCode.ERI_MainCurrency_Code, ERefInfoCode.ERI_MainCurrency_CodeAlpha, ERefInfoCode.ERI_MainCurrency_Label
             Case ERefInfoCode.ERI_RunningExportNumOrder, ERefInfoCode.ERI_RunningTableExpNumOrder
             ' An unknown column stops the build after logging an info-level error.
-            Case Else : GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(ERunGlobalErrMsg.ERGEMFieldNotValid, True), EErrorLevel.Info, "GWTStandard", "MakeQuerySale", GGlobal.MMessage.FindMessage(0, ColExp.RefInfo_Code), "", 0, "") : Return False
+            Case Else : GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(ERunGlobalErrMsg.ERGEMFieldNotValid, True), EErrorLevel.Info, "GWTStandard", "MakeQuerySale", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, ColExp.RefInfo_Code), "", 0, "") : Return False
             End Select
 
             ' The alias uses the position in ColExpList. Codes that add no column get no alias, so

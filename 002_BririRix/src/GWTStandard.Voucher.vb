@@ -191,7 +191,7 @@ Partial Friend Class GWTStandard
 					' An unknown field code stops the build with an error and returns False. At
 					' that point req holds only part of a statement, so callers must check the
 					' result before running it.
-					GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ERRORLEVEL_LOWEST, "GWTStandard", "MakeQueryVoucher", GGlobal.MMessage.FindMessage(0, CInt(ColExp.RefInfo_Code)), "", 0, "")
+					GGlobal.GGEXPI.Error.InitWithString(GGlobal.MMsg.GetGlobalErrMessage(GDeclaration.ERunGlobalErrMsg.ERGEMFieldNotValid, True), GBasic.GDeclaration.EErrorLevel.ERRORLEVEL_LOWEST, "GWTStandard", "MakeQueryVoucher", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, CInt(ColExp.RefInfo_Code)), "", 0, "")
 					Return False
 			End Select
 			

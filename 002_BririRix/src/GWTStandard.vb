@@ -31,7 +31,7 @@ Partial Friend Class GWTStandard
         Line1 = New GLine
         Limit1 = New GLimit
 
-        TableExp.Trace(GGlobal.MMessage.FindMessage(33, 1))
+        TableExp.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMStartWork))
 
         Call GetRunningDatesWithOffset(TableExp)
 
@@ -67,7 +67,7 @@ Partial Friend Class GWTStandard
                                                                 GBasic.GDeclaration.EErrorLevel.ERROR_LEVEL_MEDIUM,
                                                                 "GWTStandard",
                                                                 "Run",
-                                                                Limit1.Code.Value & " [" & GGlobal.MMessage.FindMessage(3, Limit1.CriteriaList(i).Criteria) & "]",
+                                                                Limit1.Code.Value & " [" & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefCriteria, Limit1.CriteriaList(i).Criteria) & "]",
                                                                 "",
                                                                 0,
                                                                 "")
@@ -84,8 +84,8 @@ Partial Friend Class GWTStandard
             OkCode = Line1.UseDBRefInfo()
 
             If OkCode Then
-                TableExp.Trace(GGlobal.MMessage.FindMessage(33, 6))
-                Call frmWorking.DefInstance.DisplayStatus(GGlobal.MMessage.FindMessage(33, 6) & "...")
+                TableExp.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMConsultingDB))
+                Call frmWorking.DefInstance.DisplayStatus(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMConsultingDB) & "...")
                 ' Each export type queries its own database module and builds only the lookup
                 ' lists its filters and expansions use. Lists not built stay Nothing, and their
                 ' filters are skipped.
@@ -236,7 +236,7 @@ Partial Friend Class GWTStandard
                 End If
 
                 'creating the tmp table containing the result by line
-                TableExp.Trace(GGlobal.MMessage.FindMessage(33, 7))
+                TableExp.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMCreatingWorkTable))
 
 
                 Run = GGlobal.MLine.CreateTmpTable(Line1)
@@ -252,7 +252,7 @@ Partial Friend Class GWTStandard
             If Run Then
 
                 'filling in the table by reading the result set
-                TableExp.Trace(GGlobal.MMessage.FindMessage(33, 8))
+                TableExp.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMInsertingData))
                 Dim Fin As Boolean
                 If Not RSRunQuery Is Nothing Then Fin = RSRunQuery.EOF
 
@@ -436,7 +436,7 @@ EndLoop2:
                         TmpLineNum = TmpLineNum + 1
                         ' The status is refreshed every 10 rows, for example at 10, 20 and 30.
                         If (TmpLineNum Mod 10) = 0 Then
-                            Call frmWorking.DefInstance.DisplayStatus(TmpLineNum & " " & GGlobal.MMessage.FindMessage(33, 9))
+                            Call frmWorking.DefInstance.DisplayStatus(TmpLineNum & " " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMInsertions))
                         End If
 
                     End If
@@ -450,7 +450,7 @@ EndLoop2:
             End If
 
             If Run Then
-                TableExp.Trace(GGlobal.MMessage.FindMessage(33, 8) & ": " & TmpLineNum & " " & GGlobal.MMessage.FindMessage(33, 9))
+                TableExp.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMInsertingData) & ": " & TmpLineNum & " " & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMInsertions))
 
                 ' Line1.Run is called only when at least one row was inserted.
                 If TmpLineNum > 0 Then
@@ -462,7 +462,7 @@ X:
         If Not Run Then
             TableExp.Trace(GGlobal.ErrMessage)
         End If
-        TableExp.Trace(GGlobal.MMessage.FindMessage(33, 5))
+        TableExp.Trace(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDTrace, GDeclaration.ETraceMessage.ETMEndWork))
 
         ' The dates are cleared because GetRunningDatesWithOffset sets them only under its
         ' conditions. Without this, a later run could reuse this run's period.

@@ -92,12 +92,12 @@ Friend Class GMLine
 		
 		SQLErr = MTableExp.FindFirstTableExpUsingLine(Line, TableExp)
 		While SQLErr
-			UsedBy.Add(MMessage.FindMessage(32, 2) & " " & TableExp.Code.Value & " " & TableExp.Label.Value, Nothing, Nothing, Nothing)
+			UsedBy.Add(MMessage.FindMessage(EMessageCategory.EMCCommon, EObjectName.EONTableExp) & " " & TableExp.Code.Value & " " & TableExp.Label.Value, Nothing, Nothing, Nothing)
 			SQLErr = MTableExp.FindNextTableExpUsingLine(TableExp)
 		End While
 		SQLErr = MBatch.FindFirstBatchUsingLine(Line, Batch)
 		While SQLErr
-			UsedBy.Add(MMessage.FindMessage(32, 0) & " " & Batch.Code.Value & " " & Batch.Label.Value, Nothing, Nothing, Nothing)
+			UsedBy.Add(MMessage.FindMessage(EMessageCategory.EMCCommon, EObjectName.EONBatch) & " " & Batch.Code.Value & " " & Batch.Label.Value, Nothing, Nothing, Nothing)
 			SQLErr = MBatch.FindNextBatchUsingLine(Batch)
 		End While
 		If UsedBy.Count > 0 Then
@@ -292,7 +292,7 @@ Friend Class GMLine
 		EndOfLineSQL = ""
 		Date_Renamed = New GBasic.GBDate
 		TmpString = New GBasic.GBString
-		Line.Trace(MMessage.FindMessage(33, 1))
+		Line.Trace(MMessage.FindMessage(EGGEXPDomain.EGGEXPDTrace, ETraceMessage.ETMStartWork))
 
         Query = MakeQueryRun(Line)
 		Valid = WMDB.ExecuteQueryWithResultNoNbr(Query, Rs)
@@ -451,7 +451,7 @@ SuiteTraitement:
 		If Not Valid Then
 			Line.Trace(ErrMessage)
 		End If
-		Line.Trace(MMessage.FindMessage(33, 5))
+		Line.Trace(MMessage.FindMessage(EGGEXPDomain.EGGEXPDTrace, ETraceMessage.ETMEndWork))
 		Run = Valid
 	End Function
 	
