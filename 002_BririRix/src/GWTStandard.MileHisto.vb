@@ -13,7 +13,7 @@ Partial Class GWTStandard
 
     '------------------------------------------------------------------------
     Private Function MakeQueryMileHisto(ByRef Line As BririRix.GLine, ByRef Limit As GLimit, ByRef WorkingDate As EWorkingDate, ByRef req As String) As Boolean
-        Dim CombNum As Short
+        Dim CritNum As Short
         Dim ClientNeeded As Boolean
         Dim idx As Short
         Dim LineColExp As BririRix.GColExp
@@ -33,8 +33,8 @@ Partial Class GWTStandard
             DateFormat = GBasic.GBDate.StringFormatOfDate()
             ' Criteria are scanned before the columns so that tables needed only by a filter still
             ' get joined. The client-type and external-ref filters are written against C.
-            For CombNum = 1 To Limit.CriteriaList.Count
-                Select Case Limit.CriteriaList(CombNum).Criteria
+            For CritNum = 1 To Limit.CriteriaList.Count
+                Select Case Limit.CriteriaList(CritNum).Criteria
                     Case ERefCriteria.ERCClientCardType, ERefCriteria.ERCLoyaltyContract
                         HasBadgeHisto = True
                     Case ERefCriteria.ERCClientType, ERefCriteria.ERCClientExternalRef
