@@ -126,14 +126,13 @@ Module GGlobal
     ''' Always returns True. Every type other than free-time tickets gets the standard worker.
     ''' </summary>
     Public Function GetWorker(ByRef TypeExp As GDeclaration.EExportType, ByRef worker As GWTInterface) As Boolean
-        Dim b As Boolean = True
         Select Case TypeExp
             Case GDeclaration.EExportType.EEFreeTimeTickets
                 worker = New GWTFreeTimeTickets
             Case Else
                 worker = New GWTStandard
         End Select
-        Return b
+        Return True
     End Function
     Public Function GetSDCustomerType(ByRef TicketCode As String, ByRef Usage As Short, ByRef SDCustomerType As GBasic.GBString) As Boolean
         Dim BSdKey As New GBasic.GBString
