@@ -206,25 +206,25 @@ Friend Class GMLimit
 	''' A comparison not listed here gives an empty string.
 	''' </summary>
 	Private Function CreateSQLLimitationNumeric(ByRef Comparison As GDeclaration.EComparison, ByRef Criteria As String, ByRef Value As String, Optional ByRef NumValue As Boolean = False) As String
-		Dim Stam As String = ""
+		Dim Str As String = ""
 
 		If Comparison = GDeclaration.EComparison.ECEgal Then
-			Stam = Criteria & "=" & Value
+			Str = Criteria & "=" & Value
 		Else
 			Select Case Comparison
 				Case GDeclaration.EComparison.ECDiff
-					Stam = Stam & Criteria & "<>" & Value
+					Str = Str & Criteria & "<>" & Value
 				Case GDeclaration.EComparison.ECGreater
-					Stam = Stam & Criteria & ">" & Value
+					Str = Str & Criteria & ">" & Value
 				Case GDeclaration.EComparison.ECLower
-					Stam = Stam & Criteria & "<" & Value
+					Str = Str & Criteria & "<" & Value
 				Case GDeclaration.EComparison.ECGreaterEgal
-					Stam = Stam & Criteria & ">=" & Value
+					Str = Str & Criteria & ">=" & Value
 				Case GDeclaration.EComparison.ECLowerEgal
-					Stam = Stam & Criteria & "<=" & Value
+					Str = Str & Criteria & "<=" & Value
 			End Select
 		End If
-		CreateSQLLimitationNumeric = Stam
+		CreateSQLLimitationNumeric = Str
 	End Function
 
 	''' <summary>
@@ -234,20 +234,20 @@ Friend Class GMLimit
 	''' 12.5. "1,5" gives a quoted string, because Float style allows no thousands separator.
 	''' </summary>
 	Private Function MakeQuerySystem(ByRef Val_Renamed As String, ByRef BaseType As GBasic.GDeclaration.EDBDriverType) As String
-		Dim Stam As String
+		Dim Str As String
 
-		Stam = Val_Renamed
-		If Stam = "SYS_LIMIT" & CStr(1) Then
+		Str = Val_Renamed
+		If Str = "SYS_LIMIT" & CStr(1) Then
 			MakeQuerySystem = GGlobal.MBatch.StartDate.DateTimeVBtoSQL(BaseType)
-		ElseIf Stam = "SYS_LIMIT" & CStr(2) Then
+		ElseIf Str = "SYS_LIMIT" & CStr(2) Then
 			MakeQuerySystem = GGlobal.MBatch.EndDate.DateTimeVBtoSQL(BaseType)
 		Else
 			Dim Number As Decimal
-			If Decimal.TryParse(Stam, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, Number) Then
-				MakeQuerySystem = Stam.Trim()
+			If Decimal.TryParse(Str, System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture, Number) Then
+				MakeQuerySystem = Str.Trim()
 			Else
 				Dim Literal As GBasic.GBString = New GBasic.GBString
-				Literal.Value = Stam
+				Literal.Value = Str
 				MakeQuerySystem = Literal.VBtoSQL
 			End If
 		End If
@@ -261,7 +261,7 @@ Friend Class GMLimit
 	''' loaded.
 	''' </summary>
 	Public Function MakeQueryLimitNumeric(ByVal Limit As GLimit, ByVal Criteria As GDeclaration.ERefCriteria, ByVal Field As String, ByVal BaseType As GBasic.GDeclaration.EDBDriverType) As String
-		Dim Stam As String = ""
+		Dim Str As String = ""
 		Dim I As Short
 		Dim Val_Renamed As GBasic.GBString
 		Dim LimitOk As Boolean
@@ -281,35 +281,35 @@ Friend Class GMLimit
 					If Limit.CriteriaList.Item(I).Comparison = GDeclaration.EComparison.ECEgal Then
 						LimitOk = True
 						If NbrCriteria = 1 Then
-							Stam = Stam & " AND ("
+							Str = Str & " AND ("
 						Else
-							Stam = Stam & " OR "
+							Str = Str & " OR "
 						End If
 					Else
 						' A non-equality criterion closes the open OR group before it is ANDed.
 						If LimitOk Then
 							LimitOk = False
-							Stam = Stam & ") "
+							Str = Str & ") "
 						End If
-						Stam = Stam & " AND "
+						Str = Str & " AND "
 					End If
-					Stam = Stam & CreateSQLLimitationNumeric(Limit.CriteriaList.Item(I).Comparison, Field, Val_Renamed.Value)
+					Str = Str & CreateSQLLimitationNumeric(Limit.CriteriaList.Item(I).Comparison, Field, Val_Renamed.Value)
 				End If
 			Next I
 			' Closes the group when the last matching criterion was an equality.
 			If LimitOk Then
 				LimitOk = False
-				Stam = Stam & ") "
+				Str = Str & ") "
 			End If
 		End If
-		MakeQueryLimitNumeric = Stam
+		MakeQueryLimitNumeric = Str
 	End Function
 	
 	''' <summary>
 	''' Same grouping as MakeQueryLimitNumeric, but values are not resolved as system values.
 	''' </summary>
 	Public Function MakeQueryLimit(ByVal Limit As GLimit, ByVal Criteria As GDeclaration.ERefCriteria, ByVal Field As String) As String
-		Dim Stam As String = ""
+		Dim Str As String = ""
 		Dim I As Short
 		Dim Val_Renamed As GBasic.GBString
 		Dim LimitOk As Boolean
@@ -334,29 +334,29 @@ Friend Class GMLimit
 					If Limit.CriteriaList.Item(I).Comparison = GDeclaration.EComparison.ECEgal Then
 						LimitOk = True
 						If NbrCriteria = 1 Then
-							Stam = Stam & " AND ("
+							Str = Str & " AND ("
 						Else
-							Stam = Stam & " OR "
+							Str = Str & " OR "
 						End If
 					Else
 						If LimitOk Then
 							LimitOk = False
-							Stam = Stam & ") "
+							Str = Str & ") "
 						End If
-						Stam = Stam & " AND "
+						Str = Str & " AND "
 					End If
                     ' The first argument is True only for equality, which is what separates the
                     ' two kinds of test.
-                    Stam = Stam & UpgradeSupport.GBasicGBGlobal_definst.GB.CreateSQLLimitation(Limit.CriteriaList.Item(I).Comparison = GDeclaration.EComparison.ECEgal, Field, Val_Renamed.Value, False)
+                    Str = Str & UpgradeSupport.GBasicGBGlobal_definst.GB.CreateSQLLimitation(Limit.CriteriaList.Item(I).Comparison = GDeclaration.EComparison.ECEgal, Field, Val_Renamed.Value, False)
                 End If
 			Next I
 			If LimitOk Then
 				LimitOk = False
-				Stam = Stam & ") "
+				Str = Str & ") "
 			End If
 
 		End If
-		MakeQueryLimit = Stam
+		MakeQueryLimit = Str
 	End Function
 
 	''' <summary>
@@ -439,7 +439,7 @@ Friend Class GMLimit
 	''' Code IN (...). A single value is reduced to its code part by GTicketCodeUsage.
 	''' </summary>
 	Public Function MakeQueryTs(ByVal Limit As GLimit) As String
-		Dim Stam As String = ""
+		Dim Str As String = ""
 		Dim I As Short
 		Dim LimitOk As Boolean
 		Dim Val_Renamed As GBasic.GBString
@@ -455,33 +455,33 @@ Friend Class GMLimit
 					' The group is opened by the first ticket criterion even when it is not an
 					' equality, so non-equality ticket criteria add nothing else.
 					If NbrCriteria = 1 Then
-						Stam = Stam & " AND ("
+						Str = Str & " AND ("
 					End If
 					If Limit.CriteriaList.Item(I).Comparison = GDeclaration.EComparison.ECEgal Then
 						If LimitOk Then
-							Stam = Stam & " OR "
+							Str = Str & " OR "
 						End If
 						Val_Renamed.Value = Limit.CriteriaList.Item(I).Val.Value
 						If InStr(Val_Renamed.Value, ",") Then
-                            Stam = Stam & " Code IN ( " & UpgradeSupport.GBasicGBGlobal_definst.GB.PrepareTicketEnumCriteria(Val_Renamed.Value) & ")"
+                            Str = Str & " Code IN ( " & UpgradeSupport.GBasicGBGlobal_definst.GB.PrepareTicketEnumCriteria(Val_Renamed.Value) & ")"
                         Else
 							Dim l_objTSHelper As GBasic.GTicketCodeUsage = New GBasic.GTicketCodeUsage(String.Empty, Val_Renamed.Value)
 							Val_Renamed.Value = l_objTSHelper.Code
 							l_objTSHelper = Nothing
 							Val_Renamed.Value = Val_Renamed.TranslateLikeCriteria(False)
-							Stam = Stam & UpgradeSupport.GBasicGBGlobal_definst.GB.CreateSQLLimitation(True, " Code ", Val_Renamed.Value, False)
+							Str = Str & UpgradeSupport.GBasicGBGlobal_definst.GB.CreateSQLLimitation(True, " Code ", Val_Renamed.Value, False)
 						End If
 						LimitOk = True
 					End If
 				End If
 			Next I
 			If NbrCriteria > 0 Then
-				Stam = Stam & ")"
+				Str = Str & ")"
 			End If
 		End If
 		' With no equality the opened group would be an empty " AND ()", so nothing is returned.
 		If LimitOk Then
-			MakeQueryTs = Stam
+			MakeQueryTs = Str
 		Else
 			MakeQueryTs = ""
 		End If
