@@ -50,27 +50,27 @@ Friend Class GMLine
 	''' the insert runs in its own.
 	''' </summary>
 	Public Function AddNew(ByVal Line As GLine, ByVal GCommit As Boolean) As Boolean
-		Dim SQLErr As Boolean
+		Dim SQLOk As Boolean
 		Dim Requete As String
 		
-		SQLErr = True
+		SQLOk = True
 		
 		If GCommit Then
-			SQLErr = MDB.BeginTransaction
+			SQLOk = MDB.BeginTransaction
 		End If
-		If SQLErr Then
+		If SQLOk Then
 			Requete = "INSERT INTO Line (CompanyCode,Code,Label,TypeExp)"
 			Requete = Requete & "VALUES (" & Line.CompanyCode.VBtoSQL
 			Requete = Requete & "," & Line.Code.VBtoSQL
 			Requete = Requete & "," & Line.Label.VBtoSQL
 			Requete = Requete & "," & CStr(Line.TypeExp)
 			Requete = Requete & ")"
-			SQLErr = MDB.ExecuteQuery(Requete)
+			SQLOk = MDB.ExecuteQuery(Requete)
 		End If
 		If GCommit Then
-			MDB.EndTransaction(SQLErr)
+			MDB.EndTransaction(SQLOk)
 		End If
-		AddNew = SQLErr
+		AddNew = SQLOk
 	End Function
 	
 	''' <summary>
@@ -78,7 +78,7 @@ Friend Class GMLine
 	''' the users and returns True only if the user confirms with OK.
 	''' </summary>
 	Public Function IsDeleteValid(ByVal Line As GLine) As Boolean
-		Dim SQLErr As Boolean
+		Dim SQLOk As Boolean
 		Dim UsedBy As Collection
 		Dim DeleteList As GDeleteList
 		Dim TableExp As GTableExp
@@ -90,15 +90,15 @@ Friend Class GMLine
 		Batch = New GBatch
 		IsDeleteValid = True
 		
-		SQLErr = MTableExp.FindFirstTableExpUsingLine(Line, TableExp)
-		While SQLErr
+		SQLOk = MTableExp.FindFirstTableExpUsingLine(Line, TableExp)
+		While SQLOk
 			UsedBy.Add(MMessage.FindMessage(EMessageCategory.EMCCommon, EObjectName.EONTableExp) & " " & TableExp.Code.Value & " " & TableExp.Label.Value, Nothing, Nothing, Nothing)
-			SQLErr = MTableExp.FindNextTableExpUsingLine(TableExp)
+			SQLOk = MTableExp.FindNextTableExpUsingLine(TableExp)
 		End While
-		SQLErr = MBatch.FindFirstBatchUsingLine(Line, Batch)
-		While SQLErr
+		SQLOk = MBatch.FindFirstBatchUsingLine(Line, Batch)
+		While SQLOk
 			UsedBy.Add(MMessage.FindMessage(EMessageCategory.EMCCommon, EObjectName.EONBatch) & " " & Batch.Code.Value & " " & Batch.Label.Value, Nothing, Nothing, Nothing)
-			SQLErr = MBatch.FindNextBatchUsingLine(Batch)
+			SQLOk = MBatch.FindNextBatchUsingLine(Batch)
 		End While
 		If UsedBy.Count > 0 Then
 			DeleteList.EnableDelete = True
@@ -113,60 +113,60 @@ Friend Class GMLine
 	''' remaining steps.
 	''' </summary>
 	Public Function Delete(ByVal Line As GLine, ByVal GCommit As Boolean) As Boolean
-		Dim SQLErr As Boolean
+		Dim SQLOk As Boolean
 		Dim Requete As String
 		
-		SQLErr = True
+		SQLOk = True
 		
 		If GCommit Then
-			SQLErr = MDB.BeginTransaction
+			SQLOk = MDB.BeginTransaction
 		End If
-		If SQLErr Then
-			SQLErr = MColExp.DeleteAllColExpFromLine(Line, False)
+		If SQLOk Then
+			SQLOk = MColExp.DeleteAllColExpFromLine(Line, False)
 		End If
-		If SQLErr Then
-			SQLErr = MTableExp.UnlinkAllTableExpFromLine(Line, False)
+		If SQLOk Then
+			SQLOk = MTableExp.UnlinkAllTableExpFromLine(Line, False)
 		End If
-		If SQLErr Then
-			SQLErr = MBatch.UnlinkAllBatchFromLine(Line, False)
+		If SQLOk Then
+			SQLOk = MBatch.UnlinkAllBatchFromLine(Line, False)
 		End If
-		If SQLErr Then
+		If SQLOk Then
 			Requete = "DELETE FROM Line WHERE Code" & Line.Code.VBtoSQLEgal
 			Requete = Requete & " AND CompanyCode" & Line.CompanyCode.VBtoSQLEgal
-			SQLErr = MDB.ExecuteQuery(Requete)
+			SQLOk = MDB.ExecuteQuery(Requete)
 		End If
 		If GCommit Then
-			MDB.EndTransaction(SQLErr)
+			MDB.EndTransaction(SQLOk)
 		End If
-		Delete = SQLErr
+		Delete = SQLOk
 	End Function
 	
 	''' <summary>
 	''' Only Label is written; Code and CompanyCode select the row.
 	''' </summary>
 	Public Function Update(ByVal Line As GLine, ByVal GCommit As Boolean) As Boolean
-		Dim SQLErr As Boolean
+		Dim SQLOk As Boolean
 		Dim Requete As String
 		
-		SQLErr = True
+		SQLOk = True
 		
 		If GCommit Then
-			SQLErr = MDB.BeginTransaction
+			SQLOk = MDB.BeginTransaction
 		End If
-		If SQLErr Then
+		If SQLOk Then
 			Requete = "UPDATE Line SET Label=" & Line.Label.VBtoSQL
 			Requete = Requete & " WHERE Code" & Line.Code.VBtoSQLEgal
 			Requete = Requete & " AND CompanyCode" & Line.CompanyCode.VBtoSQLEgal
-			SQLErr = MDB.ExecuteQuery(Requete)
+			SQLOk = MDB.ExecuteQuery(Requete)
 		End If
 		If GCommit Then
-			MDB.EndTransaction(SQLErr)
+			MDB.EndTransaction(SQLOk)
 		End If
-		Update = SQLErr
+		Update = SQLOk
 	End Function
 	
 	Public Function Find(ByVal CompanyCode As GBasic.GBString, ByVal Code As GBasic.GBString, ByRef Line As GLine) As Boolean
-		Dim SQLErr As Boolean
+		Dim SQLOk As Boolean
 		Dim Requete As String
 		Dim Rs As GBasic.GMDBResultSet = Nothing
 		Dim SQLNbResultSet As Integer
@@ -174,10 +174,10 @@ Friend Class GMLine
 		Requete = "SELECT CompanyCode, Code, Label, TypeExp"
 		Requete = Requete & " FROM Line WHERE Code" & Code.VBtoSQLEgal
 		Requete = Requete & " AND CompanyCode" & CompanyCode.VBtoSQLEgal
-		SQLErr = MDB.ExecuteQueryWithResult(Requete, Rs, SQLNbResultSet)
+		SQLOk = MDB.ExecuteQueryWithResult(Requete, Rs, SQLNbResultSet)
 		' Zero rows and duplicate rows both fail and report ELineNotFound.
-		SQLErr = SQLErr And (SQLNbResultSet = 1)
-		If SQLErr Then
+		SQLOk = SQLOk And (SQLNbResultSet = 1)
+		If SQLOk Then
 			' Line must already be instantiated, since its members are filled in place.
 			InitWithResult(Rs, Line)
 		Else
@@ -186,7 +186,7 @@ Friend Class GMLine
 		If Not Rs Is Nothing Then
 			Rs.Close()
 		End If
-		Find = SQLErr
+		Find = SQLOk
 	End Function
 	
 	Private Sub InitWithResult(ByVal Result As GBasic.GMDBResultSet, ByRef Line As GLine)
