@@ -818,13 +818,11 @@ L0:
        End Function
 
        Private Function FirstDayOfMonth(ByVal d As Date) As Date
-           Dim res As New Date(d.Year, d.Month, 1)
-           Return res
+           Return New Date(d.Year, d.Month, 1)
        End Function
 
        Private Function LastDayOfMonth(ByVal d As Date) As Date
-           Dim res As New Date(d.Year, d.Month, Date.DaysInMonth(d.Year, d.Month))
-           Return res
+           Return New Date(d.Year, d.Month, Date.DaysInMonth(d.Year, d.Month))
        End Function
 
        Private Function GetDayInWeek(ByVal dow As DayOfWeek) As Date

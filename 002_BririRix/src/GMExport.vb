@@ -144,7 +144,6 @@ Friend Class GMExport
 	Function IsDeleteValid(ByVal Export As GExport) As Boolean
 		Dim v_DeleteList As GUI.GDeleteList
 		Dim v_ReffersList As Collection
-		Dim FirstFlag As Boolean
 		Dim Batch As GBatch 
 		Dim Ok As Boolean
 		
@@ -154,8 +153,7 @@ Friend Class GMExport
 		IsDeleteValid = True
 		
 		' Every batch using the export is listed. With none, deletion is allowed without asking.
-		FirstFlag = GGlobal.MBatch.FindFirstBatchUsingExport(Export, Batch)
-		Ok = FirstFlag
+		Ok = GGlobal.MBatch.FindFirstBatchUsingExport(Export, Batch)
 		Do While Ok
 			v_ReffersList.Add((GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONBatch) & " " & Batch.Code.Value & " " & Batch.Label.Value))
 			Ok = GGlobal.MBatch.FindNextBatchUsingExport(Batch)
