@@ -39,7 +39,7 @@ Friend Class frmColExp
     ''' Each value is an index into message group 23. Reordering the enum changes which text every
     ''' control receives.
     ''' </summary>
-    Private Enum EfrmBatchList
+    Private Enum EfrmColExp
         ETitle = 0
         EcmdOK
         EcmdCancel
@@ -61,23 +61,23 @@ Friend Class frmColExp
 
 	Private Sub LoadMessage()
         ' The title carries the column's order number.
-        Me.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.ETitle) & " n°" & ColExp.NumOrder
-        Me.cmdOK.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.EcmdOK)
-        Me.cmdCancel.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.EcmdCancel)
-        Me.lblRefInfo.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.ElblRefInfo)
-        Me.lblOperation.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.ElblOperation)
-        Me.lblTranslation.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.ElblTranslation)
-        Me.lblValue.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.ElblValue)
-        Me.lblSizeMin.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.ElblSizeMin)
-        Me.lblSizeMax.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.ElblSizeMax)
-        Me.lblFormat.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.ElblFormat)
-        Me.lblSort.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.ElblSort)
-        Me.lblComment.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.ElblComment)
-        Me.chkVisible.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.EchkVisible)
-        Me.chkAllowEmpty.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.EchkAllowEmpty)
-        Me.chkAllowZero.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.EchkAllowZero)
-        Me.lblNumCounter.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.ElblNumCounter)
-        Me.chkBalancingGroup.Text = GGlobal.MMessage.FindMessage(23, EfrmBatchList.EchkBalancing)
+        Me.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.ETitle) & " n°" & ColExp.NumOrder
+        Me.cmdOK.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.EcmdOK)
+        Me.cmdCancel.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.EcmdCancel)
+        Me.lblRefInfo.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.ElblRefInfo)
+        Me.lblOperation.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.ElblOperation)
+        Me.lblTranslation.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.ElblTranslation)
+        Me.lblValue.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.ElblValue)
+        Me.lblSizeMin.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.ElblSizeMin)
+        Me.lblSizeMax.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.ElblSizeMax)
+        Me.lblFormat.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.ElblFormat)
+        Me.lblSort.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.ElblSort)
+        Me.lblComment.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.ElblComment)
+        Me.chkVisible.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.EchkVisible)
+        Me.chkAllowEmpty.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.EchkAllowEmpty)
+        Me.chkAllowZero.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.EchkAllowZero)
+        Me.lblNumCounter.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.ElblNumCounter)
+        Me.chkBalancingGroup.Text = GGlobal.MMessage.FindMessage(23, EfrmColExp.EchkBalancing)
     End Sub
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
         Me.Close()

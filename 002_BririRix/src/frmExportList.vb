@@ -3,7 +3,7 @@ Option Explicit On
 Friend Class frmExportList
 	Inherits System.Windows.Forms.Form
 	'Ancien cmdSelect -> Open
-	Private Enum EfrmBatchList
+	Private Enum EfrmExportList
 		''' <summary>
 		''' These values are message indexes in group 16 of the message table, so their order must
 		''' stay as it is.
@@ -44,13 +44,13 @@ Friend Class frmExportList
 	Private AllowUpd As Boolean
 	
 	Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(16, EfrmBatchList.ETitle)
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(16, CInt(IIf(GSelect, EfrmBatchList.EcmdSelect, EfrmBatchList.EcmdOpen)))
-        cmdNew.Text = GGlobal.MMessage.FindMessage(16, EfrmBatchList.EcmdNew)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(16, EfrmBatchList.EcmdDelete)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(16, EfrmBatchList.EcmdClose)
-        TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(16, EfrmBatchList.ECCode)
-        TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(16, EfrmBatchList.ECLabel)
+        Me.Text = GGlobal.MMessage.FindMessage(16, EfrmExportList.ETitle)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(16, CInt(IIf(GSelect, EfrmExportList.EcmdSelect, EfrmExportList.EcmdOpen)))
+        cmdNew.Text = GGlobal.MMessage.FindMessage(16, EfrmExportList.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(16, EfrmExportList.EcmdDelete)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(16, EfrmExportList.EcmdClose)
+        TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(16, EfrmExportList.ECCode)
+        TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(16, EfrmExportList.ECLabel)
     End Sub
 	
 	Private Sub cmdClose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClose.Click

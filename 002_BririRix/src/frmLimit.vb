@@ -20,7 +20,7 @@ Friend Class frmLimit
 	''' Each member's value is a message index in group 24, so reordering members changes the
 	''' captions.
 	''' </summary>
-	Private Enum EfrmExport
+	Private Enum EfrmLimit
 		ETitle
 		EfraIdentification
 		ElblCode
@@ -56,23 +56,23 @@ Friend Class frmLimit
 	Private Sub LoadMessage()
         ' Titre de la page
 
-        Text = GGlobal.MMessage.FindMessage(24, EfrmExport.ETitle) & " - " & IIf(Limit.Code.Value = "", GGlobal.MMessage.FindMessage(24, EfrmExport.ENew), Limit.Code.Value)
-        fraIdentification.Text = GGlobal.MMessage.FindMessage(24, EfrmExport.EfraIdentification)
-        lblCode.Text = GGlobal.MMessage.FindMessage(24, EfrmExport.ElblCode)
-        lblLabel.Text = GGlobal.MMessage.FindMessage(24, EfrmExport.ElblLabel)
+        Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.ETitle) & " - " & IIf(Limit.Code.Value = "", GGlobal.MMessage.FindMessage(24, EfrmLimit.ENew), Limit.Code.Value)
+        fraIdentification.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EfraIdentification)
+        lblCode.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.ElblCode)
+        lblLabel.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.ElblLabel)
 
-        cmdAdd.Text = GGlobal.MMessage.FindMessage(24, EfrmExport.EcmdAdd)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(24, EfrmExport.EcmdDelete)
+        cmdAdd.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EcmdAdd)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EcmdDelete)
 
-        List.Columns(CCRITERIA).Caption = GGlobal.MMessage.FindMessage(24, EfrmExport.ECCriteria)
-        List.Columns(CVAL).Caption = GGlobal.MMessage.FindMessage(24, EfrmExport.ECVal)
+        List.Columns(CCRITERIA).Caption = GGlobal.MMessage.FindMessage(24, EfrmLimit.ECCriteria)
+        List.Columns(CVAL).Caption = GGlobal.MMessage.FindMessage(24, EfrmLimit.ECVal)
 
-        SSTab1.TabPages.Item(TABCOMMENT).Text = GGlobal.MMessage.FindMessage(24, EfrmExport.EtabComment)
-        SSTab1.TabPages.Item(TABPARAM).Text = GGlobal.MMessage.FindMessage(24, EfrmExport.EtabParam)
+        SSTab1.TabPages.Item(TABCOMMENT).Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EtabComment)
+        SSTab1.TabPages.Item(TABPARAM).Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EtabParam)
 
-        cmdOK.Text = GGlobal.MMessage.FindMessage(24, EfrmExport.EcmdOK)
-        cmdCancel.Text = GGlobal.MMessage.FindMessage(24, EfrmExport.EcmdCancel)
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(24, EfrmExport.EcmdOpen)
+        cmdOK.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EcmdOK)
+        cmdCancel.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EcmdCancel)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EcmdOpen)
 
         lblComment.Text = GGlobal.MMsg.GetGlobalMessage(GDeclaration.EGlobalMessage.EGMComment, False)
     End Sub

@@ -11,7 +11,7 @@ Friend Class frmLimitList
 	'To store code selected when in Selection mode
 	Public CodeSelected As GBasic.GBString
 
-	Private Enum EfrmBatchList
+	Private Enum EfrmLimitList
 		ETitle = 0
 		EcmdOpen = 1
 		EcmdNew = 2
@@ -47,10 +47,10 @@ Friend Class frmLimitList
 		Me.Text = GGlobal.MMessage.FindMessage(20, 0) ' Title
 
 		' Message numbers in group 20 are the enum values, e.g. 5 for Select and 1 for Open.
-		cmdOpen.Text = GGlobal.MMessage.FindMessage(20, CInt(IIf(GSelect, EfrmBatchList.EcmdSelect, EfrmBatchList.EcmdOpen))) ' Open; Select
-		cmdNew.Text = GGlobal.MMessage.FindMessage(20, EfrmBatchList.EcmdNew) ' New
-		cmdDelete.Text = GGlobal.MMessage.FindMessage(20, EfrmBatchList.EcmdDelete) ' Delete
-		cmdClose.Text = GGlobal.MMessage.FindMessage(20, EfrmBatchList.EcmdClose) ' Close
+		cmdOpen.Text = GGlobal.MMessage.FindMessage(20, CInt(IIf(GSelect, EfrmLimitList.EcmdSelect, EfrmLimitList.EcmdOpen))) ' Open; Select
+		cmdNew.Text = GGlobal.MMessage.FindMessage(20, EfrmLimitList.EcmdNew) ' New
+		cmdDelete.Text = GGlobal.MMessage.FindMessage(20, EfrmLimitList.EcmdDelete) ' Delete
+		cmdClose.Text = GGlobal.MMessage.FindMessage(20, EfrmLimitList.EcmdClose) ' Close
 
 		TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(20, 6) ' Code
 		TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(20, 7) ' Label

@@ -9,7 +9,7 @@ Friend Class frmLineList
 	''' <summary>
 	''' These values are message indexes within message group 18.
 	''' </summary>
-	Private Enum EfrmBatchList
+	Private Enum EfrmLineList
 		ETitle = 0
 		EcmdOpen = 1
 		EcmdNew = 2
@@ -36,15 +36,15 @@ Friend Class frmLineList
     Private AllowUpd As Boolean
 
     Private Sub LoadMessage()
-        Text = GGlobal.MMessage.FindMessage(18, EfrmBatchList.ETitle)
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(18, CInt(IIf(GSelect, EfrmBatchList.EcmdSelect, EfrmBatchList.EcmdOpen)))
-        cmdNew.Text = GGlobal.MMessage.FindMessage(18, EfrmBatchList.EcmdNew)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(18, EfrmBatchList.EcmdDelete)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(18, EfrmBatchList.EcmdClose)
-        cmdCreateFrom.Text = GGlobal.MMessage.FindMessage(18, EfrmBatchList.EcmdCreateFrom)
-        TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(18, EfrmBatchList.ECCode)
-        TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(18, EfrmBatchList.ECLabel)
-        TDBGrid1.Columns(CTYPEEXP).Caption = GGlobal.MMessage.FindMessage(18, EfrmBatchList.ECTypeExp)
+        Text = GGlobal.MMessage.FindMessage(18, EfrmLineList.ETitle)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(18, CInt(IIf(GSelect, EfrmLineList.EcmdSelect, EfrmLineList.EcmdOpen)))
+        cmdNew.Text = GGlobal.MMessage.FindMessage(18, EfrmLineList.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(18, EfrmLineList.EcmdDelete)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(18, EfrmLineList.EcmdClose)
+        cmdCreateFrom.Text = GGlobal.MMessage.FindMessage(18, EfrmLineList.EcmdCreateFrom)
+        TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(18, EfrmLineList.ECCode)
+        TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(18, EfrmLineList.ECLabel)
+        TDBGrid1.Columns(CTYPEEXP).Caption = GGlobal.MMessage.FindMessage(18, EfrmLineList.ECTypeExp)
     End Sub
     Private Sub cmdClose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClose.Click
         Close()

@@ -15,7 +15,7 @@ Friend Class frmTableExp
     ''' message index in group 22. Inserting or reordering members shifts every caption after that
     ''' point.
     ''' </summary>
-    Private Enum EfrmExport
+    Private Enum EfrmTableExp
         'Label
         ETitle
         EfraIdentification
@@ -51,27 +51,27 @@ Friend Class frmTableExp
     Private Sub LoadMessage()
 
         'Form caption
-        Me.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.ETitle) & " - " & IIf(TableExp.Code.Value = "", GGlobal.MMessage.FindMessage(22, EfrmExport.ENew), TableExp.Code.Value)
+        Me.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ETitle) & " - " & IIf(TableExp.Code.Value = "", GGlobal.MMessage.FindMessage(22, EfrmTableExp.ENew), TableExp.Code.Value)
 
         'Centre's identification
-        Me.fraIdentification.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.EfraIdentification)
-        Me.lblCode.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.ElblCode)
-        Me.lblLabel.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.ElblLabel)
+        Me.fraIdentification.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.EfraIdentification)
+        Me.lblCode.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblCode)
+        Me.lblLabel.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblLabel)
 
         'CommandButtons
-        Me.cmdOK.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.EcmdOK)
-        Me.cmdCancel.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.EcmdCancel)
+        Me.cmdOK.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.EcmdOK)
+        Me.cmdCancel.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.EcmdCancel)
 
         'frame parameters
-        Me.lblTypeExp.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.ElblTypeExp)
-        Me.lblLimit.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.ElblLimit)
-        Me.lblLine.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.ElblLine)
-        Me.lblWorkingDate.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.ElblWorkingDate)
-        Me.lblOffset.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.ElblOffset)
-        Me.lblDays.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.ElblDays)
-        Me.lblStartSectionTag.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.ElblStartSectionTag)
-        Me.lblEndSectionTag.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.ElblEndSectionTag)
-        Me.lblHeadLineType.Text = GGlobal.MMessage.FindMessage(22, EfrmExport.ElblHeadLineType)
+        Me.lblTypeExp.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblTypeExp)
+        Me.lblLimit.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblLimit)
+        Me.lblLine.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblLine)
+        Me.lblWorkingDate.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblWorkingDate)
+        Me.lblOffset.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblOffset)
+        Me.lblDays.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblDays)
+        Me.lblStartSectionTag.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblStartSectionTag)
+        Me.lblEndSectionTag.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblEndSectionTag)
+        Me.lblHeadLineType.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblHeadLineType)
 
     End Sub
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click

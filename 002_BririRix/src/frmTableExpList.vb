@@ -17,7 +17,7 @@ Friend Class frmTableExpList
     ''' These implicit values 0 to 8 are message indices in group 17, so reordering them changes the
     ''' captions fetched.
     ''' </summary>
-    Private Enum EfrmBatchList
+    Private Enum EfrmTableExpList
         ETitle
         EcmdOpen
         EcmdNew
@@ -55,15 +55,15 @@ Friend Class frmTableExpList
     End Sub
 
     Private Sub LoadMessage()
-        Text = GGlobal.MMessage.FindMessage(17, EfrmBatchList.ETitle)
+        Text = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.ETitle)
         ' GSelect must be set before Load for the button to show the select caption.
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(17, IIf(GSelect, EfrmBatchList.EcmdSelect, EfrmBatchList.EcmdOpen))
-        cmdNew.Text = GGlobal.MMessage.FindMessage(17, EfrmBatchList.EcmdNew)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(17, EfrmBatchList.EcmdDelete)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(17, EfrmBatchList.EcmdClose)
-        TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(17, EfrmBatchList.ECCode)
-        TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(17, EfrmBatchList.ECLabel)
-        TDBGrid1.Columns(CTYPEEXP).Caption = GGlobal.MMessage.FindMessage(17, EfrmBatchList.ECTypeExp)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(17, IIf(GSelect, EfrmTableExpList.EcmdSelect, EfrmTableExpList.EcmdOpen))
+        cmdNew.Text = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.EcmdDelete)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.EcmdClose)
+        TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.ECCode)
+        TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.ECLabel)
+        TDBGrid1.Columns(CTYPEEXP).Caption = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.ECTypeExp)
     End Sub
 
     Public Function MakeReq() As String

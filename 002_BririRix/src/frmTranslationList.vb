@@ -14,7 +14,7 @@ Friend Class frmTranslationList
 	Private TL As C1.Win.C1TrueDBGrid.C1TrueDBGrid
 	
 	'DB user labels
-	Private Enum EfrmBatchList
+	Private Enum EfrmTranslationList
 		''' <summary>
 		''' Values are message numbers within the EUTranslation group passed to FindMessage.
 		''' </summary>
@@ -47,25 +47,25 @@ Friend Class frmTranslationList
 	
 	
 	Private Sub LoadMessage()
-		Me.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmBatchList.ETitle)))
+		Me.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.ETitle)))
 		
 		' In select mode this button shows the select label and returns a code instead of opening
 		' it.
-		cmdOpen.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(IIf(GSelect, EfrmBatchList.EcmdSelect, EfrmBatchList.EcmdOpen)))) 'Open
+		cmdOpen.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(IIf(GSelect, EfrmTranslationList.EcmdSelect, EfrmTranslationList.EcmdOpen)))) 'Open
 		
-		cmdNew.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmBatchList.EcmdNew))) 'New
+		cmdNew.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.EcmdNew))) 'New
 		
-		cmdDelete.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmBatchList.EcmdDelete))) 'Delete
+		cmdDelete.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.EcmdDelete))) 'Delete
 		
-		cmdClose.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmBatchList.EcmdClose))) 'Close
+		cmdClose.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.EcmdClose))) 'Close
 		
-		cmdPrint.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmBatchList.EcmdPrint))) 'Print
+		cmdPrint.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.EcmdPrint))) 'Print
 		
-		TDBGrid1.Columns(CCODE).Caption = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmBatchList.ECCode))) 'Code
+		TDBGrid1.Columns(CCODE).Caption = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.ECCode))) 'Code
 		
-		TDBGrid1.Columns(CLABEL).Caption = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmBatchList.ECLabel))) 'Label
+		TDBGrid1.Columns(CLABEL).Caption = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.ECLabel))) 'Label
 		
-		TDBGrid1.Columns(CREFINFO).Caption = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmBatchList.ECRefInfo))) 'RefInfo
+		TDBGrid1.Columns(CREFINFO).Caption = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.ECRefInfo))) 'RefInfo
 		
 	End Sub
 	
