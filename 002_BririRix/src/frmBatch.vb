@@ -800,7 +800,7 @@ Failed:
 		If nbList > 0 Then
 			Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 			
-			Code.Value = XTab.Value(List.Bookmark, 0)
+			Code.Value = XTab.Value(List.Bookmark, CCODE)
 			bRes = Export.Find(GGlobal.GGEXPI.Company.Code, Code)
 			If bRes Then
 				Export.Show((Me))
@@ -1066,13 +1066,13 @@ Failed:
 	Private Sub TDBGrid1_AfterColUpdate(ByVal sender As System.Object, ByVal e As C1.Win.C1TrueDBGrid.ColEventArgs) Handles TDBGrid1.AfterColUpdate
 		Dim bkmk As Integer = TDBGrid1.Bookmark
 		
-		' Only the mail and result columns (CMAIL = 2, CMRESULT = 3) are copied back to XMail. The
-		' code and name columns are never written back.
-		If e.ColIndex = 2 Then
+		' Only the mail and result columns are copied back to XMail. The code and name columns are
+		' never written back.
+		If e.ColIndex = CMAIL Then
 			XMail.Value(bkmk, e.ColIndex) = TDBGrid1.Columns(e.ColIndex).Value
 		End If
 		
-		If e.ColIndex = 3 Then
+		If e.ColIndex = CMRESULT Then
 			XMail.Value(bkmk, e.ColIndex) = TDBGrid1.Columns(e.ColIndex).Value
 		End If
 		

@@ -98,7 +98,7 @@ Friend Class frmBatchList
 				For Each J In MyList.SelBookmarks
 					
 					'Positionner la transaction sur la ligne
-					Code.Value = TL.Columns(0).CellText(J)
+					Code.Value = TL.Columns(CCODE).CellText(J)
 					
 					OK = TmpBatch.Find(GGlobal.GGEXPI.Company.Code, Code)
 					If OK Then OK = TmpBatch.Delete(True)
@@ -135,7 +135,7 @@ Friend Class frmBatchList
 				Call MyList.Refresh()
 				TL.MoveFirst()
 				Do While Not (TL.Row > TL.VisibleRows)
-					If Trim(TL.Columns(0).CellText(TL.Bookmark)) = TmpBatch.Code.Value Then
+					If Trim(TL.Columns(CCODE).CellText(TL.Bookmark)) = TmpBatch.Code.Value Then
 						CurRow = TL.Bookmark
 						Exit Do
 					End If
@@ -160,7 +160,7 @@ Friend Class frmBatchList
 			
 			Me.Cursor = Cursors.WaitCursor
 			
-			Code.Value = TL.Columns(0).Text
+			Code.Value = TL.Columns(CCODE).Text
 			
 			OK = T.Find(GGLOBAL.GGEXPI.Company.Code, Code)
 			If OK Then
@@ -184,7 +184,7 @@ Friend Class frmBatchList
 			Dim T As New GBatch
 			Dim Code As New GBasic.GBString
 			
-			Code.Value = TL.Columns(0).Text
+			Code.Value = TL.Columns(CCODE).Text
 			
 			OK = T.Find(GGLOBAL.GGEXPI.Company.Code, Code)
 			
@@ -294,10 +294,9 @@ Friend Class frmBatchList
 			MyList.Init(GGLOBAL.GGEXPI.DSN, NBCOL, 0.3)
 			TL.RecordSelectors = True
 			TL.AllowRowSelect = True
-			' CCODE + 1 is column 1, Label.
-			TL.Splits(0).DisplayColumns(CCODE + 1).AllowSizing = False
-			TL.Columns(0).DataField = "Code"
-			TL.Columns(1).DataField = "Label"
+			TL.Splits(0).DisplayColumns(CLABEL).AllowSizing = False
+			TL.Columns(CCODE).DataField = "Code"
+			TL.Columns(CLABEL).DataField = "Label"
 			
 			TDBGrid1.Splits(0).DisplayColumns(CCODE).Width = 53
 			TDBGrid1.Splits(0).DisplayColumns(CLABEL).Width = 267
@@ -313,7 +312,7 @@ Friend Class frmBatchList
 			
 			For Each Bk In MyList.SelBookmarks
 				' The selected codes are joined with commas, for example "A1,B2".
-				CodeList = CodeList & IIf(CodeList = "", "", ",") & TL.Columns(0).CellText(Bk)
+				CodeList = CodeList & IIf(CodeList = "", "", ",") & TL.Columns(CCODE).CellText(Bk)
 			Next 
 			
 			Me.Cursor = Cursors.WaitCursor

@@ -133,7 +133,7 @@ LError:
                 ' Tables are relinked in grid order with 1-based positions, so row 0 is stored as
                 ' position 1, row 2 as position 3.
                 For i = 0 To nbList - 1
-                    TE.Value = Me.XTab.Value(i, 0)
+                    TE.Value = Me.XTab.Value(i, CCODE)
                     R = GGlobal.MExport.LinkTableExpToExport(Export, TE, i + 1, False)
                     If Not R Then Exit For
                 Next

@@ -204,9 +204,9 @@ Friend Class frmLimitList
 		MakeReq = MakeReq & " WHERE CompanyCode" & GGlobal.GGEXPI.Company.Code.VBtoSQLEgal()
 		
         MakeReq = MakeReq & " ORDER BY "
-		' Only column index 1 sorts by Label. Every other index, including 0, sorts by Code.
+		' Only the Label column sorts by Label. Every other index, including CCODE, sorts by Code.
 		Select Case ColOrder
-			Case 1
+			Case CLABEL
 				MakeReq = MakeReq & "Label"
 			Case Else
 				MakeReq = MakeReq & "Code"
@@ -309,8 +309,8 @@ Friend Class frmLimitList
 		TL.Columns(CCODE).DataField = "Code"
 		TL.Columns(CLABEL).DataField = "Label"
 
-        TDBGrid1.Splits(0).DisplayColumns(0).Width = 53
-        TDBGrid1.Splits(0).DisplayColumns(1).Width = 267
+        TDBGrid1.Splits(0).DisplayColumns(CCODE).Width = 53
+        TDBGrid1.Splits(0).DisplayColumns(CLABEL).Width = 267
 
 
     End Sub

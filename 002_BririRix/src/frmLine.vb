@@ -92,9 +92,9 @@ Friend Class frmLine
         ToolTip1.SetToolTip(cmdAddSep, GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdAddSepttt))
 		
         ' Order number, late function and early function columns have no caption.
-        List.Columns(0).Caption = ""
-        List.Columns(1).Caption = ""
-        List.Columns(3).Caption = ""
+        List.Columns(CNUMORDER).Caption = ""
+        List.Columns(CLATEFUNCTION).Caption = ""
+        List.Columns(CEARLYFUNCTION).Caption = ""
 		
         List.Columns(CREFINFO).Caption = GGlobal.MMessage.FindMessage(10, EfrmLine.ECRefInfo)
         List.Columns(CTRANSLATION).Caption = GGlobal.MMessage.FindMessage(10, EfrmLine.ECTranslation)
@@ -327,8 +327,8 @@ Friend Class frmLine
 
 		GUI.GTDBGrid.SetFlatStyle(List)
 		
-        ' Column 11 is the comment column; with ExtendRightColumn it fills the remaining width.
-        List.Splits(0).DisplayColumns(11).AllowSizing = False
+        ' The comment column is the last; with ExtendRightColumn it fills the remaining width.
+        List.Splits(0).DisplayColumns(CCOMMENT).AllowSizing = False
         
         ' Only this column raises FetchCellStyle, so only the order number gets the control
         ' colour.

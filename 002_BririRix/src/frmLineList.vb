@@ -271,7 +271,7 @@ Friend Class frmLineList
 		TL = MyList.List
 		'*** init the grid with it's DataSource and select request
 		MyList.Req = MakeReq()
-        MyList.Init(GGlobal.GGEXPI.DSN, 3, 0.3)
+        MyList.Init(GGlobal.GGEXPI.DSN, NBCOL, 0.3)
 		'*** attach the data fields to the grid columns
 		TL.RecordSelectors = True
 		TL.AllowRowSelect = True

@@ -189,7 +189,7 @@ Friend Class frmNumCounterList
 		TL.RecordSelectors = True
 		TL.AllowRowSelect = True
 		
-		TL.Splits(0).DisplayColumns(1).AllowSizing = False
+		TL.Splits(0).DisplayColumns(CLABEL).AllowSizing = False
 		
 		TL.Columns(CCODE).DataField = "Code"
 		TL.Columns(CLABEL).DataField = "Label"

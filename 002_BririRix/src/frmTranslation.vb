@@ -59,9 +59,8 @@ Friend Class frmTranslation
 		lblCode.Text = GGlobal.MMessage.FindMessage(5, 3)
 		lblLabel.Text = GGlobal.MMessage.FindMessage(5, 4)
 		lblRefInfo.Text = GGlobal.MMessage.FindMessage(5, 6)
-		' Column indexes match CVAL and CVALTRANS.
-		List.Columns(1).Caption = GGlobal.MMessage.FindMessage(5, 7)
-		List.Columns(2).Caption = GGlobal.MMessage.FindMessage(5, 8)
+		List.Columns(CVAL).Caption = GGlobal.MMessage.FindMessage(5, 7)
+		List.Columns(CVALTRANS).Caption = GGlobal.MMessage.FindMessage(5, 8)
 		cmdOK.Text = GGlobal.MMessage.FindMessage(5, 9)
 		cmdCancel.Text = GGlobal.MMessage.FindMessage(5, 10)
 		cmdPrint.Text = GGlobal.MMessage.FindMessage(5, 1)
@@ -131,14 +130,14 @@ Friend Class frmTranslation
 			For Row = 0 To nbList - 1
 				' Rows with a null or empty translation are not stored. Since all items were
 				' deleted just before, clearing a cell removes that entry.
-				If Not IsDBNull(XTab.Value(Row, 2)) AndAlso XTab.Value(Row, 2) <> "" Then
+				If Not IsDBNull(XTab.Value(Row, CVALTRANS)) AndAlso XTab.Value(Row, CVALTRANS) <> "" Then
 					ATranslationItem = New GTranslationItem
 					ATranslationItem.CompanyCode.Value = GGlobal.GGEXPI.Company.Code.Value
 					ATranslationItem.Translation_Code.Value = Translation.Code.Value
 					ATranslationItem.Val.Value = XTab.Value(Row, CVALBOUND)
 					' The stored text is converted with VBToCrlf, the counterpart of the CrlfToVB
 					' used when loading. The two must stay paired.
-					ATranslationItem.ValTrans.Value = GGlobal.VBToCrlf(XTab.Value(Row, 2))
+					ATranslationItem.ValTrans.Value = GGlobal.VBToCrlf(XTab.Value(Row, CVALTRANS))
 					Res = GGlobal.MTranslationItem.AddNew(ATranslationItem, False)
 					
 					If Not Res Then
@@ -230,11 +229,11 @@ Friend Class frmTranslation
 	''' </summary>
 	Private Sub InitGrid()
 		GUI.GTDBGrid.SetFlatStyle(List)
-		List.Splits(0).DisplayColumns(2).AllowSizing = False
-		List.Splits(0).DisplayColumns(1).Style.BackColor = IIf(AllowUpd, GUIGUIGlobal_definst.GU.GGrey, SystemColors.Control)
-		List.Splits(0).DisplayColumns(1).Locked = True
-		List.Splits(0).DisplayColumns(1).AllowFocus = False
-		List.Splits(0).DisplayColumns(2).Locked = False
+		List.Splits(0).DisplayColumns(CVALTRANS).AllowSizing = False
+		List.Splits(0).DisplayColumns(CVAL).Style.BackColor = IIf(AllowUpd, GUIGUIGlobal_definst.GU.GGrey, SystemColors.Control)
+		List.Splits(0).DisplayColumns(CVAL).Locked = True
+		List.Splits(0).DisplayColumns(CVAL).AllowFocus = False
+		List.Splits(0).DisplayColumns(CVALTRANS).Locked = False
 	End Sub
 	
 	' Renvoi la liste de valeur possible pour le refinfo
@@ -262,19 +261,19 @@ Friend Class frmTranslation
 		If RefInfo.DataType = GDeclaration.ERefCType.ETypeBoolean Then
 			nbList = 2
 			XTab.Redim(0, nbList - 1, 0, 2)
-			XTab.Value(0, 1) = GGlobal.MMessage.FindMessage(37, 2)
-			XTab.Value(0, 0) = "+"
-			XTab.Value(1, 1) = GGlobal.MMessage.FindMessage(37, 3)
-			XTab.Value(1, 0) = "-"
+			XTab.Value(0, CVAL) = GGlobal.MMessage.FindMessage(37, 2)
+			XTab.Value(0, CVALBOUND) = "+"
+			XTab.Value(1, CVAL) = GGlobal.MMessage.FindMessage(37, 3)
+			XTab.Value(1, CVALBOUND) = "-"
 			XTab.BindToGrid(List)
 		Else
 			If RefInfo.DataType = GDeclaration.ERefCType.ETypeDeclaration Then
 				nbList = 2
 				XTab.Redim(0, nbList - 1, 0, 2)
-				XTab.Value(0, 1) = GGlobal.MMessage.FindMessage(43, 0)
-				XTab.Value(0, 0) = "0"
-				XTab.Value(1, 1) = GGlobal.MMessage.FindMessage(43, 1)
-				XTab.Value(1, 0) = "1"
+				XTab.Value(0, CVAL) = GGlobal.MMessage.FindMessage(43, 0)
+				XTab.Value(0, CVALBOUND) = "0"
+				XTab.Value(1, CVAL) = GGlobal.MMessage.FindMessage(43, 1)
+				XTab.Value(1, CVALBOUND) = "1"
 				XTab.BindToGrid(List)
 			Else
 				Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
@@ -362,8 +361,8 @@ Friend Class frmTranslation
 					Case 4 ' Separator
 						nbList = 1
 						XTab.Redim(0, nbList - 1, 0, 2)
-						XTab.Value(0, 1) = GGlobal.MMessage.FindMessage(37, 4)
-						XTab.Value(0, 0) = "SEP"
+						XTab.Value(0, CVAL) = GGlobal.MMessage.FindMessage(37, 4)
+						XTab.Value(0, CVALBOUND) = "SEP"
 					Case Else
 						Select Case RefInfo.Code
 							Case 188 ' Country
@@ -616,7 +615,7 @@ Friend Class frmTranslation
 		Dim Res As Boolean
 		
 		For Row = 0 To nbList - 1
-			Res = Translation.Translate(XTab.Value(Row, 0), S, False)
+			Res = Translation.Translate(XTab.Value(Row, CVALBOUND), S, False)
 			' Rows with no saved translation keep an empty translation cell.
 			If Res Then XTab.Value(Row, CVALTRANS) = GGlobal.CrlfToVB(S)
 		Next Row

@@ -326,7 +326,7 @@ Friend Class frmTranslationList
 		
 		TL.RecordSelectors = True
 		TL.AllowRowSelect = True
-		TL.Splits(0).DisplayColumns(2).AllowSizing = False
+		TL.Splits(0).DisplayColumns(CREFINFO).AllowSizing = False
 		
 		TL.Columns(CCODE).DataField = "Code"
 		TL.Columns(CLABEL).DataField = "Label"
@@ -334,7 +334,7 @@ Friend Class frmTranslationList
 		
 		TDBGrid1.RecordSelectors = True
 		TDBGrid1.AllowRowSelect = True
-		TDBGrid1.Splits(0).DisplayColumns(2).AllowSizing = False
+		TDBGrid1.Splits(0).DisplayColumns(CREFINFO).AllowSizing = False
 		
 		TDBGrid1.Splits(0).DisplayColumns(CCODE).Width = 52 + 1
 		TDBGrid1.Splits(0).DisplayColumns(CLABEL).Width = 192 + 1
