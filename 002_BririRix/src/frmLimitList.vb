@@ -44,7 +44,7 @@ Friend Class frmLimitList
 
 	Private Sub LoadMessage()
 
-		Me.Text = GGlobal.MMessage.FindMessage(20, 0) ' Title
+		Me.Text = GGlobal.MMessage.FindMessage(20, EfrmLimitList.ETitle)
 
 		' Message numbers in group 20 are the enum values, e.g. 5 for Select and 1 for Open.
 		cmdOpen.Text = GGlobal.MMessage.FindMessage(20, CInt(IIf(GSelect, EfrmLimitList.EcmdSelect, EfrmLimitList.EcmdOpen))) ' Open; Select
@@ -52,8 +52,8 @@ Friend Class frmLimitList
 		cmdDelete.Text = GGlobal.MMessage.FindMessage(20, EfrmLimitList.EcmdDelete) ' Delete
 		cmdClose.Text = GGlobal.MMessage.FindMessage(20, EfrmLimitList.EcmdClose) ' Close
 
-		TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(20, 6) ' Code
-		TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(20, 7) ' Label
+		TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(20, EfrmLimitList.ECCode)
+		TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(20, EfrmLimitList.ECLabel)
 
 	End Sub
 

@@ -4,7 +4,7 @@ Friend Class frmTranslation
 	' Language
 	Private Enum EfrmTranslation
 		''' <summary>
-		''' These values match the message indexes of group 5 that LoadMessage uses literally.
+		''' These values are the message indexes of group 5 that LoadMessage uses.
 		''' </summary>
 		ETitle = 0
 		EcmdPrint = 1
@@ -54,16 +54,16 @@ Friend Class frmTranslation
 	
 	Private Sub LoadMessage()
 		' Shows the "new" message as the title suffix while no code exists.
-		Me.Text = GGlobal.MMessage.FindMessage(5, 0) & " - " & IIf(Translation.Code.Value = "", GGlobal.MMessage.FindMessage(5, 5), Translation.Code.Value)
-		fraIdentification.Text = GGlobal.MMessage.FindMessage(5, 2)
-		lblCode.Text = GGlobal.MMessage.FindMessage(5, 3)
-		lblLabel.Text = GGlobal.MMessage.FindMessage(5, 4)
-		lblRefInfo.Text = GGlobal.MMessage.FindMessage(5, 6)
-		List.Columns(CVAL).Caption = GGlobal.MMessage.FindMessage(5, 7)
-		List.Columns(CVALTRANS).Caption = GGlobal.MMessage.FindMessage(5, 8)
-		cmdOK.Text = GGlobal.MMessage.FindMessage(5, 9)
-		cmdCancel.Text = GGlobal.MMessage.FindMessage(5, 10)
-		cmdPrint.Text = GGlobal.MMessage.FindMessage(5, 1)
+		Me.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.ETitle) & " - " & IIf(Translation.Code.Value = "", GGlobal.MMessage.FindMessage(5, EfrmTranslation.ENew), Translation.Code.Value)
+		fraIdentification.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.EfraIdentification)
+		lblCode.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.ElblCode)
+		lblLabel.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.ElblLabel)
+		lblRefInfo.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.ElblRefInfo)
+		List.Columns(CVAL).Caption = GGlobal.MMessage.FindMessage(5, EfrmTranslation.ECVal)
+		List.Columns(CVALTRANS).Caption = GGlobal.MMessage.FindMessage(5, EfrmTranslation.ECValTrans)
+		cmdOK.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.EcmdOK)
+		cmdCancel.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.EcmdCancel)
+		cmdPrint.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.EcmdPrint)
 	End Sub
 	
 	Private Sub cmdPrint_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPrint.Click
