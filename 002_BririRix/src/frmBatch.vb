@@ -113,9 +113,9 @@ Friend Class frmBatch
 		Me.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ETitle) & " - " & IIf(Batch.Code.Value = "", GGlobal.MMessage.FindMessage(15, EfrmBatch.ENew), Batch.Code.Value)
 		
 		'batch file messages
-		BatchFileMessage = GGlobal.MMessage.FindMessage(27, 0)
-		TraceFileMessage = GGlobal.MMessage.FindMessage(27, 1)
-		SummaryFileMessage = GGlobal.MMessage.FindMessage(27, 2)
+		BatchFileMessage = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDFileType, GDeclaration.EFileType.EFTBatch)
+		TraceFileMessage = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDFileType, GDeclaration.EFileType.EFTTrace)
+		SummaryFileMessage = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDFileType, GDeclaration.EFileType.EFTSummary)
 		
 		'************************** Tabs : Tab0 *************
 		
@@ -183,7 +183,7 @@ Friend Class frmBatch
 
         '************************** Tabs : E-Mail advert *************
         lblBatchPathLine.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblBatchPathLine)
-		lblBatchLine.Text = GGlobal.MMessage.FindMessage(32, 3) & " :"
+		lblBatchLine.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONLine) & " :"
 
         TDBGrid1.Columns(CMCODE).Caption = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGGUILLine)
         TDBGrid1.Columns(CMNAME).Caption = GGlobal.MMessage.FindMessage(15, EfrmBatch.EColName)

@@ -166,7 +166,7 @@ Friend Class frmColExp
 			
         'OK, now, we load the information the concern the column modify or create
         'RefInfo, AllowEmpty, Visible, etc etc etc
-        txtRefInfo.Text = GGlobal.MMessage.FindMessage(0, ColExp.RefInfo_Code)
+        txtRefInfo.Text = GGlobal.MMessage.FindMessage(EGGEXPDomain.EGGEXPDRefInfo, ColExp.RefInfo_Code)
         RefInfo.Label = txtRefInfo.Text
         GcmbOperation.BoundText = ColExp.Operation
         GcmbLateFunction.BoundText = ColExp.LateFunction
@@ -437,25 +437,25 @@ Friend Class frmColExp
     Private Sub loadGcmbOperation()
         GcmbOperation.DatabaseName = GGexpi.MMessage.Source
         GcmbOperation.Language = GBasicGBGlobal_definst.GB.Language
-        GcmbOperation.Domain = CStr(6)
+        GcmbOperation.Domain = CStr(EGGEXPDomain.EGGEXPDOperation)
     End Sub
 
     Private Sub loadGcmbSort()
         GcmbSort.DatabaseName = GGexpi.MMessage.Source
         GcmbSort.Language = GBasicGBGlobal_definst.GB.Language
-        GcmbSort.Domain = CStr(30)
+        GcmbSort.Domain = CStr(EGGEXPDomain.EGGEXPDSort)
     End Sub
 
     Private Sub loadGcmbLateFunction()
         GcmbLateFunction.DatabaseName = GGexpi.MMessage.Source
         GcmbLateFunction.Language = GBasicGBGlobal_definst.GB.Language
-        GcmbLateFunction.Domain = CStr(49)
+        GcmbLateFunction.Domain = CStr(EGGEXPDomain.EGGEXPDLateFunction)
     End Sub
 
     Private Sub loadGcmbEarlyFunction()
         GcmbEarlyFunction.DatabaseName = GGexpi.MMessage.Source
         GcmbEarlyFunction.Language = GBasicGBGlobal_definst.GB.Language
-        GcmbEarlyFunction.Domain = CStr(50)
+        GcmbEarlyFunction.Domain = CStr(EGGEXPDomain.EGGEXPDEarlyFunction)
     End Sub
 
     Private Sub UpdateContext()

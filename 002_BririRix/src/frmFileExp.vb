@@ -21,7 +21,7 @@ Friend Class frmFileExp
 #Region "Load/Show"
     Private Sub LoadMessage()
         'Title
-        Me.Text = GGlobal.MMessage.FindMessage(27, CShort(FileType)) & IIf(AdditionalTitle = "", "", " - " & AdditionalTitle)
+        Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDFileType, CShort(FileType)) & IIf(AdditionalTitle = "", "", " - " & AdditionalTitle)
         cmdOK.Text = GGlobal.MMessage.FindMessage(29, EfrmFileExp.EcmdOK)
         cmdPrint.Text = GGlobal.MMessage.FindMessage(29, EfrmFileExp.EcmdPrint)
         cmdSaveAs.Text = GGlobal.MMessage.FindMessage(29, EfrmFileExp.EcmdSaveAs) & "..."

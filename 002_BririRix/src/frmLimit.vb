@@ -284,7 +284,7 @@ L0:
             .ValueItems.Validate = False
             .ValueItems.CycleOnClick = False
             .ValueItems.Presentation = C1.Win.C1TrueDBGrid.PresentationEnum.Normal
-            okfind = GGlobal.MMessage.FindFirstMessage(4, MMessage)
+            okfind = GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDComparison, MMessage)
             While okfind
                 Vitem = New C1.Win.C1TrueDBGrid.ValueItem
                 Vitem.Value = CStr(MMessage.Code)
@@ -298,7 +298,7 @@ L0:
         ' Remplissage des valeurs initiales
         With List.Columns(CVAL)
             .ValueItems.Translate = True
-            okfind = GGlobal.MMessage.FindFirstMessage(53, MMessage)
+            okfind = GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDSystemLimit, MMessage)
             While okfind
                 Vitem = New C1.Win.C1TrueDBGrid.ValueItem
                 ' Stored values of the form "SYS_LIMIT" followed by a message code are shown as
@@ -328,7 +328,7 @@ L0:
 	
 	Private Sub FillGridLine(ByRef i As Short)
 
-        XTab.Value(i, CCRITERIA) = GGlobal.MMessage.FindMessage(3, Limit.CriteriaList.Item(i + 1).Criteria)
+        XTab.Value(i, CCRITERIA) = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefCriteria, Limit.CriteriaList.Item(i + 1).Criteria)
         XTab.Value(i, CCOMPARISON) = CLng(Limit.CriteriaList.Item(i + 1).Comparison)
         XTab.Value(i, CVAL) = Limit.CriteriaList.Item(i + 1).Val.Value
     End Sub

@@ -140,10 +140,10 @@ Friend Class frmLimitCriteria
 				GNumVal.Text = Val
 			Case GDeclaration.EDataType.EDTDate
 				BoundVal = Val
-				' A date value is kept whole in BoundVal. The text shown is the domain 53 message
+				' A date value is kept whole in BoundVal. The text shown is the system limit message
 				' whose code is the value from the 10th character on, so that part must be numeric
 				' for CShort.
-				txtVal.Text = GGlobal.MMessage.FindMessage(53, CShort(Mid(Val, 10)))
+				txtVal.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSystemLimit, CShort(Mid(Val, 10)))
 			Case Else
 				txtVal.Text = Val
 		End Select
@@ -198,7 +198,7 @@ Friend Class frmLimitCriteria
 		
 		cmbCriteria.Items.Clear()
 		
-		Ret = GGlobal.MMessage.FindFirstMessage(3, Msg)
+		Ret = GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefCriteria, Msg)
 		While Ret 
 			' The message code goes in as item data, since the list is sorted and indexes don't
 			' follow codes.
@@ -214,7 +214,7 @@ Friend Class frmLimitCriteria
 		Dim Msg As New GBasic.GMessage
 		
 		GEComparison.EmptyAllowed = False
-		Ret = GGlobal.MMessage.FindFirstMessage(4, Msg)
+		Ret = GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDComparison, Msg)
 		While Ret 
 			' ComparisonFlag is a bit mask, and a code is offered when it shares a bit with it.
 			' For example, flag 6 with codes 1, 2 and 4 gives "2,4". If no bits match, the filter
@@ -228,7 +228,7 @@ Friend Class frmLimitCriteria
 		GEComparison.CodeLimit = "Code IN (" & Limit & ")"
 		GEComparison.DatabaseName = GGlobal.GGEXPI.MMessage.Source
 		GEComparison.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
-		GEComparison.Domain = CStr(4)
+		GEComparison.Domain = CStr(GDeclaration.EGGEXPDomain.EGGEXPDComparison)
 		
 	End Sub
 	

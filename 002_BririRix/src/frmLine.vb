@@ -348,7 +348,7 @@ Friend Class frmLine
 		
         vals = List.Columns(CREFINFO).ValueItems
         vals.Translate = True
-        found = (GGlobal.MMessage.FindFirstMessage(0, messageMsg))
+        found = (GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, messageMsg))
         Do While found
             itm = New C1.Win.C1TrueDBGrid.ValueItem
             itm.Value = messageMsg.Code
@@ -371,7 +371,7 @@ Friend Class frmLine
         itm.Value = 0
         itm.DisplayValue = ""
         vals.Values.Add(itm)
-        found = (GGlobal.MMessage.FindFirstMessage(6, messageMsg))
+        found = (GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDOperation, messageMsg))
         Do While found
             itm = New C1.Win.C1TrueDBGrid.ValueItem
             itm.Value = messageMsg.Code
@@ -387,7 +387,7 @@ Friend Class frmLine
         itm.Value = 0
         itm.DisplayValue = ""
         vals.Values.Add(itm)
-        found = (GGlobal.MMessage.FindFirstMessage(49, messageMsg))
+        found = (GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDLateFunction, messageMsg))
         Do While found
             itm = New C1.Win.C1TrueDBGrid.ValueItem
             itm.Value = messageMsg.Code
@@ -403,7 +403,7 @@ Friend Class frmLine
 		itm.Value = 0
 		itm.DisplayValue = ""
 		vals.Values.Add(itm)
-		found = (GGlobal.MMessage.FindFirstMessage(50, messageMsg))
+		found = (GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDEarlyFunction, messageMsg))
 		Do While found
 			itm = New C1.Win.C1TrueDBGrid.ValueItem
 			itm.Value = messageMsg.Code
@@ -419,7 +419,7 @@ Friend Class frmLine
 		itm.Value = 0
 		itm.DisplayValue = ""
 		vals.Values.Add(itm)
-		found = (GGlobal.MMessage.FindFirstMessage(30, messageMsg)) 
+		found = (GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDSort, messageMsg)) 
 		Do While found
 			itm = New C1.Win.C1TrueDBGrid.ValueItem
 			itm.Value = messageMsg.Code

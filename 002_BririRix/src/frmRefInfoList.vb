@@ -83,12 +83,12 @@ Friend Class frmRefInfoList
         Me.lstTypes.Items.Clear()
         ' The position of each entry is compared with GRefInfo.DataType, so this order must match
         ' the DataType values 0 to 5.
-        Me.lstTypes.Items.Add(GGlobal.MMessage.FindMessage(38, 0))
-        Me.lstTypes.Items.Add(GGlobal.MMessage.FindMessage(38, 1))
-        Me.lstTypes.Items.Add(GGlobal.MMessage.FindMessage(38, 2))
-        Me.lstTypes.Items.Add(GGlobal.MMessage.FindMessage(38, 3))
-        Me.lstTypes.Items.Add(GGlobal.MMessage.FindMessage(38, 4))
-        Me.lstTypes.Items.Add(GGlobal.MMessage.FindMessage(38, 5))
+        Me.lstTypes.Items.Add(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDDataType, GDeclaration.EDataType.EDTText))
+        Me.lstTypes.Items.Add(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDDataType, GDeclaration.EDataType.EDTNum))
+        Me.lstTypes.Items.Add(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDDataType, GDeclaration.EDataType.EDTDate))
+        Me.lstTypes.Items.Add(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDDataType, GDeclaration.EDataType.EDTSign))
+        Me.lstTypes.Items.Add(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDDataType, GDeclaration.EDataType.EDTAmount))
+        Me.lstTypes.Items.Add(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDDataType, GDeclaration.EDataType.EDTBoolean))
         Me.lstTypes.SetSelected(0, True)
     End Sub
 
@@ -313,9 +313,9 @@ Friend Class frmRefInfoList
     ''' All three labels are set so the description is current on whichever tab is shown.
     ''' </summary>
     Private Sub RefreshRefInfoCommnent()
-        Me.lblRefInfoCommentAlpha.Text = GGlobal.MMessage.FindMessage(48, Me.RI.Code)
-        Me.lblRefInfoCommentTypes.Text = GGlobal.MMessage.FindMessage(48, Me.RI.Code)
-        Me.lblRefInfoCommentDomains.Text = GGlobal.MMessage.FindMessage(48, Me.RI.Code)
+        Me.lblRefInfoCommentAlpha.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfoComment, Me.RI.Code)
+        Me.lblRefInfoCommentTypes.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfoComment, Me.RI.Code)
+        Me.lblRefInfoCommentDomains.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfoComment, Me.RI.Code)
     End Sub
 
     ''' <summary>

@@ -231,7 +231,7 @@ Friend Class frmTableExp
         ' Export types returned by GetForbiddenTypeExpList cannot be offered in the type combo.
         GcmbTypeExp.CodeLimit = "Code NOT IN (" & GGlobal.MTableExp.GetForbiddenTypeExpList(False) & ")"
         GcmbTypeExp.OrderBy = "Label ASC"
-        GcmbTypeExp.Domain = 14
+        GcmbTypeExp.Domain = GDeclaration.EGGEXPDomain.EGGEXPDTypeExp
 
         
     End Sub
@@ -240,7 +240,7 @@ Friend Class frmTableExp
         
         GcmbHealLineType.DatabaseName = GGlobal.GGEXPI.MMessage.Source
         GcmbHealLineType.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
-        GcmbHealLineType.Domain = 55
+        GcmbHealLineType.Domain = GDeclaration.EGGEXPDomain.EGGEXPDHeadLineType
 
     End Sub
 
@@ -326,9 +326,9 @@ Friend Class frmTableExp
 
     Private Sub AddWorkingDate(ByRef WD As GDeclaration.EWorkingDate)
         
-        ' The caption comes from message group 45 indexed by the enum value. The value itself is
+        ' The caption is the working date message of the enum value. The value itself is
         ' kept as item data and is read back with GetItemData.
-        GcmbWorkingDate.Items.Add(New VB6.ListBoxItem(GGlobal.MMessage.FindMessage(45, CShort(WD)), WD))
+        GcmbWorkingDate.Items.Add(New VB6.ListBoxItem(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDWorkingDate, CShort(WD)), WD))
 
     End Sub
 

@@ -163,11 +163,11 @@ Friend Class frmTableExpList
             With .Columns(CTYPEEXP)
                 .ValueItems.Translate = True
                 .ValueItems.Validate = True
-                If GGlobal.MMessage.FindFirstMessage(14, MyEnum) Then
+                If GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDTypeExp, MyEnum) Then
                     Do
                         CItem = New C1.Win.C1TrueDBGrid.ValueItem
-                        ' Type values are stored as strings of the message codes from group 14,
-                        ' and Translate shows their message text.
+                        ' Type values are stored as strings of the export type message codes, and
+                        ' Translate shows their message text.
                         CItem.Value = CStr(MyEnum.Code)
                         CItem.DisplayValue = MyEnum.Message
                         .ValueItems.Values.Add(CItem)

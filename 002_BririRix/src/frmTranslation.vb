@@ -174,7 +174,7 @@ Friend Class frmTranslation
 		' The reference field of an existing translation cannot be changed, so the selector is
 		' disabled.
 		If Res Then
-			RefInfo.Label = GGlobal.MMessage.FindMessage(0, Translation.RefInfo_Code)
+			RefInfo.Label = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, Translation.RefInfo_Code)
 			txtRefInfo.Text = RefInfo.Label
 			setRefInfoEnabled(False)
 		Else
@@ -261,18 +261,18 @@ Friend Class frmTranslation
 		If RefInfo.DataType = GDeclaration.ERefCType.ETypeBoolean Then
 			nbList = 2
 			XTab.Redim(0, nbList - 1, 0, 2)
-			XTab.Value(0, CVAL) = GGlobal.MMessage.FindMessage(37, 2)
+			XTab.Value(0, CVAL) = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSpecialTranslation, GDeclaration.EAccSystem.ESTSignP)
 			XTab.Value(0, CVALBOUND) = "+"
-			XTab.Value(1, CVAL) = GGlobal.MMessage.FindMessage(37, 3)
+			XTab.Value(1, CVAL) = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSpecialTranslation, GDeclaration.EAccSystem.ESTSignN)
 			XTab.Value(1, CVALBOUND) = "-"
 			XTab.BindToGrid(List)
 		Else
 			If RefInfo.DataType = GDeclaration.ERefCType.ETypeDeclaration Then
 				nbList = 2
 				XTab.Redim(0, nbList - 1, 0, 2)
-				XTab.Value(0, CVAL) = GGlobal.MMessage.FindMessage(43, 0)
+				XTab.Value(0, CVAL) = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDBooleanValue, GDeclaration.EBooleanValue.EBVNo)
 				XTab.Value(0, CVALBOUND) = "0"
-				XTab.Value(1, CVAL) = GGlobal.MMessage.FindMessage(43, 1)
+				XTab.Value(1, CVAL) = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDBooleanValue, GDeclaration.EBooleanValue.EBVYes)
 				XTab.Value(1, CVALBOUND) = "1"
 				XTab.BindToGrid(List)
 			Else
@@ -289,7 +289,7 @@ Friend Class frmTranslation
 						Loop
 						
 					Case 161 'TypeGroup
-						Res = GGlobal.MMessage.FindFirstMessage(31, M)
+						Res = GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDSaleOperationType, M)
 						Do While Res
 							nbList = nbList + 1
 							XTab.Redim(0, nbList - 1, 0, 2)
@@ -361,7 +361,7 @@ Friend Class frmTranslation
 					Case 4 ' Separator
 						nbList = 1
 						XTab.Redim(0, nbList - 1, 0, 2)
-						XTab.Value(0, CVAL) = GGlobal.MMessage.FindMessage(37, 4)
+						XTab.Value(0, CVAL) = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSpecialTranslation, GDeclaration.EAccSystem.ESTSepVal)
 						XTab.Value(0, CVALBOUND) = "SEP"
 					Case Else
 						Select Case RefInfo.Code
@@ -582,7 +582,7 @@ Friend Class frmTranslation
 							End If
 							If DefaultLine Then
 								XTab.Value(I, CVALBOUND) = "<DEFAULT>"
-								XTab.Value(I, CVAL) = GGlobal.MMessage.FindMessage(37, 5)
+								XTab.Value(I, CVAL) = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSpecialTranslation, GDeclaration.EAccSystem.ESTDefaultValue)
 								I = I + 1
 							End If
 						End If
@@ -591,10 +591,10 @@ Friend Class frmTranslation
 						If RefInfo.Code = 27 Then
 							XTab.Redim(0, nbList - 1, 0, 2)
 							XTab.Value(I, CVALBOUND) = "SYS_ACC_COM"
-							XTab.Value(I, CVAL) = GGlobal.MMessage.FindMessage(37, 0)
+							XTab.Value(I, CVAL) = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSpecialTranslation, GDeclaration.EAccSystem.ESTComm)
 							I = I + 1
 							XTab.Value(I, CVALBOUND) = "SYS_ACC_BED"
-							XTab.Value(I, CVAL) = GGlobal.MMessage.FindMessage(37, 1)
+							XTab.Value(I, CVAL) = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDSpecialTranslation, GDeclaration.EAccSystem.ESTBed)
 						End If
 						
 						' Saved items whose value is not among the listed codes are appended, so

@@ -344,8 +344,7 @@ Friend Class frmTranslationList
 			.Translate = True
 			.Validate = True
 			Dim Itm As C1.Win.C1TrueDBGrid.ValueItem
-			Dim MSG As Short = 0
-			Dim i As Boolean = GGlobal.MMessage.FindFirstMessage(MSG, Mes)
+			Dim i As Boolean = GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, Mes)
 			While i
 				Itm = New C1.Win.C1TrueDBGrid.ValueItem
 				Itm.Value = CStr(Mes.Code)

@@ -132,7 +132,7 @@ Friend Class frmValue
                 End With
             Case 17, 28
                 With MMessage
-                    CodeMess = 53
+                    CodeMess = GDeclaration.EGGEXPDomain.EGGEXPDSystemLimit
                     Trouve = .FindFirstMessage(CodeMess, Msg)
                     Do While Trouve
                         ' Stores "SYS_LIMIT" plus the message code, so code 3 gives "SYS_LIMIT3".
@@ -146,7 +146,7 @@ Friend Class frmValue
                 End With
             Case 10, 22, 24
                 With MMessage
-                    CodeMess = 43
+                    CodeMess = GDeclaration.EGGEXPDomain.EGGEXPDBooleanValue
                     Trouve = .FindFirstMessage(CodeMess, Msg)
                     Do While Trouve
                         Code = Msg.Code
@@ -157,7 +157,7 @@ Friend Class frmValue
                 End With
             Case 9
                 With MMessage
-                    CodeMess = 31
+                    CodeMess = GDeclaration.EGGEXPDomain.EGGEXPDSaleOperationType
                     Trouve = .FindFirstMessage(CodeMess, Msg)
                     Do While Trouve
                         Code = Msg.Code
