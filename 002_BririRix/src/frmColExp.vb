@@ -180,7 +180,7 @@ Friend Class frmColExp
         ' This must come after txtRefInfo.Text is set. That assignment raises
         ' txtRefInfo_TextChanged, which clears the translation code, and setting it here restores
         ' the stored one. The same applies to the counter code below when the reference info is
-        ' 117.
+        ' the numbering counter.
         GSelTranslation.Code = ColExp.translation_Code.Value
         txtFormatCol.Text = ColExp.FormatCol.Value
         GnumSizeMax.Text = ColExp.SizeMax
@@ -218,11 +218,11 @@ Friend Class frmColExp
     Private Sub GcmbLateFunction_Change(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles GcmbLateFunction.Change
         Modify = True
 
-        ' Only the value "1" counts as the sign function here. Empty or any other value clears the
-        ' flag, and with it the translation code below.
+        ' Only the sign function counts here. Empty or any other value clears the flag, and with it
+        ' the translation code below.
         IsLateFunctionSign = (GcmbLateFunction.BoundText <> "")
         If IsLateFunctionSign Then
-            IsLateFunctionSign = (GcmbLateFunction.BoundText = CStr(1))
+            IsLateFunctionSign = (GcmbLateFunction.BoundText = CStr(ELateFunction.ELFSign))
         End If
 			
         If IsLateFunctionSign Then
@@ -334,9 +334,9 @@ Friend Class frmColExp
     Private Sub txtRefInfo_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles txtRefInfo.TextChanged
         Modify = True
         If GcmbOperation.BoundText <> "" Then
-            ' When an operation is chosen and no format is set, data type 4 gets "#0.00" as its
+            ' When an operation is chosen and no format is set, an amount gets "#0.00" as its
             ' default format.
-            If txtFormatCol.Text = "" And RefInfo.DataType = 4 Then
+            If txtFormatCol.Text = "" And RefInfo.DataType = GDeclaration.EDataType.EDTAmount Then
                 txtFormatCol.Text = "#0.00"
             End If
         End If
@@ -346,9 +346,9 @@ Friend Class frmColExp
         GSelTranslation.Code = ""
         loadGSelTranslation()
 
-        ' For reference info 117, the numbering counter takes the place of the value field, as set
-        ' up in UpdateContext. A counter picked for the previous info is cleared.
-        If RefInfo.Code = 117 Then
+        ' For the numbering counter reference info, the counter takes the place of the value field,
+        ' as set up in UpdateContext. A counter picked for the previous info is cleared.
+        If RefInfo.Code = ERefInfoCode.ERINumCounter Then
             GSelNumCounter.Code = ""
             loadGSelNumCounter()
         End If
@@ -459,17 +459,18 @@ Friend Class frmColExp
     End Sub
 
     Private Sub UpdateContext()
-        ' OK stays disabled while the reference info is 117 and no counter is chosen.
+        ' OK stays disabled while the reference info is the numbering counter and no counter is
+        ' chosen.
         ' lblNumCounter is the field passed to IsFieldValid.
-        cmdOK.Enabled = GUIGUIGlobal_definst.GU.IsFieldValid((RefInfo.Code <> 117) Or (GSelNumCounter.Code <> ""), Me.lblNumCounter)
+        cmdOK.Enabled = GUIGUIGlobal_definst.GU.IsFieldValid((RefInfo.Code <> ERefInfoCode.ERINumCounter) Or (GSelNumCounter.Code <> ""), Me.lblNumCounter)
         GSelTranslation.Enabled = RefInfo.Translatable Or IsLateFunctionSign
         GSelTranslation.Visible = RefInfo.Translatable Or IsLateFunctionSign
         lblTranslation.Visible = RefInfo.Translatable Or IsLateFunctionSign
         GcmbOperation.Visible = worker.IsOperationAllowed(TypeExp)
-        mskValue.Visible = RefInfo.Code <> 117
-        lblValue.Visible = RefInfo.Code <> 117
-        GSelNumCounter.Visible = RefInfo.Code = 117
-        lblNumCounter.Visible = RefInfo.Code = 117
+        mskValue.Visible = RefInfo.Code <> ERefInfoCode.ERINumCounter
+        lblValue.Visible = RefInfo.Code <> ERefInfoCode.ERINumCounter
+        GSelNumCounter.Visible = RefInfo.Code = ERefInfoCode.ERINumCounter
+        lblNumCounter.Visible = RefInfo.Code = ERefInfoCode.ERINumCounter
         chkAllowZero.Visible = RefInfo.IsNumeric AndAlso String.IsNullOrEmpty(GSelTranslation.Code)
         GcmbLateFunction.Visible = RefInfo.IsNumeric And worker.IsLateFunctionAllowed(TypeExp)
         GcmbEarlyFunction.Visible = RefInfo.IsNumeric And worker.IsEarlyFunctionAllowed(TypeExp)

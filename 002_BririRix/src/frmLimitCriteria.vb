@@ -31,7 +31,7 @@ Friend Class frmLimitCriteria
 		
 		SelectItem(LimitCriteria.Criteria)
 		' This must follow SelectItem, because the criterion change handler resets the comparison
-		' to 2 and clears the value.
+		' to equal and clears the value.
 		GEComparison.BoundText = LimitCriteria.Comparison
 		SetVal(LimitCriteria.Val.Value)
 		
@@ -64,7 +64,7 @@ Friend Class frmLimitCriteria
 		LimitCriteria.RefCriteria.Find(VB6.GetItemData(cmbCriteria, cmbCriteria.SelectedIndex))
 		
 		loadGEComparison()
-		GEComparison.BoundText = CStr(2)
+		GEComparison.BoundText = CStr(GDeclaration.EComparison.ECEgal)
 		BoundVal = ""
 		UpdateContext()
 		

@@ -155,7 +155,7 @@ Friend Class frmLine
                 YaSep = True
                 Exit For
             Else
-                If LineExp.ColExpList.Item(i).Operation <> 0 Then
+                If LineExp.ColExpList.Item(i).Operation <> GDeclaration.EOperation.EONone Then
                     colExp.Operation = GDeclaration.EOperation.EOGroup
                 End If
             End If
@@ -686,7 +686,7 @@ L0:
             Dim group As Boolean
 
             For nbCol = 1 To LineExp.ColExpList.Count
-                group = LineExp.ColExpList.Item(nbCol).Operation <> 0
+                group = LineExp.ColExpList.Item(nbCol).Operation <> GDeclaration.EOperation.EONone
                 ' After column 1, firstCol is True only when column 1 had an operation and valid
                 ' only when it had none. A mismatch in any later column fails.
                 If nbCol > 1 And ((firstCol And Not group) Or (valid And group)) Then

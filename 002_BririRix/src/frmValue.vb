@@ -117,9 +117,9 @@ Friend Class frmValue
         ' RefCriteria.Code picks the source. Some codes read a message group, the rest read a
         ' company table.
         Select Case LimitCriteria.RefCriteria.Code
-            Case 21
-                ' Codes 21 and 8 read GD's message store, and 15 reads GI's. The other message
-                ' cases use MMessage.
+            Case GDeclaration.ERefCriteria.ERCClientCardType
+                ' Client card types and contract types read GD's message store, and invoice payment
+                ' kinds read GI's. The other message cases use MMessage.
                 With UpgradeSupport.GDataGDGlobal_definst.GD.MMessage
                     CodeMess = 65
                     Trouve = .FindFirstMessage(CodeMess, Msg)
@@ -130,7 +130,7 @@ Friend Class frmValue
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.MMessage.FindNextMessage(Msg)
                     Loop 
                 End With
-            Case 17, 28
+            Case GDeclaration.ERefCriteria.ERCEndValidityDate, GDeclaration.ERefCriteria.ERCStartValidityDate
                 With MMessage
                     CodeMess = GDeclaration.EGGEXPDomain.EGGEXPDSystemLimit
                     Trouve = .FindFirstMessage(CodeMess, Msg)
@@ -144,7 +144,7 @@ Friend Class frmValue
                         Trouve = MMessage.FindNextMessage(Msg)
                     Loop 
                 End With
-            Case 10, 22, 24
+            Case GDeclaration.ERefCriteria.ERCCCOrderEntry, GDeclaration.ERefCriteria.ERCBadgeHistoValid, GDeclaration.ERefCriteria.ERCSaleDeposit
                 With MMessage
                     CodeMess = GDeclaration.EGGEXPDomain.EGGEXPDBooleanValue
                     Trouve = .FindFirstMessage(CodeMess, Msg)
@@ -155,7 +155,7 @@ Friend Class frmValue
                         Trouve = MMessage.FindNextMessage(Msg)
                     Loop 
                 End With
-            Case 9
+            Case GDeclaration.ERefCriteria.ERCSaleOperationType
                 With MMessage
                     CodeMess = GDeclaration.EGGEXPDomain.EGGEXPDSaleOperationType
                     Trouve = .FindFirstMessage(CodeMess, Msg)
@@ -166,7 +166,7 @@ Friend Class frmValue
                         Trouve = MMessage.FindNextMessage(Msg)
                     Loop 
                 End With
-            Case 8
+            Case GDeclaration.ERefCriteria.ERCContractType
                 With UpgradeSupport.GDataGDGlobal_definst.GD.MMessage
                     CodeMess = 60
                     Trouve = .FindFirstMessage(CodeMess, Msg)
@@ -177,7 +177,7 @@ Friend Class frmValue
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.MMessage.FindNextMessage(Msg)
                     Loop 
                 End With
-            Case 15
+            Case GDeclaration.ERefCriteria.ERCIPPType
                 With UpgradeSupport.GInvoicingGIGlobal_definst.GI.MMessage
                     CodeMess = 12
                     Trouve = .FindFirstMessage(CodeMess, Msg)
@@ -188,7 +188,7 @@ Friend Class frmValue
                         Trouve = UpgradeSupport.GInvoicingGIGlobal_definst.GI.MMessage.FindNextMessage(Msg)
                     Loop 
                 End With
-            Case 6
+            Case GDeclaration.ERefCriteria.ERCTicket
                 SQLQuery = "SELECT ltrim(rtrim(Code)) as TCode,MinUnit,MaxUnit,ltrim(rtrim(label)) as TLabel"
                 SQLQuery = SQLQuery & " FROM Ticket"
                 SQLQuery = SQLQuery & " WHERE CompanyCode" & GGEXPI.Company.Code.VBtoSQLEgal & ""
@@ -212,7 +212,7 @@ Friend Class frmValue
                 Loop 
             Case Else
                 Select Case LimitCriteria.RefCriteria.Code
-                    Case 18
+                    Case GDeclaration.ERefCriteria.ERCIPCode
                         SQLQuery = "SELECT LTRIM(RTRIM(Code)) AS TCode, '' AS TLabel"
                         SQLQuery = SQLQuery & " FROM Payment"
                         SQLQuery = SQLQuery & " WHERE CompanyCode" & GGEXPI.Company.Code.VBtoSQLEgal & ""
@@ -221,7 +221,7 @@ Friend Class frmValue
                         SQLQuery = SQLQuery & " ORDER BY left(ltrim(rtrim(Code)),2) ASC, "
                         SQLQuery = SQLQuery & UpgradeSupport.GBasicGBGlobal_definst.GB.SQLConverter.GCLng(UpgradeSupport.GInvoicingGIGlobal_definst.GI.BaseType, "right(ltrim(rtrim(Code)),len(ltrim(rtrim(Code)))-2)")
                         Trouve = UpgradeSupport.GInvoicingGIGlobal_definst.GI.ExecuteQueryWithResultNoNbr(SQLQuery, rs)
-                    Case 14
+                    Case GDeclaration.ERefCriteria.ERCPriceGroup
                         SQLQuery = "SELECT ltrim(rtrim(Code)) AS TCode, ltrim(rtrim(Label)) AS TLabel"
                         SQLQuery = SQLQuery & " FROM PriceGroup"
                         SQLQuery = SQLQuery & " WHERE CompanyCode" & GGEXPI.Company.Code.VBtoSQLEgal & ""
@@ -229,7 +229,7 @@ Friend Class frmValue
                         SQLQuery = SQLQuery & " AND Code" & UpgradeSupport.GDataGDGlobal_definst.GD.ReservedPriceGroup.VBtoSQLDiff
                         SQLQuery = SQLQuery & " ORDER BY Code"
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.ExecuteQueryWithResultNoNbr(SQLQuery, rs)
-                    Case 13
+                    Case GDeclaration.ERefCriteria.ERCClientType
                         ' The label repeats the code, and rows are ordered by label, not by code.
                         SQLQuery = "SELECT LTRIM(RTRIM(Code)) AS TCode,Code+' '+Label AS TLabel"
                         SQLQuery = SQLQuery & " FROM InfoListItem"
@@ -237,7 +237,7 @@ Friend Class frmValue
                         SQLQuery = SQLQuery & " AND InfoList_Code" & New GBString(UpgradeSupport.GDataGDGlobal_definst.GD.GetSystemInfoList(CType(7, GData.GDeclaration.EInfoListType)).Code).VBtoSQLEgal()
                         SQLQuery = SQLQuery & " ORDER BY Label"
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.ExecuteQueryWithResultNoNbr(SQLQuery, rs)
-                    Case 5
+                    Case GDeclaration.ERefCriteria.ERCContractCustomerType
                         SQLQuery = "SELECT ltrim(rtrim(Code)) as TCode,ltrim(rtrim(Label)) as TLabel"
                         SQLQuery = SQLQuery & " FROM InfoListItem"
                         SQLQuery = SQLQuery & " WHERE CompanyCode" & GGEXPI.Company.Code.VBtoSQLEgal & ""
@@ -245,7 +245,7 @@ Friend Class frmValue
                         SQLQuery = SQLQuery & " ORDER BY Code"
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.ExecuteQueryWithResultNoNbr(SQLQuery, rs)
 
-                    Case 7
+                    Case GDeclaration.ERefCriteria.ERCTicketAcc
                         SQLQuery = "SELECT ltrim(rtrim(Code)) as TCode,ltrim(rtrim(Label)) as TLabel"
                         SQLQuery = SQLQuery & " FROM TGroup"
                         SQLQuery = SQLQuery & " WHERE CompanyCode" & GGEXPI.Company.Code.VBtoSQLEgal & ""
@@ -253,7 +253,7 @@ Friend Class frmValue
                         SQLQuery = SQLQuery & " ORDER BY Code"
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.ExecuteQueryWithResultNoNbr(SQLQuery, rs)
 
-                    Case 12
+                    Case GDeclaration.ERefCriteria.ERCInvoicingGroup
                         SQLQuery = "SELECT ltrim(rtrim(Code)) as TCode,ltrim(rtrim(Label)) as TLabel"
                         SQLQuery = SQLQuery & " FROM TGroup"
                         SQLQuery = SQLQuery & " WHERE CompanyCode" & GGEXPI.Company.Code.VBtoSQLEgal & ""
@@ -261,7 +261,7 @@ Friend Class frmValue
                         SQLQuery = SQLQuery & " ORDER BY Code"
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.ExecuteQueryWithResultNoNbr(SQLQuery, rs)
 
-                    Case 11
+                    Case GDeclaration.ERefCriteria.ERCTicketType
                         SQLQuery = "SELECT ltrim(rtrim(Code)) as TCode,ltrim(rtrim(Label)) as TLabel"
                         SQLQuery = SQLQuery & " FROM TGroup"
                         SQLQuery = SQLQuery & " WHERE CompanyCode" & GGEXPI.Company.Code.VBtoSQLEgal & ""
@@ -269,37 +269,37 @@ Friend Class frmValue
                         SQLQuery = SQLQuery & " ORDER BY Code"
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.ExecuteQueryWithResultNoNbr(SQLQuery, rs)
 
-                    Case 3
+                    Case GDeclaration.ERefCriteria.ERCUser
                         SQLQuery = "SELECT ltrim(rtrim(Code)) as TCode,ltrim(rtrim(Name)) as TLabel"
                         SQLQuery = SQLQuery & " FROM Cashier"
                         SQLQuery = SQLQuery & " WHERE CompanyCode" & GGEXPI.Company.Code.VBtoSQLEgal & ""
                         SQLQuery = SQLQuery & " ORDER BY Code"
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.ExecuteQueryWithResult(SQLQuery, rs, NbrAffected)
-                    Case 2
+                    Case GDeclaration.ERefCriteria.ERCCashDeskModel
                         SQLQuery = "SELECT ltrim(rtrim(Code)) as TCode,ltrim(rtrim(Label)) as TLabel"
                         SQLQuery = SQLQuery & " FROM CashDeskModel"
                         SQLQuery = SQLQuery & " WHERE CompanyCode" & GGEXPI.Company.Code.VBtoSQLEgal & ""
                         SQLQuery = SQLQuery & " ORDER BY Code"
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.ExecuteQueryWithResultNoNbr(SQLQuery, rs)
-                    Case 1
+                    Case GDeclaration.ERefCriteria.ERCCashDesk
                         SQLQuery = "SELECT ltrim(rtrim(Code)) as TCode,ltrim(rtrim(Label)) as TLabel"
                         SQLQuery = SQLQuery & " FROM CashDesk"
                         SQLQuery = SQLQuery & " WHERE CompanyCode" & GGEXPI.Company.Code.VBtoSQLEgal & ""
                         SQLQuery = SQLQuery & " ORDER BY Code"
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.ExecuteQueryWithResultNoNbr(SQLQuery, rs)
-                    Case 0
+                    Case GDeclaration.ERefCriteria.ERCPaymentType
                         ' The only query with no company filter.
                         SQLQuery = "SELECT ltrim(rtrim(Code)) as TCode,ltrim(rtrim(Label)) as TLabel"
                         SQLQuery = SQLQuery & " FROM PaymentType"
                         SQLQuery = SQLQuery & " ORDER BY Code"
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.ExecuteQueryWithResultNoNbr(SQLQuery, rs)
-                    Case 4
+                    Case GDeclaration.ERefCriteria.ERCContractCustomerCode
                         SQLQuery = "SELECT ltrim(rtrim(Code)) as TCode,ltrim(rtrim(Name)) as TLabel"
                         SQLQuery = SQLQuery & " FROM ContractCustomer "
                         SQLQuery = SQLQuery & " WHERE CompanyCode" & GGEXPI.Company.Code.VBtoSQLEgal & ""
                         SQLQuery = SQLQuery & " ORDER BY Code"
                         Trouve = UpgradeSupport.GDataGDGlobal_definst.GD.ExecuteQueryWithResultNoNbr(SQLQuery, rs)
-                    Case 19
+                    Case GDeclaration.ERefCriteria.ERCMoreInfoCode
                         SQLQuery = "SELECT ltrim(rtrim(Code)) as TCode,ltrim(rtrim(Label)) as TLabel"
                         SQLQuery = SQLQuery & " FROM MoreInfo"
                         SQLQuery = SQLQuery & " WHERE CompanyCode" & GGEXPI.Company.Code.VBtoSQLEgal & ""
@@ -323,7 +323,7 @@ Friend Class frmValue
         Dim MaxCodeSize As Integer = 5
 
         ' Wider column for tickets when product codes are long.
-        If LimitCriteria.RefCriteria.Code = 6 And UpgradeSupport.GDataGDGlobal_definst.GD.IsLongProductCode Then
+        If LimitCriteria.RefCriteria.Code = GDeclaration.ERefCriteria.ERCTicket And UpgradeSupport.GDataGDGlobal_definst.GD.IsLongProductCode Then
             MaxCodeSize = 7
         End If
         ' Pads or cuts the code to a fixed width, then adds two spaces and the label. "AB" with
