@@ -635,15 +635,15 @@ L0:
         If LineExp.ColExpList.Item((nbEle + 1)).Visible.Value Then
             If XTab.Value(nbEle, CREFINFO) = GDeclaration.ERefInfoCode.ERISeparator Then
                 eventArgs.CellStyle.ForeColor = System.Drawing.Color.Black
-                eventArgs.CellStyle.BackColor = System.Drawing.Color.FromArgb(CType(CType(208, Byte), Integer), CType(CType(239, Byte), Integer), CType(CType(255, Byte), Integer))
+                eventArgs.CellStyle.BackColor = System.Drawing.Color.FromArgb(208, 239, 255)
             Else
                 eventArgs.CellStyle.ForeColor = System.Drawing.Color.Black
                 eventArgs.CellStyle.BackColor = System.Drawing.Color.White
             End If
         Else
             'forbidden cells
-            eventArgs.CellStyle.ForeColor = System.Drawing.Color.FromArgb(CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer), CType(CType(128, Byte), Integer))
-            eventArgs.CellStyle.BackColor = System.Drawing.Color.FromArgb(CType(CType(212, Byte), Integer), CType(CType(208, Byte), Integer), CType(CType(200, Byte), Integer))
+            eventArgs.CellStyle.ForeColor = System.Drawing.Color.FromArgb(128, 128, 128)
+            eventArgs.CellStyle.BackColor = System.Drawing.Color.FromArgb(212, 208, 200)
         End If
     End Sub
 

@@ -47,25 +47,25 @@ Friend Class frmTranslationList
 	
 	
 	Private Sub LoadMessage()
-		Me.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.ETitle)))
+		Me.Text = GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.ETitle))
 		
 		' In select mode this button shows the select label and returns a code instead of opening
 		' it.
-		cmdOpen.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(IIf(GSelect, EfrmTranslationList.EcmdSelect, EfrmTranslationList.EcmdOpen)))) 'Open
+		cmdOpen.Text = GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(IIf(GSelect, EfrmTranslationList.EcmdSelect, EfrmTranslationList.EcmdOpen))) 'Open
 		
-		cmdNew.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.EcmdNew))) 'New
+		cmdNew.Text = GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.EcmdNew)) 'New
 		
-		cmdDelete.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.EcmdDelete))) 'Delete
+		cmdDelete.Text = GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.EcmdDelete)) 'Delete
 		
-		cmdClose.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.EcmdClose))) 'Close
+		cmdClose.Text = GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.EcmdClose)) 'Close
 		
-		cmdPrint.Text = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.EcmdPrint))) 'Print
+		cmdPrint.Text = GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.EcmdPrint)) 'Print
 		
-		TDBGrid1.Columns(CCODE).Caption = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.ECCode))) 'Code
+		TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.ECCode)) 'Code
 		
-		TDBGrid1.Columns(CLABEL).Caption = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.ECLabel))) 'Label
+		TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.ECLabel)) 'Label
 		
-		TDBGrid1.Columns(CREFINFO).Caption = CStr(GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.ECRefInfo))) 'RefInfo
+		TDBGrid1.Columns(CREFINFO).Caption = GGlobal.MMessage.FindMessage(CInt(GBasic.EDBUSERLabel.EUTranslation), CInt(EfrmTranslationList.ECRefInfo)) 'RefInfo
 		
 	End Sub
 	
@@ -156,12 +156,12 @@ Friend Class frmTranslationList
 			If TL.VisibleRows > 0 Then
 				' CodeSelected is never created in this form, so the caller must set it before
 				' showing the form in select mode.
-				CodeSelected.Value = CStr(TL.Columns(CCODE).Text)
+				CodeSelected.Value = TL.Columns(CCODE).Text
 				Me.Close()
 			End If
 		Else
 			Me.Cursor = Cursors.WaitCursor
-			TransCode.Value = CStr(TL.Columns(CCODE).Text)
+			TransCode.Value = TL.Columns(CCODE).Text
 			OK = Transl.Find(GGlobal.GGEXPI.Company.Code, TransCode)
 			If OK Then
 				Y = Me.Top
@@ -189,7 +189,7 @@ Friend Class frmTranslationList
 		TransCode = New GBasic.GBString
 		
 		Me.Cursor = Cursors.WaitCursor
-		TransCode.Value = CStr(TL.Columns(CCODE).Text)
+		TransCode.Value = TL.Columns(CCODE).Text
 		OK = Transl.Find(GGlobal.GGEXPI.Company.Code, TransCode)
 		If OK Then
 			GGlobal.MTranslation.PrintReport(Transl)
@@ -322,7 +322,7 @@ Friend Class frmTranslationList
 		TL = MyList.List
 		
 		MyList.Req = MakeReq
-		MyList.Init(GGlobal.GGEXPI.DSN, NBCOL, CDbl(0.3))
+		MyList.Init(GGlobal.GGEXPI.DSN, NBCOL, 0.3)
 		
 		TL.RecordSelectors = True
 		TL.AllowRowSelect = True

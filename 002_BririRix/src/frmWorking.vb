@@ -92,7 +92,6 @@ Partial Friend Class frmWorking
 	End Sub
 	
 	Private Sub frmWorking_Activated(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Activated
-		Dim myResult As Boolean
 		Dim myString As String
 		
 		If RunBatch And Not GGlobal.Automatic Then
@@ -110,8 +109,7 @@ Partial Friend Class frmWorking
 			' Disabled while Batch.Run pumps messages, so no button or close request is handled in
 			' the middle of the run.
 			Me.Enabled = False
-			myResult = Batch.Run
-			If myResult Then
+			If Batch.Run Then
 				lblTitle.Text = GGlobal.MMessage.FindMessage(26, EfrmWorking.ESuccess)
 				picWorking.Image = My.Resources.ImageInfo
 				cmdDisplay.Enabled = True
