@@ -289,7 +289,7 @@ Friend Class frmBatch
 	Private Sub cmdOK_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOK.Click
 		Dim bRes As Boolean
 		Dim i As Short
-		Dim Label_Renamed As GBString = New GBString
+		Dim ExportCode As GBString = New GBString
 		
 		'expensive test to manage the save of the partial BatchExport even if an error occurs in the BatchLine
 		bRes = GGlobal.MDB.BeginTransaction
@@ -311,8 +311,8 @@ Friend Class frmBatch
 		
 		If bRes Then
 			For i = 0 To nbList - 1
-				Label_Renamed.Value = XTab.Value(i, CCODE)
-				bRes = GGlobal.MBatch.LinkExportToBatch(Batch, Label_Renamed, i + 1, False)
+				ExportCode.Value = XTab.Value(i, CCODE)
+				bRes = GGlobal.MBatch.LinkExportToBatch(Batch, ExportCode, i + 1, False)
 				If Not bRes Then Exit For
 			Next 
 		End If

@@ -234,7 +234,7 @@ Friend Class frmColExp
     End Sub
 
     Private Sub GSelNumCounter_ButtonClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles GSelNumCounter.ButtonClick
-        Dim Numcounte As New GNumCounter
+        Dim NumCounter As New GNumCounter
         Dim CodeSelected As New GBString
         Dim Frm As New frmNumCounterList
 

@@ -65,7 +65,7 @@ Friend Class frmLine
         ElblCode = 19
         ElblLabel = 20
         ElblMove = 21
-        EcmdAddSepttt = 22
+        EcmdAddSepToolTip = 22
         ElblTypeExp = 23
         ECSort = 24
         ELineNotValidTitle = 25
@@ -89,7 +89,7 @@ Friend Class frmLine
         cmdDelete.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdDelete)
         cmdCancel.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdCancel)
         cmdAddSep.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdAddSep)
-        ToolTip1.SetToolTip(cmdAddSep, GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdAddSepttt))
+        ToolTip1.SetToolTip(cmdAddSep, GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdAddSepToolTip))
 		
         ' Order number, late function and early function columns have no caption.
         List.Columns(CNUMORDER).Caption = ""

@@ -51,15 +51,15 @@ Friend Class frmLineList
     End Sub
     Private Sub cmdCreateFrom_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCreateFrom.Click
         Dim LNLine As GLine
-        Dim vest As Boolean
+        Dim Found As Boolean
 
         LNLine = New GLine
         '*** allows to duplicate the current line
         Dim lcodelig As New GBasic.GBString
         Cursor = System.Windows.Forms.Cursors.WaitCursor
         lcodelig.Value = TL.Columns(CCODE).Text
-        vest = LNLine.Find(GGlobal.GGEXPI.Company.Code, lcodelig)
-        If vest = True Then
+        Found = LNLine.Find(GGlobal.GGEXPI.Company.Code, lcodelig)
+        If Found = True Then
             ' Export columns are loaded before the code is blanked, so the shown line keeps the
             ' source's columns but has no code.
             LNLine.GetAllColExp()
@@ -103,8 +103,8 @@ Friend Class frmLineList
     End Sub
     Private Sub cmdOpen_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOpen.Click
         Dim lne As GLine
-        Dim vest As Boolean
-        Dim tmpbmk As New GBasic.GBString
+        Dim Found As Boolean
+        Dim LineCode As New GBasic.GBString
         lne = New GLine
         If GSelect = True Then
             If TL.VisibleRows > 0 Then
@@ -116,16 +116,16 @@ Friend Class frmLineList
 
         Else
             Cursor = System.Windows.Forms.Cursors.WaitCursor
-            tmpbmk.Value = TL.Columns(CCODE).Text
-            vest = lne.Find(GGlobal.GGEXPI.Company.Code, tmpbmk)
-            If vest = True Then
+            LineCode.Value = TL.Columns(CCODE).Text
+            Found = lne.Find(GGlobal.GGEXPI.Company.Code, LineCode)
+            If Found = True Then
                 lne.Show()
                 RefreshList()
                 UpdateContext()
             End If
 
             Cursor = System.Windows.Forms.Cursors.Default
-            If vest = False Then
+            If Found = False Then
                 GUI.GErrorMessage.Display(GGlobal.GGEXPI.Error, True, "", "", Nothing)
             End If
         End If
@@ -219,7 +219,7 @@ Friend Class frmLineList
     Private Sub CmdDelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDelete.Click
         Dim lne As GLine
         Dim ok As Boolean
-        Dim tmpbmk As New GBasic.GBString
+        Dim LineCode As New GBasic.GBString
         Dim bmk As Object
         lne = New GLine
         ok = True
@@ -229,8 +229,8 @@ Friend Class frmLineList
             ' refused by IsDeleteValid leaves ok True, so it is skipped without a message.
             For Each bmk In MyList.SelBookmarks
 
-                tmpbmk.Value = TL.Columns(CCODE).CellText(CInt(bmk))
-                ok = lne.Find(GGlobal.GGEXPI.Company.Code, tmpbmk)
+                LineCode.Value = TL.Columns(CCODE).CellText(CInt(bmk))
+                ok = lne.Find(GGlobal.GGEXPI.Company.Code, LineCode)
                 If ok Then
                     If GGlobal.MLine.IsDeleteValid(lne) Then
                         ok = lne.Delete(True)

@@ -53,12 +53,12 @@ Friend Class frmNumCounterList
 	Private Sub cmdOpen_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdOpen.Click
 		
 		Dim GNumCounterToOpen As GNumCounter
-		Dim TT As GBasic.GBString
+		Dim CodeNumCounterToOpen As GBasic.GBString
         Dim Status As Boolean
         Dim TTop As Integer
 		
 		GNumCounterToOpen = New GNumCounter
-		TT = New GBasic.GBString
+		CodeNumCounterToOpen = New GBasic.GBString
 		
 		Status = True
 		Cursor = System.Windows.Forms.Cursors.WaitCursor
@@ -69,9 +69,9 @@ Friend Class frmNumCounterList
 				Me.Close()
 			End If
 		Else
-			TT.Value = TL.Columns(CCODE).Text
+			CodeNumCounterToOpen.Value = TL.Columns(CCODE).Text
 			
-			Status = GNumCounterToOpen.Find(GGlobal.GGEXPI.Company.Code, TT)
+			Status = GNumCounterToOpen.Find(GGlobal.GGEXPI.Company.Code, CodeNumCounterToOpen)
 			If Status Then
 				TTop = Me.Top
 				' The list is moved off-screen while the counter window is shown and put back from

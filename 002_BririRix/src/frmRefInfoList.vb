@@ -141,17 +141,17 @@ Friend Class frmRefInfoList
         ' Collections are 1-based and list indexes are 0-based. Each right-hand list is filled in
         ' step with its collection, so list index i is collection item i + 1.
         Me.RI = Me.AlphaRefInfos.Item(Me.lstAlpha.SelectedIndex + 1)
-        Me.RefreshRefInfoCommnent()
+        Me.RefreshRefInfoComment()
     End Sub
 
     Private Sub lstRefInfoDomains_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lstRefInfoDomains.SelectedIndexChanged
         Me.RI = Me.DomainsRefInfos.Item(Me.lstRefInfoDomains.SelectedIndex + 1)
-        Me.RefreshRefInfoCommnent()
+        Me.RefreshRefInfoComment()
     End Sub
 
     Private Sub lstRefInfoTypes_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lstRefInfoTypes.SelectedIndexChanged
         Me.RI = Me.TypesRefInfos.Item(Me.lstRefInfoTypes.SelectedIndex + 1)
-        Me.RefreshRefInfoCommnent()
+        Me.RefreshRefInfoComment()
     End Sub
 
     Private Sub lstAlpha_DoubleClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles lstAlpha.DoubleClick
@@ -312,7 +312,7 @@ Friend Class frmRefInfoList
     ''' <summary>
     ''' All three labels are set so the description is current on whichever tab is shown.
     ''' </summary>
-    Private Sub RefreshRefInfoCommnent()
+    Private Sub RefreshRefInfoComment()
         Me.lblRefInfoCommentAlpha.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfoComment, Me.RI.Code)
         Me.lblRefInfoCommentTypes.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfoComment, Me.RI.Code)
         Me.lblRefInfoCommentDomains.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfoComment, Me.RI.Code)

@@ -143,7 +143,7 @@ Friend Class frmTableExpList
     End Sub
 
     Private Sub InitGrid()
-        Dim MyEnum As GBasic.GMessage = New GBasic.GMessage
+        Dim Msg As GBasic.GMessage = New GBasic.GMessage
         Dim CItem As C1.Win.C1TrueDBGrid.ValueItem
         With MyList
             .List = TDBGrid1
@@ -163,15 +163,15 @@ Friend Class frmTableExpList
             With .Columns(CTYPEEXP)
                 .ValueItems.Translate = True
                 .ValueItems.Validate = True
-                If GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDTypeExp, MyEnum) Then
+                If GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDTypeExp, Msg) Then
                     Do
                         CItem = New C1.Win.C1TrueDBGrid.ValueItem
                         ' Type values are stored as strings of the export type message codes, and
                         ' Translate shows their message text.
-                        CItem.Value = CStr(MyEnum.Code)
-                        CItem.DisplayValue = MyEnum.Message
+                        CItem.Value = CStr(Msg.Code)
+                        CItem.DisplayValue = Msg.Message
                         .ValueItems.Values.Add(CItem)
-                    Loop While GGlobal.MMessage.FindNextMessage(MyEnum)
+                    Loop While GGlobal.MMessage.FindNextMessage(Msg)
                 End If
             End With
         End With

@@ -344,13 +344,13 @@ Friend Class frmTranslationList
 			.Translate = True
 			.Validate = True
 			Dim Itm As C1.Win.C1TrueDBGrid.ValueItem
-			Dim i As Boolean = GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, Mes)
-			While i
+			Dim Found As Boolean = GGlobal.MMessage.FindFirstMessage(GDeclaration.EGGEXPDomain.EGGEXPDRefInfo, Mes)
+			While Found
 				Itm = New C1.Win.C1TrueDBGrid.ValueItem
 				Itm.Value = CStr(Mes.Code)
 				Itm.DisplayValue = Mes.Message
 				.Values.Add(Itm)
-				i = GGlobal.MMessage.FindNextMessage(Mes)
+				Found = GGlobal.MMessage.FindNextMessage(Mes)
 			End While
 		End With
 	End Sub
