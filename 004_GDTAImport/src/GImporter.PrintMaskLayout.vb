@@ -14,8 +14,6 @@ Partial Public Class GImporter
     ''' </summary>
     Private Sub PrintMaskInAdditionalProduct(ContCat As ContractorCatalogue, Cat As Catalog, product As Product, ConsumerId As String, PriceCatId As String, TicketMediaId As String, Use As PrintMaskUsageEnum, pf As GPrintingFormat)
 
-        'Bug fix 6.4.2: change back to previous condition and add Use = PrintMaskUsageEnum.ReplaceByAdditionalItem
-        'Fix bug CG-13 (Replace by Additonal Item)
         If Not (Use = PrintMaskUsageEnum.Replace Or Use = PrintMaskUsageEnum.ReplaceByAdditionalItem) Then
 
             If TypeOf (product) Is MerchandizeProduct Then

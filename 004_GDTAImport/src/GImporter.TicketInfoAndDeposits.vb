@@ -66,7 +66,7 @@ Partial Public Class GImporter
                             ' Only merchandise products that are not packages get their add-on
                             ' products linked.
                             If TypeOf prod Is InventoryService.MerchandizeProduct AndAlso Not TypeOf prod Is InventoryService.PackageProduct Then
-                                '0021  Adding of an other ticket
+                                'Adding of an other ticket
                                 For Each linkedTick As InventoryService.AdditionalProductItem In Ticket.LinkedTickets
                                     If Not linkedTick.ConsumerCategoryIds Is Nothing Then
                                         For Each consumerId In linkedTick.ConsumerCategoryIds
@@ -110,7 +110,7 @@ Partial Public Class GImporter
                         SaveFormat(ContCat, Cat, TickOptional, prod, Ticket)
 
                         If TypeOf prod Is InventoryService.MerchandizeProduct AndAlso Not TypeOf prod Is InventoryService.PackageProduct Then
-                            '0021  Adding of an other ticket
+                            'Adding of an other ticket
                             For Each linkedTick As InventoryService.AdditionalProductItem In Ticket.LinkedTickets
                                 If Not linkedTick.ConsumerCategoryIds Is Nothing Then
                                     For Each consumerId In linkedTick.ConsumerCategoryIds
@@ -398,7 +398,7 @@ Partial Public Class GImporter
                         Else
                             dp.Consumer = attr.Key.ConsumerCategoryId
                         End If
-                        'Attributes on prices also (FT-0268)
+                        'Attributes on prices also
                         If String.IsNullOrEmpty(attr.Key.PriceCategoryId) Then
                             dp.PriceCat = String.Empty
                         Else
@@ -531,7 +531,7 @@ Partial Public Class GImporter
                 RaiseErrorEvent()
                 Return Nothing
             End If
-            'FT-0182 handle deposit product deleted
+            'handle deposit product deleted
             GSup.CompanyCode.Value = .CompanyCode.Value
             GSup.Duplicate.Value = .Duplicate.Value
             GSup.Label.Value = GetLocText(pr.Name)
