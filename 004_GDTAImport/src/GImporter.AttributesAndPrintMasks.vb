@@ -209,7 +209,7 @@ Partial Public Class GImporter
             Else
                 ' An attribute type not handled above is reported as an error and no
                 ' definition is created.
-                GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 56), EErrorLevel.MediumError, Me.GetType.Name, MethodInfo.GetCurrentMethod.Name, Me.GetLocText(AtType.Name))
+                GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNotSupportedAttributeType), EErrorLevel.MediumError, Me.GetType.Name, MethodInfo.GetCurrentMethod.Name, Me.GetLocText(AtType.Name))
                 GGlobal.Trace.Print(TraceLevel.Error, GGlobal.GDTAI.Error.message.Message)
                 Me.RaiseErrorEvent()
                 Return False
@@ -226,7 +226,7 @@ Partial Public Class GImporter
             End If
             ' The AddNew result is only traced; the function still returns True.
             ret = mi.AddNew(False)
-            GGlobal.Trace.Print(TraceLevel.Info, GGlobal.MMessage.FindMessage(4, 28) & " " & mi.Label.Value & " [" & Attr.AttributeTypeId & "] ==> " & ret.ToString)
+            GGlobal.Trace.Print(TraceLevel.Info, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateAttributes) & " " & mi.Label.Value & " [" & Attr.AttributeTypeId & "] ==> " & ret.ToString)
         End If
 
         Return True
@@ -284,7 +284,7 @@ Partial Public Class GImporter
                 atval = Val.Value.ToString()
                 Return True
             Else
-                GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 56), EErrorLevel.MediumError, Me.GetType.Name, MethodInfo.GetCurrentMethod.Name, Me.GetLocText(attt.Name) & attr.Value.ToString)
+                GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNotSupportedAttributeType), EErrorLevel.MediumError, Me.GetType.Name, MethodInfo.GetCurrentMethod.Name, Me.GetLocText(attt.Name) & attr.Value.ToString)
                 GGlobal.Trace.Print(TraceLevel.Error, GGlobal.GDTAI.Error.message.Message)
                 Me.RaiseErrorEvent()
                 Return False
@@ -386,12 +386,12 @@ Partial Public Class GImporter
             End If
             Reflist.Type = EInfoListType.eUndefined
             refadded = Reflist.AddNew
-            GGlobal.Trace.Print(TraceLevel.Info, GGlobal.MMessage.FindMessage(4, 29) & " " & Reflist.Label.Value & " ==> " & refadded.ToString)
+            GGlobal.Trace.Print(TraceLevel.Info, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateRefList) & " " & Reflist.Label.Value & " ==> " & refadded.ToString)
         ElseIf mic.Count = 1 Then
             ' The collection is 1-based. isnew is set for an existing list, so its old items
             ' are replaced below.
             Reflist = mic(1)
-            GGlobal.Trace.Print(TraceLevel.Info, GGlobal.MMessage.FindMessage(4, 30) & " " & Reflist.Label.Value & " ==> True")
+            GGlobal.Trace.Print(TraceLevel.Info, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblUpdateRefList) & " " & Reflist.Label.Value & " ==> True")
             isnew = True
         End If
         ' More than one match leaves both flags False and the list unchanged.
@@ -432,7 +432,7 @@ Partial Public Class GImporter
                     mi.ExternalRef.Value = CType(aei.Value, StringAttributeValue).Value
                     mi.AddNew()
                 Else
-                    GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 56), EErrorLevel.LowError, Me.GetType.Name, MethodInfo.GetCurrentMethod.Name, aei.Value.GetType.ToString)
+                    GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNotSupportedAttributeType), EErrorLevel.LowError, Me.GetType.Name, MethodInfo.GetCurrentMethod.Name, aei.Value.GetType.ToString)
                     GGlobal.Trace.Print(TraceLevel.Warning, GGlobal.GDTAI.Error.message.Message)
                     Me.WarnCpt += 1
                 End If
@@ -529,7 +529,7 @@ Partial Public Class GImporter
             pf.YDim = Convert.ToInt16(pm.Width)
 
             NewPrintMask = pf.AddNew
-            GGlobal.Trace.Print(TraceLevel.Info, GGlobal.MMessage.FindMessage(4, 32) & " " & pf.Label.Value & "[" & pf.Code.Value & "] ==> " & NewPrintMask.ToString)
+            GGlobal.Trace.Print(TraceLevel.Info, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreatePrintMask) & " " & pf.Label.Value & "[" & pf.Code.Value & "] ==> " & NewPrintMask.ToString)
             If Not NewPrintMask Then
                 Me.RaiseErrorEvent()
                 Me.ErrCpt += 1

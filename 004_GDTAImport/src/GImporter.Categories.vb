@@ -68,7 +68,7 @@ Partial Public Class GImporter
                                 NewGroup.Label.Value = ContCat.Name
                             End If
                             done = NewGroup.AddNew(False)
-                            Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 24) + " " + NewGroup.Label.Value + " ==> " + done.ToString)
+                            Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateProductGroup) + " " + NewGroup.Label.Value + " ==> " + done.ToString)
                         Else
                             Trace.Print(GBasicCS.TraceLevel.Error, GDTAI.Error.message.Message)
                             RaiseErrorEvent()
@@ -85,7 +85,7 @@ Partial Public Class GImporter
                             NewGroup.Label.Value = ContCat.Name
                         End If
                         done = NewGroup.Update(False)
-                        Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 25) + " " + NewGroup.Label.Value + " ==> " + done.ToString)
+                        Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblUpdateProductGroup) + " " + NewGroup.Label.Value + " ==> " + done.ToString)
                     End If
 
                     gpg = GPriceGroup.FindByExternalRef(exref)
@@ -132,7 +132,7 @@ Partial Public Class GImporter
                             PriGroup.SortOrder = Categ.SortOrder
                         End If
                         done = PriGroup.AddNew(False)
-                        Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 42) + " " + PriGroup.Label.Value + " [" + Categ.Id + "] ==> " + done.ToString)
+                        Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreatePriceCat) + " " + PriGroup.Label.Value + " [" + Categ.Id + "] ==> " + done.ToString)
                         LabelPriceCategory(PriGroup, Categ.Name, ContCat.contractor.Name)
                         TransfertPriceCategory(ContCat, Categ, PriGroup)
                         ' The new price group was added before TransfertPriceCategory set its
@@ -167,7 +167,7 @@ Partial Public Class GImporter
                         done = PriGroup.Update(False)
                         LabelPriceCategory(PriGroup, Categ.Name, ContCat.contractor.Name)
                         DefaultSaleProfile.LinkPriceGroup(PriGroup, False)
-                        Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 43) + " " + PriGroup.Label.Value + " ==> " + done.ToString)
+                        Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblUpdatePriceCat) + " " + PriGroup.Label.Value + " ==> " + done.ToString)
                     End If
                 End If
 
@@ -264,7 +264,7 @@ Partial Public Class GImporter
             If Not WithPriceCategories Then
                 DefaultSaleProfile.LinkPriceGroup(PriGroup, False)
             End If
-            Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 42) + " " + PriGroup.Label.Value + " ==> " + done.ToString)
+            Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreatePriceCat) + " " + PriGroup.Label.Value + " ==> " + done.ToString)
         ElseIf gr.Count = 1 Then
             PriGroup = gr(1)
             ' An existing artificial price group is not given the catalogue name again here; only
@@ -273,7 +273,7 @@ Partial Public Class GImporter
             If Not WithPriceCategories Then
                 DefaultSaleProfile.LinkPriceGroup(PriGroup, False)
             End If
-            Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 43) + " " + PriGroup.Label.Value + " ==> " + done.ToString)
+            Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblUpdatePriceCat) + " " + PriGroup.Label.Value + " ==> " + done.ToString)
         End If
         ' Only a failed lookup or code allocation returns False. The result of AddNew is only logged, and
         ' more than one match returns True without changes.
@@ -339,7 +339,7 @@ Partial Public Class GImporter
                     End If
 
                     done = PrType.AddNew(False)
-                    Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 38) + " " + PrType.Label.Value + " [" + Categ.Id + "] ==> " + done.ToString)
+                    Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateProdCat) + " " + PrType.Label.Value + " [" + Categ.Id + "] ==> " + done.ToString)
                     LabelProductType(PrType, Categ.Name)
                 ElseIf gpt.Count = 1 Then
                     PrType = gpt(1)
@@ -357,7 +357,7 @@ Partial Public Class GImporter
                         PrType.SortOrder = Categ.SortOrder
                     End If
                     done = PrType.Update(False)
-                    Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 46) + " " + PrType.Label.Value + " [" + Categ.Id + "] ==> " + done.ToString)
+                    Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblUpdateProdCat) + " " + PrType.Label.Value + " [" + Categ.Id + "] ==> " + done.ToString)
                     LabelProductType(PrType, Categ.Name)
                 End If
             Next
@@ -378,22 +378,22 @@ Partial Public Class GImporter
                 End If
                 PrType.CompanyCode.Value = GDTAI.Company.Code.Value
                 PrType.ExternalRef.Value = GGBasic.FormatId(ContCat.CatalogId, DEFPROCAT)
-                PrType.Label.Value = GGlobal.MMessage.FindMessage(4, 17)
+                PrType.Label.Value = GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblProductType)
                 If NumberOfContractors > 1 Then
                     PrType.Label.Value += GetBracedText(ContCat.Name)
                 End If
                 PrType.SortOrder = 0
                 done = PrType.AddNew(False)
-                Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 38) + " " + PrType.Label.Value + " ==> " + done.ToString)
+                Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateProdCat) + " " + PrType.Label.Value + " ==> " + done.ToString)
                 LabelProductType(PrType)
             ElseIf gpt.Count = 1 Then
                 PrType = gpt(1)
-                PrType.Label.Value = GGlobal.MMessage.FindMessage(4, 17)
+                PrType.Label.Value = GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblProductType)
                 If NumberOfContractors > 1 Then
                     PrType.Label.Value += GetBracedText(ContCat.Name)
                 End If
                 done = PrType.Update(False)
-                Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 46) + " " + PrType.Label.Value + " ==> " + done.ToString)
+                Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblUpdateProdCat) + " " + PrType.Label.Value + " ==> " + done.ToString)
                 LabelProductType(PrType)
             End If
         End If
@@ -440,7 +440,7 @@ Partial Public Class GImporter
                         End If
                         PrType.SortOrder = 0
                         done = PrType.AddNew(False)
-                        Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 38) + " " + PrType.Label.Value + " [" + Product.Id + "] ==> " + done.ToString)
+                        Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateProdCat) + " " + PrType.Label.Value + " [" + Product.Id + "] ==> " + done.ToString)
                         If NomCat Is Nothing Then
                             LabelProductType(PrType, Product.Name)
                         Else
@@ -454,7 +454,7 @@ Partial Public Class GImporter
                             PrType.Label.Value += GetBracedText(ContCat.Name)
                         End If
                         done = PrType.Update(False)
-                        Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 46) + " " + PrType.Label.Value + " [" + Product.Id + "] ==> " + done.ToString)
+                        Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblUpdateProdCat) + " " + PrType.Label.Value + " [" + Product.Id + "] ==> " + done.ToString)
                         LabelProductType(PrType, Product.Name)
                     End If
                 End If
@@ -522,7 +522,7 @@ Partial Public Class GImporter
                         CusType.SortOrder = Categ.SortOrder
                     End If
                     done = CusType.AddNew(False)
-                    Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 35) + " " + CusType.Label.Value + " [" + Categ.Id + "] ==> " + done.ToString)
+                    Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateConsumerCat) + " " + CusType.Label.Value + " [" + Categ.Id + "] ==> " + done.ToString)
                     LabelCustomer(CusType, Categ.Name)
                 ElseIf gct.Count = 1 Then
                     ' Age limits are copied only when a customer type is created. An update leaves
@@ -541,7 +541,7 @@ Partial Public Class GImporter
                         CusType.SortOrder = Categ.SortOrder
                     End If
                     done = CusType.Update(False)
-                    Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 45) + " " + CusType.Label.Value + " [" + Categ.Id + "] ==> " + done.ToString)
+                    Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblUpdateConsumerCat) + " " + CusType.Label.Value + " [" + Categ.Id + "] ==> " + done.ToString)
                     LabelCustomer(CusType, Categ.Name)
                 End If
             Next
@@ -576,14 +576,14 @@ Partial Public Class GImporter
         End If
         CusType.CompanyCode.Value = GDTAI.Company.Code.Value
         CusType.ExternalRef.Value = GGBasic.FormatId(ContCat.CatalogId, CONSCAT)
-        CusType.Label.Value = GGlobal.MMessage.FindMessage(4, 48)
+        CusType.Label.Value = GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblNone)
         If NumberOfContractors > 1 Then
             CusType.Label.Value += GetBracedText(ContCat.Name)
         End If
         CusType.SortOrder = 0
         done = CusType.AddNew(False)
         LabelCustomer(CusType)
-        Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(4, 35) + " " + CusType.Label.Value + " ==> " + done.ToString)
+        Trace.Print(GBasicCS.TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateConsumerCat) + " " + CusType.Label.Value + " ==> " + done.ToString)
         Return done
     End Function
 End Class

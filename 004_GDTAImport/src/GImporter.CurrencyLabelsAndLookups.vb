@@ -13,8 +13,8 @@ Partial Public Class GImporter
     Private Function CheckContractor(ByVal Contractor As GACD.Contractor, ByVal Cat As GACD.Catalog) As Boolean
         If Contractor.SupportedCurrencies Is Nothing OrElse Contractor.SupportedCurrencies.Length = 0 Then
             ' No supported currency at all stops the import before any record is touched.
-            GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 12), GBasic.GDeclaration.EErrorLevel.ELError, Me.GetType.Name, Reflection.MethodBase.GetCurrentMethod.Name) : _
-            GGlobal.Trace.Print(GBasicCS.TraceLevel.TraceError, GGlobal.MMessage.FindMessage(4, 12)) : RaiseErrorEvent()
+            GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNoCurrency), GBasic.GDeclaration.EErrorLevel.ELError, Me.GetType.Name, Reflection.MethodBase.GetCurrentMethod.Name) : _
+            GGlobal.Trace.Print(GBasicCS.TraceLevel.TraceError, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNoCurrency)) : RaiseErrorEvent()
             Return False
         End If
         Dim currency As GACD.Currency = Nothing
@@ -31,7 +31,7 @@ Partial Public Class GImporter
             currency = Contractor.DefaultCurrency
         End If
         If currency Is Nothing Then
-            GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 12), GBasic.GDeclaration.EErrorLevel.ELError, Me.GetType.Name, Reflection.MethodBase.GetCurrentMethod.Name) : _
+            GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNoCurrency), GBasic.GDeclaration.EErrorLevel.ELError, Me.GetType.Name, Reflection.MethodBase.GetCurrentMethod.Name) : _
             GGlobal.Trace.Print(GBasicCS.TraceLevel.TraceError, "Currency check failed") : _
             RaiseErrorEvent() : Return False
         End If
@@ -93,7 +93,7 @@ Partial Public Class GImporter
         ' Every statement continued after Then belongs to this single-line If. A missing catalogue
         ' or product list therefore reports an error and returns False.
         If Catalogue Is Nothing OrElse Catalogue.Products Is Nothing Then _
-            GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 9), GBasic.GDeclaration.EErrorLevel.ELError, Me.GetType.Name, Reflection.MethodBase.GetCurrentMethod.Name) : _
+            GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrEmptyCatalog), GBasic.GDeclaration.EErrorLevel.ELError, Me.GetType.Name, Reflection.MethodBase.GetCurrentMethod.Name) : _
             GGlobal.Trace.Print(GBasicCS.TraceLevel.TraceError, GGlobal.GDTAI.Error.message.Message) : _
             RaiseErrorEvent() : Return False
         'Loop thru product
@@ -140,7 +140,7 @@ Partial Public Class GImporter
         Dim dvd As String = GGlobal.MyGdata.GD.GetLanguageString(Language)
         ' An empty result means the language has no language string. Callers skip that language.
         If dvd = "" Then Return "" _
-        Else Return GGlobal.MMessage.FindMessageWithLanguage(4, CInt(Code), dvd)
+        Else Return GGlobal.MMessage.FindMessageWithLanguage(EGDTAImportDomain.EGimporter, CInt(Code), dvd)
     End Function
     '¦---------------------------------------------------------------<LabelTicket>----
     ''' <summary>
@@ -353,7 +353,7 @@ Partial Public Class GImporter
         If foundGroup Is Nothing Then
             GGlobal.Trace.Print(GBasicCS.TraceLevel.TraceError, GGlobal.MyGdata.GD.Error.message.Message) : RaiseErrorEvent() : Return Nothing
         ElseIf foundGroup.Count = 0 Then
-            GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 7), GBasic.GDeclaration.EErrorLevel.ELError, Me.GetType.Name, Reflection.MethodBase.GetCurrentMethod.Name, GroupId) : _
+            GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNotFountPriceGroup), GBasic.GDeclaration.EErrorLevel.ELError, Me.GetType.Name, Reflection.MethodBase.GetCurrentMethod.Name, GroupId) : _
             GGlobal.Trace.Print(GBasicCS.TraceLevel.TraceError, GGlobal.GDTAI.Error.message.Message) : RaiseErrorEvent() : Return Nothing
         Else : Return foundGroup.Item(1)
         End If

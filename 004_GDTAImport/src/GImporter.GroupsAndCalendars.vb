@@ -76,18 +76,18 @@ Partial Public Class GImporter
                 grp.CompanyCode.Value = GDTAI.Company.Code.Value
                 grp.ExternalRef.Value = catid.Value
                 grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.PRODUCT)
-                grp.Label.Value = MMessage.FindMessage(4, 2)
+                grp.Label.Value = MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblGroupOfSellableProduct)
                 ' With more than one contractor the contractor name is appended, so the main
                 ' groups of different catalogues can be told apart.
                 If NumberOfContractors > 1 Then grp.Label.Value &= GetBracedText(ContCat.Name)
                 outbuf = grp.AddNew()
-                GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(4, 24) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
+                GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateProductGroup) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
             ElseIf gcol.Count = 1 Then  'One and only one in database
                 grp = gcol(1)
-                grp.Label.Value = MMessage.FindMessage(4, 2)
+                grp.Label.Value = MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblGroupOfSellableProduct)
                 If NumberOfContractors > 1 Then grp.Label.Value &= GetBracedText(ContCat.Name)
                 outbuf = grp.Update()
-                GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(4, 25) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
+                GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblUpdateProductGroup) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
             End If
         End If
         '
@@ -105,9 +105,9 @@ Partial Public Class GImporter
                 grp.CompanyCode.Value = GDTAI.Company.Code.Value
                 grp.ExternalRef.Value = catid.Value
                 grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.ENTRYCARD)
-                grp.Label.Value = MMessage.FindMessage(4, 54)
+                grp.Label.Value = MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblMerchandize)
                 outbuf = grp.AddNew()
-                GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(4, 24) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
+                GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateProductGroup) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
             Else
                 GGlobal.Trace.Print(TraceLevel.Error, GDTAI.Error.message.Message)
                 Call RaiseErrorEvent()
@@ -127,9 +127,9 @@ Partial Public Class GImporter
                 grp.CompanyCode.Value = GDTAI.Company.Code.Value
                 grp.ExternalRef.Value = catid.Value
                 grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.ENTRYCARD)
-                grp.Label.Value = MMessage.FindMessage(4, 53)
+                grp.Label.Value = MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblPaperTicket)
                 outbuf = grp.AddNew()
-                GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(4, 24) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
+                GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateProductGroup) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
             Else
                 GGlobal.Trace.Print(TraceLevel.Error, GDTAI.Error.message.Message)
                 Call RaiseErrorEvent()
@@ -149,9 +149,9 @@ Partial Public Class GImporter
                 grp.CompanyCode.Value = GDTAI.Company.Code.Value
                 grp.ExternalRef.Value = catid.Value
                 grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.ENTRYCARD)
-                grp.Label.Value = MMessage.FindMessage(4, 52)
+                grp.Label.Value = MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblControlledTicket)
                 outbuf = grp.AddNew()
-                GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(4, 24) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
+                GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateProductGroup) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
             Else
                 GGlobal.Trace.Print(TraceLevel.Error, GDTAI.Error.message.Message)
                 Call RaiseErrorEvent()
@@ -171,9 +171,9 @@ Partial Public Class GImporter
                 grp.CompanyCode.Value = GDTAI.Company.Code.Value
                 grp.ExternalRef.Value = catid.Value
                 grp.GroupType_Code = MyGdata.GD.GetGroupTypeCode(GData.GDeclaration.EGroupTypeCode.ENTRYCARD)
-                grp.Label.Value = MMessage.FindMessage(4, 61)
+                grp.Label.Value = MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblPackage)
                 outbuf = grp.AddNew()
-                GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(4, 24) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
+                GGlobal.Trace.Print(TraceLevel.Info, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateProductGroup) & " " & grp.Label.Value & " ==> " & outbuf.ToString)
             Else
                 GGlobal.Trace.Print(TraceLevel.Error, GDTAI.Error.message.Message)
                 Call RaiseErrorEvent()
@@ -315,10 +315,10 @@ Partial Public Class GImporter
                 dayList = MakePeriodsFromTimeSeries(twdtn, forbiddenDay)
             ElseIf TypeOf tp Is GACDTA.InventoryService.MonthlyTimePeriodSeries Then
                 tmtn = CType(tp, GACDTA.InventoryService.MonthlyTimePeriodSeries)
-                RaiseEvent MessageEvent(MMessage.FindMessage(4, 57) & " (" & tmtn.GetType.FullName & ") : " & Me.GetLocText(tmtn.Name))
+                RaiseEvent MessageEvent(MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrUnmanagedDataType) & " (" & tmtn.GetType.FullName & ") : " & Me.GetLocText(tmtn.Name))
             ElseIf TypeOf tp Is GACDTA.InventoryService.YearlyTimePeriodSeries Then
                 tytn = CType(tp, GACDTA.InventoryService.YearlyTimePeriodSeries)
-                RaiseEvent MessageEvent(MMessage.FindMessage(4, 57) & " (" & tytn.GetType.FullName & ") : " & Me.GetLocText(tytn.Name))
+                RaiseEvent MessageEvent(MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrUnmanagedDataType) & " (" & tytn.GetType.FullName & ") : " & Me.GetLocText(tytn.Name))
             End If
         End If
 

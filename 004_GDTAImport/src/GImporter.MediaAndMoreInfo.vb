@@ -324,7 +324,7 @@ Partial Public Class GImporter
 					f.Label += GetBracedText(ContCat.Name)
 				End If
 				Dim res As Boolean = f.AddNew()
-				GGlobal.Trace.Print(TraceLevel.MESSAGE, GGlobal.MMessage.FindMessage(4, 31) + " " + f.Label + " [" + tm.Id + "] ==> " + res.ToString)
+				GGlobal.Trace.Print(TraceLevel.MESSAGE, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateMedium) + " " + f.Label + " [" + tm.Id + "] ==> " + res.ToString)
 			ElseIf ftyps.Count = 1 Then
 				f = ftyps.Item(1)
 				f.Label = GetLocText(tm.Name)
@@ -566,7 +566,7 @@ Partial Public Class GImporter
 		' The contact type is what lets SaveMoreInfo recognise PHOTO as contact data.
 		f.MIType = EMoreInfoType.Contact
 		res = f.AddNew(False)
-		GGlobal.Trace.Print(TraceLevel.MESSAGE, GGlobal.MMessage.FindMessage(4, 28) + " " + f.Label.Value + " ==> " + res.ToString)
+		GGlobal.Trace.Print(TraceLevel.MESSAGE, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateAttributes) + " " + f.Label.Value + " ==> " + res.ToString)
 
 		Return res
 	End Function

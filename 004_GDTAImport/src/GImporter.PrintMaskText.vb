@@ -335,7 +335,7 @@ Partial Public Class GImporter
 
             pfi.CompanyCode.Value = GGlobal.GDTAI.Company.Code.Value
             pfi.ExternalRef.Value = externalRef.Value
-            pfi.Label.Value = GGlobal.MMessage.FindMessage(4, 14) & GetBracedText(ContCat.Name)
+            pfi.Label.Value = GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblPrintMask) & GetBracedText(ContCat.Name)
             pfi.OPOSUsage = GData.GDeclaration.EOPOSUsage.MC_none
             pfi.PrinterType_Code = GDevice.GDeclaration.EPrinterType.MC_none
             pfi.Support_Code.Value = "INDEF"
@@ -345,7 +345,7 @@ Partial Public Class GImporter
             Dim _v As Boolean
             ' The result is traced; if storing fails, no default field is added and False is returned.
             _v = pfi.AddNew(False)
-            GGlobal.Trace.Print(GBasicCS.TraceLevel.Verbose, GGlobal.MMessage.FindMessage(4, 32) & " " & pfi.Label.Value & " ==> " & _v.ToString)
+            GGlobal.Trace.Print(GBasicCS.TraceLevel.Verbose, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreatePrintMask) & " " & pfi.Label.Value & " ==> " & _v.ToString)
             If Not _v Then
                 GGlobal.Trace.Print(GBasicCS.TraceLevel.Error, GGlobal.MyGdata.GD.Error.message.Message)
                 RaiseErrorEvent()

@@ -57,7 +57,7 @@ Partial Public Class GImporter
       ElseIf TypeOf (Prod) Is GACDTA.InventoryService.MerchandizeProduct Then
         pId = New GBasic.GBString(GBasic.GGBasic.FormatId(New GBasic.GBString(ContCat.CatalogId), New GBasic.GBString(Prod.Id)))
       Else
-        Errmess = GGlobal.MMessage.FindMessage(4, 57) & " (" & Prod.GetType.FullName & ") : " & GetLocText(Prod.Name)
+        Errmess = GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrUnmanagedDataType) & " (" & Prod.GetType.FullName & ") : " & GetLocText(Prod.Name)
         GGlobal.GDTAI.Error.InitWithString(Errmess, GBasic.GDeclaration.EErrorLevel.EL_Warning, Me.GetType.Name, _
           System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
         RaiseErrorEvent()
@@ -77,7 +77,7 @@ Partial Public Class GImporter
       ' code needs exactly one product type.
       If Mytypesproduct.Count <> 1 Then
         ' Raise error
-        GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 4), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+        GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNotFountProductType), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                          System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
         GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message)
         RaiseErrorEvent()
@@ -124,7 +124,7 @@ Partial Public Class GImporter
             MyTicket = New DTicket
             If Mytypescustomer.Count = 0 Then
               ' Raise error
-              GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 5), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+              GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNotFountConsumer), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                                System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
               GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message)
               RaiseErrorEvent()
@@ -164,7 +164,7 @@ Partial Public Class GImporter
       End If
       If Mytypescustomer.Count = 0 Then
         ' Raise error
-        GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 5), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+        GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNotFountConsumer), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                          System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
         GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message)
         RaiseErrorEvent()
@@ -201,7 +201,7 @@ Partial Public Class GImporter
     If TypeOf Prod Is GACDTA.InventoryService.TicketProduct Then
       Dim ProdTicket As TicketProduct = CType(Prod, TicketProduct)
       ' A ticket with no ValidityCategoryId leaves ListOfValidities as Nothing, which ends in
-      ' error 4,55. The validity is looked up by the product Id, not by ValidityCategoryId.
+      ' error ErrTicketWitoutValidity. The validity is looked up by the product Id, not by ValidityCategoryId.
       If Not String.IsNullOrEmpty(ProdTicket.ValidityCategoryId) Then
         pId = New GBasic.GBString(GBasic.GGBasic.FormatId(New GBasic.GBString(ContCat.CatalogId), New GBasic.GBString(ProdTicket.Id)))
         ListOfValidities = GData.GValidity.FindByExternalRef(pId)
@@ -227,7 +227,7 @@ Partial Public Class GImporter
         Return New GGenericCollection(Of DTicket)
       End If
       ' The artificial merchandise validity is created on demand and read again. If that fails,
-      ' the count check below reports error 4,6.
+      ' the count check below reports error ErrNotFountValidity.
       If ListOfValidities.Count = 0 Then
         If CreateValidityForMerchandize(ContCat, "") Then
           ' try to reread
@@ -239,7 +239,7 @@ Partial Public Class GImporter
     End If
     If ListOfValidities Is Nothing Then
       ' Raise error
-      GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 55), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+      GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrTicketWitoutValidity), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                        System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
       GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message & " (" & GetLocText(Prod.Name) & ")")
       RaiseErrorEvent()
@@ -247,7 +247,7 @@ Partial Public Class GImporter
       Return New GGenericCollection(Of DTicket)
     ElseIf ListOfValidities.Count <> 1 Then
       ' Raise error
-      GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 6), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+      GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNotFountValidity), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                        System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
       GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message)
       RaiseErrorEvent()
@@ -317,7 +317,7 @@ Partial Public Class GImporter
           End If
           If ListOfPriceGroups.Count = 0 Then
             ' Raise error
-            GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 7), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+            GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNotFountPriceGroup), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                            System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
             GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message)
             RaiseErrorEvent()
@@ -349,7 +349,7 @@ Partial Public Class GImporter
       End If
       If ListOfPriceGroups.Count = 0 Then
         ' Raise error
-        GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 7), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+        GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNotFountPriceGroup), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                        System.Reflection.MethodInfo.GetCurrentMethod.Name, GetLocText(Prod.Name), "", 0, "")
         GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.GDTAI.Error.message.Message)
         RaiseErrorEvent()
@@ -507,8 +507,8 @@ Partial Public Class GImporter
         If WithVersionCheck Then
           ' test the Catalog version
           If TestVersion(ctInfo.CatalogId) Then
-            GGlobal.Trace.Print(GBasicCS.TraceLevel.Level4, GGlobal.MMessage.FindMessage(4, 49) & " " & ctInfo.Name)
-            RaiseEvent MessageEvent(GGlobal.MMessage.FindMessage(4, 49) & " " & ctInfo.Name)
+            GGlobal.Trace.Print(GBasicCS.TraceLevel.Level4, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblVersionOK) & " " & ctInfo.Name)
+            RaiseEvent MessageEvent(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblVersionOK) & " " & ctInfo.Name)
             Continue For
           End If
           NothingToDo = False
@@ -516,8 +516,8 @@ Partial Public Class GImporter
         ' This global is overwritten for each catalogue, so after the loop it holds the language
         ' of the last catalogue that was not skipped.
         GGlobal.ContractorLanguage = ctInfo.contractor.DefaultLanguageCode
-        RaiseEvent MessageEvent(GGlobal.MMessage.FindMessage(4, 47) & " " & ctInfo.Name)
-        GGlobal.Trace.Print(GBasicCS.TraceLevel.Level4, GGlobal.MMessage.FindMessage(4, 47) & " " & ctInfo.Name)
+        RaiseEvent MessageEvent(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCheckContractor) & " " & ctInfo.Name)
+        GGlobal.Trace.Print(GBasicCS.TraceLevel.Level4, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCheckContractor) & " " & ctInfo.Name)
 
         ' get the catalog from GDTA
         Dim Ctl As GACDTA.InventoryService.Catalog = GetCatalog(ctInfo.CatalogId)
@@ -543,14 +543,14 @@ Partial Public Class GImporter
 
   ''' <summary>
   ''' Fails only when Cat is Nothing. A catalogue with ticket products but no print masks is still
-  ''' accepted; it only produces message 4,51.
+  ''' accepted; it only produces message ErrNoPrintMask.
   ''' </summary>
   Private Function CheckCatalog(ContractorId As String, Cat As GACDTA.InventoryService.Catalog) As Boolean
 
     If Cat Is Nothing Then
-      GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(4, 9), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
+      GGlobal.GDTAI.Error.InitWithString(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrEmptyCatalog), GBasic.GDeclaration.EErrorLevel.EL_Severe, Me.GetType.Name, _
                                          System.Reflection.MethodInfo.GetCurrentMethod.Name, "", "", 0, "")
-      GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.MMessage.FindMessage(4, 9))
+      GGlobal.Trace.Print(GBasicCS.TraceLevel.Level1, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrEmptyCatalog))
       RaiseErrorEvent()
       Return False
     End If
@@ -570,8 +570,8 @@ Partial Public Class GImporter
 
     'All is ok test again if there is tickets
     If hasTickets Then
-      GGlobal.Trace.Print(GBasicCS.TraceLevel.Level3, GGlobal.MMessage.FindMessage(4, 51))
-      RaiseEvent MessageEvent(GGlobal.MMessage.FindMessage(4, 51))
+      GGlobal.Trace.Print(GBasicCS.TraceLevel.Level3, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNoPrintMask))
+      RaiseEvent MessageEvent(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.ErrNoPrintMask))
     End If
 
     Return True

@@ -53,7 +53,7 @@ Partial Public Class GImporter
                     Uni.NumberOfRefUnit.Value = Convert.ToDouble(ValCat.MainValidity.ValidityValue)
                     Uni.RefUnit = Me.GetValidityUnit(ValCat.MainValidity.ValueUnit)
                     Dim retval As Boolean = Uni.AddNew()
-                    Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(4, 33) & " " & Uni.Label.Value & " ==> " & retval.ToString())
+                    Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateValCat) & " " & Uni.Label.Value & " ==> " & retval.ToString())
                     ' CheckProductValidity rebuilds ProdsByVal as a side effect, so it must run
                     ' before the loop below reads it. The count it returns may be 0, 1 or more.
                     If (Me.CheckProductValidity(Cat, ValCat.Id) > 0) Then
@@ -73,7 +73,7 @@ Partial Public Class GImporter
                                 Val.Label.Value &= Me.GetBracedText(ContCat.Name)
                             End If
                             retval = Val.AddNew(False)
-                            Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(4, 34) & " " & Val.Label.Value & " [" & ValCat.Id & "] ==> " & retval.ToString())
+                            Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateValidity) & " " & Val.Label.Value & " [" & ValCat.Id & "] ==> " & retval.ToString())
                             Me.LabelValidity(Val, prodbval.Value.Name)
                             usage = usage + 1
                         Next
@@ -90,7 +90,7 @@ Partial Public Class GImporter
                             Val.Label.Value &= Me.GetBracedText(ContCat.Name)
                         End If
                         retval = Val.AddNew(False)
-                        Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(4, 34) & " " & Val.Label.Value & " [" & ValCat.Id & "] ==> " & retval.ToString())
+                        Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateValidity) & " " & Val.Label.Value & " [" & ValCat.Id & "] ==> " & retval.ToString())
                         Me.LabelValidity(Val, ValCat.Name)
                     End If
                 ElseIf (Unis.Count = 1) Then
@@ -121,7 +121,7 @@ Partial Public Class GImporter
                             Val.Label.Value &= Me.GetBracedText(ContCat.Name)
                         End If
                         retval = Val.Update()
-                        Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(4, 44) & " " & Val.Label.Value & " [" & ValCat.Id & "] ==> " & retval.ToString())
+                        Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblUpdateValidity) & " " & Val.Label.Value & " [" & ValCat.Id & "] ==> " & retval.ToString())
                         Me.LabelValidity(Val, ValCat.Name)
                     End If
                 End If
@@ -308,7 +308,7 @@ Partial Public Class GImporter
         Uni.CompanyCode.Value = GDTAI.Company.Code.Value
         ' Unit and validity share the reference built from the catalogue id and VALFORMERC.
         Uni.ExternalRef.Value = GBasic.GGBasic.FormatId(New GBasic.GBString(ContCat.CatalogId), New GBasic.GBString(VALFORMERC))
-        Uni.Label.Value = MMessage.FindMessage(4, 48)
+        Uni.Label.Value = MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblNone)
         If (Me.NumberOfContractors > 1) Then
             Uni.Label.Value &= Me.GetBracedText(ContCat.Name)
         End If
@@ -316,7 +316,7 @@ Partial Public Class GImporter
         Uni.NumberOfRefUnit.Value = 0
         Uni.RefUnit = GData.GDeclaration.ERefUnit.hour
         Dim retval As Boolean = Uni.AddNew()
-        Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(4, 33) & " " & Uni.Label.Value & " ==> " & retval.ToString())
+        Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateValCat) & " " & Uni.Label.Value & " ==> " & retval.ToString())
 
         Dim Val As New GData.GValidity
         Val.Code.Value = Uni.Code.Value
@@ -326,7 +326,7 @@ Partial Public Class GImporter
         ' The default label also passes through LabelValidity, and a label supplied by the caller
         ' does not.
         If (ValidityLabel = "") Then
-            Val.Label.Value = MMessage.FindMessage(4, 48)
+            Val.Label.Value = MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblNone)
             If (Me.NumberOfContractors > 1) Then
                 Val.Label.Value &= Me.GetBracedText(ContCat.Name)
             End If
@@ -339,7 +339,7 @@ Partial Public Class GImporter
         End If
 
         retval = Val.AddNew(False)
-        Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(4, 34) & " " & Val.Label.Value & " ==> " & retval.ToString())
+        Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateValidity) & " " & Val.Label.Value & " ==> " & retval.ToString())
         ' Returns True once a unit code was obtained, whatever either AddNew returned.
         Return True
     End Function
@@ -369,7 +369,7 @@ Partial Public Class GImporter
                 Uni.NumberOfRefUnit.Value = 0
                 Uni.RefUnit = GData.GDeclaration.ERefUnit.hour
                 retval = Uni.AddNew()
-                Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(4, 33) & " " & Uni.Label.Value & " ==> " & retval.ToString())
+                Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateValCat) & " " & Uni.Label.Value & " ==> " & retval.ToString())
 
                 Dim Val As New GData.GValidity
                 Val.Code.Value = Uni.Code.Value
@@ -382,7 +382,7 @@ Partial Public Class GImporter
                 ' retval is overwritten here, so a failed unit AddNew is only traced. A failed
                 ' validity ends the loop and is returned as False.
                 retval = Val.AddNew(False)
-                Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(4, 34) & " " & Val.Label.Value & " ==> " & retval.ToString())
+                Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateValidity) & " " & Val.Label.Value & " ==> " & retval.ToString())
 
                 If (Not retval) Then
                     Exit For
@@ -451,7 +451,7 @@ Partial Public Class GImporter
                         Sup.Label.Value &= Me.GetBracedText(ContCat.Name)
                     End If
                     retval = Sup.AddNew()
-                    Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(4, 31) & " " & Sup.Label.Value & " [" & tikmed.Id & "] ==> " & retval.ToString)
+                    Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateMedium) & " " & Sup.Label.Value & " [" & tikmed.Id & "] ==> " & retval.ToString)
                 ElseIf (Sups.Count = 1) Then
                     Sup = Sups(1)
                     Sup.Label.Value = Me.GetLocText(tikmed.Name)
@@ -495,7 +495,7 @@ Partial Public Class GImporter
                 Sup.Label.Value = DEFMEDIUM
                 retval = Sup.AddNew()
                 DefaultSupport = Sup
-                Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(4, 31) & " " & Sup.Label.Value & " ==> " & retval.ToString)
+                Trace.Print(GBasicCS.TraceLevel.Verbose, MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateMedium) & " " & Sup.Label.Value & " ==> " & retval.ToString)
             ElseIf (Sups.Count = 1) Then
                 DefaultSupport = Sups(1)
             End If

@@ -105,8 +105,8 @@ Partial Public Class GImporter
                    ' version of 0 or less leads to a full import. Without WithVersionCheck every
                    ' catalogue is imported.
                    If WithVersionCheck AndAlso TestVersion(c_c.CatalogId) Then
-                       GGlobal.Trace.Print(TraceLevel.INF, GGlobal.MMessage.FindMessage(4, 49) & " " & c_c.Name)
-                       RaiseEvent MessageEvent(GGlobal.MMessage.FindMessage(4, 49) & " " & c_c.Name)
+                       GGlobal.Trace.Print(TraceLevel.INF, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblVersionOK) & " " & c_c.Name)
+                       RaiseEvent MessageEvent(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblVersionOK) & " " & c_c.Name)
                    Else
                        ' Any failing step returns at once. Later catalogues are not processed and
                        ' EndProcess is not called on that path.
@@ -146,9 +146,9 @@ Partial Public Class GImporter
 	End Function
 
 	Private Function ImportContractor(ByVal Contractor As GACDTA.InventoryService.Contractor) As Boolean
-           RaiseEvent MessageEvent(GGlobal.MMessage.FindMessage(4, 20) & " " & GetLocText(Contractor.Name))
+           RaiseEvent MessageEvent(GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblImportContractor) & " " & GetLocText(Contractor.Name))
            GGlobal.Trace.Print(TraceLevel.INF, "*********************************************************************")
-           GGlobal.Trace.Print(TraceLevel.INF, GGlobal.MMessage.FindMessage(4, 20) & " " & GetLocText(Contractor.Name) & " [" & Contractor.Id & "]")
+           GGlobal.Trace.Print(TraceLevel.INF, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblImportContractor) & " " & GetLocText(Contractor.Name) & " [" & Contractor.Id & "]")
            GGlobal.Trace.Print(TraceLevel.INF, "*********************************************************************")
            GGlobal.Trace.PrintObject(TraceLevel.INF, "Contractor detail: ", Contractor)
            Return True
@@ -156,9 +156,9 @@ Partial Public Class GImporter
 	Private Sub EndProcess()
 		' The summary is only emitted when at least one error or warning was counted.
 		If ErrCpt > 0 Or WarnCpt > 0 Then
-			Dim msg As String = GGlobal.MMessage.FindMessage(4, 58)
-			msg += " " & ErrCpt.ToString & " " & GGlobal.MMessage.FindMessage(4, 59)
-			msg += ", " & WarnCpt.ToString & " " & GGlobal.MMessage.FindMessage(4, 60)
+			Dim msg As String = GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblSummary)
+			msg += " " & ErrCpt.ToString & " " & GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblErrorSummary)
+			msg += ", " & WarnCpt.ToString & " " & GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblWarnSummary)
                GGlobal.Trace.Print(TraceLevel.WAR, msg)
                RaiseEvent MessageEvent(msg)
 		End If
@@ -251,7 +251,7 @@ Partial Public Class GImporter
                ' An existing label is kept on reimport. Only an empty one gets the generated
                ' text.
                If String.IsNullOrEmpty(.Label.Value) Then
-                   .Label.Value = GGlobal.MMessage.FindMessage(4, 19) & " " & DTACurrency.CurrencyCode.ToString
+                   .Label.Value = GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCurrency) & " " & DTACurrency.CurrencyCode.ToString
                End If
 
                Dim nfInfo As NumberFormatInfo = CultureInfo.CurrentCulture.NumberFormat
@@ -414,7 +414,7 @@ Partial Public Class GImporter
                    If CInt(cc.CatalogVersion.Value) < response.Version Then
                        Return False
                    Else
-                       GGlobal.Trace.Print(TraceLevel.INF, GGlobal.MMessage.FindMessage(4, 49) & " " & cc.Name.Value & " (" & response.Version.ToString & " vs " & cc.CatalogVersion.Value & ")")
+                       GGlobal.Trace.Print(TraceLevel.INF, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblVersionOK) & " " & cc.Name.Value & " (" & response.Version.ToString & " vs " & cc.CatalogVersion.Value & ")")
                        Return True
                    End If
                End If
@@ -508,7 +508,7 @@ Partial Public Class GImporter
                    Found = Ticket.Update(False)
                End If
 
-               GGlobal.Trace.Print(TraceLevel.INF, GGlobal.MMessage.FindMessage(4, 21) & " " & Ticket.Label.Value & " [" & Contractor.Value & "] ==> " & Found.ToString)
+               GGlobal.Trace.Print(TraceLevel.INF, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblUnvalidProduct) & " " & Ticket.Label.Value & " [" & Contractor.Value & "] ==> " & Found.ToString)
                AllTicketsFound = AllTicketsFound AndAlso Found
            Next
            Found = AllTicketsFound
@@ -639,7 +639,7 @@ Partial Public Class GImporter
 
            SaleProfile.CompanyCode.Value = GGlobal.GDTAI.Company.Code.Value
            SaleProfile.ExternalRef.Value = GGBasic.FormatId(GGlobal.GDTAI.Company.Code, New GBasic.GBString(DEFSALPROF))
-           SaleProfile.Label.Value = GGlobal.MMessage.FindMessage(4, 1)
+           SaleProfile.Label.Value = GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCashDeskModel)
            SaleProfile.Geographic.Value = False
            SaleProfile.LockContractCustomer.Value = False
            SaleProfile.Valid.Value = True
@@ -650,7 +650,7 @@ Partial Public Class GImporter
                Return False
            End If
 
-           GGlobal.Trace.Print(TraceLevel.INF, GGlobal.MMessage.FindMessage(4, 22) & " " & SaleProfile.Label.Value & " ==> OK")
+           GGlobal.Trace.Print(TraceLevel.INF, GGlobal.MMessage.FindMessage(EGDTAImportDomain.EGimporter, GImporter_Text.LblCreateSaleProfile) & " " & SaleProfile.Label.Value & " ==> OK")
            SaleProfile.LinkCompany(GGlobal.GDTAI.Company, New GBasic.GBBoolean(True), False)
            DefaultSaleProfile = SaleProfile
            Return True
