@@ -453,7 +453,7 @@ Partial Public Class GImporter
     ''' </summary>
     Private Function ManageBasePrintMasks(ByVal ContCat As ContractorCatalogue, ByVal Cat As Catalog, ByVal pmid As String, ByVal product As Product, ByVal ConsumerId As String, ByVal PriceCatId As String, ByVal TicketMediaId As String, ByVal Use As PrintMaskUsageEnum, ByRef Code As String, ByVal Tick As GData.GTicket) As Boolean
         Dim pf As New GData.GPrintingFormat
-        Dim MIList As New GBasic.GGenericCollection(Of GData.GPrintingFormat)
+        Dim pfList As New GBasic.GGenericCollection(Of GData.GPrintingFormat)
         ' The reference joins the catalogue id with the mask id followed by the incoming Code.
         ' For example, mask "PM1" with Code "7" gives the part "PM17".
         Dim tempBStr As New GBasic.GBString(GBasic.GGBasic.FormatId(New GBasic.GBString(ContCat.CatalogId), New GBasic.GBString(pmid & Code)))
@@ -462,15 +462,15 @@ Partial Public Class GImporter
         Dim pm As PrintMask = Me.GetPrintMask(Cat, pmid)
 
 
-        MIList = GData.GPrintingFormat.FindByExternalRef(tempBStr)
+        pfList = GData.GPrintingFormat.FindByExternalRef(tempBStr)
 
-        If MIList Is Nothing Then
+        If pfList Is Nothing Then
             GGlobal.Trace.Print(TraceLevel.Error, GGlobal.MyGdata.GD.Error.message.Message)
             Me.RaiseErrorEvent()
             Me.ErrCpt += 1
             Return False
         End If
-        If MIList.Count = 0 Then
+        If pfList.Count = 0 Then
             pf.CompanyCode.Value = GGlobal.GDTAI.Company.Code.Value
             pf.ExternalRef.Value = tempBStr.Value
             pf.OPOSUsage = EOPOSUsage.eNotUsed
@@ -535,11 +535,11 @@ Partial Public Class GImporter
                 Me.ErrCpt += 1
                 Return False
             End If
-        ElseIf MIList.Count = 1 Then
+        ElseIf pfList.Count = 1 Then
             ' The existing format keeps its code and is re-labelled. Its old backgrounds and
             ' fields are then deleted so that re-importing does not duplicate them. Each
             ' delete runs only when the one before it succeeded.
-            pf = MIList(1)
+            pf = pfList(1)
             Code = pf.Code.Value
 
             PMTypeBStr = New GBasic.GBString(GBasic.GGBasic.FormatId(New GBasic.GBString(ContCat.CatalogId), New GBasic.GBString(TicketMediaId)))

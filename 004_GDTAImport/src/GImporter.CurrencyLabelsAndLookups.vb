@@ -137,10 +137,10 @@ Partial Public Class GImporter
     ''' <remarks></remarks>
     '¦--------------------------------------------------------------</GetMessage>----
     Private Function GetMessage(ByVal Code As GImporter_Text, ByVal Language As GData.GDeclaration.EListLanguage) As String
-        Dim dvd As String = GGlobal.MyGdata.GD.GetLanguageString(Language)
+        Dim langString As String = GGlobal.MyGdata.GD.GetLanguageString(Language)
         ' An empty result means the language has no language string. Callers skip that language.
-        If dvd = "" Then Return "" _
-        Else Return GGlobal.MMessage.FindMessageWithLanguage(EGDTAImportDomain.EGimporter, CInt(Code), dvd)
+        If langString = "" Then Return "" _
+        Else Return GGlobal.MMessage.FindMessageWithLanguage(EGDTAImportDomain.EGimporter, CInt(Code), langString)
     End Function
     '¦---------------------------------------------------------------<LabelTicket>----
     ''' <summary>
@@ -154,22 +154,22 @@ Partial Public Class GImporter
         LabelTicket(Ticket, dtaProduct, Nothing)
     End Sub
     Private Sub LabelTicket(ByVal Ticket As GData.GTicket, ByVal dtaProduct As GACD.LocalizedText(), ByVal dtaConsumer As GACD.LocalizedText())
-        Dim route As String
+        Dim lbl As String
         If dtaProduct IsNot Nothing Then
             For Each lt As GACD.LocalizedText In dtaProduct
                 If String.IsNullOrEmpty(lt.Text) = False Then
                     Dim lg As GData.GDeclaration.EListLanguage = Nothing
                     If GGlobal.TryGetG7Lang(lt.LanguageCode, lg) = True Then
-                        route = lt.Text
+                        lbl = lt.Text
                         If dtaConsumer IsNot Nothing Then
                             ' The consumer text in the same language follows after a space, e.g.
                             ' "Day pass" and "Child" give "Day pass Child".
-                            route = route & " " & GGlobal.GetText(dtaConsumer, lt.LanguageCode)
+                            lbl = lbl & " " & GGlobal.GetText(dtaConsumer, lt.LanguageCode)
                         End If
                         ' The new label is added only when the old label in that language was
                         ' removed. Empty texts and languages that TryGetG7Lang cannot map are
                         ' skipped, so their existing labels stay.
-                        If Ticket.DeleteLocalizedLabel(lg, False) = True Then Ticket.AddNewLocalizedLabel(New GData.GLabelView(route, lg), False)
+                        If Ticket.DeleteLocalizedLabel(lg, False) = True Then Ticket.AddNewLocalizedLabel(New GData.GLabelView(lbl, lg), False)
                     End If
                 End If
             Next
@@ -234,12 +234,12 @@ Partial Public Class GImporter
                 If String.IsNullOrEmpty(lt.Text) = False Then
                     Dim lg As GData.GDeclaration.EListLanguage = Nothing
                     If GGlobal.TryGetG7Lang(lt.LanguageCode, lg) = True Then
-                        Dim route As String = String.Empty
+                        Dim lbl As String = String.Empty
                         ' The second text, in the same language, comes first with a dash, e.g.
                         ' "Zone 1" and "Adult" give "Zone 1-Adult".
-                        If Loct2 IsNot Nothing Then route = GGlobal.GetText(Loct2, lt.LanguageCode) & "-"
-                        route = route & lt.Text
-                        If productType.DeleteLocalizedLabel(lg, False) = True Then productType.AddNewLocalizedLabel(New GData.GLabelView(route, lg), False)
+                        If Loct2 IsNot Nothing Then lbl = GGlobal.GetText(Loct2, lt.LanguageCode) & "-"
+                        lbl = lbl & lt.Text
+                        If productType.DeleteLocalizedLabel(lg, False) = True Then productType.AddNewLocalizedLabel(New GData.GLabelView(lbl, lg), False)
                     End If
                 End If
             Next
@@ -524,9 +524,9 @@ Partial Public Class GImporter
         ' Nothing.
         If foundProduct.Count > 1 Then
             Dim tmpCat As New GData.GCustomerType
-            For Each ric As GData.GTicket In foundProduct
-                If tmpCat.Find(ric.CustomerType_CompanyCode, ric.CustomerType_Code) = True Then
-                    If tmpCat.ExternalRef.Value = grpeConsumer.Value Then Return ric
+            For Each tick As GData.GTicket In foundProduct
+                If tmpCat.Find(tick.CustomerType_CompanyCode, tick.CustomerType_Code) = True Then
+                    If tmpCat.ExternalRef.Value = grpeConsumer.Value Then Return tick
                 End If
             Next
         End If

@@ -469,9 +469,9 @@ Partial Public Class GImporter
 		' A photo is added only when no contact field was linked. PHOTO is itself of contact
 		' type, so listing it explicitly also suppresses this step.
 		If TypeOf prod Is InventoryService.TicketProduct AndAlso ContactInfo = False Then ' a photo information ?
-			Dim ava As InventoryService.TicketProduct = CType(prod, InventoryService.TicketProduct)
+			Dim tpr As InventoryService.TicketProduct = CType(prod, InventoryService.TicketProduct)
 			Dim Mand As Boolean = False
-			If checkAttributePhoto(ava, dt, Mand) Then
+			If checkAttributePhoto(tpr, dt, Mand) Then
 				mi = New GMoreInfo
 				' The photo reuses PosInfo, the last position given above. It is linked only
 				' if CreatePhotoAttribute has already created PHOTO.
@@ -506,9 +506,9 @@ Partial Public Class GImporter
 			End If
 		Next
 		If TypeOf prod Is InventoryService.TicketProduct AndAlso ContactInfo = False Then ' a photo information ?
-			Dim ava As InventoryService.TicketProduct = CType(prod, InventoryService.TicketProduct)
+			Dim tpr As InventoryService.TicketProduct = CType(prod, InventoryService.TicketProduct)
 			Dim Mand As Boolean = False
-			If checkAttributePhoto(ava, dt, Mand) Then
+			If checkAttributePhoto(tpr, dt, Mand) Then
 				mi = New GMoreInfo
 				If MyGdata.GD.FindMoreInfo(GDTAI.Company.Code, New GBString("PHOTO"), mi) Then
 					Tick.LinkMoreInfo(New GCodeAndCompany(mi.Code.Value, mi.CompanyCode.Value), New GBBoolean(False), New GBBoolean(Mand), New GBDate(Today), MyGdata.GD.GDConfig.EndDate, dt.MinUnit, PosInfo, New GBBoolean(True), False)

@@ -63,7 +63,7 @@ Partial Public Class GImporter
 
         If pm.PrintMaskItems IsNot Nothing AndAlso pm.PrintMaskItems.Length = 1 Then
 
-            Dim FixedText As Boolean = False
+            Dim HasPlaceHolder As Boolean = False
             Dim OrX As Integer = 0
             Dim OrY As Integer = 0
             Dim PlaceHolder As TextPlaceHolderEnum = TextPlaceHolderEnum.NotDefine
@@ -73,7 +73,7 @@ Partial Public Class GImporter
             For Each pi As PrintMaskItem In pm.PrintMaskItems
 
 
-                FixedText = False
+                HasPlaceHolder = False
 
                 If TypeOf (pi) Is TextPrintMaskItem Then
                     Dim pit As TextPrintMaskItem = pi
@@ -83,7 +83,7 @@ Partial Public Class GImporter
 
                         For zone As Integer = 0 To pit.TextPrintItems.Length - 1
 
-                            FixedText = False
+                            HasPlaceHolder = False
 
                             If TypeOf (pit.TextPrintItems(zone)) Is TextPrintItemPlaceHolder Then
                                 Dim itemp As TextPrintItemPlaceHolder = pit.TextPrintItems(zone)
@@ -91,10 +91,9 @@ Partial Public Class GImporter
                                     Continue For
                                 Else
                                     PlaceHolder = itemp.PlaceHolder
-                                    ' FixedText True means a placeholder was found. A fixed-text
-                                    ' zone leaves it False and takes the FixedText ticket info
-                                    ' type below.
-                                    FixedText = True
+                                    ' A fixed-text zone leaves it False and takes the FixedText
+                                    ' ticket info type below.
+                                    HasPlaceHolder = True
                                 End If
                             ElseIf TypeOf (pit.TextPrintItems(zone)) Is TextPrintItemFixText Then
                                 Dim itemf As TextPrintItemFixText = pit.TextPrintItems(zone)
@@ -131,7 +130,7 @@ Partial Public Class GImporter
                             tf.Ticket_CompanyCode.Value = Tick.CompanyCode.Value
                             tf.Ticket_MinUnit.Value = Tick.MinUnit
 
-                            If FixedText Then
+                            If HasPlaceHolder Then
 
 
                                 If PlaceHolder = TextPlaceHolderEnum.Id Then

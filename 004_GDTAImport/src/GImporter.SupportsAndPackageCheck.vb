@@ -123,15 +123,15 @@ Partial Public Class GImporter
 
                         'check if support alerady exists
                         Dim coll_Support As List(Of GSupport) = New List(Of GSupport)
-                        Dim sup As Boolean = False
+                        Dim supExists As Boolean = False
                         okLink = dTicket.FindAllSupports(GData.GDeclaration.ETicketSupportType.Alone, coll_Support)
                         ' Prevents linking the same support twice as Alone.
                         For Each sup2 As GSupport In coll_Support
                             If (sup2.Code.Value = newSupCode) Then
-                                sup = True
+                                supExists = True
                             End If
                         Next
-                        If Not sup Then
+                        If Not supExists Then
 
                             'link Support
                             dTicket.LinkSupport(GData.GDeclaration.ETicketSupportType.Alone, New GBasic.GBString(newSupComp), New GBasic.GBString(newSupCode), False)

@@ -198,9 +198,9 @@ Partial Public Class GImporter
                     End If
                     If Not samePriceCategory Then Continue For
 
-                    Dim tickB As GData.GPrintingFormat
+                    Dim pf As GData.GPrintingFormat
                     Dim res As Boolean
-                    tickB = New GData.GPrintingFormat
+                    pf = New GData.GPrintingFormat
                     ' The format name is the ticket code followed by the minimum unit, for example
                     ' "ABC" and 2 give "ABC2". The lookup after ManageBasePrintMasks uses this
                     ' same name.
@@ -208,8 +208,8 @@ Partial Public Class GImporter
                     'Printed Ticket (always present)
                     If PrintMaskMapItem.Key.PrintMaskUsage = InventoryService.PrintMaskUsageEnum.Printed OrElse PrintMaskMapItem.Key.PrintMaskUsage = InventoryService.PrintMaskUsageEnum.Unknown Then
                         If ManageBasePrintMasks(ContCat, Cat, PrintMaskMapItem.Value.PrintMaskId, prod, PrintMaskMapItem.Key.ConsumerCategoryId, PrintMaskMapItem.Key.PriceCategoryId, PrintMaskMapItem.Value.TicketMediaId, PrintMaskMapItem.Key.PrintMaskUsage, FormatName, Tick) Then
-                            res = GGlobal.MyGdata.GD.FindPrintingFormat(GGlobal.GDTAI.Company.Code, New GBasic.GBString(FormatName), tickB)
-                            If res Then Tick.LinkPrintingFormat(GData.GDeclaration.EPFType.G7PF_Ticket, tickB.CompanyCode, tickB.Code)
+                            res = GGlobal.MyGdata.GD.FindPrintingFormat(GGlobal.GDTAI.Company.Code, New GBasic.GBString(FormatName), pf)
+                            If res Then Tick.LinkPrintingFormat(GData.GDeclaration.EPFType.G7PF_Ticket, pf.CompanyCode, pf.Code)
                         End If
                     End If
                     ' Receipt masks are linked as the linked-ticket format. They use the same
@@ -217,8 +217,8 @@ Partial Public Class GImporter
                     If PrintMaskMapItem.Key.PrintMaskUsage = InventoryService.PrintMaskUsageEnum.Receipt Then
                         res = ManageBasePrintMasks(ContCat, Cat, PrintMaskMapItem.Value.PrintMaskId, prod, PrintMaskMapItem.Key.ConsumerCategoryId, PrintMaskMapItem.Key.PriceCategoryId, PrintMaskMapItem.Value.TicketMediaId, PrintMaskMapItem.Key.PrintMaskUsage, FormatName, Tick)
                         If res Then
-                            res = GGlobal.MyGdata.GD.FindPrintingFormat(GGlobal.GDTAI.Company.Code, New GBasic.GBString(FormatName), tickB)
-                            If res Then Tick.LinkPrintingFormat(GData.GDeclaration.EPFType.G7PF_LinkedTicket, tickB.CompanyCode, tickB.Code)
+                            res = GGlobal.MyGdata.GD.FindPrintingFormat(GGlobal.GDTAI.Company.Code, New GBasic.GBString(FormatName), pf)
+                            If res Then Tick.LinkPrintingFormat(GData.GDeclaration.EPFType.G7PF_LinkedTicket, pf.CompanyCode, pf.Code)
                         End If
                     End If
                 Next
@@ -270,25 +270,25 @@ Partial Public Class GImporter
                     End If
                     If Not samePriceCategory Then Continue For
 
-                    Dim tickB As GData.GPrintingFormat
+                    Dim pf As GData.GPrintingFormat
                     Dim res As Boolean
-                    tickB = New GData.GPrintingFormat
+                    pf = New GData.GPrintingFormat
                     ' The name is built from the base ticket's code and unit, so a parameter
                     ' ticket and its base ticket share format names.
                     FormatName = Tick.Ticket_Code.Value & Tick.Ticket_MinUnit.ToString
                     If PrintMaskMapItem.Key.PrintMaskUsage = InventoryService.PrintMaskUsageEnum.Printed OrElse PrintMaskMapItem.Key.PrintMaskUsage = InventoryService.PrintMaskUsageEnum.Unknown Then
                         'Printed Ticket (always present)
                         If ManageBasePrintMasks(ContCat, Cat, PrintMaskMapItem.Value.PrintMaskId, prod, PrintMaskMapItem.Key.ConsumerCategoryId, PrintMaskMapItem.Key.PriceCategoryId, PrintMaskMapItem.Value.TicketMediaId, PrintMaskMapItem.Key.PrintMaskUsage, FormatName, mainTick) Then
-                            res = GGlobal.MyGdata.GD.FindPrintingFormat(GGlobal.GDTAI.Company.Code, New GBasic.GBString(FormatName), tickB)
-                            If res Then Tick.LinkPrintingFormat(GData.GDeclaration.EPFType.G7PF_Ticket, tickB.CompanyCode, tickB.Code)
+                            res = GGlobal.MyGdata.GD.FindPrintingFormat(GGlobal.GDTAI.Company.Code, New GBasic.GBString(FormatName), pf)
+                            If res Then Tick.LinkPrintingFormat(GData.GDeclaration.EPFType.G7PF_Ticket, pf.CompanyCode, pf.Code)
                         End If
 
                     End If
                     If PrintMaskMapItem.Key.PrintMaskUsage = InventoryService.PrintMaskUsageEnum.Receipt Then
                         res = ManageBasePrintMasks(ContCat, Cat, PrintMaskMapItem.Value.PrintMaskId, prod, PrintMaskMapItem.Key.ConsumerCategoryId, PrintMaskMapItem.Key.PriceCategoryId, PrintMaskMapItem.Value.TicketMediaId, PrintMaskMapItem.Key.PrintMaskUsage, FormatName, mainTick)
                         If res Then
-                            res = GGlobal.MyGdata.GD.FindPrintingFormat(GGlobal.GDTAI.Company.Code, New GBasic.GBString(FormatName), tickB)
-                            If res Then Tick.LinkPrintingFormat(GData.GDeclaration.EPFType.G7PF_LinkedTicket, tickB.CompanyCode, tickB.Code)
+                            res = GGlobal.MyGdata.GD.FindPrintingFormat(GGlobal.GDTAI.Company.Code, New GBasic.GBString(FormatName), pf)
+                            If res Then Tick.LinkPrintingFormat(GData.GDeclaration.EPFType.G7PF_LinkedTicket, pf.CompanyCode, pf.Code)
                         End If
                     End If
                 Next
