@@ -24,7 +24,6 @@ Partial Public Class GImporter
         Dim gpg As GGenericCollection(Of GPriceGroup)
         Dim NewGroup As New GGroup
         Dim gg As New GGenericCollection(Of GGroup)
-        Dim saleprofile As New GCashDeskModel
         Dim done As Boolean
         Dim hasDefaultCat As Boolean
         Dim exref As GBasic.GBString
@@ -222,7 +221,6 @@ Partial Public Class GImporter
         Dim PriGroup As New GPriceGroup
         Dim done As Boolean
         Dim gr As GGenericCollection(Of GPriceGroup)
-        Dim saleprofile As New GCashDeskModel
         ' The artificial price category is keyed by the catalogue id and a fixed name, so each
         ' catalogue has at most one and a rerun finds it again.
         Dim exref As GBasic.GBString = GGBasic.FormatId(ContCat.CatalogId, DEFPRICAT)

@@ -221,8 +221,7 @@ Partial Public Class GImporter
                 If String.IsNullOrEmpty(lt.Text) = False Then
                     Dim lg As GData.GDeclaration.EListLanguage = Nothing
                     If GGlobal.TryGetG7Lang(lt.LanguageCode, lg) = True Then
-                        Dim route As String = lt.Text
-                        If productType.DeleteLocalizedLabel(lg, False) = True Then productType.AddNewLocalizedLabel(New GData.GLabelView(route, lg), False)
+                        If productType.DeleteLocalizedLabel(lg, False) = True Then productType.AddNewLocalizedLabel(New GData.GLabelView(lt.Text, lg), False)
                     End If
                 End If
             Next
@@ -277,8 +276,7 @@ Partial Public Class GImporter
                 If String.IsNullOrEmpty(lt.Text) Then Continue For
                 Dim lg As GData.GDeclaration.EListLanguage = Nothing
                 If GGlobal.TryGetG7Lang(lt.LanguageCode, lg) Then
-                    Dim route As String = lt.Text
-                    If priceCategory.DeleteLocalizedLabel(lg, False) Then priceCategory.AddNewLocalizedLabel(New GData.GLabelView(route, lg), False)
+                    If priceCategory.DeleteLocalizedLabel(lg, False) Then priceCategory.AddNewLocalizedLabel(New GData.GLabelView(lt.Text, lg), False)
                 End If
             Next
         End If
@@ -297,8 +295,7 @@ Partial Public Class GImporter
                 If String.IsNullOrEmpty(lt.Text) = False Then
                     Dim lg As GData.GDeclaration.EListLanguage = Nothing
                     If GGlobal.TryGetG7Lang(lt.LanguageCode, lg) = True Then
-                        Dim route As String = lt.Text
-                        If Validity.DeleteLocalizedLabel(lg, False) = True Then Validity.AddNewLocalizedLabel(New GData.GLabelView(route, lg), False)
+                        If Validity.DeleteLocalizedLabel(lg, False) = True Then Validity.AddNewLocalizedLabel(New GData.GLabelView(lt.Text, lg), False)
                     End If
                 End If
             Next
@@ -411,7 +408,6 @@ Partial Public Class GImporter
     '¦-----------------------------------------------------</GetMoreInfoFromAttributeKey>----
     Private Function GetMoreInfoFromAttributeKey(ByVal ContCat As ContractorCatalogue, ByVal Cat As GACD.Catalog, ByVal AttributeKey As String) As GData.GMoreInfo
         Dim externalRef As New GBasic.GBString
-        Dim uid As New GData.GMoreInfo
         Dim MIs As New GBasic.GGenericCollection(Of GData.GMoreInfo)
         If Cat.Products IsNot Nothing AndAlso Cat.Products.Length > 0 Then
             For Each prod In Cat.Products

@@ -224,8 +224,7 @@ Partial Public Class GImporter
 				If String.IsNullOrEmpty(uMap.Key.ConsumerCategoryId) OrElse (TestStringEqualWithNothing(ConsumerId, uMap.Key.ConsumerCategoryId)) Then
 					If String.IsNullOrEmpty(uMap.Key.PriceCategoryId) OrElse (TestStringEqualWithNothing(PriceId, uMap.Key.PriceCategoryId)) Then
 						If uMap.Key.PrintMaskUsage = Usage Then
-							Dim mediaCode As String = uMap.Value.TicketMediaId
-							resMediaList.Add(mediaCode)
+							resMediaList.Add(uMap.Value.TicketMediaId)
 						End If
 					End If
 				End If
@@ -287,7 +286,6 @@ Partial Public Class GImporter
 
 	Private Function ImportMediaTypes(ByVal ContCat As ContractorCatalogue, ByVal Cat As InventoryService.Catalog) As Boolean
 		Dim f As New GSupportType
-		Dim fid As New GBString
 		' DefaultSupport is cleared on every import, even when the catalogue has no media.
 		DefaultSupport = Nothing
 		If Cat.TicketMedias Is Nothing OrElse Cat.TicketMedias.Length = 0 Then
@@ -331,7 +329,7 @@ Partial Public Class GImporter
 				If NumberOfContractors > 1 Then
 					f.Label += GetBracedText(ContCat.Name)
 				End If
-				Dim res As Boolean = f.Update()
+				f.Update()
 			End If
 		Next
 		Return True

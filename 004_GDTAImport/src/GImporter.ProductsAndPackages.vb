@@ -7,7 +7,6 @@ Partial Public Class GImporter
 
     Private Function ImportProducts(ByVal ContCat As ContractorCatalogue, ByVal Cat As GACDTA.InventoryService.Catalog) As Boolean
         Dim Tick As New GData.GTicket
-        Dim TaxInfos As New GData.GTax
         Dim ConsumerArtificial As New GData.GCustomerType
 
         ' A missing or empty product list succeeds without raising any progress event.
@@ -593,7 +592,7 @@ Partial Public Class GImporter
     ''' Normal, and Optional or any unknown value becomes Induced.
     ''' </summary>
     Private Function AdditionalProductType(ByVal DTAType As AdditionalProductUsageEnum) As GData.GDeclaration.ELinkTicketType
-        Select Case CType(DTAType, GACDTA.InventoryService.AdditionalProductUsageEnum)
+        Select Case DTAType
             Case AdditionalProductUsageEnum.Automatic
                 Return GData.GDeclaration.ELinkTicketType.Normal
             Case AdditionalProductUsageEnum.Optional

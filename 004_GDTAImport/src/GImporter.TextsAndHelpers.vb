@@ -84,8 +84,6 @@ Partial Public Class GImporter
     ''' collection is indexed from 1.
     ''' </summary>
     Private Function GetMoreInfo(ByVal ExternalRef As GBasic.GBString) As GData.GMoreInfo
-        Dim moreInfo As New GData.GMoreInfo
-
         Dim lst As GBasic.GGenericCollection(Of GData.GMoreInfo) = GData.GMoreInfo.FindByExternalRef(ExternalRef)
         If lst Is Nothing Then Return Nothing
         If lst.Count = 1 Then
@@ -98,8 +96,6 @@ Partial Public Class GImporter
     ''' Same exactly-one rule as GetMoreInfo: zero or duplicate matches give Nothing.
     ''' </summary>
     Private Function GetMedium(ByVal ExternalRef As GBasic.GBString) As GData.GSupport
-        Dim medium As New GData.GSupport
-
         Dim lst As GBasic.GGenericCollection(Of GData.GSupport) = GData.GSupport.FindByExternalRef(ExternalRef)
         If lst Is Nothing Then Return Nothing
         If lst.Count = 1 Then
@@ -112,8 +108,6 @@ Partial Public Class GImporter
     ''' Same exactly-one rule: zero or duplicate matches give Nothing.
     ''' </summary>
     Private Function GetPeriodType(ByVal ExternalRef As GBasic.GBString) As GData.GPeriodType
-        Dim PeriodType As New GData.GPeriodType
-
         Dim lst As GBasic.GGenericCollection(Of GData.GPeriodType) = GData.GPeriodType.FindByExternalRef(ExternalRef)
         If lst Is Nothing Then Return Nothing
         If lst.Count = 1 Then
@@ -126,8 +120,6 @@ Partial Public Class GImporter
     ''' Same exactly-one rule: zero or duplicate matches give Nothing.
     ''' </summary>
     Private Function GetCalendar(ByVal ExternalRef As GBasic.GBString) As GData.GCalendar
-        Dim Calendar As New GData.GCalendar
-
         Dim lst As GBasic.GGenericCollection(Of GData.GCalendar) = GData.GCalendar.FindByExternalRef(ExternalRef)
         If lst Is Nothing Then Return Nothing
         If lst.Count = 1 Then
