@@ -680,26 +680,18 @@ Friend Class frmAccount
         ToolStripButtonPaymentList.ToolTipText = GGlobal.MMessage.FindMessage(1, ELabel.ETTPaymentType)
         ToolStripButtonMoreInfoBook.ToolTipText = GGlobal.MMessage.FindMessage(1, ELabel.ETTMoreInfoBook)
 
-        '*****************************************
-        ' ID 7054
-        '*****************************************
         mnuVATBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuVATBook)
         ' A partir d'un modèle
         mnuModelVATBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
         ' nouveau
         mnuVATBookNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
         'RecycledKeycardBook
-        '*****************************************
-        ' ID 7507
-        '*****************************************
         mnuRecycledKeycard.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuRecycledKeycard)
         ' nouveau
         mnuRecycledKeycardNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
         ' A partir d'un modèle
         mnuRecycledKeycardModel.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel)
-        '*****************************************
-        ' ID 7233 Anomalies book
-        '*****************************************
+        ' Anomalies book
         mnuAnomalies.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuAnomalies)
         ' nouveau
         mnuAnomaliesNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
