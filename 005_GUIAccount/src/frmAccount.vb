@@ -208,15 +208,15 @@ Friend Class frmAccount
             mnuModelSaleCancel.Enabled = Count > 0
         End If
         ' Si pas en mode complet on masque certains éléments
-        Dim NewCashDesk As Boolean = Not GBasic.GGBasic.IsNewCashDesk
-        ' NewCashDesk holds the negation of IsNewCashDesk, so the stock entries and the separators
+        Dim NotNewCashDesk As Boolean = Not GBasic.GGBasic.IsNewCashDesk
+        ' NotNewCashDesk holds the negation of IsNewCashDesk, so the stock entries and the separators
         ' beside them are shown only when IsNewCashDesk is False. The cash float item is hidden in
         ' every case. This runs on each opening of the menu, so the state always follows the
         ' current flag.
-        mnuStockReport.Visible = NewCashDesk
+        mnuStockReport.Visible = NotNewCashDesk
         mnuStartCashList.Visible = False
-        mnuCheckS1.Visible = NewCashDesk
-        mnuSep.Visible = NewCashDesk
+        mnuCheckS1.Visible = NotNewCashDesk
+        mnuSep.Visible = NotNewCashDesk
     End Sub
     
     
@@ -240,12 +240,12 @@ Friend Class frmAccount
     Public Sub mnuDeskStockState_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuDeskStockState.Click
         ' The stock state and desk forms are modal. ShowDialog keeps this window blocked until
         ' they close.
-        Dim mnuReport As GUIAccount.frmDeskStockState : mnuReport = New GUIAccount.frmDeskStockState
-        mnuReport.ShowDialog()
+        Dim Form As GUIAccount.frmDeskStockState : Form = New GUIAccount.frmDeskStockState
+        Form.ShowDialog()
     End Sub
     
     
-    Public Sub mnuGlobalStockState_Click(ByVal ventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGlobalStockState.Click
+    Public Sub mnuGlobalStockState_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuGlobalStockState.Click
         Dim Form As GUIAccount.frmStockState : Form = New GUIAccount.frmStockState
         Form.ShowDialog()
     End Sub
