@@ -211,17 +211,17 @@ L0:
 	End Sub
 	
 	Private Sub LoadMessage()
-		TL.Columns(CInt(ELabel.EcolCode)).Caption = MMessage.FindMessage(EMessageFile.EAnomaliesBook, 0)
-		TL.Columns(CInt(ELabel.EcolLabel)).Caption = MMessage.FindMessage(EMessageFile.EAnomaliesBook, 1)
-        Me.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, 2)
-        StatusMessage = MMessage.FindMessage(EMessageFile.EAnomaliesBook, 3)
+		TL.Columns(CInt(ELabel.EcolCode)).Caption = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.EcolCode)
+		TL.Columns(CInt(ELabel.EcolLabel)).Caption = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.EcolLabel)
+        Me.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.ETitle)
+        StatusMessage = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.EStatus)
 		
-		CMDOpen.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, 4)
-		CMDDelete.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, 6)
+		CMDOpen.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.ELOpen)
+		CMDDelete.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.ELDelete)
 		'Word=Fermer
-		CMDClose.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, 7)
-		CMDAfficher.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, 8)
-		CMDGraphic.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, 9)
+		CMDClose.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.ELClose)
+		CMDAfficher.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.EcmdAfficher)
+		CMDGraphic.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.EcmdGraphic)
 		
 	End Sub
 	

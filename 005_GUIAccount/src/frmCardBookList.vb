@@ -184,7 +184,7 @@ L0:
         TL.Columns(ELabel.EColCode).Caption = GGlobal.MMessage.FindMessage(53, CInt(ELabel.EColCode))
         TL.Columns(ELabel.EColLabel).Caption = GGlobal.MMessage.FindMessage(53, CInt(ELabel.EColLabel))
 
-        StatusMessage = GGlobal.MMessage.FindMessage(53, 3)
+        StatusMessage = GGlobal.MMessage.FindMessage(53, ELabel.EStatus)
 
         cmdOpen.Text = GGlobal.MMessage.FindMessage(53, ELabel.ELOpen)
         cmdDelete.Text = GGlobal.MMessage.FindMessage(53, ELabel.ELDelete)

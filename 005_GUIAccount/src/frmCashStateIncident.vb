@@ -43,13 +43,12 @@ Friend Class frmCashStateIncident
         Me.mIsCashStateCertified = isCashStateCertified
 
         If isCashStateCertified = True Then
-            ' 7, 8 and 9 are ELabel.EValid, EInvalid and EMissingSignature.
-            Me.labelCertificationValue.Text = GGlobal.MMessage.FindMessage(89, 7)
+            Me.labelCertificationValue.Text = GGlobal.MMessage.FindMessage(89, ELabel.EValid)
         Else
             If isSignatureExist = True Then
-                Me.labelCertificationValue.Text = GGlobal.MMessage.FindMessage(89, 8)
+                Me.labelCertificationValue.Text = GGlobal.MMessage.FindMessage(89, ELabel.EInvalid)
             Else
-                Me.labelCertificationValue.Text = GGlobal.MMessage.FindMessage(89, 8) & " (" & GGlobal.MMessage.FindMessage(89, 9) & ")"
+                Me.labelCertificationValue.Text = GGlobal.MMessage.FindMessage(89, ELabel.EInvalid) & " (" & GGlobal.MMessage.FindMessage(89, ELabel.EMissingSignature) & ")"
             End If
         End If
 
@@ -122,9 +121,8 @@ Friend Class frmCashStateIncident
         If Not Me.mIsCashStateCertified Then
             Me.SCashStateIncident = New GAccount.GCashStateIncident()
             If UpgradeSupport.GAccountGAGlobal_definst.GA.FindCertifiedCashStateIncident(GGlobal.UI.company.Code, Me.mSCashState_InternalRef, Me.SCashStateIncident) Then
-                ' Built from messages 4 and 5 to read as the incident label, its creation date in
-                ' brackets, then the colon.
-                Me.labelIncident.Text = GGlobal.MMessage.FindMessage(89, 4) & " (" & Me.SCashStateIncident.CreationDate.DateTimeFormatString() & ")" & GGlobal.MMessage.FindMessage(89, 5)
+                ' Reads as the incident label, its creation date in brackets, then the colon.
+                Me.labelIncident.Text = GGlobal.MMessage.FindMessage(89, ELabel.EIncidentWithoutColon) & " (" & Me.SCashStateIncident.CreationDate.DateTimeFormatString() & ")" & GGlobal.MMessage.FindMessage(89, ELabel.EColon)
                 Me.textBoxIncident.Text = Me.SCashStateIncident.Label.Value
             Else
                 ' Left Nothing so that OK adds a new incident instead of updating one.

@@ -31,10 +31,6 @@ Friend Class frmCertificationList
         EColShift = 2
         EColIncident = 3
 
-        ''' <summary>
-        ''' cmdList_Click passes 4 and 5 as literals, so renumbering these two entries does not
-        ''' change the status bar texts there.
-        ''' </summary>
         EStatusBarConsultingDB = 4
         EStatusBarFinalCashStates = 5
         EStatusBarLoadingCashStates = 6
@@ -196,9 +192,7 @@ Friend Class frmCertificationList
     Private Sub cmdList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdList.Click
         Me.Cursor = Cursors.WaitCursor
 
-        ' Message 4 of group 88 is EStatusBarConsultingDB. Message 5 below is
-        ' EStatusBarFinalCashStates.
-        GGlobal.mdiMainForm.MyStatusBar.State(1, GGlobal.MMessage.FindMessage(88, 4) & "...")
+        GGlobal.mdiMainForm.MyStatusBar.State(1, GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarConsultingDB) & "...")
 
         'Charger la liste des sessions de caisse répondant au critère.
         UpdateCashStates()
@@ -207,7 +201,7 @@ Friend Class frmCertificationList
         UpdateList()
 
         'Afficher le nombre de sessions de caisse chargées.
-        GGlobal.mdiMainForm.MyStatusBar.State(1, List.RowCount & " " & GGlobal.MMessage.FindMessage(88, 5))
+        GGlobal.mdiMainForm.MyStatusBar.State(1, List.RowCount & " " & GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarFinalCashStates))
 
         Me.Cursor = Cursors.Default
     End Sub

@@ -152,7 +152,7 @@ Friend Class frmDateLoading
 
         End If
 
-        T = MMessage.FindMessage(6, 29) & " " & Success & "/" & Trim(CSCashStates.Count) & vbCrLf & SDont & vbCrLf & Trim(NoOp) & " " & SSaleOp & " ; " & Trim(SkipInsert) & " " & SOrderOp & " ; " & Trim(SkipUpdate) & " " & SPayOp
+        T = MMessage.FindMessage(6, Label.ENbLoadedCashStates) & " " & Success & "/" & Trim(CSCashStates.Count) & vbCrLf & SDont & vbCrLf & Trim(NoOp) & " " & SSaleOp & " ; " & Trim(SkipInsert) & " " & SOrderOp & " ; " & Trim(SkipUpdate) & " " & SPayOp
 
         MsgStyle = vbInformation
         If Success > Failure AndAlso GDataGDGlobal_definst.GD.GDConfig.FrenchFiscalRule Then
@@ -184,7 +184,7 @@ Friend Class frmDateLoading
             GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
 
         End If
-        MsgBox(MMessage.FindMessage(6, 30) & " " & Trim(Failure) & "/" & Trim(CCashStates.Count), MsgBoxStyle.Information, STitleUnload)
+        MsgBox(MMessage.FindMessage(6, Label.ENbUnLoadedCashStates) & " " & Trim(Failure) & "/" & Trim(CCashStates.Count), MsgBoxStyle.Information, STitleUnload)
         LoadList()
         GGlobal.mdiMainForm.MyStatusBar.State(1, CStr(CCashStates.Count) & " " & StatusMessage & " " & CStr(CCashStates.Count + CSCashStates.Count))
         Me.Cursor = Cursors.Default

@@ -241,14 +241,14 @@ err_dowm:
 	End Sub
 	Private Sub LoadMessage()
 		
-        TL.Columns(0).Caption = GGlobal.MMessage.FindMessage(70, 0)
-        TL.Columns(1).Caption = GGlobal.MMessage.FindMessage(70, 1)
-        Me.Text = GGlobal.MMessage.FindMessage(70, 2)
-        StatusMessage = GGlobal.MMessage.FindMessage(70, 3)
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(70, 4)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(70, 6)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(70, 7)
-		cmdDisplay.Text = GGlobal.MMessage.FindMessage(70, 8)
+        TL.Columns(0).Caption = GGlobal.MMessage.FindMessage(70, ELabel.EColCode)
+        TL.Columns(1).Caption = GGlobal.MMessage.FindMessage(70, ELabel.EColLabel)
+        Me.Text = GGlobal.MMessage.FindMessage(70, ELabel.ETitle)
+        StatusMessage = GGlobal.MMessage.FindMessage(70, ELabel.EStatus)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(70, ELabel.ELOpen)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(70, ELabel.ELDelete)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(70, ELabel.ELClose)
+		cmdDisplay.Text = GGlobal.MMessage.FindMessage(70, ELabel.EcmdDisplay)
 		
 	End Sub
 	Private Function MakeReq() As String

@@ -191,23 +191,23 @@ L0:
 
     Private Sub LoadMessage()
 
-        TL.Columns(0).Caption = MMessage.FindMessage(50, 0)
-        TL.Columns(1).Caption = MMessage.FindMessage(50, 1)
+        TL.Columns(0).Caption = MMessage.FindMessage(50, ELabel.EColCode)
+        TL.Columns(1).Caption = MMessage.FindMessage(50, ELabel.EColLabel)
 
-        Me.Text = MMessage.FindMessage(50, 2) ' Form
-        StatusMessage = MMessage.FindMessage(50, 3) ' Status message
+        Me.Text = MMessage.FindMessage(50, ELabel.ETitle) ' Form
+        StatusMessage = MMessage.FindMessage(50, ELabel.EStatus) ' Status message
 
         'Open
-        cmdOpen.Text = MMessage.FindMessage(50, 4)
+        cmdOpen.Text = MMessage.FindMessage(50, ELabel.ELOpen)
 
         ' Delete
-        cmdDelete.Text = MMessage.FindMessage(50, 6)
+        cmdDelete.Text = MMessage.FindMessage(50, ELabel.ELDelete)
 
         ' Close
-        cmdClose.Text = MMessage.FindMessage(50, 7)
+        cmdClose.Text = MMessage.FindMessage(50, ELabel.ELClose)
 
         ' Display
-        cmdafficher.Text = MMessage.FindMessage(50, 8)
+        cmdafficher.Text = MMessage.FindMessage(50, ELabel.EcmdAfficher)
     End Sub
 
     Private Function MakeReq() As String

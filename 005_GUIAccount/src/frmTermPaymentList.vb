@@ -204,9 +204,8 @@ L0:
 	End Sub
 	
 	Private Sub LoadMessage()
-		' Indexes 0 and 1 equal EColCode and EColLabel.
-		TL.Columns(ELabel.EColCode).Caption = MMessage.FindMessage(ETypeMessage.EMNormalLabel, 0)
-		TL.Columns(ELabel.EColLabel).Caption = MMessage.FindMessage(ETypeMessage.EMNormalLabel, 1)
+		TL.Columns(ELabel.EColCode).Caption = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.EColCode)
+		TL.Columns(ELabel.EColLabel).Caption = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.EColLabel)
 
 		Me.Text = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.ETitle)
 		StatusMessage = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.EStatus)

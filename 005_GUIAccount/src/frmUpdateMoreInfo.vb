@@ -5,8 +5,7 @@ Friend Class frmUpdateMoreInfo
 	
 	
 	''' <summary>
-	''' Message indexes within group 56, so the order must match that message table. cmdUpdate_Click
-	''' uses the literal indexes 6 to 9, which are ELBeforeUpdate through ELUpdateOKTitle.
+	''' Message indexes within group 56, so the order must match that message table.
 	''' </summary>
 	Private Enum ELabel
 		ETitle = 0
@@ -106,7 +105,7 @@ Friend Class frmUpdateMoreInfo
 		
 		' DefaultButton2 makes No the default, so pressing Enter through AcceptButton cannot
 		' confirm the bulk replace. 6 is the Yes result.
-		Rep = MsgBox(GGlobal.MMessage.FindMessage(56, 6), MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, GGlobal.MMessage.FindMessage(56, 7))
+		Rep = MsgBox(GGlobal.MMessage.FindMessage(56, ELabel.ELBeforeUpdate), MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, GGlobal.MMessage.FindMessage(56, ELabel.ELBeforeUpdateTitle))
 		If Rep = 6 Then
 			If CurrentMoreInfo.MIType = GData.GDeclaration.EMoreInfoType.EMIList OrElse CurrentMoreInfo.MIType = GData.GDeclaration.EMoreInfoType.EMICalendar Then
 				' List and calendar fields take the list selection as it is at confirmation time.
@@ -114,7 +113,7 @@ Friend Class frmUpdateMoreInfo
 			End If
 			'lancer la requete qui remplace l'ancienne valeur de MoreInfo par la nouvelle
 			If UpgradeSupport.GAccountGAGlobal_definst.GA.UpdateMoreInfo(CurrentMoreInfo, Cwp, Cip, True) Then 
-				Call GUI.GMessageBox.Information(GGlobal.MMessage.FindMessage(56, 8), GGlobal.MMessage.FindMessage(56, 9)) 
+				Call GUI.GMessageBox.Information(GGlobal.MMessage.FindMessage(56, ELabel.ELUpdateOK), GGlobal.MMessage.FindMessage(56, ELabel.ELUpdateOKTitle)) 
 			End If
 		End If
 		Cursor = System.Windows.Forms.Cursors.Default
