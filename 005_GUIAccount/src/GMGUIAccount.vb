@@ -262,7 +262,7 @@ Friend Class GMGUIAccount
         SQLQuery = SQLQuery & " AND Report_Type=" & Report.RType
         SQLQuery = SQLQuery & " AND Report_Code" & Report.Code.VBtoSQLEgal
         SQLQuery = SQLQuery & " AND Criteria=" & [CType]
-        SQLQuery = SQLQuery & " AND CriteriaType=" & 0
+        SQLQuery = SQLQuery & " AND CriteriaType=" & GDeclaration.ECriteriaType.ECTGeneral
 
         If OK Then OK = MDB.ExecuteQueryWithResult(SQLQuery, MDBResultSet, numberret)
 
@@ -300,7 +300,7 @@ Friend Class GMGUIAccount
         SQLQuery = SQLQuery & " WHERE Report_CompanyCode" & Report.CompanyCode.VBtoSQLEgal
         SQLQuery = SQLQuery & " AND Report_Type=" & Report.RType
         SQLQuery = SQLQuery & " AND Report_Code" & Report.Code.VBtoSQLEgal
-        SQLQuery = SQLQuery & " AND CriteriaType=" & 1
+        SQLQuery = SQLQuery & " AND CriteriaType=" & GDeclaration.ECriteriaType.ECTStatistic
         If OK Then OK = MDB.ExecuteQueryWithResult(SQLQuery, MDBResultSet, numberret)
 
         If OK Then

@@ -271,7 +271,7 @@ Friend Class frmAccount
     Public Sub mnuModelAction_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuModelAction.Click
         Dim Form As New frmCardBookList
         Form.ReportType = GDeclaration.EReportType.ERTCardBookAction
-        Form.CardType = 4
+        Form.CardType = GCardBook.ECBCardTypeConst.ECBCTActions
         GGlobal.ShowForm(Form)
     End Sub
     

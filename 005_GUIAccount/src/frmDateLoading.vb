@@ -141,7 +141,7 @@ Friend Class frmDateLoading
         Me.Cursor = Cursors.WaitCursor
         ' LoadingUnloadingAllowed = DEB 'CHECK WETHER LOADING SCENARIO ACCEPTS A NEW DAY
         For Index = 0 To CCashStates.Count + CSCashStates.Count - 1
-            If CBool(X.Value(Index, 0) = False) AndAlso X.Value(Index, CSTATUS) = SUnLoad Then
+            If CBool(X.Value(Index, CCASE) = False) AndAlso X.Value(Index, CSTATUS) = SUnLoad Then
                 CSCashStates.Remove(X.Value(Index, CREF))
             End If
         Next Index

@@ -202,8 +202,8 @@ L0:
 		Dim RQ As String
 		
 		RQ = " SELECT Code, Label FROM Report "
-        ' The company code and RType 33 here must match CountReq.
-        RQ = RQ & " WHERE CompanyCode" & UI.company.Code.VBtoSQLEgal & " AND RType= " & CStr(33)
+        ' The company code and RType here must match CountReq.
+        RQ = RQ & " WHERE CompanyCode" & UI.company.Code.VBtoSQLEgal & " AND RType= " & GDeclaration.EReportType.ERTRecycledKeycardBook
 		
         RQ = RQ & " ORDER BY Code "
 		
@@ -218,7 +218,7 @@ L0:
         Req = " SELECT COUNT(*) AS Nbr "
 		Req = Req & " FROM Report "
         Req = Req & " WHERE CompanyCode" & UI.company.Code.VBtoSQLEgal
-        Req = Req & " AND RType=" & CStr(33)
+        Req = Req & " AND RType=" & GDeclaration.EReportType.ERTRecycledKeycardBook
 		
 		If MDB.ExecuteQueryWithResult(Req, RS, 0) Then
 			CountReq = RS.rdoColumns("Nbr").Value

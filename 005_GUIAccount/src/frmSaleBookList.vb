@@ -237,7 +237,7 @@ L0:
 		
 		MakeReq = " SELECT Code, Label FROM Report" & _
 		" WHERE CompanyCode" & GGlobal.UI.company.Code.VBtoSQLEgal() & _
-		" AND RType= " & CStr(0) & _
+		" AND RType= " & GDeclaration.EReportType.ERTSaleBook & _
 		" ORDER BY Code "
 		
 	End Function
@@ -254,7 +254,7 @@ L0:
 		' These filters must match MakeReq, or the status-bar count will differ from the rows
 		' shown.
 		Req = Req & " WHERE CompanyCode" & GGlobal.UI.company.Code.VBtoSQLEgal()
-		Req = Req & " AND RType=" & CStr(0)
+		Req = Req & " AND RType=" & GDeclaration.EReportType.ERTSaleBook
 		
 		If GGlobal.MDB.ExecuteQueryWithResult(Req, MyRs, res) Then
             ' The count comes back in the Nbr alias; if the query fails the count is 0.

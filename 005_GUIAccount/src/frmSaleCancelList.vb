@@ -255,7 +255,7 @@ err_dowm:
 		
         MakeReq = " SELECT Code,Label FROM Report" & _
         " WHERE CompanyCode" & GGlobal.UI.company.Code.VBtoSQLEgal() & _
-        " AND RType= " & 30 & _
+        " AND RType= " & GDeclaration.EReportType.ERTSaleCancel & _
         " ORDER BY Code "
 
 		
@@ -272,8 +272,8 @@ err_dowm:
 		Req = Req & " FROM Report "
 
         Req = Req & " WHERE CompanyCode" & GGlobal.UI.company.Code.VBtoSQLEgal()
-		' RType 30 must match the value used in MakeReq.
-		Req = Req & " AND RType= " & 30
+		' The RType must match the value used in MakeReq.
+		Req = Req & " AND RType= " & GDeclaration.EReportType.ERTSaleCancel
 		
 		If GGlobal.MDB.ExecuteQueryWithResult(Req, RS, 0) Then
 			

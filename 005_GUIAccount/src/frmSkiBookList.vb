@@ -149,11 +149,11 @@ Err1:
 	
 	Private Sub frmSkiBookList_KeyDown(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
 		Dim KeyCode As Short = eventArgs.KeyCode
-		' Dividing by &H10000 keeps only the modifier bits of KeyData. KeyCode 46 is Delete, so
-		' Shift+Delete (KeyData &H1002E, Shift = 1) is not handled here.
+		' Dividing by &H10000 keeps only the modifier bits of KeyData, so Shift+Delete (KeyData
+		' &H1002E, Shift = 1) is not handled here.
 		Dim Shift As Short = eventArgs.KeyData \ &H10000
 		
-		If Shift = 0 And KeyCode = 46 Then
+		If Shift = 0 And KeyCode = System.Windows.Forms.Keys.Delete Then
 			If cmdDelete.Enabled = True Then
 				cmdDelete.PerformClick()
 				KeyCode = 0
@@ -209,7 +209,7 @@ Err1:
 
         result = "SELECT Code, Label FROM Report" _
                     & " WHERE CompanyCode" & GGlobal.UI.company.Code.VBtoSQLEgal() _
-                    & " AND RType= " & 8 _
+                    & " AND RType= " & GDeclaration.EReportType.ERTSkiBook _
                     & " ORDER BY Code "
 
 		MakeReq = result
@@ -226,7 +226,7 @@ Err1:
 		MDBReq = MDBReq & " FROM Report "
         MDBReq = MDBReq & " WHERE CompanyCode" & GGlobal.UI.company.Code.VBtoSQLEgal()
         ' Keep this filter identical to the one in MakeReq.
-        MDBReq = MDBReq & " AND RType= " & 8
+        MDBReq = MDBReq & " AND RType= " & GDeclaration.EReportType.ERTSkiBook
 
 		If GGlobal.MDB.ExecuteQueryWithResult(MDBReq, RSet, 0) Then
 			CountReq = RSet.rdoColumns("Nbr").Value

@@ -104,9 +104,9 @@ Friend Class frmUpdateMoreInfo
 		Cip.Value = Value
 		
 		' DefaultButton2 makes No the default, so pressing Enter through AcceptButton cannot
-		' confirm the bulk replace. 6 is the Yes result.
+		' confirm the bulk replace.
 		Rep = MsgBox(GGlobal.MMessage.FindMessage(56, ELabel.ELBeforeUpdate), MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, GGlobal.MMessage.FindMessage(56, ELabel.ELBeforeUpdateTitle))
-		If Rep = 6 Then
+		If Rep = MsgBoxResult.Yes Then
 			If CurrentMoreInfo.MIType = GData.GDeclaration.EMoreInfoType.EMIList OrElse CurrentMoreInfo.MIType = GData.GDeclaration.EMoreInfoType.EMICalendar Then
 				' List and calendar fields take the list selection as it is at confirmation time.
 				Cip.Value = DBLstMoreInfoBoundText()
