@@ -86,7 +86,7 @@ Friend Class frmCardBookList
             Else
                 ' The remembered row is updated from the current bookmark before RefreshList,
                 ' which reads it back to position the grid.
-                GGlobal.ChangeCurRows(53, TL.Bookmark)
+                GGlobal.ChangeCurRows(EUIAccountDomain.EUIADCardBookList, TL.Bookmark)
                 Me.RefreshList()
             End If
             Me.Cursor = System.Windows.Forms.Cursors.Default
@@ -119,13 +119,13 @@ Friend Class frmCardBookList
 
         'ligne selectionnée
         If MyList.RowCount > 0 Then
-            If GGlobal.GetCurRows(53) = "" Then
+            If GGlobal.GetCurRows(EUIAccountDomain.EUIADCardBookList) = "" Then
                 TL.MoveFirst()
             Else
                 On Error GoTo L0
-                ' Moves to the row remembered under 53; if that move raises an error (for example,
+                ' Moves to the remembered row; if that move raises an error (for example,
                 ' after the list shrank), control jumps to L0 and steps back one row instead.
-                TL.MoveRelative(0, GGlobal.GetCurRows(53))
+                TL.MoveRelative(0, GGlobal.GetCurRows(EUIAccountDomain.EUIADCardBookList))
                 ' Leaves before L0 so a successful move is not followed by MovePrevious.
                 Exit Sub
 L0:
@@ -150,7 +150,7 @@ L0:
 
     Private Sub frmCardBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Deactivate
         ' Saves the position on leaving so that Activated can restore it through RefreshList.
-        GGlobal.SaveCurRows(53, MyList.RowCount, TL.Bookmark)
+        GGlobal.SaveCurRows(EUIAccountDomain.EUIADCardBookList, MyList.RowCount, TL.Bookmark)
         GGlobal.mdiMainForm.MyStatusBar.State(GGlobal.EStateProgram.EEtat_Stable, "")
     End Sub
 
@@ -227,7 +227,7 @@ L0:
 
     Private Sub frmCardBookList_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Dim Cancel As Short = eventArgs.Cancel
-        GGlobal.SaveCurRows(53, MyList.RowCount, TL.Bookmark)
+        GGlobal.SaveCurRows(EUIAccountDomain.EUIADCardBookList, MyList.RowCount, TL.Bookmark)
         eventArgs.Cancel = Cancel
     End Sub
 

@@ -85,7 +85,7 @@ Partial Class frmListPaymentList
             Else
 				' The position is adjusted before RefreshList so it can be restored after the row
 				' disappears.
-				ChangeCurRows(18, CStr(TL.Bookmark))
+				ChangeCurRows(EUIAccountDomain.EUIADListPaymentList, CStr(TL.Bookmark))
 				RefreshList()
 			End If
 			Cursor = System.Windows.Forms.Cursors.Default
@@ -117,15 +117,15 @@ Partial Class frmListPaymentList
 		End If
 		mdiMainForm.MyStatusBar.State(1, CStr(MyList.RowCount) & " " & StatusMessage)
 		If MyList.RowCount > 0 Then
-			' The same key 18 is used by GetCurRows, SaveCurRows and ChangeCurRows, so the saved
+			' The same key is used by GetCurRows, SaveCurRows and ChangeCurRows, so the saved
 			' position is found only if all calls keep it.
-			If GetCurRows(18) = String.Empty Then
+			If GetCurRows(EUIAccountDomain.EUIADListPaymentList) = String.Empty Then
 				TL.MoveFirst()
 			Else
 				' If moving to the saved row fails, for example after that row was deleted,
 				' control jumps to RefreshList_Err and the cursor moves back one row instead.
 				On Error GoTo RefreshList_Err
-				TL.MoveRelative(0, CInt(GetCurRows(18)))
+				TL.MoveRelative(0, CInt(GetCurRows(EUIAccountDomain.EUIADListPaymentList)))
 				' Exit Sub keeps a successful move from falling through into the error label.
 				Exit Sub
 				
@@ -148,7 +148,7 @@ RefreshList_Err:
 	End Sub
 	
 	Private Sub frmListPaymentList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
-		SaveCurRows(18, CShort(MyList.RowCount), CStr(TL.Bookmark))
+		SaveCurRows(EUIAccountDomain.EUIADListPaymentList, CShort(MyList.RowCount), CStr(TL.Bookmark))
 		
 		mdiMainForm.MyStatusBar.State(1, String.Empty)
 	End Sub
@@ -216,7 +216,7 @@ RefreshList_Err:
 	Private Sub frmListPaymentList_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 		Dim Cancel As Boolean = eventArgs.Cancel
 		
-		SaveCurRows(18, CShort(MyList.RowCount), CStr(TL.Bookmark))
+		SaveCurRows(EUIAccountDomain.EUIADListPaymentList, CShort(MyList.RowCount), CStr(TL.Bookmark))
 		
 		' Cancel is passed back unchanged, so this handler never stops the close.
 		eventArgs.Cancel = Cancel

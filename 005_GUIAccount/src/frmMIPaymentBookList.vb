@@ -87,7 +87,7 @@ Friend Class frmMIPaymentBookList
             Else
                 ' The stored position is adjusted before RefreshList reads it back, so the
                 ' selection lands near the deleted row.
-                ChangeCurRows(CStr(61), CStr(TL.Bookmark))
+                ChangeCurRows(CStr(EUIAccountDomain.EUIADMIPaymentBookList), CStr(TL.Bookmark))
                 RefreshList()
             End If
             Cursor = System.Windows.Forms.Cursors.Default
@@ -119,13 +119,13 @@ Friend Class frmMIPaymentBookList
         MyList.Refresh() : If MyList.RowCount = -1 Then MyList.RowCount = CountReq()
         mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
         If MyList.RowCount > 0 Then
-            If GetCurRows(CStr(61)) = String.Empty Then
+            If GetCurRows(CStr(EUIAccountDomain.EUIADMIPaymentBookList)) = String.Empty Then
                 TL.MoveFirst()
             Else
                 ' If the stored offset can no longer be reached, the cursor steps back one row
                 ' instead. Exit Sub keeps a successful move from falling into that step.
                 On Error GoTo L0
-                TL.MoveRelative(0, CInt(GetCurRows(CStr(61))))
+                TL.MoveRelative(0, CInt(GetCurRows(CStr(EUIAccountDomain.EUIADMIPaymentBookList))))
                 Exit Sub
 L0:
                 TL.MovePrevious()
@@ -145,7 +145,7 @@ L0:
     End Sub
 
     Private Sub frmMIPaymentBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
-        SaveCurRows(CStr(61), CShort(MyList.RowCount), CStr(TL.Bookmark))
+        SaveCurRows(CStr(EUIAccountDomain.EUIADMIPaymentBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
         ' Clears the row count text so it is not left showing while another form is active.
         mdiMainForm.MyStatusBar.State(1, String.Empty)
     End Sub
@@ -197,7 +197,7 @@ L0:
 
     Private Sub frmMIPaymentBookList_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Dim Cancel As Short = eventArgs.Cancel
-        SaveCurRows(CStr(61), CShort(MyList.RowCount), CStr(TL.Bookmark))
+        SaveCurRows(CStr(EUIAccountDomain.EUIADMIPaymentBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
         eventArgs.Cancel = Cancel
     End Sub
 

@@ -74,8 +74,8 @@ Friend Class frmMoreInfoBookList
                 GUI.GErrorMessage.Display(GDataGDGlobal_definst.GD.Error, True, "", "", Nothing)
             Else
                 ' The saved position is changed before RefreshList, which restores the selection
-                ' from key 31.
-                GGlobal.ChangeCurRows(31, CStr(TL.Bookmark))
+                ' from the same key.
+                GGlobal.ChangeCurRows(EUIAccountDomain.EUIADMoreInfoBookList, CStr(TL.Bookmark))
                 Call RefreshList()
             End If
             Me.Cursor = Cursors.Default
@@ -107,13 +107,13 @@ Friend Class frmMoreInfoBookList
         If MyList.RowCount = -1 Then MyList.RowCount = CountReq()
         GGlobal.mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
         If MyList.RowCount > 0 Then
-            If GetCurRows(31) = String.Empty Then
+            If GetCurRows(EUIAccountDomain.EUIADMoreInfoBookList) = String.Empty Then
                 TL.MoveFirst()
             Else
                 On Error GoTo L0
                 ' If the saved bookmark cannot be reached, control jumps to L0 and the previous
                 ' row is selected instead.
-                TL.MoveRelative(0, GetCurRows(31))
+                TL.MoveRelative(0, GetCurRows(EUIAccountDomain.EUIADMoreInfoBookList))
                 ' Prevents falling through into the L0 handler after a successful move.
                 Exit Sub
 L0:
@@ -136,7 +136,7 @@ L0:
     End Sub
 
     Private Sub frmMoreInfoBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Deactivate
-        Call SaveCurRows(31, CShort(MyList.RowCount), CStr(TL.Bookmark))
+        Call SaveCurRows(EUIAccountDomain.EUIADMoreInfoBookList, CShort(MyList.RowCount), CStr(TL.Bookmark))
         GGlobal.mdiMainForm.MyStatusBar.State(1, "")
     End Sub
 	
@@ -194,7 +194,7 @@ L0:
 
     Private Sub frmMoreInfoBookList_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles Me.Closing
         Dim Cancel As Short = eventArgs.Cancel
-        Call SaveCurRows(31, CShort(MyList.RowCount), CStr(TL.Bookmark))
+        Call SaveCurRows(EUIAccountDomain.EUIADMoreInfoBookList, CShort(MyList.RowCount), CStr(TL.Bookmark))
         eventArgs.Cancel = Cancel
     End Sub
 	

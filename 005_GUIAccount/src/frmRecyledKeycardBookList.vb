@@ -94,9 +94,9 @@ Partial Friend Class frmRecyledKeycardBookList
 			If Not Status Then
 				GUI.GErrorMessage.Display(UpgradeSupport.GDataGDGlobal_definst.GD.Error, True, "", "", Nothing)
 			Else
-				' The saved position for list 82 is updated before RefreshList, because
+				' The saved position of the list is updated before RefreshList, because
 				' RefreshList reads it to reposition the grid.
-				Call ChangeCurRows(CStr(82), CStr(TL.Bookmark))
+				Call ChangeCurRows(CStr(EUIAccountDomain.EUIADRecycledKeycardBookList), CStr(TL.Bookmark))
 				Call RefreshList()
 			End If
 			Cursor = System.Windows.Forms.Cursors.Default
@@ -128,13 +128,13 @@ Partial Friend Class frmRecyledKeycardBookList
 		Call mdiMainForm.MyStatusBar.State(CShort(1), MyList.RowCount & " " & StatusMessage)
 		
 		If MyList.RowCount > 0 Then
-			If GetCurRows(CStr(82)) = vbNullString Then
+			If GetCurRows(CStr(EUIAccountDomain.EUIADRecycledKeycardBookList)) = vbNullString Then
 				Call TL.MoveFirst()
 			Else
 				' If moving to the saved bookmark raises an error, control jumps to L0, which
 				' steps back one row instead.
 				On Error GoTo L0
-				Call TL.MoveRelative(0, GetCurRows(CStr(82)))
+				Call TL.MoveRelative(0, GetCurRows(CStr(EUIAccountDomain.EUIADRecycledKeycardBookList)))
 			End If
 		End If
 		Exit Sub
@@ -158,7 +158,7 @@ L0:
 	
 	Private Sub frmRecyledKeycardBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Deactivate
 		' The row count and bookmark are saved so the next activation can return to the same row.
-		Call SaveCurRows(CStr(82), CShort(MyList.RowCount), CStr(TL.Bookmark))
+		Call SaveCurRows(CStr(EUIAccountDomain.EUIADRecycledKeycardBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 		Call mdiMainForm.MyStatusBar.State(CShort(1), "")
 	End Sub
 	
@@ -232,7 +232,7 @@ L0:
 	Private Sub frmRecyledKeycardBookList_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles Me.Closing
 		' The Cancel flag is passed back unchanged, so saving the position never blocks closing.
 		Dim Cancel As Short = eventArgs.Cancel
-		SaveCurRows(CStr(82), CShort(MyList.RowCount), CStr(TL.Bookmark))
+		SaveCurRows(CStr(EUIAccountDomain.EUIADRecycledKeycardBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 		eventArgs.Cancel = Cancel
 	End Sub
 	

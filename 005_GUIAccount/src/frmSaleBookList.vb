@@ -99,9 +99,9 @@ Partial Friend Class frmSaleBookList
             End If
 			
 			If Cret = True Then
-				' The current bookmark is stored under key 13 before RefreshList, which reads that
+				' The current bookmark is stored under the list's key before RefreshList, which reads that
 				' key to reposition.
-				Call GGlobal.ChangeCurRows(13, CStr(Me.TL.Bookmark))
+				Call GGlobal.ChangeCurRows(EUIAccountDomain.EUIADSaleBookList, CStr(Me.TL.Bookmark))
 				Me.RefreshList()
 			Else
 				Call GUI.GErrorMessage.Display(UpgradeSupport.GDataGDGlobal_definst.GD.Error, True, "", "", Nothing)
@@ -150,13 +150,13 @@ Partial Friend Class frmSaleBookList
 
         If MyList.RowCount > 0 Then
             ' With no saved position the list starts on its first row.
-            If GGlobal.GetCurRows(13) = String.Empty Then
+            If GGlobal.GetCurRows(EUIAccountDomain.EUIADSaleBookList) = String.Empty Then
                 Me.TL.MoveFirst()
             Else
                 ' If the saved position can no longer be reached, control jumps to L0 and steps
                 ' back one row instead.
                 On Error GoTo L0
-                Me.TL.MoveRelative(0, CInt(GGlobal.GetCurRows(13)))
+                Me.TL.MoveRelative(0, CInt(GGlobal.GetCurRows(EUIAccountDomain.EUIADSaleBookList)))
                 ' Leaving here keeps a successful move from also running MovePrevious.
                 Exit Sub
 L0:
@@ -185,8 +185,8 @@ L0:
 	
 	Private Sub frmSaleBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Deactivate
 		
-		' Key 13 must match the one used by GetCurRows and ChangeCurRows for this list.
-		Call GGlobal.SaveCurRows(13, CShort(Me.MyList.RowCount), CStr(Me.TL.Bookmark))
+		' The key must match the one used by GetCurRows and ChangeCurRows for this list.
+		Call GGlobal.SaveCurRows(EUIAccountDomain.EUIADSaleBookList, CShort(Me.MyList.RowCount), CStr(Me.TL.Bookmark))
 		
 		Call GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
 		
@@ -268,7 +268,7 @@ L0:
 	
 	Private Sub frmSaleBookList_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles Me.Closing
 		
-		Call GGlobal.SaveCurRows(13, CShort(Me.MyList.RowCount), CStr(Me.TL.Bookmark))
+		Call GGlobal.SaveCurRows(EUIAccountDomain.EUIADSaleBookList, CShort(Me.MyList.RowCount), CStr(Me.TL.Bookmark))
 		
 	End Sub
 	

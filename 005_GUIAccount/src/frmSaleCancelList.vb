@@ -98,9 +98,9 @@ Partial Friend Class frmSaleCancelList
 				GUI.GErrorMessage.Display(UpgradeSupport.GDataGDGlobal_definst.GD.Error, True, "", "", Nothing)
 			Else
 				
-                ' Stores the bookmark of the deleted row under slot 70 before the refresh, so
+                ' Stores the bookmark of the deleted row under the list's key before the refresh, so
                 ' RefreshList can place the cursor near it again.
-                GGlobal.ChangeCurRows(70, CStr(TL.Bookmark))
+                GGlobal.ChangeCurRows(EUIAccountDomain.EUIADSaleCancelList, CStr(TL.Bookmark))
 								
 				
                 RefreshList()
@@ -160,16 +160,16 @@ Partial Friend Class frmSaleCancelList
 		
 		If MyList.RowCount > 0 Then
 			
-            If GGlobal.GetCurRows(70) = vbNullString Then
+            If GGlobal.GetCurRows(EUIAccountDomain.EUIADSaleCancelList) = vbNullString Then
 
 				TL.MoveFirst()
 				
 			Else
 				
 				On Error GoTo err_dowm
-                ' Moves back to the row saved under slot 70. If that row no longer exists, the
+                ' Moves back to the saved row. If that row no longer exists, the
                 ' error handler moves to the previous row instead.
-                TL.MoveRelative(0, GGlobal.GetCurRows(70))
+                TL.MoveRelative(0, GGlobal.GetCurRows(EUIAccountDomain.EUIADSaleCancelList))
 				' Exit Sub keeps a successful move from falling into the handler below.
 				Exit Sub
 				
@@ -208,7 +208,7 @@ err_dowm:
 
         ' The position is saved on both deactivate and closing, so returning to the list restores
         ' the same row.
-        GGlobal.SaveCurRows(70, CShort(MyList.RowCount), CStr(TL.Bookmark))
+        GGlobal.SaveCurRows(EUIAccountDomain.EUIADSaleCancelList, CShort(MyList.RowCount), CStr(TL.Bookmark))
 
         GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
 
@@ -292,7 +292,7 @@ err_dowm:
 	Private Sub frmSaleCancelList_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 		Dim Cancel As Short = eventArgs.Cancel
 
-        GGlobal.SaveCurRows(70, CShort(MyList.RowCount), CStr(TL.Bookmark))
+        GGlobal.SaveCurRows(EUIAccountDomain.EUIADSaleCancelList, CShort(MyList.RowCount), CStr(TL.Bookmark))
 
         eventArgs.Cancel = Cancel
 	End Sub

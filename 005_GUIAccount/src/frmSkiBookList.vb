@@ -80,8 +80,8 @@ Friend Class frmSkiBookList
                 Call GUI.GErrorMessage.Display(UpgradeSupport.GDataGDGlobal_definst.GD.Error, True, "", "", Nothing)
 			Else
                 ' The saved position is updated before RefreshList, which reads it back through
-                ' GetCurRows under the same key 40.
-                Call GGlobal.ChangeCurRows(CStr(40), CStr(TL.Bookmark))
+                ' GetCurRows under the same key.
+                Call GGlobal.ChangeCurRows(CStr(EUIAccountDomain.EUIADSkiBookList), CStr(TL.Bookmark))
 				Call RefreshList()
 			End If
 			
@@ -132,7 +132,7 @@ Friend Class frmSkiBookList
         Call GGlobal.mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
 
         If MyList.RowCount > 0 Then
-            CurRows = GGlobal.GetCurRows(CStr(40))
+            CurRows = GGlobal.GetCurRows(CStr(EUIAccountDomain.EUIADSkiBookList))
             If CurRows = String.Empty Then
                 TL.MoveFirst()
             Else
@@ -164,7 +164,7 @@ Err1:
 	Private Sub frmSkiBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
 
         ' Saving on Deactivate as well as Closing keeps the position when the user switches forms.
-        Call GGlobal.SaveCurRows(CStr(40), CShort(MyList.RowCount), CStr(TL.Bookmark))
+        Call GGlobal.SaveCurRows(CStr(EUIAccountDomain.EUIADSkiBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 
         Call GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
 	End Sub
@@ -239,7 +239,7 @@ Err1:
 	Private Sub frmSkiBookList_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 		Dim Cancel As Short = eventArgs.Cancel
 
-        Call GGlobal.SaveCurRows(CStr(40), CShort(MyList.RowCount), CStr(TL.Bookmark))
+        Call GGlobal.SaveCurRows(CStr(EUIAccountDomain.EUIADSkiBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 
 		eventArgs.Cancel = Cancel
 	End Sub

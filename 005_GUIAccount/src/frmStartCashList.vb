@@ -78,7 +78,7 @@ Partial Friend Class frmStartCashList
 				Else
 					' Saves the current bookmark before reloading so the list returns near the
 					' deleted row.
-					GGlobal.ChangeCurRows(55, TL.Bookmark)
+					GGlobal.ChangeCurRows(EUIAccountDomain.EUIADStartCashList, TL.Bookmark)
 					RefreshList()
 				End If
 
@@ -124,13 +124,13 @@ Partial Friend Class frmStartCashList
 		GGlobal.mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
 
 		If MyList.RowCount > 0 Then
-			If GGlobal.GetCurRows(55) = "" Then
+			If GGlobal.GetCurRows(EUIAccountDomain.EUIADStartCashList) = "" Then
 				TL.MoveFirst()
 			Else
 				' If the saved bookmark no longer resolves, the error lands at Cur and selects the
 				' previous row instead.
 				On Error GoTo Cur
-				TL.MoveRelative(0, GGlobal.GetCurRows(55))
+				TL.MoveRelative(0, GGlobal.GetCurRows(EUIAccountDomain.EUIADStartCashList))
 				' Stops a successful move from falling through into Cur.
 				Exit Sub
 Cur:
@@ -154,7 +154,7 @@ Cur:
 	End Sub
 
 	Private Sub frmStartCashList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
-		GGlobal.SaveCurRows(55, MyList.RowCount, TL.Bookmark)
+		GGlobal.SaveCurRows(EUIAccountDomain.EUIADStartCashList, MyList.RowCount, TL.Bookmark)
 		GGlobal.mdiMainForm.MyStatusBar.State(1, "")
 	End Sub
 
@@ -231,9 +231,9 @@ Cur:
 
 		Dim Cancel As Short = eventArgs.Cancel
 
-		' Stores the row count and position under id 55 so the next opening reselects the same
+		' Stores the row count and position under the list's key so the next opening reselects the same
 		' row.
-		GGlobal.SaveCurRows(55, MyList.RowCount, TL.Bookmark)
+		GGlobal.SaveCurRows(EUIAccountDomain.EUIADStartCashList, MyList.RowCount, TL.Bookmark)
 
 		eventArgs.Cancel = Cancel
 

@@ -89,9 +89,9 @@ Friend Class frmTempoBookList
             If boolResult = False Then
                 GUI.GErrorMessage.Display(UpgradeSupport.GDataGDGlobal_definst.GD.Error, True)
             Else
-				' Key 50 is shared with GetCurRows and SaveCurRows, so RefreshList reads back the
+				' The key is shared with GetCurRows and SaveCurRows, so RefreshList reads back the
 				' position recorded here.
-				ChangeCurRows(50, TL.Bookmark)
+				ChangeCurRows(EUIAccountDomain.EUIADTempoBookList, TL.Bookmark)
 				RefreshList()
             End If
             Me.Cursor = Cursors.Default
@@ -124,13 +124,13 @@ Friend Class frmTempoBookList
         mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
 
         If MyList.RowCount > 0 Then
-            If GetCurRows(50) = "" Then
+            If GetCurRows(EUIAccountDomain.EUIADTempoBookList) = "" Then
                 TL.MoveFirst()
             Else
                 ' If the saved position no longer exists, for instance after the last row was
                 ' deleted, the error jumps to L0 and the cursor steps back one row instead.
                 On Error GoTo L0
-                TL.MoveRelative(0, GetCurRows(50))
+                TL.MoveRelative(0, GetCurRows(EUIAccountDomain.EUIADTempoBookList))
                 ' Without this exit a successful move would fall through into L0 and step back a
                 ' row.
                 Exit Sub
@@ -159,7 +159,7 @@ L0:
     ''' </summary>
     Private Sub frmTempoBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
         ' Save current row
-        SaveCurRows(50, MyList.RowCount, TL.Bookmark)
+        SaveCurRows(EUIAccountDomain.EUIADTempoBookList, MyList.RowCount, TL.Bookmark)
         ' Update status bar
         mdiMainForm.MyStatusBar.State(1, String.Empty)
     End Sub
@@ -247,7 +247,7 @@ L0:
         ' Cancel is written back unchanged, so closing is never blocked. Only the current row is
         ' saved.
         Dim Cancel As Short = eventArgs.Cancel
-        SaveCurRows(50, MyList.RowCount, TL.Bookmark)
+        SaveCurRows(EUIAccountDomain.EUIADTempoBookList, MyList.RowCount, TL.Bookmark)
         eventArgs.Cancel = Cancel
     End Sub
 

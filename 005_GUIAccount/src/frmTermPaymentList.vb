@@ -96,7 +96,7 @@ Friend Class frmTermPaymentList
 				
 				' This runs while TL.Bookmark still points at the deleted row, before RefreshList
 				' reloads the grid.
-				ChangeCurRows(CStr(23), CStr(TL.Bookmark))
+				ChangeCurRows(CStr(EUIAccountDomain.EUIADTermPaymentList), CStr(TL.Bookmark))
 				RefreshList()
 			End If
 			
@@ -142,13 +142,13 @@ Friend Class frmTermPaymentList
 		If MyList.RowCount > 0 Then
 
 			' With no saved position, the list starts on the first row.
-			If GetCurRows(CStr(23)) = "" Then
+			If GetCurRows(CStr(EUIAccountDomain.EUIADTermPaymentList)) = "" Then
 				TL.MoveFirst()
 			Else
 				' If the saved offset cannot be applied, the handler below moves back one row
 				' instead.
 				On Error GoTo L0
-				TL.MoveRelative(0, CInt(GetCurRows(CStr(23))))
+				TL.MoveRelative(0, CInt(GetCurRows(CStr(EUIAccountDomain.EUIADTermPaymentList))))
 			End If
 		End If
 
@@ -175,7 +175,7 @@ L0:
 	
 	Private Sub frmTermPaymentList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
 		' This is saved under the same key that RefreshList reads back on the next load.
-		SaveCurRows(CStr(23), CShort(MyList.RowCount), CStr(TL.Bookmark))
+		SaveCurRows(CStr(EUIAccountDomain.EUIADTermPaymentList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 		
 		' The status bar is cleared so other windows do not show this list's count.
 		mdiMainForm.MyStatusBar.State(EStatusBarPanel.ECurState, "")
@@ -248,7 +248,7 @@ L0:
 	End Function
 	
 	Private Sub frmTermPaymentList_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-		SaveCurRows(CStr(23), CShort(MyList.RowCount), CStr(TL.Bookmark))
+		SaveCurRows(CStr(EUIAccountDomain.EUIADTermPaymentList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 	End Sub
 	
 	Private Sub frmTermPaymentList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed

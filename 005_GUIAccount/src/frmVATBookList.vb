@@ -124,9 +124,9 @@ Partial Friend Class frmVATBookList
 				GUI.GErrorMessage.Display(UpgradeSupport.GDataGDGlobal_definst.GD.Error, True, "", "", Nothing)
 			Else
 				'Pour ne pas avoir de Current row invalide
-				Call GGlobal.ChangeCurRows(68, Me.TL.Bookmark)
+				Call GGlobal.ChangeCurRows(EUIAccountDomain.EUIADVATBookList, Me.TL.Bookmark)
 				
-				' RefreshList restores the position stored under 68, so ChangeCurRows must run
+				' RefreshList restores the position stored for the list, so ChangeCurRows must run
 				' first or the deleted row would be targeted.
 				Call RefreshList
 			End If
@@ -182,14 +182,14 @@ Partial Friend Class frmVATBookList
 		Call GGlobal.mdiMainForm.MyStatusBar.State(1, Me.MyList.RowCount & Space(1) & Me.StatusMessage)
 		
 		If Me.MyList.RowCount > 0 Then
-			If GGlobal.GetCurRows(68) = vbNullString Then
+			If GGlobal.GetCurRows(EUIAccountDomain.EUIADVATBookList) = vbNullString Then
 				'Positionnement sur le premier enregistrement de la table
 				Me.TL.MoveFirst()
 			Else
 			    ' This handler is armed only on this branch, so an error here goes to ErrPosition
 			    ' and any earlier error is not caught.
 			    On Error GoTo ErrPosition
-                Me.TL.MoveRelative(0, CInt(GGlobal.GetCurRows(68)))
+                Me.TL.MoveRelative(0, CInt(GGlobal.GetCurRows(EUIAccountDomain.EUIADVATBookList)))
             End If
 		End If
 		
@@ -216,7 +216,7 @@ ErrPosition:
 	
 	Private Sub frmVATBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
 		' Mémoriser le curseur courant
-		Call GGlobal.SaveCurRows(68, Me.MyList.RowCount, TL.Bookmark)
+		Call GGlobal.SaveCurRows(EUIAccountDomain.EUIADVATBookList, Me.MyList.RowCount, TL.Bookmark)
 		
 		' The count belongs to this list only, so it is cleared when another window takes focus.
 		Call GGlobal.mdiMainForm.MyStatusBar.State(1, "")
@@ -316,7 +316,7 @@ ErrPosition:
 		' Cancel is copied back unchanged, so closing is never blocked here.
 		Dim Cancel As Short = eventArgs.Cancel
 		' Mémorisation du curseur
-		Call GGlobal.SaveCurRows(68, Me.MyList.RowCount, TL.Bookmark)
+		Call GGlobal.SaveCurRows(EUIAccountDomain.EUIADVATBookList, Me.MyList.RowCount, TL.Bookmark)
 		
 		eventArgs.Cancel = Cancel
 	End Sub
