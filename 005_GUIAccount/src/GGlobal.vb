@@ -668,7 +668,7 @@ Module GGlobal
             If Infos.Item(i).Criteria.Value <> OldCrit Then
                 OldCrit = Infos.Item(i).Criteria.Value
                 If i > 1 Then SInfos = SInfos & "' + {@FVbCrlf} + ' "
-                Info = GBasicGBGlobal_definst.GB.Tabul(Infos.Item(i).Label.VBtoCR(), CShort(TABINFO)) & " :"
+                Info = GBasicGBGlobal_definst.GB.Tabul(Infos.Item(i).Label.VBtoCR(), TABINFO) & " :"
                 Info = GBasicGBGlobal_definst.GB.VBtoCR(Info) & " "
                 SInfos = SInfos & Info
             Else

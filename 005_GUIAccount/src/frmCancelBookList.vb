@@ -215,12 +215,8 @@ Err:
 	End Sub
 	
 	Private Function MakeReq() As String
-		Dim Rst As String
-		
 		' The filter must match CountReq, or the status bar count will not match the rows listed.
-		Rst = " SELECT Code, Label FROM Report " & " WHERE CompanyCode" & UI.company.Code.VBtoSQLEgal & " AND RType= " & GDeclaration.EReportType.ERTCancelBook & " ORDER BY Code "
-		
-		MakeReq = Rst
+		MakeReq = " SELECT Code, Label FROM Report " & " WHERE CompanyCode" & UI.company.Code.VBtoSQLEgal & " AND RType= " & GDeclaration.EReportType.ERTCancelBook & " ORDER BY Code "
 	End Function
 	
 	Private Function CountReq() As Integer

@@ -238,16 +238,12 @@ MoveList:
     End Sub
     Private Function MakeReq() As String
 
-        Dim Req As String
-
         ' The WHERE clause must match the one in CountReq, or the status count will disagree with
         ' the rows listed.
-        Req = " SELECT Code, Label FROM Report " & _
+        Return " SELECT Code, Label FROM Report " & _
               " WHERE CompanyCode" & UI.company.Code.VBtoSQLEgal & _
               " AND RType= " & CInt(EReportType.ERTFreeBook) & _
               " ORDER BY Code "
-
-        Return Req
 
     End Function
     Private Function CountReq() As Integer

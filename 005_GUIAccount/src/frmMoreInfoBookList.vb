@@ -167,12 +167,10 @@ L0:
     End Sub
 
     Private Function MakeReq() As String
-        Dim Req As String
-        Req = " SELECT Code, Label FROM Report " & _
+        MakeReq = " SELECT Code, Label FROM Report " & _
           " WHERE CompanyCode" & UI.company.Code.VBtoSQLEgal & _
           " AND RType= " & GDeclaration.EReportType.ERTMoreInfoBook & _
           " ORDER BY Code "
-        MakeReq = Req
     End Function
 
     Private Function CountReq() As Integer

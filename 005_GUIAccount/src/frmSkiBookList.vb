@@ -205,14 +205,10 @@ Err1:
 	End Sub
 	
 	Private Function MakeReq() As String
-        Dim result As String
-
-        result = "SELECT Code, Label FROM Report" _
+        MakeReq = "SELECT Code, Label FROM Report" _
                     & " WHERE CompanyCode" & GGlobal.UI.company.Code.VBtoSQLEgal() _
                     & " AND RType= " & GDeclaration.EReportType.ERTSkiBook _
                     & " ORDER BY Code "
-
-		MakeReq = result
 	End Function
 	
 	Private Function CountReq() As Integer

@@ -196,15 +196,11 @@ Cur:
 
 	Private Function MakeReq() As String
 
-		Dim Iss As String
-
 		' Must use the same filter as CountReq so the status bar count matches the rows shown.
-		Iss = " SELECT Code, Label FROM Report" & _
+		MakeReq = " SELECT Code, Label FROM Report" & _
 						" WHERE CompanyCode" & GGlobal.UI.company.Code.VBtoSQLEgal & _
 						" AND RType= " & GDeclaration.EReportType.ERTStartBook & _
 						" ORDER BY Code "
-
-		MakeReq = Iss
 
 	End Function
 

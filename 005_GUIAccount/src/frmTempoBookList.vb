@@ -211,11 +211,7 @@ L0:
     End Sub
 
     Private Function MakeReq() As String
-		Dim MyReq As String
-
-		MyReq = " SELECT Code, Label" & " FROM Report" & " WHERE CompanyCode" & UI.Company.Code.VBtoSQLEgal() & " AND RType= " & GDeclaration.EReportType.ERTTempoBook & " ORDER BY Code "
-
-		Return MyReq
+		Return " SELECT Code, Label" & " FROM Report" & " WHERE CompanyCode" & UI.Company.Code.VBtoSQLEgal() & " AND RType= " & GDeclaration.EReportType.ERTTempoBook & " ORDER BY Code "
 	End Function
 	
     ''' <summary>

@@ -193,7 +193,7 @@ L0:
 
 		MyList.MultipleSelect = False
 		MyList.Req = MakeReq()
-		MyList.Init(UI.DSN, CShort(2), CDbl(0.3))
+		MyList.Init(UI.DSN, 2, 0.3)
 
 		TL.Columns(ELabel.EColCode).DataField = "Code"
 		TL.Columns(ELabel.EColLabel).DataField = "Label"
@@ -217,14 +217,10 @@ L0:
 	End Sub
 	
 	Private Function MakeReq() As String
-		Dim Req As String
-
-		Req = " SELECT Code, Label FROM Report" & _
+		Return " SELECT Code, Label FROM Report" & _
 				" WHERE CompanyCode" & UI.company.Code.VBtoSQLEgal & _
 				" AND RType= " & GDeclaration.EReportType.ERTTermPayment & _
 				" ORDER BY Code "
-
-		Return Req
 	End Function
 	
 	Private Function CountReq() As Integer

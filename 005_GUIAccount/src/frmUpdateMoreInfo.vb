@@ -42,7 +42,6 @@ Friend Class frmUpdateMoreInfo
 		Dim MoreInfoResultSet As GBasic.GMDBResultSet 
 		Dim SQLQueryMoreInfo As String
 		Dim Cwp As GBasic.GBString 
-		Dim Msg2 As String
 		Dim SelectedItems() As Object
 		
 		' Existing values can only be listed once a field is chosen, because the query filters on
@@ -79,8 +78,7 @@ Friend Class frmUpdateMoreInfo
 				Loop 
 			End If
 			
-			Msg2 = GGlobal.MMessage.FindMessage(16, 1)
-			SelectedItems = UpgradeSupport.GUIGUIGlobal_definst.GU.AskItems(MoreInfoSetItems, Nothing, Msg2,  _
+			SelectedItems = UpgradeSupport.GUIGUIGlobal_definst.GU.AskItems(MoreInfoSetItems, Nothing, GGlobal.MMessage.FindMessage(16, 1),  _
 			String.Empty, System.Windows.Forms.SelectionMode.One, True, False, Me.Icon)
 			' Cancelling or choosing nothing clears the value to replace. Through GMskValue_Change
 			' this disables cmdUpdate.
