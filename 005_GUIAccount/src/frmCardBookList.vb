@@ -64,9 +64,9 @@ Friend Class frmCardBookList
 
     Private Sub cmdDelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDelete.Click
         Dim R As New GUIReport
-        Dim Tableau As Boolean
+        Dim OK As Boolean
         Dim Code As New GBasic.GBString
-        Tableau = True
+        OK = True
         ' Only Yes deletes; DefaultButton2 makes No the default so Enter does not confirm.
         If MsgBox(
             GGlobal.MMessage.FindMessage(53, 11) & EOL & GGlobal.MMessage.FindMessage(53, 12),
@@ -75,13 +75,13 @@ Friend Class frmCardBookList
 
             Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
             Code.Value = TL.Columns(ELabel.EColCode).Text
-            Tableau = GGlobal.MGUIAccount.FindReport(GGlobal.UI.company.Code, ReportType, Code, R)
-            If Tableau Then
-                Tableau = R.Delete(True)
+            OK = GGlobal.MGUIAccount.FindReport(GGlobal.UI.company.Code, ReportType, Code, R)
+            If OK Then
+                OK = R.Delete(True)
             End If
 
             ' A failed lookup or a failed delete both end here and show the same stored error.
-            If Not Tableau Then
+            If Not OK Then
                 GUI.GErrorMessage.Display(UpgradeSupport.GDataGDGlobal_definst.GD.Error, True)
             Else
                 ' The remembered row is updated from the current bookmark before RefreshList,

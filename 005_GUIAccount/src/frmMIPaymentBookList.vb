@@ -182,15 +182,15 @@ L0:
 
     Private Function CountReq() As Integer
         Dim Req As String
-        Dim Tmp As GBasic.GMDBResultSet = Nothing
+        Dim RS As GBasic.GMDBResultSet = Nothing
         Req = "SELECT COUNT(*) AS Nbr "
         Req = Req & " FROM Report "
         Req = Req & " WHERE CompanyCode" & UI.company.Code.VBtoSQLEgal
         Req = Req & " AND RType= " & GDeclaration.EReportType.ERTMIPaymentBook
         ' If the query fails, the count is taken as zero.
-        If MDB.ExecuteQueryWithResult(Req, Tmp, 0) Then
-            CountReq = Tmp.rdoColumns("Nbr").Value
-            Tmp.Close()
+        If MDB.ExecuteQueryWithResult(Req, RS, 0) Then
+            CountReq = RS.rdoColumns("Nbr").Value
+            RS.Close()
         Else : CountReq = 0
         End If
     End Function

@@ -65,14 +65,14 @@ Friend Class frmModelStockState
     End Sub
 
     Private Sub frmModelStockState_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
-        Dim lo_mod As New GBasic.GBDate
+        Dim lo_Today As New GBasic.GBDate
         Dim lo_rs As GBasic.GMDBResultSet
         Dim ls_SQL As String
         Dim nItem As Integer
 
-        lo_mod.Value = Today
+        lo_Today.Value = Today
 
-        mskDateEnd.Text = lo_mod.DateFormatString()
+        mskDateEnd.Text = lo_Today.DateFormatString()
 
         LoadMessage()
         ls_SQL = " SELECT ltrim(rtrim(Code)) as CCode,Name"

@@ -119,7 +119,7 @@ Friend Class frmSkiBookList
 	End Sub
 	
 	Private Sub RefreshList()
-        Dim CurRows As String
+        Dim CurRow As String
 
         Call MyList.Refresh()
 
@@ -132,14 +132,14 @@ Friend Class frmSkiBookList
         Call GGlobal.mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
 
         If MyList.RowCount > 0 Then
-            CurRows = GGlobal.GetCurRows(CStr(EUIAccountDomain.EUIADSkiBookList))
-            If CurRows = String.Empty Then
+            CurRow = GGlobal.GetCurRows(CStr(EUIAccountDomain.EUIADSkiBookList))
+            If CurRow = String.Empty Then
                 TL.MoveFirst()
             Else
                 ' If the saved offset no longer fits, for example after the last row was deleted,
                 ' the handler at Err1 steps back one row instead of raising.
                 On Error GoTo Err1
-                TL.MoveRelative(0, CInt(CurRows))
+                TL.MoveRelative(0, CInt(CurRow))
             End If
         End If
 		Exit Sub

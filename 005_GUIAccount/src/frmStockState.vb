@@ -33,10 +33,10 @@ Friend Class frmStockState
     Private Sub cmdReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReport.Click
         Dim mReport As New GReport.GReportStockStateBook
         Dim mEndDate As New GBasic.GBDate
-        Dim aString As New GBasic.GBString
+        Dim mCompany As New GBasic.GBString
 
         Me.Refresh()
-        aString.Value = Me.lstExp.BoundText
+        mCompany.Value = Me.lstExp.BoundText
         ' CDate is reached only after UpdateContext has found the masked text to be a valid date.
         mEndDate.Value = CDate(Me.mskDateEnd.Text)
         ' Dates after the configured EndDate or before the StartDate are rejected. A date equal to
@@ -50,7 +50,7 @@ Friend Class frmStockState
             ' day, so the report includes that whole day's movements.
             mEndDate.Value = DateAdd(DateInterval.Day, 1, mEndDate.Value)
             mEndDate.Value = DateAdd(DateInterval.Second, -1, mEndDate.Value)
-            mReport.Make(aString, mEndDate, GGlobal.mdiMainForm.MyStatusBar)
+            mReport.Make(mCompany, mEndDate, GGlobal.mdiMainForm.MyStatusBar)
             ' The typed day is read again so the header shows the plain day, not the end-of-day
             ' time used by Make.
             mEndDate.Value = CDate(Me.mskDateEnd.Text)
@@ -64,28 +64,28 @@ Friend Class frmStockState
     Private Sub frmStockState_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
         Dim mEndDate As New GBasic.GBDate
         Dim mQueryResult As GBasic.GMDBResultSet = Nothing
-        Dim aString As String
+        Dim mSQL As String
 
         mEndDate.Value = Today
         Me.mskDateEnd.Text = mEndDate.DateFormatString()
 
         Call LoadMessage()
 
-        aString = " SELECT ltrim(rtrim(Code)) as CCode,Name"
-        aString = aString & " FROM Company "
-        aString = aString & " ORDER BY Code, Name"
+        mSQL = " SELECT ltrim(rtrim(Code)) as CCode,Name"
+        mSQL = mSQL & " FROM Company "
+        mSQL = mSQL & " ORDER BY Code, Name"
 
         Me.lstExp.DSN = GD.DSN
-        Me.lstExp.SQL = aString
+        Me.lstExp.SQL = mSQL
         Me.lstExp.BoundColumn = "CCode"
         Me.lstExp.ListField = "Name"
 
-        Dim mRefresh As Integer
-        GD.ExecuteQueryWithResult(aString, mQueryResult, mRefresh)
+        Dim mNbCompanies As Integer
+        GD.ExecuteQueryWithResult(mSQL, mQueryResult, mNbCompanies)
         Me.lstExp.BoundText = GGlobal.UI.company.Code.Value
-        ' The company list is enabled only when the query sets mRefresh above 1. Otherwise it
+        ' The company list is enabled only when the query sets mNbCompanies above 1. Otherwise it
         ' stays on the current company.
-        Me.lstExp.GEnabled = mRefresh > 1
+        Me.lstExp.GEnabled = mNbCompanies > 1
 
         Call UpdateContext()
     End Sub

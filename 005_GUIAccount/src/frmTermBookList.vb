@@ -72,16 +72,16 @@ Friend Class frmTermBookList
     Private Sub cmdDelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDelete.Click
         Dim MyReport As New GUIReport
         Dim Test As Boolean
-        Dim VariantString As New GBasic.GBString
+        Dim Code As New GBasic.GBString
 
         Test = True
         If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.ETMBDelete) = VB.MsgBoxResult.Yes Then
             Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 
             ' The Code column of the current row is the key used to look up the report.
-            VariantString.Value = TL.Columns(ELabel.EColCode).Text
+            Code.Value = TL.Columns(ELabel.EColCode).Text
 
-            Test = GGlobal.MGUIAccount.FindReport(GGlobal.UI.company.Code, GDeclaration.EReportType.ERTTermBook, VariantString, MyReport)
+            Test = GGlobal.MGUIAccount.FindReport(GGlobal.UI.company.Code, GDeclaration.EReportType.ERTTermBook, Code, MyReport)
             If Test Then
                 Test = MyReport.Delete(True)
             End If

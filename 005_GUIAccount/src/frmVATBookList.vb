@@ -295,7 +295,7 @@ ErrPosition:
 		Dim rs As GBasic.GMDBResultSet
 		Dim Req As String
 		
-		Dim bRet As Integer
+		Dim NbRows As Integer
 		
 		Req = " SELECT COUNT(*) AS Nbr "
 		Req = Req & " FROM Report "
@@ -303,7 +303,7 @@ ErrPosition:
 		Req = Req & " WHERE CompanyCode" & GGlobal.UI.company.Code.VBtoSQLEgal
 		Req = Req & " AND RType= " & GDeclaration.EReportType.ERTVATBook
 		
-		If GGlobal.MDB.ExecuteQueryWithResult(Req, rs, bRet) Then
+		If GGlobal.MDB.ExecuteQueryWithResult(Req, rs, NbRows) Then
 			CountReq = rs.rdoColumns("Nbr").Value
 			Call rs.Close()
 		Else
