@@ -751,14 +751,12 @@ Err_CmdDeleteTvaCode:
 
         ' An end date before the start date is rejected with se2 before any work starts.
         If DateDiff(Microsoft.VisualBasic.DateInterval.Second, EndDate.Value, StartDate.Value) > 0 Then
-            'Issue N°20070205-06
             GUI.GErrorMessage.DisplaySingleMessage(se2)
             Exit Sub
         End If
 
         GGlobal.mdiMainForm.Cursor = Cursors.WaitCursor
 
-        'Issue N° 20070208-07
         EndDate.Value = DateAdd(Microsoft.VisualBasic.DateInterval.Day, 1, EndDate.Value)
         EndDate.Value = DateAdd(Microsoft.VisualBasic.DateInterval.Second, -1, EndDate.Value)
 
@@ -781,7 +779,7 @@ Err_CmdDeleteTvaCode:
         If ok Then
             ' The report has already been built with the extended end, so the typed date is
             ' restored here and the header shows the day the user entered, not 23:59:59.
-            EndDate.Value = mskDateEnd.Text 'Issue N° 20070208-07
+            EndDate.Value = mskDateEnd.Text
             r.Header(UI.company, Users, PVs, CDs, StartDate, EndDate, PeriodLabel)
             ' A title is set only when the model has a label and UI.ReportNameFromModel is on.
             ' Otherwise it stays empty.

@@ -443,7 +443,7 @@ Partial Friend Class mdiLoading
         Dim FileType As Short
         Dim DayState As Short
 
-        ' bug#29181/30881 Searching for any CS updated (valued or status-wise) between
+        ' Searching for any CS updated (valued or status-wise) between
         ' December and mid-january. They are actually in the year X+ 1.
         Dim CSIsUpdated As Boolean
         Dim SelectedNodeEndDate As New GBDate
@@ -480,8 +480,6 @@ Partial Friend Class mdiLoading
             rdoResultSet.Close()
         End If
 
-
-        ' end of bug#29181/30881
 
         For day = 1 To 31
 

@@ -1029,7 +1029,6 @@ eError:
         fin.Value = CDate(mskDateEnd.Text)
 
 
-        ' 29 10 2007 - Bug Id #150/157
         If DateDiff(DateInterval.Second, debut.Value, GDataGDGlobal_definst.GD.GDConfig.StartDate.Value) > 0 _
                     Or DateDiff(DateInterval.Second, fin.Value, GDataGDGlobal_definst.GD.GDConfig.EndDate.Value) < 0 Then
             GUI.GErrorMessage.DisplaySingleMessage(se1)
@@ -1106,7 +1105,6 @@ eError:
         If Not bFound Then GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
     End Sub
     Private Sub SaveData()
-        ' 29 10 2007 - Bug Id #150/157
         Dim gRC As GReport.GCriteria = Nothing
         Dim i As Boolean = True
         Dim j As Short
