@@ -254,7 +254,7 @@ L0:
         cmdDelete.Text = FindMessage(84, ELabel.EcmdSup)
         lblCalendar.Text = FindMessage(84, ELabel.ElblCalendar)
         CmdSaveTo.Text = FindMessage(84, ELabel.ELblSaveTo)
-        Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(CType(14, GUI.GDeclaration.EGGUIDglobalMessages))
+        Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
     End Sub
 

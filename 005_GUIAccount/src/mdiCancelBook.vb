@@ -375,7 +375,7 @@ L0:
         chkDetailGroup.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EchkDetailGroup)
         lblCalendar.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.ElblCalendar)
         CmdSaveTo.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EcmdSaveTo)
-        cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGUIEdit)
+        cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
     ''' <summary>
     ''' Rebuilds every criteria collection and reads a saved model's criteria when one is open. It

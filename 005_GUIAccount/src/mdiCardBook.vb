@@ -327,7 +327,7 @@ L0:
         Me.cmdNew.Text = MMessage.FindMessage(51, 4)
         Me.cmdDelete.Text = MMessage.FindMessage(51, 5)
         Me.CmdSaveTo.Text = MMessage.FindMessage(51, 20)
-        Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.Modify)
+        Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.EEdit)
     End Sub
 
     ''' <summary>

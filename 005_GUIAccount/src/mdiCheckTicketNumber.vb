@@ -152,7 +152,7 @@ Friend Class mdiCheckTicketNumber
         List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, 7)
         cmdNew.Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, 4)
         cmdDelete.Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, 5)
-        cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.CMD_EDIT)
+        cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
 
     Private Sub mskDateDeb_Change(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mskDateDeb.Change

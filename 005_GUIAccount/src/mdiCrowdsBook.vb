@@ -219,7 +219,7 @@ Partial Friend Class mdiCrowdsBook
         Me.chkDetailGroup.Text = GGlobal.MMessage.FindMessage(75, ELabel.EchkDetailGroup)
         Me.lblEchantillon.Text = GGlobal.MMessage.FindMessage(75, ELabel.EcmdEchantillon)
         Me.cmdSaveTo.Text = GGlobal.MMessage.FindMessage(75, ELabel.EcmdSaveTo)
-        Me.cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGMEdit)
+        Me.cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
     End Sub
 

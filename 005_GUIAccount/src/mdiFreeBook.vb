@@ -350,7 +350,7 @@ L0:
         Me.chkDetailGroup.Text = GGlobal.MMessage.FindMessage(27, ELabel.EchkDetailGroup)
 
         Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(27, ELabel.EcmdSaveTo)
-        Me.cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGGmdiMDIForm_mnuEdit)
+        Me.cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
 	End Sub
 

@@ -296,7 +296,7 @@ Friend Class mdiListPayment
         lblCalendar.Text = MMessage.FindMessage(9, ELabel.ElblCalendar)
         chkDetailGroup.Text = MMessage.FindMessage(9, ELabel.EchkDetailGroup)
         CmdSaveTo.Text = MMessage.FindMessage(9, ELabel.EcmdSaveTo)
-        cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGGUIDgmModi)
+        cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
     End Sub
     Private Sub LoadList()

@@ -1221,11 +1221,11 @@ lCancel:
         Me.chkDetail.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EchkDetail)
         Me.cmdNew.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdNew)
         Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdDelete)
-        Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGUICmdEdit)
+        Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
         Me.cmdNewInfo.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdNewInfo)
         Me.cmdDeleteInfo.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdDeleteInfo)
-        Me.cmdEditInfo.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGUICmdEdit)
+        Me.cmdEditInfo.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
         Me.List.Columns(Me.CCRIT).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListCol1)
         Me.List.Columns(Me.CVALUE).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListCol3)

@@ -683,12 +683,12 @@ Error_Renamed:
         Me.chkRefInfoBefore.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EchkRefInfoBefore))
         Me.cmdNew.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EcmdNew))
         Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EcmdSup))
-        Me.cmdEdit.Text = GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.EcmdEdit)
+        Me.cmdEdit.Text = GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.EEdit)
 
         Me.cmdNewInfo.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EcmdNew))
         Me.cmdDeleteInfo.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EcmdSup))
 
-        Me.cmdEditInfo.Text = GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.EcmdEdit)
+        Me.cmdEditInfo.Text = GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.EEdit)
 
         Me.List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EColCrit))
         Me.List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EColvalue))

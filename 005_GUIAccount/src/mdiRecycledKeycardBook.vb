@@ -102,7 +102,7 @@ Friend Class mdiRecycledKeycardBook
         se1 = GGlobal.MMessage.FindMessage(80, 15)
         se2 = GGlobal.MMessage.FindMessage(80, 16)
 
-        cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEditCommand)
+        cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
         List.Columns(0).Caption = GGlobal.MMessage.FindMessage(80, 18)
         List.Columns(2).Caption = GGlobal.MMessage.FindMessage(80, 19)

@@ -240,7 +240,7 @@ Partial Class mdiRefUnitBook
         Me.chkDetail.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EchkDetail))
         Me.chkDetailGroup.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EchkDetailGroup))
         Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.ELblSaveTo))
-        Me.cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(CType(14, GUI.GDeclaration.EGGUIDglobalMessages))
+        Me.cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
 
     Private Sub cmdNew_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdNew.Click

@@ -402,7 +402,7 @@ L0:
         lblCalendar.Text = GGlobal.MMessage.FindMessage(7, ELabel.ElblCalendar)
         chkDetailGroup.Text = GGlobal.MMessage.FindMessage(7, ELabel.EchkDetailGroup)
         CmdSaveTo.Text = GGlobal.MMessage.FindMessage(7, ELabel.ELblSaveTo)
-        cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGGMEdit)
+        cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
         cmdGraphic.Text = GGlobal.MMessage.FindMessage(7, ELabel.EcmdGraphic)
     End Sub
 

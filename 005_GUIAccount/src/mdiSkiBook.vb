@@ -243,7 +243,7 @@ Friend Class mdiSkiBook
         lblPM.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ElblPM)
         lblSeason.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ElblSeason)
         CmdSaveTo.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EcmdSaveTo)
-        cmdEdit.Text = GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.EGuideDictModify)
+        cmdEdit.Text = GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.EEdit)
     End Sub
 
     Private Sub cmdNew_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdNew.Click

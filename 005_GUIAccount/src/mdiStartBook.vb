@@ -203,7 +203,7 @@ L0:
         cmdNew.Text = MMessage.FindMessage(54, ELabel.EcmdNew)
         cmdDelete.Text = MMessage.FindMessage(54, ELabel.EcmdSup)
         CmdSaveTo.Text = MMessage.FindMessage(54, ELabel.ELblSaveTo)
-        cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EAFormatDescription)
+        cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
 
     Private Sub LoadList()

@@ -119,7 +119,7 @@ Friend Class mdiStockControlBook
         chkRange.Text = GGlobal.MMessage.FindMessage(44, ELabel.EchkRange)
         cmdNew.Text = GGlobal.MMessage.FindMessage(44, ELabel.EcmdNew)
         cmdDelete.Text = GGlobal.MMessage.FindMessage(44, ELabel.EcmdSup)
-        cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGMBtEdit)
+        cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
         List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(44, ELabel.EColCrit)
         List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(44, ELabel.EColvalue)

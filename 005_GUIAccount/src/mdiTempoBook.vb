@@ -265,7 +265,7 @@ L0:
         Me.cmdNew.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EcmdNew)
         Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EcmdSup)
         Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EcmdSaveTo)
-        Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EMGBCmdCriteria)
+        Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
 	
 	Private Sub LoadList()

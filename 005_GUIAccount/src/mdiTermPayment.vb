@@ -208,7 +208,7 @@ Friend Class mdiTermPayment
         List.Columns(3).Caption = GGlobal.MMessage.FindMessage(22, ELabel.EColName)
         lblexp.Text = GGlobal.MMessage.FindMessage(22, ELabel.Elblexp)
         CmdSaveTo.Text = GGlobal.MMessage.FindMessage(22, ELabel.EcmdSaveTo)
-        cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.CNEditData)
+        cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
 
     Private Sub LoadList()

@@ -369,7 +369,7 @@ eError:
         chkDetailGroup.Text = MMessage.FindMessage(66, ELabel.EchkDetailGroup) ' Detailler par groupe
         CmdSaveTo.Text = MMessage.FindMessage(66, ELabel.EcmdSaveTo) ' Enregistrer sous
         ' Unlike the other captions, this one comes from the global message table.
-        cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(14)
+        cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
         cmdGraphic.Text = MMessage.FindMessage(66, ELabel.EcmdGraphic)
 
