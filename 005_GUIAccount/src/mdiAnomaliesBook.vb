@@ -112,7 +112,7 @@ Friend Class mdiAnomaliesBook
         ' it.
         i = CShort(Me.List.Bookmark)
 
-        If GUI.GMessageBox.Display(CType(0, GUI.GDeclaration.ETypeMessageBox)) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             nbList = nbList - 1
             If nbList <> 0 Then
                 Me.List.UpdateData()

@@ -216,7 +216,7 @@ Friend Class mdiCancelBook
         Dim ASupprimer As Short
 
         ASupprimer = CShort(List.Bookmark)
-        If (GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.ETMBConfirmDeletion) = MsgBoxResult.Yes) Then
+        If (GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes) Then
             nbList = nbList - 1
 
             If nbList <> 0 Then List.UpdateData()

@@ -178,12 +178,11 @@ Friend Class mdiCardBook
         On Error GoTo L0
 
         Dim SuppBookmark As Short
-        Dim ETypeMessageBox As GUI.GDeclaration.ETypeMessageBox
 
         ' The selected row is captured before the count changes, because the delete and the new
         ' selection both depend on it.
         SuppBookmark = List.Bookmark
-        If GUI.GMessageBox.Display(ETypeMessageBox) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             nbList = nbList - 1
             ' When the last row is being removed, there is no remaining edit to commit.
             If nbList <> 0 Then

@@ -437,14 +437,13 @@ Friend Class mdiCheckTicketNumber
 
 	Private Sub cmdDelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDelete.Click
 		Dim IndexSupp As Short
-		Dim Mess As GUI.GDeclaration.ETypeMessageBox
 		' Any error jumps to the end, which skips UpdateContext.
 		On Error GoTo Err_cmdSup_Click
 		
 		' Deletes the row under the current bookmark.
 		IndexSupp = CShort(List.Bookmark)
 		
-		If (GUI.GMessageBox.Display(Mess) = MsgBoxResult.Yes) Then
+		If (GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes) Then
 			nbList = nbList - 1
 			' Pending edits are committed only while rows remain.
 			If nbList <> 0 Then

@@ -183,13 +183,11 @@ Friend Class mdiFreeBook
         On Error GoTo L0
         Dim bo As Short
 
-        Dim mle As GUI.GDeclaration.ETypeMessageBox
-
         ' The selected row is read before the confirmation dialog. After a deletion, the selection
         ' moves to the previous row, or to row 0 when the first row was deleted.
         bo = List.Bookmark
 
-        If GUI.GMessageBox.Display(mle) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
 
             nbList = nbList - 1
             ' UpdateData is called only while rows remain. With the last row gone, Delete is

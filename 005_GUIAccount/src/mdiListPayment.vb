@@ -483,7 +483,7 @@ Friend Class mdiListPayment
         currentRow = CShort(List.Bookmark)
 	
         'Demande confirmation
-        ret = GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EMBConfirmation)
+        ret = GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete)
         If ret <> Microsoft.VisualBasic.MsgBoxResult.Yes Then Exit Sub
 	
         'Efface de la grille

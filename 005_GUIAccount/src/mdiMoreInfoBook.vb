@@ -394,11 +394,9 @@ Partial Friend Class mdiMoreInfoBook
         On Error GoTo Error_Renamed
 
         Dim i As Short
-        Dim Res As GUI.GDeclaration.ETypeMessageBox
 
         i = List.Bookmark
-        Res = 0
-        If GUI.GMessageBox.Display(Res) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             nbList = nbList - 1
             If nbList <> 0 Then List.UpdateData()
             X.Delete(1, i)
@@ -426,11 +424,9 @@ Error_Renamed:
         On Error GoTo Error_Renamed
 
         Dim i As Short
-        Dim Res As GUI.GDeclaration.ETypeMessageBox
 
         i = ListInfo.Bookmark
-        Res = 0
-        If GUI.GMessageBox.Display(Res) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             nbListInfo = nbListInfo - 1
             If nbListInfo <> 0 Then
                 ListInfo.Update()

@@ -122,13 +122,10 @@ Friend Class mdiRecycledKeycardBook
         On Error GoTo L0
 
         Dim lValue As Short
-        Dim lEvent As GUI.GDeclaration.ETypeMessageBox
 
         lValue = CShort(List.Bookmark)
 
-        lEvent = GUI.GDeclaration.ETypeMessageBox.MQuest
-
-        If GUI.GMessageBox.Display(lEvent) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
 
             ' The count is lowered before the grid is committed, and the commit is skipped once no
             ' row is left.

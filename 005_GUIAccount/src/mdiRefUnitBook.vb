@@ -294,11 +294,10 @@ Partial Class mdiRefUnitBook
         ' Any error jumps to L0 and skips the rest of the method, including UpdateContext.
         On Error GoTo L0
         Dim vPosition As Integer
-        Dim vtyp As GUI.GDeclaration.ETypeMessageBox
 
         ' The position is read before the confirmation so that it names the row that was selected.
         vPosition = List.Bookmark
-        If GUI.GMessageBox.Display(vtyp) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             nbList = nbList - 1
 
             ' Pending grid edits are committed only while rows remain.

@@ -250,7 +250,7 @@ Friend Class mdiSaleBook
         On Error GoTo L0
         ' The row is read before nbList is decremented and before the deletion.
         Dim Row As Short = CShort(List.Bookmark)
-        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.ETMBDelete) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             nbList = nbList - 1S
             If nbList <> 0 Then
                 List.UpdateData()

@@ -287,7 +287,7 @@ Friend Class mdiSkiBook
         ' The row index is taken before the confirmation box, while the grid's selection is still
         ' the row the user clicked.
         i = CType(List.Bookmark, Short)
-        If GUI.GMessageBox.Display(ETypeMessageBox.EContinue) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             nbList = nbList - 1
             If nbList <> 0 Then
                 List.UpdateData()

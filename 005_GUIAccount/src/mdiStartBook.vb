@@ -79,7 +79,7 @@ Friend Class mdiStartBook
 		
 		Dim lIndex As Short
 		lIndex = List.Bookmark
-		If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.False_m) = MsgBoxResult.Yes Then 
+		If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then 
 			nbList = nbList - 1
 			' Pending grid edits are committed only while rows remain.
 			If nbList <> 0 Then List.UpdateData()

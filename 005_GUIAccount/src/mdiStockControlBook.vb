@@ -361,7 +361,6 @@ Friend Class mdiStockControlBook
 
     Private Sub cmdDelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDelete.Click
         Dim i As Short
-        Dim style As GUI.GDeclaration.ETypeMessageBox
 
         ' Any error jumps to the end and skips UpdateContext without a message.
         On Error GoTo suite
@@ -369,7 +368,7 @@ Friend Class mdiStockControlBook
         ' The row is captured before the confirmation box. After deletion the selection moves to
         ' the previous row, or stays on row 0 when the first row is removed.
         i = List.Bookmark
-        If GUI.GMessageBox.Display(style) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             nbList = nbList - 1
             If nbList <> 0 Then
                 List.UpdateData()

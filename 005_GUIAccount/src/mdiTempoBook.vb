@@ -118,8 +118,7 @@ Friend Class mdiTempoBook
     Private Sub cmdDelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDelete.Click
         On Error GoTo L0
         Dim I As Short = List.Bookmark
-        Dim ETm As GUI.GDeclaration.ETypeMessageBox
-        If GUI.GMessageBox.Display(ETm) = vbYes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = vbYes Then
             nbList = nbList - 1
             ' The grid is only flushed while rows remain.
             If nbList <> 0 Then

@@ -188,7 +188,7 @@ Friend Class mdiTermBook
         ' when the button was pressed.
         book = List.Bookmark
 
-        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelLine) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             nbList = nbList - 1
             ' Pending edits are committed only while rows remain.
             If nbList <> 0 Then List.UpdateData()

@@ -379,7 +379,7 @@ Friend Class mdiTermPayment
         ' The bookmark is read before the confirmation, and after the delete the selection moves
         ' to the previous row, or to row 0.
         bm = List.Bookmark
-        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.Question) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             nbList = nbList - 1
             ' Pending edits are committed only when rows will remain.
             If nbList <> 0 Then

@@ -200,7 +200,7 @@ Inherits GGlobal.AbstractMDIForm
         ' when the button was clicked.
         Dim selectedrow As Short = CType(List.Bookmark, Short)
 
-        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EQuestion) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             ' nbList is decremented first. Grid edits are pushed into X only if rows will remain
             ' after the delete.
             nbList = nbList - 1
