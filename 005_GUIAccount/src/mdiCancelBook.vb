@@ -146,7 +146,7 @@ Friend Class mdiCancelBook
         frmGraphic.ShowDialog()
         GT = frmGraphic.GType
         'if a type of graphic is selected we display the graphic
-        If GT <> GReport.GDeclaration.EGraphicType.EGTNoGraphic Then
+        If GT <> GReport.GDeclaration.EGraphicType.EGTNone Then
             ' EGTNoGraphic from the dialog runs nothing.
             DisplayReport(GT)
         End If
@@ -572,7 +572,7 @@ L0:
 
     Private Sub cmdReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReport.Click
 
-        Dim GT As GReport.GDeclaration.EGraphicType = GReport.GDeclaration.EGraphicType.EGTNoGraphic
+        Dim GT As GReport.GDeclaration.EGraphicType = GReport.GDeclaration.EGraphicType.EGTNone
 
         'loading the report
         DisplayReport(GT)

@@ -93,7 +93,7 @@ Partial Friend Class mdiCrowdsBook
             Cursor = Cursors.WaitCursor
             frmGraph.ShowDialog()
             Rep = frmGraph.GType
-            If Rep <> GReport.GDeclaration.EGraphicType.EGraNone Then
+            If Rep <> GReport.GDeclaration.EGraphicType.EGTNone Then
                 DisplayReport(Rep)
             End If
             Cursor = Cursors.Default
@@ -313,7 +313,7 @@ Partial Friend Class mdiCrowdsBook
     Private Sub cmdReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReport.Click
 
         ' 0 is passed for the plain report, as opposed to a graph type chosen in frmGraphic.
-        DisplayReport(0)
+        DisplayReport(GReport.GDeclaration.EGraphicType.EGTNone)
 
     End Sub
 

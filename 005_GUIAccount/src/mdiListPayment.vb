@@ -149,7 +149,7 @@ Friend Class mdiListPayment
 	
         ' EGTNotChoiced means the dialog was closed without choosing a chart, so no report is
         ' built.
-        If GType <> GReport.GDeclaration.EGraphicType.EGTNotChoiced Then
+        If GType <> GReport.GDeclaration.EGraphicType.EGTNone Then
             DisplayReport(GType)
         End If
 	
@@ -385,7 +385,7 @@ Friend Class mdiListPayment
     End Sub
 
     Private Sub cmdReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReport.Click
-        DisplayReport(0)
+        DisplayReport(GReport.GDeclaration.EGraphicType.EGTNone)
     End Sub
 
     Private Sub InitList()

@@ -119,7 +119,7 @@ Friend Class mdiTermBook
         Value = F.GType
 
         ' ENone means no chart type was chosen, and nothing is shown.
-        If Value <> GReport.GDeclaration.EGraphicType.ENone Then
+        If Value <> GReport.GDeclaration.EGraphicType.EGTNone Then
             DisplayReport(Value)
         End If
 
@@ -590,7 +590,7 @@ ErrorHandler: 'Traitement sur erreur
     End Sub
 
     Private Sub cmdReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReport.Click
-        Call DisplayReport(0)
+        Call DisplayReport(GReport.GDeclaration.EGraphicType.EGTNone)
     End Sub
 
     Private Sub InitCollections()

@@ -103,8 +103,8 @@ Friend Class mdiTermPayment
 		Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 		F.ShowDialog()
 		GType = F.GType
-		' GType 0 means no graphic was chosen; cmdReport_Click passes 0 for the plain report.
-		If GType <> 0 Then
+		' EGTNone means no graphic was chosen; cmdReport_Click passes it for the plain report.
+		If GType <> GReport.GDeclaration.EGraphicType.EGTNone Then
 			DisplayReport(GType)
 		End If
 		Me.Cursor = System.Windows.Forms.Cursors.Default
@@ -288,7 +288,7 @@ Friend Class mdiTermPayment
         'Transfert les valeurs dans la liste et les dates dans de-#-a
         'teste les criteres
         'Affichage des résultats
-        DisplayReport(0)
+        DisplayReport(GReport.GDeclaration.EGraphicType.EGTNone)
     End Sub
 
     Private Sub InitList()

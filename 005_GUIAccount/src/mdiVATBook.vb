@@ -140,8 +140,8 @@ Inherits GGlobal.AbstractMDIForm
         ' Si un type de graphique a été choisit
         ' alors on l'affiche
         GType = frmG.GType
-        ' A non-zero type draws a chart. cmdReport passes 0 for the table view.
-        If GType <> 0 Then DisplayReport(GType)
+        ' Any type but EGTNone draws a chart. cmdReport passes EGTNone for the table view.
+        If GType <> GReport.GDeclaration.EGraphicType.EGTNone Then DisplayReport(GType)
         Me.Cursor = Cursors.Default
     End Sub
     Private Sub cmdNew_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdNew.Click
@@ -597,17 +597,17 @@ eError:
         lstGrp1.DatabaseName = UI.MDataBaseName
         lstGrp1.Language = GBasicGBGlobal_definst.GB.Language
         lstGrp1.Domain = GData.EDomain.EDRptVATBook
-        lstGrp1.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.EGrp1None  ' default value
+        lstGrp1.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone  ' default value
 
         lstGrp2.DatabaseName = UI.MDataBaseName
         lstGrp2.Language = GBasicGBGlobal_definst.GB.Language
         lstGrp2.Domain = GData.EDomain.EDRptVATBook
-        lstGrp2.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.EGrp1None ' default value
+        lstGrp2.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone ' default value
 
         lstGrp3.DatabaseName = UI.MDataBaseName
         lstGrp3.Language = GBasicGBGlobal_definst.GB.Language
         lstGrp3.Domain = GData.EDomain.EDRptVATBook
-        lstGrp3.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.EGrp1None ' default value
+        lstGrp3.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone ' default value
 
     End Sub
 
@@ -618,7 +618,7 @@ eError:
         Call UpdateContext()
     End Sub
     Private Sub cmdReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReport.Click
-        DisplayReport(0)
+        DisplayReport(GReport.GDeclaration.EGraphicType.EGTNone)
     End Sub
     Private Sub InitCollections()
         ' Rebuilds every collection and criterion text from the grid rows. It runs before each
