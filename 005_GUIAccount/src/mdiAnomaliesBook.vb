@@ -409,7 +409,7 @@ L0:
             UI.EndDate.Value = FDate.Value
         End If
         ' The status bar and cursor are reset whether or not Make succeeded.
-        mdiMainForm.MyStatusBar.State(1, String.Empty)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         mdiMainForm.Cursor = Cursors.Default
         If Not Result Then GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
     End Sub

@@ -1036,7 +1036,7 @@ L0:
             GGlobal.UI.EndDate.Value = DateE.Value
         End If
         ' The status bar panel is cleared whether the run worked or not.
-        GGlobal.mdiMainForm.MyStatusBar.State((1), String.Empty)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
 

@@ -542,7 +542,7 @@ L0:
             UI.EndDate.Value = DateEnd.Value
         End If
         ' The status bar and cursor are reset on both paths, before any error is shown.
-        mdiMainForm.MyStatusBar.State(EStatusBarState.Ready, String.Empty)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         mdiMainForm.Cursor = Cursors.Default
 
         If Not rres Then

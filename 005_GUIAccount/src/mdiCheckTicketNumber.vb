@@ -221,7 +221,7 @@ Friend Class mdiCheckTicketNumber
         End If
 
         ' The status bar and cursor are reset in both outcomes, before any error is shown.
-        GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
 
         If Not Print Then

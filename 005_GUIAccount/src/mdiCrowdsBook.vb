@@ -794,7 +794,7 @@ Err_CmdDeleteTvaCode:
         End If
 
         ' The status bar and cursor are reset whether or not the build succeeded.
-        GGlobal.mdiMainForm.MyStatusBar.State(1, "")
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
         GGlobal.mdiMainForm.Cursor = Cursors.Default
 
 

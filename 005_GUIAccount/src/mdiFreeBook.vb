@@ -986,7 +986,7 @@ L0:
 
 		End If
 
-		GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+		GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         GGlobal.mdiMainForm.Cursor = Cursors.Default
 
         ' The error is shown after the cursor and status bar are reset.

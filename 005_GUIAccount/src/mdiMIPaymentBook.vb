@@ -1099,7 +1099,7 @@ Partial Friend Class mdiMIPaymentBook
 		End If
 		
 		' effacer la ligne du statusbar
-		GGlobal.mdiMainForm.MyStatusBar.State(GUI.Statusbar.EStateConstant.EState_Ready, vbNullString)
+		GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, vbNullString)
 		
 		GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
 		

@@ -294,7 +294,7 @@ Partial Friend Class mdiMoreInfoBook
 
         End If
         ' The status bar and cursor are reset on both the success and failure paths.
-        mdiMainForm.MyStatusBar.State(1, String.Empty)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
         If Statistique = False Then
             GUI.GErrorMessage.Display(GA.Error, True)

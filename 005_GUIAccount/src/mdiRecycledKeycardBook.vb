@@ -310,7 +310,7 @@ L0:
 
         ' The status bar and cursor are reset on both the success and the failure path, before any
         ' error is shown.
-        GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
 
         If Not lOK Then

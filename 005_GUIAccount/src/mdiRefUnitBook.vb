@@ -730,7 +730,7 @@ L0:
         End If
 
         ' This runs on success and on failure, so the status bar and cursor are always reset.
-        GGlobal.mdiMainForm.MyStatusBar.State(GDeclaration.EStatusBarMessageIndex.EReadv, String.Empty)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
 
         If Not isDisconnectedStat Then GUI.GErrorMessage.Display(UpgradeSupport.GAccountGAGlobal_definst.GA.Error, True)

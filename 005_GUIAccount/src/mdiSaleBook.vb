@@ -711,7 +711,7 @@ L0:
             GGlobal.UI.EndDate.Value = EndDate.Value
         End If
         ' The status bar and cursor are reset on both the success and the failure path.
-        GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         GGlobal.mdiMainForm.Cursor = Cursors.Default
         If Not ok Then
             GUI.GErrorMessage.Display(UpgradeSupport.GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)

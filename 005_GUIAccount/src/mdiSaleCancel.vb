@@ -117,7 +117,7 @@ Friend Class mdiSaleCancel
 			UI.StartDate.Value = dtStart.Value
 			UI.EndDate.Value = dtEnd.Value
 		End If
-		mdiMainForm.MyStatusBar.State(1, "")
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 		mdiMainForm.Cursor = Cursors.Default
 		If Not bresult Then GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
 	End Sub

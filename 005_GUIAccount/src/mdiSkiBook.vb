@@ -531,7 +531,7 @@ L0:
 
         mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
         ' The progress bar is reset whether or not Make succeeded.
-        mdiMainForm.MyStatusBar.State(GPLApplication.EGPLStatusBar.EGPEProgressEnd, String.Empty)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 
         If Not Res Then
             GUI.GErrorMessage.Display(GA.Error, True, "", "", Nothing)

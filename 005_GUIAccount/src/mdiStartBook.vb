@@ -307,7 +307,7 @@ L0:
 			UI.EndDate.Value = dtEnd.Value
 		End If
 		
-        mdiMainForm.MyStatusBar.State(1, "")
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 
         mdiMainForm.Cursor = Cursors.Default
 		

@@ -225,7 +225,7 @@ Friend Class mdiStockControlBook
 
         End If
         'We change cursor state
-        GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
 
         ' The error is shown only after the cursor and status bar are restored.

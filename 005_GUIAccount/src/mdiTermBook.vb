@@ -969,7 +969,7 @@ ErrorHandler: 'Traitement sur erreur
             UI.EndDate.VALUE = EndDate.VALUE
         End If
         ' The status bar is reset whether or not Make succeeded.
-        mdiMainForm.MyStatusBar.State(1, "")
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 
         mdiMainForm.Cursor = Cursors.Default
         ' The error is shown after the cursor is restored.

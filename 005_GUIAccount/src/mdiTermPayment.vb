@@ -660,7 +660,7 @@ L0:
         End If
 
         ' The status bar is cleared whether or not the report was built.
-        GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
 

@@ -1098,7 +1098,7 @@ eError:
             UI.EndDate.Value = fin.Value
         End If
         ' Modifier la barre d'état
-        mdiMainForm.MyStatusBar.State(1, String.Empty)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         mdiMainForm.Cursor = Cursors.Default
 
         ' Also shown when IsStatGroupDisconnected returned False.
