@@ -233,27 +233,27 @@ L0:
     End Sub
 
     Private Sub LoadMessage()
-        ' Message group 84 is indexed by ELabel values, so renumbering the enum changes which text
+        ' Message group EUIADAnomaliesBook is indexed by ELabel values, so renumbering the enum changes which text
         ' lands on which control.
-        Me.Text = FindMessage(84, ELabel.ETitle)
-        Me.cmdClose.Text = FindMessage(84, ELabel.ELClose)
-        Me.lblexp.Text = FindMessage(84, ELabel.Elblexp)
-        Me.SSTab1.TabPages(0).Text = FindMessage(84, ELabel.ETab1)
-        Me.SSTab1.TabPages(1).Text = FindMessage(84, ELabel.ETab2)
-        Me.cmdReport.Text = FindMessage(84, ELabel.EcmdReport)
-        Me.cmdSave.Text = FindMessage(84, ELabel.EcmdSave)
-        Me.fraDate.Text = FindMessage(84, ELabel.EFraDates)
-        Me.lblDeb.Text = FindMessage(84, ELabel.EDateDeb)
-        Me.lblEnd.Text = FindMessage(84, ELabel.EDateFin)
-        se1 = FindMessage(84, ELabel.E1)
-        se2 = FindMessage(84, ELabel.E2)
-        Me.List.Columns(CCRIT).Caption = FindMessage(84, ELabel.EColCrit)
-        Me.List.Columns(CVALUE).Caption = FindMessage(84, ELabel.EColvalue)
-        Me.List.Columns(CNAME).Caption = FindMessage(84, ELabel.EColName)
-        cmdNew.Text = FindMessage(84, ELabel.EcmdNew)
-        cmdDelete.Text = FindMessage(84, ELabel.EcmdSup)
-        lblCalendar.Text = FindMessage(84, ELabel.ElblCalendar)
-        CmdSaveTo.Text = FindMessage(84, ELabel.ELblSaveTo)
+        Me.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.ETitle)
+        Me.cmdClose.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.ELClose)
+        Me.lblexp.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.Elblexp)
+        Me.SSTab1.TabPages(0).Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.ETab1)
+        Me.SSTab1.TabPages(1).Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.ETab2)
+        Me.cmdReport.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.EcmdReport)
+        Me.cmdSave.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.EcmdSave)
+        Me.fraDate.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.EFraDates)
+        Me.lblDeb.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.EDateDeb)
+        Me.lblEnd.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.EDateFin)
+        se1 = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.E1)
+        se2 = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.E2)
+        Me.List.Columns(CCRIT).Caption = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.EColCrit)
+        Me.List.Columns(CVALUE).Caption = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.EColvalue)
+        Me.List.Columns(CNAME).Caption = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.EColName)
+        cmdNew.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.EcmdNew)
+        cmdDelete.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.EcmdSup)
+        lblCalendar.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.ElblCalendar)
+        CmdSaveTo.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.ELblSaveTo)
         Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
     End Sub
@@ -342,16 +342,16 @@ L0:
 	Private Sub LoadGRPList()
         lstGrp1.DatabaseName = UI.MDataBaseName
         lstGrp1.Language = GBasicGBGlobal_definst.GB.Language
-        ' All three grouping lists share domain 85 and start at 11.
-        lstGrp1.Domain = 85
+        ' All three grouping lists share domain EUIADAnomaliesBookGrpCriteria and start at 11.
+        lstGrp1.Domain = EUIAccountDomain.EUIADAnomaliesBookGrpCriteria
         lstGrp1.BoundText = 11
         lstGrp2.DatabaseName = UI.MDataBaseName
         lstGrp2.Language = GBasicGBGlobal_definst.GB.Language
-        lstGrp2.Domain = 85
+        lstGrp2.Domain = EUIAccountDomain.EUIADAnomaliesBookGrpCriteria
         lstGrp2.BoundText = 11
         lstGrp3.DatabaseName = UI.MDataBaseName
         lstGrp3.Language = GBasicGBGlobal_definst.GB.Language
-        lstGrp3.Domain = 85
+        lstGrp3.Domain = EUIAccountDomain.EUIADAnomaliesBookGrpCriteria
         lstGrp3.BoundText = 11
 	End Sub
 	
@@ -486,34 +486,34 @@ L0:
         With Me.List.Columns(0).ValueItems
             i = New ValueItem
             i.Value = CStr(1)
-            i.DisplayValue = FindMessage(15, 1)
+            i.DisplayValue = FindMessage(EUIAccountDomain.EUIADReportCriteria, 1)
             .Values.Add(i)
             i = New ValueItem
             i.Value = CStr(2)
-            i.DisplayValue = FindMessage(15, 2)
+            i.DisplayValue = FindMessage(EUIAccountDomain.EUIADReportCriteria, 2)
             .Values.Add(i)
             i = New ValueItem
             i.Value = CStr(3)
-            i.DisplayValue = FindMessage(15, 3)
+            i.DisplayValue = FindMessage(EUIAccountDomain.EUIADReportCriteria, 3)
             .Values.Add(i)
             i = New ValueItem
             i.Value = CStr(30)
-            i.DisplayValue = FindMessage(15, 30)
+            i.DisplayValue = FindMessage(EUIAccountDomain.EUIADReportCriteria, 30)
             .Values.Add(i)
             i = New ValueItem
             i.Value = CStr(42)
-            i.DisplayValue = FindMessage(15, 42)
+            i.DisplayValue = FindMessage(EUIAccountDomain.EUIADReportCriteria, 42)
             .Values.Add(i)
             .Translate = True
         End With
         With Me.List.Columns(1).ValueItems
             i = New ValueItem
             i.Value = CStr(0)
-            i.DisplayValue = FindMessage(21, 0)
+            i.DisplayValue = FindMessage(EUIAccountDomain.EUIADEgalCriteria, 0)
             .Values.Add(i)
             i = New ValueItem
             i.Value = CStr(1)
-            i.DisplayValue = FindMessage(21, 1)
+            i.DisplayValue = FindMessage(EUIAccountDomain.EUIADEgalCriteria, 1)
             .Values.Add(i)
             .Translate = True
         End With
@@ -656,7 +656,7 @@ L0:
         End If
         mdiMainForm.Cursor = Cursors.Default
         Me.Create = False
-        Me.Text = FindMessage(84, 0) & " - " & Report.Code.Value
+        Me.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, 0) & " - " & Report.Code.Value
 	End Sub
 	
     ''' <summary>

@@ -91,7 +91,7 @@ Friend Class mdiCancelBook
     Dim frmLoaded As Boolean
 
     ''' <summary>
-    ''' These values are the message numbers read with FindMessage under enuCancelBook. E1 and E2
+    ''' These values are the message numbers read with FindMessage under EUIADCancelBook. E1 and E2
     ''' are the period error texts kept in se1 and se2. Renumbering them changes which texts are
     ''' shown.
     ''' </summary>
@@ -352,29 +352,29 @@ L0:
     End Sub
 
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.ETitle)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.ELClose)
-        lblexp.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.Elblexp)
-        SSTab1.TabPages.Item(0).Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.ETab1)
-        SSTab1.TabPages.Item(1).Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.ETab2)
-        cmdReport.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EcmdReport)
-        cmdGraphic.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EcmdGraphic)
-        CmdSave.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EcmdSave)
-        fraDate.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EFraDates)
-        lblDeb.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EDateDeb)
-        lblEnd.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EDateFin)
-        se1 = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.E1)
-        se2 = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.E2)
-        List.Columns(0).Caption = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EColCrit)
-        List.Columns(2).Caption = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EColvalue)
-        List.Columns(3).Caption = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EColName)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.ETitle)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.ELClose)
+        lblexp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.Elblexp)
+        SSTab1.TabPages.Item(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.ETab1)
+        SSTab1.TabPages.Item(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.ETab2)
+        cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EcmdReport)
+        cmdGraphic.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EcmdGraphic)
+        CmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EcmdSave)
+        fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EFraDates)
+        lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EDateDeb)
+        lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EDateFin)
+        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.E1)
+        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.E2)
+        List.Columns(0).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EColCrit)
+        List.Columns(2).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EColvalue)
+        List.Columns(3).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EColName)
 
-        chkDetail.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EchkDetail)
-        cmdNew.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EcmdNew)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EcmdSup)
-        chkDetailGroup.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EchkDetailGroup)
-        lblCalendar.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.ElblCalendar)
-        CmdSaveTo.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.EcmdSaveTo)
+        chkDetail.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EchkDetail)
+        cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EcmdSup)
+        chkDetailGroup.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EchkDetailGroup)
+        lblCalendar.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.ElblCalendar)
+        CmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.EcmdSaveTo)
         cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
     ''' <summary>
@@ -556,17 +556,17 @@ L0:
         lstGrp1.DatabaseName = UI.MDataBaseName
         ' All three grouping lists use the same domain and default. A loaded model replaces the
         ' default in mdiCancelBook_Load.
-        lstGrp1.Domain = CStr(37)
+        lstGrp1.Domain = CStr(EUIAccountDomain.EUIADCancelBookGrpCriteria)
         lstGrp1.BoundText = CStr(8)
 
         lstGrp2.Language = GBasicGBGlobal_definst.GB.Language
         lstGrp2.DatabaseName = UI.MDataBaseName
-        lstGrp2.Domain = CStr(37)
+        lstGrp2.Domain = CStr(EUIAccountDomain.EUIADCancelBookGrpCriteria)
         lstGrp2.BoundText = CStr(8)
 
         lstGrp3.Language = GBasicGBGlobal_definst.GB.Language
         lstGrp3.DatabaseName = UI.MDataBaseName
-        lstGrp3.Domain = CStr(37)
+        lstGrp3.Domain = CStr(EUIAccountDomain.EUIADCancelBookGrpCriteria)
         lstGrp3.BoundText = CStr(8)
     End Sub
 
@@ -723,75 +723,75 @@ L0:
             ' offers, not only what the grid column shows.
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCStatGroup
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCStatGroup)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCStatGroup)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCShift
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCShift)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCShift)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCUser
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCUser)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCUser)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCCashDeskModel
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCCashDeskModel)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCCashDeskModel)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCCashDesk
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCCashDesk)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCCashDesk)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCTicket
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCTicket)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCTicket)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCUnit
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCUnit)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCUnit)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCProductType
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCProductType)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCProductType)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCCustomerType
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCCustomerType)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCCustomerType)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCValidity
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCValidity)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCValidity)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCGRPTicketType
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCGRPTicketType)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCGRPTicketType)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCGRPTicketAcc
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCGRPTicketAcc)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCGRPTicketAcc)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCPriceGroup
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCPriceGroup)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCPriceGroup)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCContractCustomer
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCContractCustomer)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCContractCustomer)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCContractCustomerType
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCContractCustomerType)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCContractCustomerType)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCContractType
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCContractType)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCContractType)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCContract
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCContract)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCContract)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCAmount
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCAmount)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCAmount)
             .Values.Add(nitem)
             ' The supervisor-code criterion is offered only when IsNewCashDesk is true.
             ' LoadReport, LoadList and SaveData still handle supervisor rows of a saved model
@@ -799,16 +799,16 @@ L0:
             If GGBasic.IsNewCashDesk Then
                 nitem = New C1.Win.C1TrueDBGrid.ValueItem
                 nitem.Value = GReport.GDeclaration.EReportCriteria.ERCSupervisorCode
-                nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCSupervisorCode)
+                nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCSupervisorCode)
                 .Values.Add(nitem)
             End If
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCOperationType
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCOperationType)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCOperationType)
             .Values.Add(nitem)
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EReportCriteria.ERCExternalref
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuReportCriteria, GReport.GDeclaration.EReportCriteria.ERCExternalref)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.EReportCriteria.ERCExternalref)
             .Values.Add(nitem)
             ' With Translate on, the grid shows DisplayValue for the stored number. X keeps
             ' numeric codes while the user sees the texts.
@@ -822,12 +822,12 @@ L0:
             ' The equality column gets the same treatment: stored codes, shown texts.
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EEgalCriteria.EEgal
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuEqual, GReport.GDeclaration.EEgalCriteria.EEgal)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, GReport.GDeclaration.EEgalCriteria.EEgal)
             .Values.Add(nitem)
 
             nitem = New C1.Win.C1TrueDBGrid.ValueItem
             nitem.Value = GReport.GDeclaration.EEgalCriteria.ENoEgal
-            nitem.DisplayValue = GGlobal.MMessage.FindMessage(ENumMsg.enuEqual, GReport.GDeclaration.EEgalCriteria.ENoEgal)
+            nitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, GReport.GDeclaration.EEgalCriteria.ENoEgal)
             .Values.Add(nitem)
             .Translate = True
         End With
@@ -1318,7 +1318,7 @@ L0:
         ' From here on the form works on the stored model: the next Save calls Update, and the
         ' title shows its code.
         Create = False
-        Me.Text = GGlobal.MMessage.FindMessage(ENumMsg.enuCancelBook, ELabel.ETitle)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCancelBook, ELabel.ETitle)
         Me.Text = Me.Text & " - " & Report.Code.Value
     End Sub
 #End Region

@@ -19,11 +19,11 @@ Friend Class mdiCardBook
 
     ''' <summary>
     ''' Offset added to ESaleJournal to pick the report type, and to 30 to pick the title message in
-    ''' group 51.
+    ''' group EUIADCardBook.
     ''' </summary>
     Public CardType As Short
     ''' <summary>
-    ''' Each value equals the message number in group 51 that LoadMessage reads for that caption.
+    ''' Each value equals the message number in group EUIADCardBook that LoadMessage reads for that caption.
     ''' ETitle is 0, ELClose is 1, EcmdSaveTo is 20, and so on.
     ''' </summary>
     Private Enum ELabel
@@ -303,29 +303,29 @@ L0:
     End Sub
 
     Private Sub LoadMessage()
-        Me.Text = MMessage.FindMessage(51, 0)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 0)
         ' The title is built from three message parts, and the middle part depends on CardType.
         ' For example, CardType 3 reads message 33.
-        Me.Text = Me.Text & " " & MMessage.FindMessage(51, 30 + CardType)
-        Me.Text = Me.Text & " " & MMessage.FindMessage(51, 7)
-        Me.cmdClose.Text = MMessage.FindMessage(51, 1)
-        Me.lblexp.Text = MMessage.FindMessage(51, 6)
-        Me.SSTab1.TabPages(0).Text = MMessage.FindMessage(51, 10)
-        Me.SSTab1.TabPages(1).Text = MMessage.FindMessage(51, 11)
-        Me.cmdReport.Text = MMessage.FindMessage(51, 12)
-        Me.CmdSave.Text = MMessage.FindMessage(51, 18)
-        Me.fraDate.Text = MMessage.FindMessage(51, 13)
-        Me.lblDeb.Text = MMessage.FindMessage(51, 14)
-        Me.lblEnd.Text = MMessage.FindMessage(51, 15)
-        se1 = MMessage.FindMessage(51, 16)
-        se2 = MMessage.FindMessage(51, 17)
-        Me.List.Columns(CCRIT).Caption = MMessage.FindMessage(51, 2)
-        Me.List.Columns(CVALUE).Caption = MMessage.FindMessage(51, 3)
-        Me.List.Columns(CNAME).Caption = MMessage.FindMessage(51, 21)
-        Me.chkDetail.Text = MMessage.FindMessage(51, 19)
-        Me.cmdNew.Text = MMessage.FindMessage(51, 4)
-        Me.cmdDelete.Text = MMessage.FindMessage(51, 5)
-        Me.CmdSaveTo.Text = MMessage.FindMessage(51, 20)
+        Me.Text = Me.Text & " " & MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 30 + CardType)
+        Me.Text = Me.Text & " " & MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 7)
+        Me.cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 1)
+        Me.lblexp.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 6)
+        Me.SSTab1.TabPages(0).Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 10)
+        Me.SSTab1.TabPages(1).Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 11)
+        Me.cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 12)
+        Me.CmdSave.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 18)
+        Me.fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 13)
+        Me.lblDeb.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 14)
+        Me.lblEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 15)
+        se1 = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 16)
+        se2 = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 17)
+        Me.List.Columns(CCRIT).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 2)
+        Me.List.Columns(CVALUE).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 3)
+        Me.List.Columns(CNAME).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 21)
+        Me.chkDetail.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 19)
+        Me.cmdNew.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 4)
+        Me.cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 5)
+        Me.CmdSaveTo.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 20)
         Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.EEdit)
     End Sub
 
@@ -449,17 +449,17 @@ L0:
         Me.lstgrp.Language = GBasicGBGlobal_definst.GB.Language
         ' All three grouping lists show the same domain, 52, so every level offers the same
         ' choices.
-        Me.lstgrp.Domain = CStr(52)
+        Me.lstgrp.Domain = CStr(EUIAccountDomain.EUIADCardBookGrpCriteria)
         Me.lstgrp.BoundText = CStr(0)
 
         Me.lstgrp2.DatabaseName = UI.MDataBaseName
         Me.lstgrp2.Language = GBasicGBGlobal_definst.GB.Language
-        Me.lstgrp2.Domain = CStr(52)
+        Me.lstgrp2.Domain = CStr(EUIAccountDomain.EUIADCardBookGrpCriteria)
         Me.lstgrp2.BoundText = CStr(0)
 
         Me.lstgrp3.DatabaseName = UI.MDataBaseName
         Me.lstgrp3.Language = GBasicGBGlobal_definst.GB.Language
-        Me.lstgrp3.Domain = CStr(52)
+        Me.lstgrp3.Domain = CStr(EUIAccountDomain.EUIADCardBookGrpCriteria)
         Me.lstgrp3.BoundText = CStr(0)
     End Sub
 
@@ -642,72 +642,72 @@ NextCrit:
             Dim V As ValueItem
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCUser, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCUser)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCUser)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCCashDeskModel, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCCashDeskModel)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCCashDeskModel)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCCashDesk, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCCashDesk)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCCashDesk)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCTicket, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCTicket)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCTicket)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCUnit, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCUnit)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCUnit)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCProductType, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCProductType)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCProductType)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCCustomerType, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCCustomerType)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCCustomerType)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCValidity, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCValidity)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCValidity)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCGRPTicketType, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCGRPTicketType)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCGRPTicketType)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCGRPTicketAcc, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCGRPTicketAcc)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCGRPTicketAcc)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCPriceGroup, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCPriceGroup)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCPriceGroup)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCContractCustomer, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCContractCustomer)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCContractCustomer)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCCardCompany, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCCardCompany)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCCardCompany)
             .Values.Add(V)
 
             V = New ValueItem
             V.Value = CType(EReportCriteria.ERCCardNumber, String)
-            V.DisplayValue = MMessage.FindMessage(15, EReportCriteria.ERCCardNumber)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCCardNumber)
             .Values.Add(V)
 
             .Translate = True
@@ -718,11 +718,11 @@ NextCrit:
             Dim V As C1.Win.C1TrueDBGrid.ValueItem
             V = New C1.Win.C1TrueDBGrid.ValueItem
             V.Value = CType(EEgalCriteria.EEgal, String)
-            V.DisplayValue = MMessage.FindMessage(21, EEgalCriteria.EEgal)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EEgalCriteria.EEgal)
             .Values.Add(V)
             V = New C1.Win.C1TrueDBGrid.ValueItem
             V.Value = CType(EEgalCriteria.ENoEgal, String)
-            V.DisplayValue = MMessage.FindMessage(21, EEgalCriteria.ENoEgal)
+            V.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EEgalCriteria.ENoEgal)
             .Values.Add(V)
             .Translate = True
         End With
@@ -950,9 +950,9 @@ NextCrit:
         ' From here on, the window works on the saved model, so a later Save updates it instead of
         ' asking for a name.
         Me.Create = False
-        Me.Text = MMessage.FindMessage(51, 0)
-        Me.Text = Me.Text & " " & MMessage.FindMessage(51, 30 + CardType)
-        Me.Text = Me.Text & " " & MMessage.FindMessage(51, 7)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 0)
+        Me.Text = Me.Text & " " & MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 30 + CardType)
+        Me.Text = Me.Text & " " & MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 7)
         Me.Text = Me.Text & " - " & Report.Code.Value
         mdiMainForm.Cursor = Cursors.Default
     End Sub

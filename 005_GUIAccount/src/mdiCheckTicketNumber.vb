@@ -43,7 +43,7 @@ Friend Class mdiCheckTicketNumber
 
 
     ''' <summary>
-    ''' The values are message indexes within EPHCheckTicketNumber. Some are also passed as literal
+    ''' The values are message indexes within EUIADCheckTicketNumber. Some are also passed as literal
     ''' numbers in LoadMessage, so renumbering them changes the captions.
     ''' </summary>
     Private Enum ELabel
@@ -136,22 +136,22 @@ Friend Class mdiCheckTicketNumber
     End Sub
 	
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, 0)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, 1)
-        lblexp.Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, 6)
-        cmdReport.Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, 12)
-        fraDate.Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, ELabel.EFraDates)
-        lblDeb.Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, ELabel.EDateDeb)
-        lblEnd.Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, ELabel.EDateFin)
-        se1 = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, ELabel.E1)
-        se2 = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, ELabel.E2)
-        SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, ELabel.ETab1)
-        SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, ELabel.ETab2)
-        List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, 2)
-        List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, 3)
-        List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, 7)
-        cmdNew.Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, 4)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCheckTicketNumber, 5)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 0)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 1)
+        lblexp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 6)
+        cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 12)
+        fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.EFraDates)
+        lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.EDateDeb)
+        lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.EDateFin)
+        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.E1)
+        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.E2)
+        SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.ETab1)
+        SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.ETab2)
+        List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 2)
+        List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 3)
+        List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 7)
+        cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 4)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 5)
         cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
 
@@ -296,17 +296,17 @@ Friend Class mdiCheckTicketNumber
 
         V = New ValueItem
         V.Value = 1
-        V.DisplayValue = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCriterias, 1)
+        V.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumberGrpCriteria, 1)
         List.Columns(CCRIT).ValueItems.Values.Add(V)
 
         V = New ValueItem
         V.Value = 2
-        V.DisplayValue = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCriterias, 2)
+        V.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumberGrpCriteria, 2)
         List.Columns(CCRIT).ValueItems.Values.Add(V)
 
         V = New ValueItem
         V.Value = 3
-        V.DisplayValue = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHCriterias, 3)
+        V.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumberGrpCriteria, 3)
         List.Columns(CCRIT).ValueItems.Values.Add(V)
 
         ' With Translate on, the grid shows the message text instead of the numeric code 1 to 3.
@@ -315,12 +315,12 @@ Friend Class mdiCheckTicketNumber
 
         V = New ValueItem
         V.Value = 0
-        V.DisplayValue = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHEGAL, 0)
+        V.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 0)
         List.Columns(CEGAL).ValueItems.Values.Add(V)
 
         V = New ValueItem
         V.Value = 1
-        V.DisplayValue = GGlobal.MMessage.FindMessage(GGlobal.EPHFMessages.EPHEGAL, 1)
+        V.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 1)
         List.Columns(CEGAL).ValueItems.Values.Add(V)
 
         ' Equality is coded as 0 or 1 and shown as text.
@@ -347,7 +347,7 @@ Friend Class mdiCheckTicketNumber
 	Private Sub LoadGRPList()
 		lstgrp.DatabaseName = GGlobal.UI.MDataBaseName
 		lstgrp.Language = GBasicGBGlobal_definst.GB.Language
-        lstgrp.Domain = CStr(EListDomains.ELCheckTicketNumberDomain)
+        lstgrp.Domain = CStr(EUIAccountDomain.EUIADCheckTicketNumberGrpCriteria)
         lstgrp.BoundText = CStr(ECheckTicketNumberGrpCriteria.ECTNCheckTicketNumber)
 	End Sub
 	

@@ -195,30 +195,30 @@ Partial Friend Class mdiCrowdsBook
 
     Private Sub LoadMessage()
 
-        ' All captions come from message group 75, indexed by the ELabel value. The order of the
+        ' All captions come from message group EUIADCrowdsBook, indexed by the ELabel value. The order of the
         ' enum must therefore match the stored messages.
-        cmdNew.Text = GGlobal.MMessage.FindMessage(75, ELabel.EcmdNew)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(75, ELabel.EcmdDelete)
-        Me.Text = GGlobal.MMessage.FindMessage(75, ELabel.ETitle)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(75, ELabel.ELClose)
-        SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(75, ELabel.ETab1)
-        SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(75, ELabel.ETab2)
-        cmdReport.Text = GGlobal.MMessage.FindMessage(75, ELabel.EcmdReport)
-        cmdGraphic.Text = GGlobal.MMessage.FindMessage(75, ELabel.EcmdGraphic)
-        fraDate.Text = GGlobal.MMessage.FindMessage(75, ELabel.EFraDates)
-        lblDeb.Text = GGlobal.MMessage.FindMessage(75, ELabel.EDateDeb)
-        lblEnd.Text = GGlobal.MMessage.FindMessage(75, ELabel.EDateFin)
-        se1 = GGlobal.MMessage.FindMessage(75, ELabel.E1)
-        se2 = GGlobal.MMessage.FindMessage(75, ELabel.E2)
-        CmdSave.Text = GGlobal.MMessage.FindMessage(75, ELabel.esave)
-        chkDetail.Text = GGlobal.MMessage.FindMessage(75, ELabel.EchkDetail)
-        List.Columns(0).Caption = GGlobal.MMessage.FindMessage(75, ELabel.EColCrit)
-        List.Columns(2).Caption = GGlobal.MMessage.FindMessage(75, ELabel.EColValu)
-        List.Columns(3).Caption = GGlobal.MMessage.FindMessage(75, ELabel.EColName)
-        Me.lblCalendar.Text = GGlobal.MMessage.FindMessage(75, ELabel.ElblCalendar)
-        Me.chkDetailGroup.Text = GGlobal.MMessage.FindMessage(75, ELabel.EchkDetailGroup)
-        Me.lblEchantillon.Text = GGlobal.MMessage.FindMessage(75, ELabel.EcmdEchantillon)
-        Me.cmdSaveTo.Text = GGlobal.MMessage.FindMessage(75, ELabel.EcmdSaveTo)
+        cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EcmdDelete)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.ETitle)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.ELClose)
+        SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.ETab1)
+        SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.ETab2)
+        cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EcmdReport)
+        cmdGraphic.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EcmdGraphic)
+        fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EFraDates)
+        lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EDateDeb)
+        lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EDateFin)
+        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.E1)
+        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.E2)
+        CmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.esave)
+        chkDetail.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EchkDetail)
+        List.Columns(0).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EColCrit)
+        List.Columns(2).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EColValu)
+        List.Columns(3).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EColName)
+        Me.lblCalendar.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.ElblCalendar)
+        Me.chkDetailGroup.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EchkDetailGroup)
+        Me.lblEchantillon.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EcmdEchantillon)
+        Me.cmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EcmdSaveTo)
         Me.cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
     End Sub
@@ -263,21 +263,21 @@ Partial Friend Class mdiCrowdsBook
         With lstGrp1
             .Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
             .DatabaseName = UI.MDataBaseName
-            .Domain = GReport.GDeclaration.EReportCriteria.ERCGrpCrowd
+            .Domain = EUIAccountDomain.EUIADCrowdsBookGrpCriteria
             .BoundText = 8 'Date
         End With
 
         With lstGrp2
             .Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
             .DatabaseName = UI.MDataBaseName
-            .Domain = GReport.GDeclaration.EReportCriteria.ERCGrpCrowd
+            .Domain = EUIAccountDomain.EUIADCrowdsBookGrpCriteria
             .BoundText = 8 'Date
         End With
 
         With lstGrp3
             .Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
             .DatabaseName = UI.MDataBaseName
-            .Domain = GReport.GDeclaration.EReportCriteria.ERCGrpCrowd
+            .Domain = EUIAccountDomain.EUIADCrowdsBookGrpCriteria
             .BoundText = 8 'Date
         End With
 
@@ -290,7 +290,7 @@ Partial Friend Class mdiCrowdsBook
         With GComboUniteEchantillon
             .Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
             .DatabaseName = UI.MDataBaseName
-            .Domain = GReport.GDeclaration.EReportCriteria.ERCCalendarUnite
+            .Domain = EUIAccountDomain.EUIADCrowdsBookEchantillon
             .BoundText = 18 'Jour
         End With
 
@@ -320,34 +320,34 @@ Partial Friend Class mdiCrowdsBook
     Private Sub InitList()
         Dim V As C1.Win.C1TrueDBGrid.ValueItem
 
-        ' Codes 1 to 3 display as criterion labels from message group 15. Translate makes the grid
+        ' Codes 1 to 3 display as criterion labels from message group EUIADReportCriteria. Translate makes the grid
         ' show those labels instead of the raw codes. These same items are the choices offered in
         ' frmCriteria.
         With List.Columns(0).ValueItems
             V = New C1.Win.C1TrueDBGrid.ValueItem
             V.Value = 1
-            V.DisplayValue = GGlobal.MMessage.FindMessage(15, 1)
+            V.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 1)
             .Values.Add(V)
             V = New C1.Win.C1TrueDBGrid.ValueItem
             V.Value = 2
-            V.DisplayValue = GGlobal.MMessage.FindMessage(15, 2)
+            V.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 2)
             .Values.Add(V)
             V = New C1.Win.C1TrueDBGrid.ValueItem
             V.Value = 3
-            V.DisplayValue = GGlobal.MMessage.FindMessage(15, 3)
+            V.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 3)
             .Values.Add(V)
             .Translate = True
         End With
 
-        ' The equality column shows 0 and 1 as labels from message group 21.
+        ' The equality column shows 0 and 1 as labels from message group EUIADEgalCriteria.
         With List.Columns(1).ValueItems
             V = New C1.Win.C1TrueDBGrid.ValueItem
             V.Value = 0
-            V.DisplayValue = GGlobal.MMessage.FindMessage(21, 0)
+            V.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 0)
             .Values.Add(V)
             V = New C1.Win.C1TrueDBGrid.ValueItem
             V.Value = 1
-            V.DisplayValue = GGlobal.MMessage.FindMessage(21, 1)
+            V.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 1)
             .Values.Add(V)
             .Translate = True
         End With
@@ -593,7 +593,7 @@ Err_CmdDeleteTvaCode:
         GGlobal.UI.StartDate.Value = mskDateDeb.Text
         GGlobal.UI.EndDate.Value = mskDateEnd.Text
 
-        Me.Text = GGlobal.MMessage.FindMessage(75, ELabel.ETitle)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.ETitle)
         Me.Text = Me.Text & " - " & Report.Code.Value
 
         GGlobal.mdiMainForm.Cursor = Cursors.Default
@@ -829,8 +829,8 @@ Err_CmdDeleteTvaCode:
 
         If Frequency = 0 Then
 
-            msg = GGlobal.MMessage.FindMessage(75, ELabel.EMsgFrqUnitEchantillon)
-            title = GGlobal.MMessage.FindMessage(75, ELabel.ETitle)
+            msg = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EMsgFrqUnitEchantillon)
+            title = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.ETitle)
             GUI.GMessageBox.Exclamation(msg, title)
 
         Else
@@ -841,22 +841,22 @@ Err_CmdDeleteTvaCode:
             ' Only after that are the step sizes capped: at most 90 minutes or 8 hours.
             If booGraph Then
                 If Max > 2 And (Unite = GReport.GDeclaration.ECalendarUnite.ECATHours Or Unite = GReport.GDeclaration.ECalendarUnite.ECATMinutes) Then
-                    title = GGlobal.MMessage.FindMessage(75, ELabel.EMsgQueLesJours)
-                    msg = GGlobal.MMessage.FindMessage(75, ELabel.ETitle)
+                    title = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EMsgQueLesJours)
+                    msg = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.ETitle)
                     GUI.GMessageBox.Exclamation(title, msg)
                     GComboUniteEchantillon.Focus()
                 ElseIf Max > 1 And Unite = GReport.GDeclaration.ECalendarUnite.ECATMinutes Then
-                    msg = GGlobal.MMessage.FindMessage(75, ELabel.EMsgPasLesMinutes)
-                    title = GGlobal.MMessage.FindMessage(75, ELabel.ETitle)
+                    msg = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EMsgPasLesMinutes)
+                    title = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.ETitle)
                     GUI.GMessageBox.Exclamation(msg, title)
                     GComboUniteEchantillon.Focus()
                 ElseIf Unite = GReport.GDeclaration.ECalendarUnite.ECATMinutes And Frequency > 90 Then
-                    title = GGlobal.MMessage.FindMessage(75, ELabel.EMsgNbMinutes)
-                    msg = GGlobal.MMessage.FindMessage(75, ELabel.ETitle)
+                    title = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EMsgNbMinutes)
+                    msg = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.ETitle)
                     GUI.GMessageBox.Exclamation(title, msg)
                 ElseIf Unite = GReport.GDeclaration.ECalendarUnite.ECATHours And Frequency > 8 Then
-                    msg = GGlobal.MMessage.FindMessage(75, ELabel.EMsgNbHeures)
-                    title = GGlobal.MMessage.FindMessage(75, ELabel.ETitle)
+                    msg = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.EMsgNbHeures)
+                    title = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBook, ELabel.ETitle)
                     GUI.GMessageBox.Exclamation(msg, title)
                 Else
                     ChkFrequency = True

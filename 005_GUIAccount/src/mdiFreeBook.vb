@@ -89,7 +89,7 @@ Friend Class mdiFreeBook
 
 
 	''' <summary>
-	''' These are message numbers within message group 27. The values 8 and 9 are not used.
+	''' These are message numbers within message group EUIADFreeBook. The values 8 and 9 are not used.
 	''' </summary>
 	Private Enum ELabel
 		ETitle = 0
@@ -321,33 +321,33 @@ L0:
 
     Private Sub LoadMessage()
 
-        Me.Text = GGlobal.MMessage.FindMessage(27, ELabel.ETitle)
-	Me.cmdClose.Text = GGlobal.MMessage.FindMessage(27, ELabel.ELClose)
-	Me.lblexp.Text = GGlobal.MMessage.FindMessage(27, ELabel.Elblexp)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.ETitle)
+	Me.cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.ELClose)
+	Me.lblexp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.Elblexp)
 
-        Me.SSTab1.TabPages.Item(0).Text = GGlobal.MMessage.FindMessage(27, ELabel.ETab1)
-	Me.SSTab1.TabPages.Item(1).Text = GGlobal.MMessage.FindMessage(27, ELabel.ETab2)
-	Me.cmdReport.Text = GGlobal.MMessage.FindMessage(27, ELabel.EcmdReport)
-	Me.cmdGraphic.Text = GGlobal.MMessage.FindMessage(27, ELabel.EcmdGraphic)
-	Me.CmdSave.Text = GGlobal.MMessage.FindMessage(27, ELabel.EcmdSave)
+        Me.SSTab1.TabPages.Item(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.ETab1)
+	Me.SSTab1.TabPages.Item(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.ETab2)
+	Me.cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EcmdReport)
+	Me.cmdGraphic.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EcmdGraphic)
+	Me.CmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EcmdSave)
 
-        Me.fraDate.Text = GGlobal.MMessage.FindMessage(27, ELabel.EFraDates)
-	Me.lblDeb.Text = GGlobal.MMessage.FindMessage(27, ELabel.EDateDeb)
-        Me.lblEnd.Text = GGlobal.MMessage.FindMessage(27, ELabel.EDateFin)
-        se1 = GGlobal.MMessage.FindMessage(27, ELabel.E1)
-        se2 = GGlobal.MMessage.FindMessage(27, ELabel.E2)
+        Me.fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EFraDates)
+	Me.lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EDateDeb)
+        Me.lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EDateFin)
+        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.E1)
+        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.E2)
 
-        List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(27, ELabel.EColCrit)
-        List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(27, ELabel.EColvalue)
-        List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(27, ELabel.EColName)
-        Me.chkDetail.Text = GGlobal.MMessage.FindMessage(27, ELabel.EchkDetail)
-        Me.cmdNew.Text = GGlobal.MMessage.FindMessage(27, ELabel.EcmdNew)
-        Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(27, ELabel.EcmdSup)
+        List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EColCrit)
+        List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EColvalue)
+        List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EColName)
+        Me.chkDetail.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EchkDetail)
+        Me.cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EcmdNew)
+        Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EcmdSup)
 
-        Me.lblCalendar.Text = GGlobal.MMessage.FindMessage(27, ELabel.ElblCalendar)
-        Me.chkDetailGroup.Text = GGlobal.MMessage.FindMessage(27, ELabel.EchkDetailGroup)
+        Me.lblCalendar.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.ElblCalendar)
+        Me.chkDetailGroup.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EchkDetailGroup)
 
-        Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(27, ELabel.EcmdSaveTo)
+        Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.EcmdSaveTo)
         Me.cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
 	End Sub
@@ -530,15 +530,15 @@ L0:
 
 	lstGrp1.DatabaseName = UI.MDataBaseName
         lstGrp1.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
-	lstGrp1.Domain = CType(GBasic.GBDeclaration.ECBModuleDomains.EMDDecounting, String)
+	lstGrp1.Domain = CType(EUIAccountDomain.EUIADSaleBookGrpCriteria, String)
         lstGrp1.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone
 	lstGrp2.DatabaseName = UI.MDataBaseName
         lstGrp2.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
-	lstGrp2.Domain = CType(GBasic.GBDeclaration.ECBModuleDomains.EMDDecounting, String)
+	lstGrp2.Domain = CType(EUIAccountDomain.EUIADSaleBookGrpCriteria, String)
         lstGrp2.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone
 	lstGrp3.DatabaseName = UI.MDataBaseName
 	lstGrp3.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
-	lstGrp3.Domain = CType(GBasic.GBDeclaration.ECBModuleDomains.EMDDecounting, String)
+	lstGrp3.Domain = CType(EUIAccountDomain.EUIADSaleBookGrpCriteria, String)
 	lstGrp3.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone
 
 	End Sub
@@ -608,7 +608,7 @@ L0:
 	If Not (Trim(X.Value(i, CVALUE)) = String.Empty Or Trim(X.Value(i, CVALUE)) = "*") Then
 
 	  ' Each kept row is offered to every FillColCrit call, each with its own number. These
-	  ' numbers match the message numbers InitList passes to FindMessage(15, n) for the same
+	  ' numbers match the message numbers InitList passes to FindMessage(EUIAccountDomain.EUIADReportCriteria, n) for the same
 	  ' criterion, so the two lists must stay in step.
 	  FillColCrit(X.Value(i, CCRIT), X.Value(i, CEGAL), X.Value(i, CVALUE), X.Value(i, CNAME), 35, Stats, SStats, False) 'Stat Group
 	  FillColCrit(X.Value(i, CCRIT), X.Value(i, CEGAL), X.Value(i, CVALUE), X.Value(i, CNAME), 19, shifts, sShifts, False) 'Shift
@@ -669,72 +669,72 @@ L0:
 
             VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EReportCriteria.ERCStatGroup
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 35)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 35)
             .Values.Add(VItem)
 
             VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EReportCriteria.ERCShift
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 19)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 19)
             .Values.Add(VItem)
 
             VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EReportCriteria.ERCUser
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 1)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 1)
             .Values.Add(VItem)
 
             VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EReportCriteria.ERCCashDeskModel
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 2)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 2)
             .Values.Add(VItem)
 
             VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EReportCriteria.ERCCashDesk
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 3)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 3)
             .Values.Add(VItem)
 
             VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EReportCriteria.ERCTicket
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 4)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 4)
             .Values.Add(VItem)
 
 	   VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EReportCriteria.ERCUnit
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 15)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 15)
             .Values.Add(VItem)
 
 	   VItem = New C1.Win.C1TrueDBGrid.ValueItem
 	   VItem.Value = GReport.GDeclaration.EReportCriteria.ERCProductType
-	   VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 39)
+	   VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 39)
 	   .Values.Add(VItem)
 
 	   VItem = New C1.Win.C1TrueDBGrid.ValueItem
 	   VItem.Value = GReport.GDeclaration.EReportCriteria.ERCCustomerType
-	   VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 40)
+	   VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 40)
 	   .Values.Add(VItem)
 
 	   VItem = New C1.Win.C1TrueDBGrid.ValueItem
 	   VItem.Value = GReport.GDeclaration.EReportCriteria.ERCValidity
-	   VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 41)
+	   VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 41)
 	   .Values.Add(VItem)
 
             VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EReportCriteria.ERCGRPTicketType
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 5)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 5)
             .Values.Add(VItem)
 
             VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EReportCriteria.ERCGRPTicketAcc
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 6)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 6)
             .Values.Add(VItem)
 
             VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EReportCriteria.ERCFree
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 9)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 9)
             .Values.Add(VItem)
 
             VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EReportCriteria.ERCPriceGroup
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(15, 12)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 12)
             .Values.Add(VItem)
 
             ' The free-info criteria are offered only when the company defines a code for them,
@@ -764,12 +764,12 @@ L0:
 
             VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EEgalCriteria.EEgal
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(21, 0)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 0)
             .Values.Add(VItem)
 
             VItem = New C1.Win.C1TrueDBGrid.ValueItem
             VItem.Value = GReport.GDeclaration.EEgalCriteria.ENoEgal
-            VItem.DisplayValue = GGlobal.MMessage.FindMessage(21, 1)
+            VItem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 1)
             .Values.Add(VItem)
 
             .Translate = True
@@ -1258,7 +1258,7 @@ L0:
             UI.StartDate.Value = mskDateDeb.Text
             UI.EndDate.Value = mskDateEnd.Text
         End If
-        Me.Text = GGlobal.MMessage.FindMessage(27, 0)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, 0)
         Text = Text & " - " & Report.Code.Value
         GGlobal.mdiMainForm.Cursor = Cursors.Default
 

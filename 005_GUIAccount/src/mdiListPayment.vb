@@ -11,7 +11,7 @@ Friend Class mdiListPayment
 	'-----
 	Private Enum ELabel
 		''' <summary>
-		''' These values are message indexes in group 9 used by LoadMessage. Renumbering them
+		''' These values are message indexes in group EUIADListPayment used by LoadMessage. Renumbering them
 		''' changes which texts appear.
 		''' </summary>
 		ETitle = 0
@@ -275,27 +275,27 @@ Friend Class mdiListPayment
 	
     Private Sub LoadMessage()
 
-        cmdNew.Text = MMessage.FindMessage(9, ELabel.EcmdNew)
-        cmdDelete.Text = MMessage.FindMessage(9, ELabel.EcmdDelete)
-        Me.Text = MMessage.FindMessage(9, ELabel.ETitle) 'Liste des règlements
-        cmdClose.Text = MMessage.FindMessage(9, ELabel.ELClose)
-        SSTab1.TabPages.Item(0).Text = MMessage.FindMessage(9, ELabel.ETab1) 'Critère de sélection
-        SSTab1.TabPages.Item(1).Text = MMessage.FindMessage(9, ELabel.ETab2) 'Critère de regroupement
-        cmdReport.Text = MMessage.FindMessage(9, ELabel.EcmdReport)
-        cmdGraphic.Text = MMessage.FindMessage(9, ELabel.EcmdGraphic)
-        fraDate.Text = MMessage.FindMessage(9, ELabel.EFraDates)
-        lblDeb.Text = MMessage.FindMessage(9, ELabel.EDateDeb)
-        lblEnd.Text = MMessage.FindMessage(9, ELabel.EDateFin)
-        se1 = MMessage.FindMessage(9, ELabel.E1)
-        se2 = MMessage.FindMessage(9, ELabel.E2)
-        CmdSave.Text = MMessage.FindMessage(9, ELabel.esave)
-        chkDetail.Text = MMessage.FindMessage(9, ELabel.EchkDetail)
-        List.Columns(CCRIT).Caption = MMessage.FindMessage(9, ELabel.EColCrit)
-        List.Columns(CVALUE).Caption = MMessage.FindMessage(9, ELabel.EColValu)
-        List.Columns(CNAME).Caption = MMessage.FindMessage(9, ELabel.EColName)
-        lblCalendar.Text = MMessage.FindMessage(9, ELabel.ElblCalendar)
-        chkDetailGroup.Text = MMessage.FindMessage(9, ELabel.EchkDetailGroup)
-        CmdSaveTo.Text = MMessage.FindMessage(9, ELabel.EcmdSaveTo)
+        cmdNew.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EcmdNew)
+        cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EcmdDelete)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.ETitle) 'Liste des règlements
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.ELClose)
+        SSTab1.TabPages.Item(0).Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.ETab1) 'Critère de sélection
+        SSTab1.TabPages.Item(1).Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.ETab2) 'Critère de regroupement
+        cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EcmdReport)
+        cmdGraphic.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EcmdGraphic)
+        fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EFraDates)
+        lblDeb.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EDateDeb)
+        lblEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EDateFin)
+        se1 = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.E1)
+        se2 = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.E2)
+        CmdSave.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.esave)
+        chkDetail.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EchkDetail)
+        List.Columns(CCRIT).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EColCrit)
+        List.Columns(CVALUE).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EColValu)
+        List.Columns(CNAME).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EColName)
+        lblCalendar.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.ElblCalendar)
+        chkDetailGroup.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EchkDetailGroup)
+        CmdSaveTo.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.EcmdSaveTo)
         cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
     End Sub
@@ -359,19 +359,19 @@ Friend Class mdiListPayment
 	
         lstGrp1.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
         lstGrp1.DatabaseName = UI.MDataBaseName
-        ' All three lists share domain 10 with a default of 8. For an existing model, Load then
+        ' All three lists share domain EUIADListPaymentGrpCriteria with a default of 8. For an existing model, Load then
         ' replaces that default with the saved group codes.
-        lstGrp1.Domain = 10
+        lstGrp1.Domain = EUIAccountDomain.EUIADListPaymentGrpCriteria
         lstGrp1.BoundText = 8
 	
         lstGrp2.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
         lstGrp2.DatabaseName = UI.MDataBaseName
-        lstGrp2.Domain = 10
+        lstGrp2.Domain = EUIAccountDomain.EUIADListPaymentGrpCriteria
         lstGrp2.BoundText = 8
 	
         lstGrp3.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
         lstGrp3.DatabaseName = UI.MDataBaseName
-        lstGrp3.Domain = 10
+        lstGrp3.Domain = EUIAccountDomain.EUIADListPaymentGrpCriteria
         lstGrp3.BoundText = 8
 
     End Sub
@@ -391,23 +391,23 @@ Friend Class mdiListPayment
     Private Sub InitList()
         With List.Columns(CCRIT).ValueItems
             Dim vi As ValueItem
-            ' The code stored in column CCRIT is also the message index in group 15. With
+            ' The code stored in column CCRIT is also the message index in group EUIADReportCriteria. With
             ' Translate set, a code missing from this list appears raw in the grid.
-            vi = New ValueItem : vi.Value = CStr(19) : vi.DisplayValue = MMessage.FindMessage(15, 19)
+            vi = New ValueItem : vi.Value = CStr(19) : vi.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 19)
             .Values.Add(vi)
-            vi = New ValueItem : vi.Value = CStr(1) : vi.DisplayValue = MMessage.FindMessage(15, 1)
+            vi = New ValueItem : vi.Value = CStr(1) : vi.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 1)
             .Values.Add(vi)
-            vi = New ValueItem : vi.Value = CStr(2) : vi.DisplayValue = MMessage.FindMessage(15, 2)
+            vi = New ValueItem : vi.Value = CStr(2) : vi.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 2)
             .Values.Add(vi)
-            vi = New ValueItem : vi.Value = CStr(3) : vi.DisplayValue = MMessage.FindMessage(15, 3)
+            vi = New ValueItem : vi.Value = CStr(3) : vi.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 3)
             .Values.Add(vi)
-            vi = New ValueItem : vi.Value = CStr(7) : vi.DisplayValue = MMessage.FindMessage(15, 7)
+            vi = New ValueItem : vi.Value = CStr(7) : vi.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 7)
             .Values.Add(vi)
-            vi = New ValueItem : vi.Value = CStr(8) : vi.DisplayValue = MMessage.FindMessage(15, 8)
+            vi = New ValueItem : vi.Value = CStr(8) : vi.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 8)
             .Values.Add(vi)
-            vi = New ValueItem : vi.Value = CStr(23) : vi.DisplayValue = MMessage.FindMessage(15, 23)
+            vi = New ValueItem : vi.Value = CStr(23) : vi.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 23)
             .Values.Add(vi)
-            vi = New ValueItem : vi.Value = CStr(44) : vi.DisplayValue = MMessage.FindMessage(15, 44)
+            vi = New ValueItem : vi.Value = CStr(44) : vi.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 44)
             .Values.Add(vi)
             .Translate = True
         End With
@@ -415,9 +415,9 @@ Friend Class mdiListPayment
             Dim vi As ValueItem
             ' Column CEGAL stores EEgalCriteria values, and cmdEdit and FetchRowStyle treat 0 as
             ' equality. The codes shown here and those enum values must stay in step.
-            vi = New ValueItem : vi.Value = CStr(0) : vi.DisplayValue = MMessage.FindMessage(21, 0)
+            vi = New ValueItem : vi.Value = CStr(0) : vi.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 0)
             .Values.Add(vi)
-            vi = New ValueItem : vi.Value = CStr(1) : vi.DisplayValue = MMessage.FindMessage(21, 1)
+            vi = New ValueItem : vi.Value = CStr(1) : vi.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 1)
             .Values.Add(vi)
             .Translate = True
         End With
@@ -928,7 +928,7 @@ NextRow:
             UI.EndDate.Value = CDate(mskDateEnd.Text)
         End If
 	
-        Me.Text = MMessage.FindMessage(9, ELabel.ETitle)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPayment, ELabel.ETitle)
         Me.Text = Me.Text & " - " & Report.Code.Value
 	
         'Initialisation du pointeur sur la souris

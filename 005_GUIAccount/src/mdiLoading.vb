@@ -33,7 +33,7 @@ Partial Friend Class mdiLoading
     Private CAL_BACKCOLOR As Color = Color.FromArgb(56, 63, 70)
 
     ''' <summary>
-    ''' Each member's position is the message number passed to FindMessage for ENMCLoadingDay.
+    ''' Each member's position is the message number passed to FindMessage for EUIADLoading.
     ''' Inserting, removing or reordering a member shifts every message that follows it, so new
     ''' labels belong at the end.
     ''' </summary>
@@ -225,7 +225,7 @@ Partial Friend Class mdiLoading
 
 	Private Sub LoadMessage()
         With Me
-            .Text = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ETitle)
+            .Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ETitle)
             .fpCalendar.LongMonthName(EMonth.EMJanuary) = GUIGUIGlobal_definst.GU.Translator.GetMonthLabel(EGUIMonthLabel.EMLJanuary)
             .fpCalendar.LongMonthName(EMonth.EMFebruary) = GUIGUIGlobal_definst.GU.Translator.GetMonthLabel(EGUIMonthLabel.EMLFebruary)
             .fpCalendar.LongMonthName(EMonth.EMMars) = GUIGUIGlobal_definst.GU.Translator.GetMonthLabel(EGUIMonthLabel.EMLMars)
@@ -261,19 +261,19 @@ Partial Friend Class mdiLoading
             .fpCalendar.LongDayName(VB.FirstDayOfWeek.Sunday) = GUIGUIGlobal_definst.GU.Translator.GetDayLabel(EGUIDaylabel.EDLSunday)
 
 
-            ToolTip1.SetToolTip(cmdValidateDay, GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELValidate))
-            ToolTip1.SetToolTip(cmdValidateSeasonMonth, GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELValidate))
+            ToolTip1.SetToolTip(cmdValidateDay, GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELValidate))
+            ToolTip1.SetToolTip(cmdValidateSeasonMonth, GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELValidate))
 
-            cmdUnvalidateDay.Text = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELUnvalidate)
+            cmdUnvalidateDay.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELUnvalidate)
 
-            cmdLoadAll.Text = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELoadAll)
+            cmdLoadAll.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELoadAll)
 
-            cmdClose.Text = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELClose)
+            cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELClose)
         End With
-        SLoad = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELoad)
-        SHalfLoad = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.EHalfLoad)
-        SToLoad = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.EtoLoad)
-        SValid = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.EValid)
+        SLoad = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELoad)
+        SHalfLoad = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.EHalfLoad)
+        SToLoad = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.EtoLoad)
+        SValid = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.EValid)
     End Sub
 
     Private Sub fpCalendar1_Change(ByVal eventSender As System.Object, ByVal eventArgs As AxCalObjXLib._DfpCalendarEvents_ChangeEvent) Handles fpCalendar.Change
@@ -637,15 +637,15 @@ SearchError:
 
         If Not err Is Nothing Then
             Validator.DisplayError _
-                (GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.EDayValidationTitle) _
+                (GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.EDayValidationTitle) _
                     & " - " & curDate.DateFormatString, Icon, err)
             Exit Sub
         End If
 
         ' DefaultButton2 makes No the default, so pressing Enter does not validate.
-        If MsgBox(GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.EDayValidationWarningText), _
+        If MsgBox(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.EDayValidationWarningText), _
                   MsgBoxStyle.Critical + MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, _
-                  GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.EDayValidationTitle)) <> MsgBoxResult.Yes Then Exit Sub
+                  GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.EDayValidationTitle)) <> MsgBoxResult.Yes Then Exit Sub
 
         If Not Validator.ApplyDayValidation(curDate) Then Exit Sub
 
@@ -724,8 +724,8 @@ SearchError:
         Dim hText As String
         Dim DateText As String
 
-        hText = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELLoadingCS)
-        DateText = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELCSLoaded)
+        hText = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELLoadingCS)
+        DateText = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELCSLoaded)
 
         CurrentDay.Value = StartDate.Value
 
@@ -772,7 +772,7 @@ SearchError:
 
             If Not Status Then
                 GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True)
-                FileLoaded.Log(GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELErrOnDay) & CurrentDay.DateFormatString)
+                FileLoaded.Log(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELErrOnDay) & CurrentDay.DateFormatString)
                 FileLoaded.Log(GAccountGAGlobal_definst.GA.Error.message.Message)
             End If
             ' The refresh keeps the window repainted during the long day-by-day loop.
@@ -780,7 +780,7 @@ SearchError:
             CurrentDay.Value = DateAdd(DateInterval.Day, 1, CurrentDay.Value)
         End While
 
-        hText = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELLoadEnd)
+        hText = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELLoadEnd)
         GGlobal.mdiMainForm.MyStatusBar.State(GGlobal.mdiMainForm.hWndMain.StatusPanel.StatusPanelPanel1, "")
         FileLoaded.Log(hText)
         FileLoaded.CloseLog()
@@ -799,7 +799,7 @@ SearchError:
 
         If TypeOf selectedItem Is MonthItem Then
 
-            Dim errtitle As String = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELMonthValidationTitle) & " - " & selectedItem.Text
+            Dim errtitle As String = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELMonthValidationTitle) & " - " & selectedItem.Text
             Dim err As GError = New Validator().ValidateMonthValidation(curDate)
 
             If Not err Is Nothing Then
@@ -807,7 +807,7 @@ SearchError:
                 Exit Sub
             End If
 
-            If MsgBox(GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELMonthValidationWarningText), _
+            If MsgBox(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELMonthValidationWarningText), _
                       MsgBoxStyle.Critical + MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, _
                       errtitle) <> MsgBoxResult.Yes Then Exit Sub
 
@@ -818,7 +818,7 @@ SearchError:
             status = Validator.ApplyMonthValidation(New GBDate(CType(selectedItem, MonthItem).DateInMonth))
 
         Else
-            Dim errtitle As String = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELSeasonValidationTitle) & " - " & selectedItem.Text
+            Dim errtitle As String = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELSeasonValidationTitle) & " - " & selectedItem.Text
 
             Dim err As GError = New Validator().ValidateSeasonValidation()
 
@@ -826,7 +826,7 @@ SearchError:
                 Validator.DisplayError(errtitle, Me.Icon, err)
                 Exit Sub
             End If
-            If MsgBox(GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELSeasonValidationWarningText), _
+            If MsgBox(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELSeasonValidationWarningText), _
                       MsgBoxStyle.Critical + MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, _
                       errtitle) <> MsgBoxResult.Yes Then Exit Sub
             status = Validator.ApplySeasonValidation()
@@ -1245,8 +1245,8 @@ SearchError:
 
             ' The message is a generic "validation not possible" line followed by the specific
             ' reason. Info carries the offending date or month text.
-            Dim errText As String = GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, ELabel.ELValidationNotPossible) _
-                                    & vbNewLine & GGlobal.MMessage.FindMessage(ENamesMessageClass.ENMCLoadingDay, message)
+            Dim errText As String = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, ELabel.ELValidationNotPossible) _
+                                    & vbNewLine & GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADLoading, message)
             err.InitWithString(errText, GBasic.GDeclaration.EErrorLevel.ErrorInformation, , , Info)
 
             Return err

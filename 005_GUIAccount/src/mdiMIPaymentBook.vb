@@ -250,47 +250,47 @@ Partial Friend Class mdiMIPaymentBook
             Dim vs As New ValueItem
             vs.Value = GDeclaration.EReportCriteria.ERCShift
             ' Criterion labels come from message set 15, indexed by the criterion value.
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(15, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, vs.Value)
             .Values.Add(vs)
 
             vs = New ValueItem
             vs.Value = GDeclaration.EReportCriteria.ERCUser
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(15, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, vs.Value)
             .Values.Add(vs)
 
             vs = New ValueItem
             vs.Value = GDeclaration.EReportCriteria.ERCCashDeskModel
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(15, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, vs.Value)
             .Values.Add(vs)
 
             vs = New ValueItem
             vs.Value = GDeclaration.EReportCriteria.ERCCashDesk
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(15, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, vs.Value)
             .Values.Add(vs)
 
             vs = New ValueItem
             vs.Value = GDeclaration.EReportCriteria.ERCPaymentType
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(15, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, vs.Value)
             .Values.Add(vs)
 
             vs = New ValueItem
             vs.Value = GDeclaration.EReportCriteria.ERCContractCustomer
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(15, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, vs.Value)
             .Values.Add(vs)
 
             vs = New ValueItem
             vs.Value = GDeclaration.EReportCriteria.ERCContractCustomerType
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(15, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, vs.Value)
             .Values.Add(vs)
 
             vs = New ValueItem
             vs.Value = GDeclaration.EReportCriteria.ERCContractType
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(15, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, vs.Value)
             .Values.Add(vs)
 
             vs = New ValueItem
             vs.Value = GDeclaration.EReportCriteria.ERCContract
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(15, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, vs.Value)
             .Values.Add(vs)
 
             ' With Translate on, the grid shows DisplayValue instead of the raw enum value.
@@ -301,12 +301,12 @@ Partial Friend Class mdiMIPaymentBook
             Dim vs As New ValueItem
             vs.Value = GDeclaration.EEgalCriteria.EEgal
             ' Equal and not-equal labels come from message set 21.
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(21, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, vs.Value)
             .Values.Add(vs)
 
             vs = New ValueItem
             vs.Value = GDeclaration.EEgalCriteria.ENoEgal
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(21, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, vs.Value)
             .Values.Add(vs)
 
             .Translate = True
@@ -321,12 +321,12 @@ Partial Friend Class mdiMIPaymentBook
         With ListInfo.Columns(CEGAL).ValueItems
             Dim vs As New ValueItem
             vs.Value = GDeclaration.EEgalCriteria.EEgal
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(21, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, vs.Value)
             .Values.Add(vs)
 
             vs = New ValueItem
             vs.Value = GDeclaration.EEgalCriteria.ENoEgal
-            vs.DisplayValue = GGlobal.MMessage.FindMessage(21, vs.Value)
+            vs.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, vs.Value)
             .Values.Add(vs)
 
             .Translate = True
@@ -342,14 +342,14 @@ Partial Friend Class mdiMIPaymentBook
         With lstGrp1
             .Language = GBasicGBGlobal_definst.GB.Language
             .DatabaseName = GGlobal.UI.MDataBaseName
-            .Domain = GDeclaration.EDomain.EDCumul
+            .Domain = EUIAccountDomain.EUIADMIPaymentBookGrpCriteria
             .BoundText = CStr(GDeclaration.EReportCriteria.ERCContractCustomer)
         End With
 
         With lstGrp2
             .Language = GBasicGBGlobal_definst.GB.Language
             .DatabaseName = GGlobal.UI.MDataBaseName
-            .Domain = GDeclaration.EDomain.EDCumul
+            .Domain = EUIAccountDomain.EUIADMIPaymentBookGrpCriteria
             .BoundText = CStr(GDeclaration.EReportCriteria.ERCContractCustomer)
         End With
 
@@ -806,7 +806,7 @@ Partial Friend Class mdiMIPaymentBook
         End If
 
         ' ecrire le titre dans la barre de titre
-        Me.Text = MMessage.FindMessage(59, EMIPaymentBook.ETitle) & " - " & Report.Code.Value
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.ETitle) & " - " & Report.Code.Value
 
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
     End Sub
@@ -1203,37 +1203,37 @@ lCancel:
 
 	' Sub de positionement des libelles
 	Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.ETitle)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.ETitle)
 
-        Me.SSTab.TabPages(0).Text = MMessage.FindMessage(59, EMIPaymentBook.EssTabInfo)
-        Me.SSTab.TabPages(1).Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EssTabGroup)
-        Me.SSTab.TabPages(2).Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EssTabLimit)
-        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdReport)
-        Me.cmdSave.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdSave)
-        Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdSaveTo)
-        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdClose)
-        Me.fraDate.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EfraDate)
-        Me.lblDeb.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.ElblDeb)
-        Me.lblEnd.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.ElblEnd)
-        Me.lblCalendar.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.ElblCalendar)
-        se1 = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.Ee1)
-        se2 = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.Ee2)
-        Me.chkDetail.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EchkDetail)
-        Me.cmdNew.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdNew)
-        Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdDelete)
+        Me.SSTab.TabPages(0).Text = MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EssTabInfo)
+        Me.SSTab.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EssTabGroup)
+        Me.SSTab.TabPages(2).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EssTabLimit)
+        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EcmdReport)
+        Me.cmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EcmdSave)
+        Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EcmdSaveTo)
+        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EcmdClose)
+        Me.fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EfraDate)
+        Me.lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.ElblDeb)
+        Me.lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.ElblEnd)
+        Me.lblCalendar.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.ElblCalendar)
+        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.Ee1)
+        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.Ee2)
+        Me.chkDetail.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EchkDetail)
+        Me.cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EcmdNew)
+        Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EcmdDelete)
         Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
-        Me.cmdNewInfo.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdNewInfo)
-        Me.cmdDeleteInfo.Text = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EcmdDeleteInfo)
+        Me.cmdNewInfo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EcmdNewInfo)
+        Me.cmdDeleteInfo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EcmdDeleteInfo)
         Me.cmdEditInfo.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
-        Me.List.Columns(Me.CCRIT).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListCol1)
-        Me.List.Columns(Me.CVALUE).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListCol3)
-        Me.List.Columns(Me.CNAME).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListCol4)
+        Me.List.Columns(Me.CCRIT).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EListCol1)
+        Me.List.Columns(Me.CVALUE).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EListCol3)
+        Me.List.Columns(Me.CNAME).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EListCol4)
 
-        Me.ListInfo.Columns(Me.CCRIT).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListInfoCol1)
-        Me.ListInfo.Columns(Me.CVALUE).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListInfoCol3)
-        Me.ListInfo.Columns(Me.CNAME).Caption = GGlobal.MMessage.FindMessage(59, EMIPaymentBook.EListCol4)
+        Me.ListInfo.Columns(Me.CCRIT).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EListInfoCol1)
+        Me.ListInfo.Columns(Me.CVALUE).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EListInfoCol3)
+        Me.ListInfo.Columns(Me.CNAME).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBook, EMIPaymentBook.EListCol4)
 	End Sub
 
 End Class

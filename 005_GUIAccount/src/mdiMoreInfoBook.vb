@@ -6,7 +6,7 @@ Partial Friend Class mdiMoreInfoBook
 
     ''' <summary>
     ''' Each member's position is the message number passed to FindMessage in the
-    ''' EClassReportMoreInfoBook class. Inserting, removing or reordering a member changes which
+    ''' EUIADMoreInfoBook group. Inserting, removing or reordering a member changes which
     ''' text every later label loads, so new entries go at the end.
     ''' </summary>
     Private Enum ELabel
@@ -551,58 +551,58 @@ Error_Renamed:
     Private Sub InitList()
         With List.Columns(CCRIT).ValueItems
             Dim vI As C1.Win.C1TrueDBGrid.ValueItem = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCStatGroup) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCStatGroup))
+            vI.Value = CStr(EReportCriteria.ERCStatGroup) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCStatGroup))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCShift) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCShift))
+            vI.Value = CStr(EReportCriteria.ERCShift) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCShift))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCUser) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCUser))
+            vI.Value = CStr(EReportCriteria.ERCUser) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCUser))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCCashDeskModel) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCCashDeskModel))
+            vI.Value = CStr(EReportCriteria.ERCCashDeskModel) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCCashDeskModel))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCCashDesk) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCCashDesk))
+            vI.Value = CStr(EReportCriteria.ERCCashDesk) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCCashDesk))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCTicket) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCTicket))
+            vI.Value = CStr(EReportCriteria.ERCTicket) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCTicket))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCUnit) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCUnit))
+            vI.Value = CStr(EReportCriteria.ERCUnit) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCUnit))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCProductType) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCProductType))
+            vI.Value = CStr(EReportCriteria.ERCProductType) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCProductType))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCCustomerType) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCCustomerType))
+            vI.Value = CStr(EReportCriteria.ERCCustomerType) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCCustomerType))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCValidity) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCValidity))
+            vI.Value = CStr(EReportCriteria.ERCValidity) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCValidity))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCGRPTicketType) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCGRPTicketType))
+            vI.Value = CStr(EReportCriteria.ERCGRPTicketType) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCGRPTicketType))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCPriceGroup) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCPriceGroup))
+            vI.Value = CStr(EReportCriteria.ERCPriceGroup) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCPriceGroup))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCGRPTicketAcc) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCGRPTicketAcc))
+            vI.Value = CStr(EReportCriteria.ERCGRPTicketAcc) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCGRPTicketAcc))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCContractCustomer) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCContractCustomer))
+            vI.Value = CStr(EReportCriteria.ERCContractCustomer) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCContractCustomer))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCContractCustomerType) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCContractCustomerType))
+            vI.Value = CStr(EReportCriteria.ERCContractCustomerType) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCContractCustomerType))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCContractType) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCContractType))
+            vI.Value = CStr(EReportCriteria.ERCContractType) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCContractType))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCContract) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCContract))
+            vI.Value = CStr(EReportCriteria.ERCContract) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCContract))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EReportCriteria.ERCTicketPrice) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassGRP), CInt(EReportCriteria.ERCTicketPrice))
+            vI.Value = CStr(EReportCriteria.ERCTicketPrice) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria, CInt(EReportCriteria.ERCTicketPrice))
             .Values.Add(vI)
             .Translate = True
         End With
@@ -611,10 +611,10 @@ Error_Renamed:
         ' the same two entries.
         With List.Columns(CEGAL).ValueItems
             Dim vI As C1.Win.C1TrueDBGrid.ValueItem = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EEgalCriteria.EEgal) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassEgalite), CInt(EEgalCriteria.EEgal))
+            vI.Value = CStr(EEgalCriteria.EEgal) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, CInt(EEgalCriteria.EEgal))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EEgalCriteria.ENoEgal) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassEgalite), CInt(EEgalCriteria.ENoEgal))
+            vI.Value = CStr(EEgalCriteria.ENoEgal) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, CInt(EEgalCriteria.ENoEgal))
             .Values.Add(vI)
             .Translate = True
         End With
@@ -628,10 +628,10 @@ Error_Renamed:
         LoadMoreInfo()
         With ListInfo.Columns(CEGAL).ValueItems
             Dim vI As C1.Win.C1TrueDBGrid.ValueItem = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EEgalCriteria.EEgal) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassEgalite), CInt(EEgalCriteria.EEgal))
+            vI.Value = CStr(EEgalCriteria.EEgal) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, CInt(EEgalCriteria.EEgal))
             .Values.Add(vI)
             vI = New C1.Win.C1TrueDBGrid.ValueItem
-            vI.Value = CStr(EEgalCriteria.ENoEgal) : vI.DisplayValue = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassEgalite), CInt(EEgalCriteria.ENoEgal))
+            vI.Value = CStr(EEgalCriteria.ENoEgal) : vI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, CInt(EEgalCriteria.ENoEgal))
             .Values.Add(vI)
             .Translate = True
         End With
@@ -639,60 +639,60 @@ Error_Renamed:
 
 
     ''' <summary>
-    ''' All three grouping lists read the same EGRPCriteres domain and start at "0".
+    ''' All three grouping lists read the same EUIADMoreInfoBookGrpCriteria domain and start at "0".
     ''' </summary>
     Private Sub LoadGRPList()
         Me.lstGrp1.Language = GB.Language
         Me.lstGrp1.DatabaseName = GGlobal.UI.MDataBaseName
-        Me.lstGrp1.Domain = CStr(EDomain.EGRPCriteres)
+        Me.lstGrp1.Domain = CStr(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria)
         Me.lstGrp1.BoundText = CStr(0)
         Me.lstGrp2.Language = GB.Language
         Me.lstGrp2.DatabaseName = GGlobal.UI.MDataBaseName
-        Me.lstGrp2.Domain = CStr(EDomain.EGRPCriteres)
+        Me.lstGrp2.Domain = CStr(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria)
         Me.lstGrp2.BoundText = CStr(0)
         Me.lstGrp3.Language = GB.Language
         Me.lstGrp3.DatabaseName = GGlobal.UI.MDataBaseName
-        Me.lstGrp3.Domain = CStr(EDomain.EGRPCriteres)
+        Me.lstGrp3.Domain = CStr(EUIAccountDomain.EUIADMoreInfoBookGrpCriteria)
         Me.lstGrp3.BoundText = CStr(0)
     End Sub
 
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.ETitle))
-        Me.lblExp.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.Elblexp))
-        Me.SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.ETab1))
-        Me.SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.ETab2))
-        Me.SSTab1.TabPages(2).Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.ETab3))
-        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EcmdReport))
-        Me.cmdSave.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EcmdSave))
-        Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EcmdSaveTo))
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.ETitle))
+        Me.lblExp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.Elblexp))
+        Me.SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.ETab1))
+        Me.SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.ETab2))
+        Me.SSTab1.TabPages(2).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.ETab3))
+        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EcmdReport))
+        Me.cmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EcmdSave))
+        Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EcmdSaveTo))
 
-        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.ELClose))
-        Me.fraDate.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EFraDates))
-        Me.lblDeb.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EDateDeb))
-        Me.lblEnd.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EDateFin))
-        Me.lblCalendar.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.ElblCalendar))
+        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.ELClose))
+        Me.fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EFraDates))
+        Me.lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EDateDeb))
+        Me.lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EDateFin))
+        Me.lblCalendar.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.ElblCalendar))
         ' se1 and se2 are the period error texts shown by cmdReport_Click.
-        se1 = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.E1))
-        se2 = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.E2))
-        Me.chkDetail.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EchkDetail))
-        Me.chkRefUnit.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EchkRefUnit))
-        Me.chkRefInfoBefore.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EchkRefInfoBefore))
-        Me.cmdNew.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EcmdNew))
-        Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EcmdSup))
+        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.E1))
+        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.E2))
+        Me.chkDetail.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EchkDetail))
+        Me.chkRefUnit.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EchkRefUnit))
+        Me.chkRefInfoBefore.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EchkRefInfoBefore))
+        Me.cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EcmdNew))
+        Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EcmdSup))
         Me.cmdEdit.Text = GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.EEdit)
 
-        Me.cmdNewInfo.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EcmdNew))
-        Me.cmdDeleteInfo.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EcmdSup))
+        Me.cmdNewInfo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EcmdNew))
+        Me.cmdDeleteInfo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EcmdSup))
 
         Me.cmdEditInfo.Text = GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.EEdit)
 
-        Me.List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EColCrit))
-        Me.List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EColvalue))
-        Me.List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EColName))
+        Me.List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EColCrit))
+        Me.List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EColvalue))
+        Me.List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EColName))
 
-        Me.ListInfo.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EColCrit))
-        Me.ListInfo.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EColvalue))
-        Me.ListInfo.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.EColName))
+        Me.ListInfo.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EColCrit))
+        Me.ListInfo.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EColvalue))
+        Me.ListInfo.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.EColName))
     End Sub
 
 
@@ -1219,7 +1219,7 @@ Error_Renamed:
             GUI.GErrorMessage.Display(GA.Error, True)
             Exit Sub
         End If
-        Me.Text = GGlobal.MMessage.FindMessage(CInt(EMessages.EClassReportMoreInfoBook), CInt(ELabel.ETitle))
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBook, CInt(ELabel.ETitle))
         Me.Text = Me.Text & " - " & Report.Code.Value
         mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
     End Sub

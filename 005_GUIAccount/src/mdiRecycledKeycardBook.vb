@@ -85,28 +85,28 @@ Friend Class mdiRecycledKeycardBook
     End Sub
 
     Private Sub LoadMessage()
-        Text = GGlobal.MMessage.FindMessage(80, 1)
-        fraDate.Text = GGlobal.MMessage.FindMessage(80, 17)
-        lblDeb.Text = GGlobal.MMessage.FindMessage(80, 2)
-        lblEnd.Text = GGlobal.MMessage.FindMessage(80, 3)
-        lblCalendar.Text = GGlobal.MMessage.FindMessage(80, 4)
-        cmdReport.Text = GGlobal.MMessage.FindMessage(80, 5)
-        cmdSave.Text = GGlobal.MMessage.FindMessage(80, 7)
-        CmdSaveTo.Text = GGlobal.MMessage.FindMessage(80, 8)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(80, 9)
-        SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(80, 10)
-        SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(80, 11)
-        cmdNew.Text = GGlobal.MMessage.FindMessage(80, 13)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(80, 14)
+        Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 1)
+        fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 17)
+        lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 2)
+        lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 3)
+        lblCalendar.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 4)
+        cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 5)
+        cmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 7)
+        CmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 8)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 9)
+        SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 10)
+        SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 11)
+        cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 13)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 14)
 
-        se1 = GGlobal.MMessage.FindMessage(80, 15)
-        se2 = GGlobal.MMessage.FindMessage(80, 16)
+        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 15)
+        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 16)
 
         cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
-        List.Columns(0).Caption = GGlobal.MMessage.FindMessage(80, 18)
-        List.Columns(2).Caption = GGlobal.MMessage.FindMessage(80, 19)
-        List.Columns(3).Caption = GGlobal.MMessage.FindMessage(80, 20)
+        List.Columns(0).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 18)
+        List.Columns(2).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 19)
+        List.Columns(3).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 20)
     End Sub
 
     Private Sub cmdClose_Click( _
@@ -430,27 +430,27 @@ L0:
 
             value = New C1.Win.C1TrueDBGrid.ValueItem()
             value.Value = EReportCriteria.ERCUser
-            value.DisplayValue = GGlobal.MMessage.FindMessage(15, 1)
+            value.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 1)
             .Values.Add(value)
 
             value = New C1.Win.C1TrueDBGrid.ValueItem()
             value.Value = EReportCriteria.ERCRecycledDate
-            value.DisplayValue = GGlobal.MMessage.FindMessage(15, 27)
+            value.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 27)
             .Values.Add(value)
 
             value = New C1.Win.C1TrueDBGrid.ValueItem()
             value.Value = EReportCriteria.ERCSerialNumber
-            value.DisplayValue = GGlobal.MMessage.FindMessage(15, 28)
+            value.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 28)
             .Values.Add(value)
 
             value = New C1.Win.C1TrueDBGrid.ValueItem()
             value.Value = EReportCriteria.ERCCashDesk
-            value.DisplayValue = GGlobal.MMessage.FindMessage(15, 3)
+            value.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 3)
             .Values.Add(value)
 
             value = New C1.Win.C1TrueDBGrid.ValueItem()
             value.Value = EReportCriteria.ERCCashDeskModel
-            value.DisplayValue = GGlobal.MMessage.FindMessage(15, 2)
+            value.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 2)
             .Values.Add(value)
 
             .Translate = True
@@ -461,12 +461,12 @@ L0:
 
             value = New C1.Win.C1TrueDBGrid.ValueItem()
             value.Value = EEgalCriteria.EEgal
-            value.DisplayValue = GGlobal.MMessage.FindMessage(21, 0)
+            value.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 0)
             .Values.Add(value)
 
             value = New C1.Win.C1TrueDBGrid.ValueItem()
             value.Value = EEgalCriteria.ENoEgal
-            value.DisplayValue = GGlobal.MMessage.FindMessage(21, 1)
+            value.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 1)
             .Values.Add(value)
 
             .Translate = True
@@ -479,17 +479,17 @@ L0:
         lstGrp1.DatabaseName = GGlobal.UI.MDataBaseName
         lstGrp1.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
         ' All three grouping lists share the same domain and the same starting value.
-        lstGrp1.Domain = "81"
+        lstGrp1.Domain = CStr(EUIAccountDomain.EUIADRecycledKeycardCriteria)
         lstGrp1.BoundText = CStr(9)
 
         lstGrp2.DatabaseName = GGlobal.UI.MDataBaseName
         lstGrp2.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
-        lstGrp2.Domain = "81"
+        lstGrp2.Domain = CStr(EUIAccountDomain.EUIADRecycledKeycardCriteria)
         lstGrp2.BoundText = CStr(9)
 
         lstGrp3.DatabaseName = GGlobal.UI.MDataBaseName
         lstGrp3.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
-        lstGrp3.Domain = "81"
+        lstGrp3.Domain = CStr(EUIAccountDomain.EUIADRecycledKeycardCriteria)
         lstGrp3.BoundText = CStr(9)
 
     End Sub
@@ -776,7 +776,7 @@ L0:
         ' After a save, later saves update this model instead of adding a new one.
         Create = False
 
-        Text = GGlobal.MMessage.FindMessage(80, 1) & " - " & Report.Code.Value
+        Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 1) & " - " & Report.Code.Value
     End Sub
 
     Private Sub mskDateDeb_Change( _

@@ -2,7 +2,7 @@ Partial Class mdiRefUnitBook
     Inherits GGlobal.AbstractMDIForm
 
     ''' <summary>
-    ''' Indexes into the EreportMsg message table. Each value must match the message stored at that
+    ''' Indexes into the EUIADRefUnitBook message table. Each value must match the message stored at that
     ''' index.
     ''' </summary>
     Private Enum ELabel
@@ -166,7 +166,7 @@ Partial Class mdiRefUnitBook
 
         Me.GEListRefUnit.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
         Me.GEListRefUnit.DatabaseName = GGlobal.UI.MDataBaseName
-        Me.GEListRefUnit.Domain = CStr(GDeclaration.EReferencesDomain.EDOMRefUnit)
+        Me.GEListRefUnit.Domain = CStr(EUIAccountDomain.EUIADRefUnit)
         Me.GEListRefUnit.BoundText = CStr(GDeclaration.EDefaultRefUnit.EDRUIndividual)
 
         LoadGcmbCalendar()
@@ -203,43 +203,43 @@ Partial Class mdiRefUnitBook
     Private Sub LoadGRPList()
         Me.lstGrp1.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
         Me.lstGrp1.DatabaseName = GGlobal.UI.MDataBaseName
-        Me.lstGrp1.Domain = CStr(GDeclaration.EReferencesDomain.EDOMRefBookGRP)
+        Me.lstGrp1.Domain = CStr(EUIAccountDomain.EUIADRefUnitBookGrpCriteria)
         Me.lstGrp1.BoundText = CStr(GDeclaration.EDefaultRefBookGRP.EDBGCustomer)
 
         Me.lstGrp2.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
         Me.lstGrp2.DatabaseName = GGlobal.UI.MDataBaseName
-        Me.lstGrp2.Domain = CStr(GDeclaration.EReferencesDomain.EDOMRefBookGRP)
+        Me.lstGrp2.Domain = CStr(EUIAccountDomain.EUIADRefUnitBookGrpCriteria)
         Me.lstGrp2.BoundText = CStr(GDeclaration.EDefaultRefBookGRP.EDBGCustomer)
 
         Me.lstGrp3.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
         Me.lstGrp3.DatabaseName = GGlobal.UI.MDataBaseName
-        Me.lstGrp3.Domain = CStr(GDeclaration.EReferencesDomain.EDOMRefBookGRP)
+        Me.lstGrp3.Domain = CStr(EUIAccountDomain.EUIADRefUnitBookGrpCriteria)
         Me.lstGrp3.BoundText = CStr(GDeclaration.EDefaultRefBookGRP.EDBGCustomer)
     End Sub
 
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.ETitle))
-        Me.lblExp.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.Elblexp))
-        Me.SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.ETab1))
-        Me.SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.ETab2))
-        Me.SSTab1.TabPages(2).Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.ETab3))
-        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EcmdReport))
-        Me.cmdSave.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EcmdSave))
-        Me.fraDate.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EFraDates))
-        Me.lblDeb.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EDateDeb))
-        Me.lblEnd.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EDateFin))
-        Me.lblCalendar.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.ElblCalendar))
-        se1 = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.E1))
-        se2 = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.E2))
-        Me.List.Columns(0).Caption = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EColCrit))
-        Me.List.Columns(2).Caption = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EColvalue))
-        Me.List.Columns(3).Caption = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EColName))
-        Me.cmdNew.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EcmdNew))
-        Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EcmdSup))
-        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.ELClose))
-        Me.chkDetail.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EchkDetail))
-        Me.chkDetailGroup.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.EchkDetailGroup))
-        Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.ELblSaveTo))
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.ETitle))
+        Me.lblExp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.Elblexp))
+        Me.SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.ETab1))
+        Me.SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.ETab2))
+        Me.SSTab1.TabPages(2).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.ETab3))
+        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.EcmdReport))
+        Me.cmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.EcmdSave))
+        Me.fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.EFraDates))
+        Me.lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.EDateDeb))
+        Me.lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.EDateFin))
+        Me.lblCalendar.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.ElblCalendar))
+        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.E1))
+        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.E2))
+        Me.List.Columns(0).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.EColCrit))
+        Me.List.Columns(2).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.EColvalue))
+        Me.List.Columns(3).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.EColName))
+        Me.cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.EcmdNew))
+        Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.EcmdSup))
+        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.ELClose))
+        Me.chkDetail.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.EchkDetail))
+        Me.chkDetailGroup.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.EchkDetailGroup))
+        Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.ELblSaveTo))
         Me.cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
 
@@ -336,112 +336,112 @@ L0:
         With List.Columns.Item(CCRIT).ValueItems
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCShift)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCShift))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCShift))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCUser)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCUser))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCUser))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCCashDeskModel)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCCashDeskModel))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCCashDeskModel))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCCashDesk)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCCashDesk))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCCashDesk))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCTicket)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCTicket))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCTicket))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCUnit)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCUnit))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCUnit))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCProductType)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCProductType))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCProductType))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCCustomerType)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCCustomerType))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCCustomerType))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCValidity)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCValidity))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCValidity))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCGRPTicketType)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCGRPTicketType))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCGRPTicketType))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCGRPTicketAcc)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCGRPTicketAcc))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCGRPTicketAcc))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCPriceGroup)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCPriceGroup))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCPriceGroup))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCContractCustomer)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCContractCustomer))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCContractCustomer))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCContractCustomerType)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCContractCustomerType))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCContractCustomerType))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCContractType)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCContractType))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCContractType))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCContract)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCContract))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCContract))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCOperationType)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCOperationType))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCOperationType))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCValidityDate)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCValidityDate))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCValidityDate))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCAmount)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCAmount))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCAmount))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCStatGroup)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCStatGroup))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCStatGroup))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCVoucher)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCVoucher))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCVoucher))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EReportCriteria.ERCSaleDeposit)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.ECriteria, CShort(GDeclaration.EReportCriteria.ERCSaleDeposit))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, CShort(GDeclaration.EReportCriteria.ERCSaleDeposit))
             .Values.Add(vVi)
 
             .Translate = True
@@ -450,12 +450,12 @@ L0:
         With List.Columns.Item(CEGAL).ValueItems
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EEgalCriteria.EEgal)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EEgalCriteria, CShort(GDeclaration.EEgalCriteria.EEgal))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, CShort(GDeclaration.EEgalCriteria.EEgal))
             .Values.Add(vVi)
 
             vVi = New C1.Win.C1TrueDBGrid.ValueItem
             vVi.Value = CStr(GDeclaration.EEgalCriteria.ENoEgal)
-            vVi.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EEgalCriteria, CShort(GDeclaration.EEgalCriteria.ENoEgal))
+            vVi.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, CShort(GDeclaration.EEgalCriteria.ENoEgal))
             .Values.Add(vVi)
 
             .Translate = True
@@ -875,8 +875,8 @@ L0:
         Call GGlobal.CheckColCrit(Me.Amounts, Me.SAmounts)
         Call GGlobal.CheckColCrit(Me.Deposits, Me.SDeposits)
 
-        ' The reference unit's label is looked up by its code in the EDFFeature messages.
-        Me.SRefUnit = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EDFFeature, CShort(Me.GEListRefUnit.BoundText))
+        ' The reference unit's label is looked up by its code in the EUIADRefUnit messages.
+        Me.SRefUnit = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnit, CShort(Me.GEListRefUnit.BoundText))
     End Sub
 
     Private Sub LoadReport()
@@ -1224,7 +1224,7 @@ L0:
         Create = False
         ' The title is rebuilt from the message instead of appended to, so repeated saves do not
         ' stack " - code" suffixes.
-        Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.ELanguage.EreportMsg, CShort(ELabel.ETitle))
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBook, CShort(ELabel.ETitle))
         Me.Text = Me.Text & " - " & Me.Report.Code.Value
         GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
     End Sub

@@ -104,7 +104,7 @@ Friend Class mdiSaleBook
     Private frmLoaded As Boolean
 
     ''' <summary>
-    ''' Values are message numbers in group 7, read by LoadMessage. Changing one changes which text
+    ''' Values are message numbers in group EUIADSaleBook, read by LoadMessage. Changing one changes which text
     ''' is shown.
     ''' </summary>
     Private Enum ELabel
@@ -381,29 +381,29 @@ L0:
     End Sub
 
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(7, ELabel.ETitle)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(7, ELabel.ELClose)
-        lblexp.Text = GGlobal.MMessage.FindMessage(7, ELabel.Elblexp)
-        SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(7, ELabel.ETab1)
-        SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(7, ELabel.ETab2)
-        cmdReport.Text = GGlobal.MMessage.FindMessage(7, ELabel.EcmdReport)
-        cmdSave.Text = GGlobal.MMessage.FindMessage(7, ELabel.EcmdSave)
-        fraDate.Text = GGlobal.MMessage.FindMessage(7, ELabel.EFraDates)
-        lblDeb.Text = GGlobal.MMessage.FindMessage(7, ELabel.EDateDeb)
-        lblEnd.Text = GGlobal.MMessage.FindMessage(7, ELabel.EDateFin)
-        se1 = GGlobal.MMessage.FindMessage(7, ELabel.E1)
-        se2 = GGlobal.MMessage.FindMessage(7, ELabel.E2)
-        List.Columns(0).Caption = GGlobal.MMessage.FindMessage(7, ELabel.EColCrit)
-        List.Columns(2).Caption = GGlobal.MMessage.FindMessage(7, ELabel.EColvalue)
-        List.Columns(3).Caption = GGlobal.MMessage.FindMessage(7, ELabel.EColName)
-        chkDetail.Text = GGlobal.MMessage.FindMessage(7, ELabel.EchkDetail)
-        cmdNew.Text = GGlobal.MMessage.FindMessage(7, ELabel.EcmdNew)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(7, ELabel.EcmdSup)
-        lblCalendar.Text = GGlobal.MMessage.FindMessage(7, ELabel.ElblCalendar)
-        chkDetailGroup.Text = GGlobal.MMessage.FindMessage(7, ELabel.EchkDetailGroup)
-        CmdSaveTo.Text = GGlobal.MMessage.FindMessage(7, ELabel.ELblSaveTo)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.ETitle)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.ELClose)
+        lblexp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.Elblexp)
+        SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.ETab1)
+        SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.ETab2)
+        cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EcmdReport)
+        cmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EcmdSave)
+        fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EFraDates)
+        lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EDateDeb)
+        lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EDateFin)
+        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.E1)
+        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.E2)
+        List.Columns(0).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EColCrit)
+        List.Columns(2).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EColvalue)
+        List.Columns(3).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EColName)
+        chkDetail.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EchkDetail)
+        cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EcmdSup)
+        lblCalendar.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.ElblCalendar)
+        chkDetailGroup.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EchkDetailGroup)
+        CmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.ELblSaveTo)
         cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
-        cmdGraphic.Text = GGlobal.MMessage.FindMessage(7, ELabel.EcmdGraphic)
+        cmdGraphic.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.EcmdGraphic)
     End Sub
 
     Private Sub LoadList()
@@ -614,17 +614,17 @@ L0:
     Private Sub LoadGRPList()
         lstGrp1.DatabaseName = GGlobal.UI.MDataBaseName
         lstGrp1.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
-        ' All three grouping lists share domain 8 and start at 0. Load overwrites these values for
+        ' All three grouping lists share domain EUIADSaleBookGrpCriteria and start at 0. Load overwrites these values for
         ' a saved model.
-        lstGrp1.Domain = CStr(8)
+        lstGrp1.Domain = CStr(EUIAccountDomain.EUIADSaleBookGrpCriteria)
         lstGrp1.BoundText = CStr(0)
         lstGrp2.DatabaseName = GGlobal.UI.MDataBaseName
         lstGrp2.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
-        lstGrp2.Domain = CStr(8)
+        lstGrp2.Domain = CStr(EUIAccountDomain.EUIADSaleBookGrpCriteria)
         lstGrp2.BoundText = CStr(0)
         lstGrp3.DatabaseName = GGlobal.UI.MDataBaseName
         lstGrp3.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
-        lstGrp3.Domain = CStr(8)
+        lstGrp3.Domain = CStr(EUIAccountDomain.EUIADSaleBookGrpCriteria)
         lstGrp3.BoundText = CStr(0)
     End Sub
 
@@ -841,108 +841,108 @@ L0:
     Private Sub InitList()
         Dim Item As C1.Win.C1TrueDBGrid.ValueItem
 
-        ' Column 0 maps each criterion number to the message of group 15 with the same number. The
+        ' Column 0 maps each criterion number to the message of group EUIADReportCriteria with the same number. The
         ' order of addition is the order of the list. With Translate set, the grid shows these
         ' texts instead of the stored numbers.
         With List.Columns(0).ValueItems
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(1)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 1)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 1)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(2)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 2)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 2)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(3)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 3)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 3)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(4)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 4)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 4)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(39)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 39)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 39)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(40)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 40)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 40)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(15)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 15)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 15)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(41)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 41)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 41)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(5)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 5)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 5)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(6)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 6)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 6)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(12)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 12)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 12)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(8)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 8)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 8)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(32)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 32)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 32)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(33)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 33)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 33)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(34)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 34)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 34)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(23)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 23)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 23)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(25)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 25)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 25)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(29)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 29)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 29)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(35)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 35)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 35)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(36)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 36)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 36)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(37)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 37)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 37)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(19)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 19)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 19)
             .Values.Add(Item)
             ' Criterion 43 is offered only when IsNewCashDesk is True.
             If GBasic.GGBasic.IsNewCashDesk Then
                 Item = New C1.Win.C1TrueDBGrid.ValueItem
                 Item.Value = CStr(43)
-                Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 43)
+                Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 43)
                 .Values.Add(Item)
             End If
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(44)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(15, 44)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 44)
             .Values.Add(Item)
             .Translate = True
         End With
@@ -951,11 +951,11 @@ L0:
         With List.Columns(1).ValueItems
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(0)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(21, 0)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 0)
             .Values.Add(Item)
             Item = New C1.Win.C1TrueDBGrid.ValueItem
             Item.Value = CStr(1)
-            Item.DisplayValue = GGlobal.MMessage.FindMessage(21, 1)
+            Item.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 1)
             .Values.Add(Item)
             .Translate = True
         End With
@@ -1233,6 +1233,6 @@ L0:
         ' From here on the window treats the model as existing, so the next save goes through
         ' Update.
         Create = False
-        Me.Text = GGlobal.MMessage.FindMessage(7, ELabel.ETitle) & " - " & Report.Code.Value
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBook, ELabel.ETitle) & " - " & Report.Code.Value
     End Sub
 End Class

@@ -209,40 +209,40 @@ Friend Class mdiSkiBook
     Private Sub LoadGRPList()
         lstGrp1.DatabaseName = UI.MDataBaseName
         lstGrp1.Language = GB.Language
-        lstGrp1.Domain = ETables.ECountry
+        lstGrp1.Domain = EUIAccountDomain.EUIADSkiBookGrpCriteria
         lstGrp1.BoundText = CType(0, String)
 
         lstGrp2.DatabaseName = UI.MDataBaseName
         lstGrp2.Language = GB.Language
-        lstGrp2.Domain = ETables.ECountry
+        lstGrp2.Domain = EUIAccountDomain.EUIADSkiBookGrpCriteria
         lstGrp2.BoundText = CType(0, String)
     End Sub
 
     Private Sub LoadMessage()
-        Me.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ETitle)
-        lblExp.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.Elblexp)
-        SSTab1.TabPages(0).Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ETab1)
-        SSTab1.TabPages(1).Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ETab2)
-        SSTab1.TabPages(2).Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ETab3)
-        cmdReport.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EcmdReport)
-        cmdSave.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EcmdSave)
-        fraDate.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EFraDates)
-        lblDeb.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EDateDeb)
-        lblEnd.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EDateFin)
-        se1 = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.E1)
-        se2 = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.E2)
-        List.Columns(CCRIT).Caption = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EColCrit)
-        List.Columns(CVALUE).Caption = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EColvalue)
-        List.Columns(CNAME).Caption = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EColName)
-        cmdNew.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EcmdNew)
-        cmdDelete.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EcmdSup)
-        cmdClose.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ELClose)
-        ChkAMPM.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EchkAMPM)
-        frmUnit.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.Efrmunit)
-        lblAM.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ElblAM)
-        lblPM.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ElblPM)
-        lblSeason.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ElblSeason)
-        CmdSaveTo.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.EcmdSaveTo)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.ETitle)
+        lblExp.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.Elblexp)
+        SSTab1.TabPages(0).Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.ETab1)
+        SSTab1.TabPages(1).Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.ETab2)
+        SSTab1.TabPages(2).Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.ETab3)
+        cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.EcmdReport)
+        cmdSave.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.EcmdSave)
+        fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.EFraDates)
+        lblDeb.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.EDateDeb)
+        lblEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.EDateFin)
+        se1 = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.E1)
+        se2 = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.E2)
+        List.Columns(CCRIT).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.EColCrit)
+        List.Columns(CVALUE).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.EColvalue)
+        List.Columns(CNAME).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.EColName)
+        cmdNew.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.EcmdNew)
+        cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.EcmdSup)
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.ELClose)
+        ChkAMPM.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.EchkAMPM)
+        frmUnit.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.Efrmunit)
+        lblAM.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.ElblAM)
+        lblPM.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.ElblPM)
+        lblSeason.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.ElblSeason)
+        CmdSaveTo.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.EcmdSaveTo)
         cmdEdit.Text = GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.EEdit)
     End Sub
 
@@ -318,50 +318,50 @@ L0:
         vi = List.Columns(CCRIT).ValueItems
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EReportCriteria.ERCUser, String)
-        vitem.DisplayValue = MMessage.FindMessage(CType(EModels.EReportCriteria, ERM), EReportCriteria.ERCUser)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCUser)
         vi.Values.Add(vitem)
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EReportCriteria.ERCCashDeskModel, String)
-        vitem.DisplayValue = MMessage.FindMessage(CType(EModels.EReportCriteria, ERM), EReportCriteria.ERCCashDeskModel)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCCashDeskModel)
         vi.Values.Add(vitem)
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EReportCriteria.ERCCashDesk, String)
-        vitem.DisplayValue = MMessage.FindMessage(CType(EModels.EReportCriteria, ERM), EReportCriteria.ERCCashDesk)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCCashDesk)
         vi.Values.Add(vitem)
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EReportCriteria.ERCTicket, String)
-        vitem.DisplayValue = MMessage.FindMessage(CType(EModels.EReportCriteria, ERM), EReportCriteria.ERCTicket)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCTicket)
         vi.Values.Add(vitem)
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EReportCriteria.ERCProductType, String)
-        vitem.DisplayValue = MMessage.FindMessage(CType(EModels.EReportCriteria, ERM), EReportCriteria.ERCProductType)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCProductType)
         vi.Values.Add(vitem)
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EReportCriteria.ERCCustomerType, String)
-        vitem.DisplayValue = MMessage.FindMessage(CType(EModels.EReportCriteria, ERM), EReportCriteria.ERCCustomerType)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCCustomerType)
         vi.Values.Add(vitem)
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EReportCriteria.ERCUnit, String)
-        vitem.DisplayValue = MMessage.FindMessage(CType(EModels.EReportCriteria, ERM), EReportCriteria.ERCUnit)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCUnit)
         vi.Values.Add(vitem)
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EReportCriteria.ERCValidity, String)
-        vitem.DisplayValue = MMessage.FindMessage(CType(EModels.EReportCriteria, ERM), EReportCriteria.ERCValidity)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCValidity)
         vi.Values.Add(vitem)
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EReportCriteria.ERCPriceGroup, String)
-        vitem.DisplayValue = MMessage.FindMessage(CType(EModels.EReportCriteria, ERM), EReportCriteria.ERCPriceGroup)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCPriceGroup)
         vi.Values.Add(vitem)
         vi.Translate = True
 
         vi = List.Columns(CEGAL).ValueItems
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EEgalCriteria.EEgal, String)
-        vitem.DisplayValue = MMessage.FindMessage(CType(EModels.EGuideContexte, ERM), EGuideContexteNumMessage.EEqual)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EGuideContexteNumMessage.EEqual)
         vi.Values.Add(vitem)
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EEgalCriteria.ENoEgal, String)
-        vitem.DisplayValue = MMessage.FindMessage(CType(EModels.EGuideContexte, ERM), EGuideContexteNumMessage.ENotEqual)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EGuideContexteNumMessage.ENotEqual)
         vi.Values.Add(vitem)
         vi.Translate = True
     End Sub
@@ -517,7 +517,7 @@ L0:
 
         bAMPM = ChkAMPM.CheckState = System.Windows.Forms.CheckState.Checked
 
-        Res = SkiBook.Make(Me.company, CType(EModels.EReports, Short), Users, Tickets, Units, ProductTypes, CustomerTypes, Validities, CDs, PVs, PGs, StartDate, EndDate, Grp1, Grp2, bAMPM, GComboAM.Text, GComboPM.Text, GComboSeason.Text, mdiMainForm.MyStatusBar)
+        Res = SkiBook.Make(Me.company, CType(EUIAccountDomain.EUIADSkiBook, Short), Users, Tickets, Units, ProductTypes, CustomerTypes, Validities, CDs, PVs, PGs, StartDate, EndDate, Grp1, Grp2, bAMPM, GComboAM.Text, GComboPM.Text, GComboSeason.Text, mdiMainForm.MyStatusBar)
 
         If Res Then
             SkiBook.Header(UI.company, SCompany, Users, Tickets, Units, ProductTypes, CustomerTypes, Validities, CDs, PVs, PGs, SRefUnit, StartDate, EndDate)
@@ -616,7 +616,7 @@ L0:
         CheckColCrit(Validities, SValidities)
         CheckColCrit(Types, STypes)
         CheckColCrit(PGs, SPGs)
-        SRefUnit = MMessage.FindMessage(CType(EModels.ERefUnit, ERM), EReportsNumMessage.EReportRefUnit)
+        SRefUnit = MMessage.FindMessage(EUIAccountDomain.EUIADRefUnit, EReportsNumMessage.EReportRefUnit)
 
     End Sub
 
@@ -918,7 +918,7 @@ L0:
         ' Update instead of AddNew.
         If Confirm Then
             Create = False
-            Me.Text = MMessage.FindMessage(CType(EModels.EReports, ERM), ELabel.ETitle)
+            Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSkiBook, ELabel.ETitle)
             Me.Text = Me.Text & " - " & Report.Code.Value
         End If
 

@@ -187,22 +187,22 @@ L0:
     End Enum
 
     Private Sub LoadMessage()
-        Text = MMessage.FindMessage(54, ELabel.ETitle)
-        cmdClose.Text = MMessage.FindMessage(54, ELabel.ELClose)
-        fraLim.Text = MMessage.FindMessage(54, ELabel.efralim)
-        cmdReport.Text = MMessage.FindMessage(54, ELabel.EcmdReport)
-        cmdSave.Text = MMessage.FindMessage(54, ELabel.EcmdSave)
-        fraDate.Text = MMessage.FindMessage(54, ELabel.EFraDates)
-        lblDeb.Text = MMessage.FindMessage(54, ELabel.EDateDeb)
-        lblEnd.Text = MMessage.FindMessage(54, ELabel.EDateFin)
-        se1 = MMessage.FindMessage(54, ELabel.E1)
-        se2 = MMessage.FindMessage(54, ELabel.E2)
-        List.Columns(0).Caption = MMessage.FindMessage(54, ELabel.EColCrit)
-        List.Columns(2).Caption = MMessage.FindMessage(54, ELabel.EColvalue)
-        List.Columns(3).Caption = MMessage.FindMessage(54, ELabel.EColName)
-        cmdNew.Text = MMessage.FindMessage(54, ELabel.EcmdNew)
-        cmdDelete.Text = MMessage.FindMessage(54, ELabel.EcmdSup)
-        CmdSaveTo.Text = MMessage.FindMessage(54, ELabel.ELblSaveTo)
+        Text = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.ETitle)
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.ELClose)
+        fraLim.Text = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.efralim)
+        cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.EcmdReport)
+        cmdSave.Text = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.EcmdSave)
+        fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.EFraDates)
+        lblDeb.Text = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.EDateDeb)
+        lblEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.EDateFin)
+        se1 = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.E1)
+        se2 = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.E2)
+        List.Columns(0).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.EColCrit)
+        List.Columns(2).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.EColvalue)
+        List.Columns(3).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.EColName)
+        cmdNew.Text = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.EcmdNew)
+        cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.EcmdSup)
+        CmdSaveTo.Text = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.ELblSaveTo)
         cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
 
@@ -362,19 +362,19 @@ L0:
 			oValueItem = New C1.Win.C1TrueDBGrid.ValueItem
 			
 			oValueItem.Value = CStr(1)
-			oValueItem.DisplayValue = MMessage.FindMessage(15, 1)
+			oValueItem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 1)
 			.Values.Add(oValueItem)
 			
 			oValueItem = New C1.Win.C1TrueDBGrid.ValueItem
 			
 			oValueItem.Value = CStr(2)
-			oValueItem.DisplayValue = MMessage.FindMessage(15, 2)
+			oValueItem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 2)
 			.Values.Add(oValueItem)
 
             oValueItem = New C1.Win.C1TrueDBGrid.ValueItem
 
             oValueItem.Value = CStr(3)
-            oValueItem.DisplayValue = MMessage.FindMessage(15, 3)
+            oValueItem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 3)
             .Values.Add(oValueItem)
 			
 			.Translate = True
@@ -385,13 +385,13 @@ L0:
 			oValueItem = New C1.Win.C1TrueDBGrid.ValueItem
 			
 			oValueItem.Value = CStr(0)
-			oValueItem.DisplayValue = MMessage.FindMessage(21, 0)
+			oValueItem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 0)
 			.Values.Add(oValueItem)
 			
 			oValueItem = New C1.Win.C1TrueDBGrid.ValueItem
 			
 			oValueItem.Value = CStr(1)
-			oValueItem.DisplayValue = MMessage.FindMessage(21, 1)
+			oValueItem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 1)
 			.Values.Add(oValueItem)
 			
 			.Translate = True
@@ -503,7 +503,7 @@ L0:
 			UI.EndDate.Value = CDate(mskDateEnd.Text)
 		End If
 		
-		Me.Text = MMessage.FindMessage(54, ELabel.ETitle)
+		Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADStartBook, ELabel.ETitle)
 		Me.Text = Me.Text & " - " & Report.Code.Value
 		
 		mdiMainForm.Cursor = Cursors.Default

@@ -37,7 +37,7 @@ Friend Class mdiStockControlBook
     Private frmLoaded As Boolean
 
     ''' <summary>
-    ''' These values are message numbers within message group 44, used by LoadMessage and SaveData.
+    ''' These values are message numbers within message group EUIADStockControlBook, used by LoadMessage and SaveData.
     ''' </summary>
     Private Enum ELabel
         ETitle = 0
@@ -101,29 +101,29 @@ Friend Class mdiStockControlBook
 #Region "Others"
     Private Sub LoadMessage()
 
-        Me.Text = GGlobal.MMessage.FindMessage(44, ELabel.ETitle)
-        Me.SSTab1.TabPages.Item(0).Text = GGlobal.MMessage.FindMessage(44, ELabel.ETab1)
-        Me.SSTab1.TabPages.Item(1).Text = GGlobal.MMessage.FindMessage(44, ELabel.ETab2)
-        cmdReport.Text = GGlobal.MMessage.FindMessage(44, ELabel.EcmdReport)
-        cmdSave.Text = GGlobal.MMessage.FindMessage(44, ELabel.EcmdSave)
-        CmdSaveTo.Text = GGlobal.MMessage.FindMessage(44, ELabel.EcmdSaveTo)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(44, ELabel.EcmdClose)
-        fraDate.Text = GGlobal.MMessage.FindMessage(44, ELabel.EFraDates)
-        Me.lblDeb.Text = GGlobal.MMessage.FindMessage(44, ELabel.EDateDeb)
-        Me.lblEnd.Text = GGlobal.MMessage.FindMessage(44, ELabel.EDateFin)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.ETitle)
+        Me.SSTab1.TabPages.Item(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.ETab1)
+        Me.SSTab1.TabPages.Item(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.ETab2)
+        cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EcmdReport)
+        cmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EcmdSave)
+        CmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EcmdSaveTo)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EcmdClose)
+        fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EFraDates)
+        Me.lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EDateDeb)
+        Me.lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EDateFin)
 
-        err1 = GGlobal.MMessage.FindMessage(44, ELabel.Eerr1)
-        err2 = GGlobal.MMessage.FindMessage(44, ELabel.Eerr2)
+        err1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.Eerr1)
+        err2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.Eerr2)
 
-        chkDetail.Text = GGlobal.MMessage.FindMessage(44, ELabel.EchkDetail)
-        chkRange.Text = GGlobal.MMessage.FindMessage(44, ELabel.EchkRange)
-        cmdNew.Text = GGlobal.MMessage.FindMessage(44, ELabel.EcmdNew)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(44, ELabel.EcmdSup)
+        chkDetail.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EchkDetail)
+        chkRange.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EchkRange)
+        cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EcmdSup)
         cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
-        List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(44, ELabel.EColCrit)
-        List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(44, ELabel.EColvalue)
-        List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(44, ELabel.EColName)
+        List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EColCrit)
+        List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EColvalue)
+        List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.EColName)
 
     End Sub
 
@@ -133,12 +133,12 @@ Friend Class mdiStockControlBook
         lstGrp1.Language = GBasicGBGlobal_definst.GB.Language
         lstGrp1.DatabaseName = GGlobal.UI.mDataBaseName
         ' Both grouping lists draw from the same domain and start on entry 8.
-        lstGrp1.Domain = CStr(GReport.GDeclaration.EDomain.EDStockControlBookGrp)
+        lstGrp1.Domain = CStr(EUIAccountDomain.EUIADStockControlBookGrpCriteria)
         lstGrp1.BoundText = CStr(8)
 
         lstGrp2.Language = GBasicGBGlobal_definst.GB.Language
         lstGrp2.DatabaseName = GGlobal.UI.mDataBaseName
-        lstGrp2.Domain = CStr(GReport.GDeclaration.EDomain.EDStockControlBookGrp)
+        lstGrp2.Domain = CStr(EUIAccountDomain.EUIADStockControlBookGrpCriteria)
         lstGrp2.BoundText = CStr(8)
 
     End Sub
@@ -399,35 +399,35 @@ suite:
         'First Criteria
         val = New C1.Win.C1TrueDBGrid.ValueItem
         val.Value = GDeclaration.EReportCriteria.ERCUser
-        val.DisplayValue = GGlobal.MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCUser)
+        val.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCUser)
         valItems.Values.Add(val)
 
         'Second Criteria
         val = New C1.Win.C1TrueDBGrid.ValueItem
         val.Value = GDeclaration.EReportCriteria.ERCCashDeskModel
-        val.DisplayValue = GGlobal.MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCCashDeskModel)
+        val.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCCashDeskModel)
         valItems.Values.Add(val)
 
         'Third Criteria
         val = New C1.Win.C1TrueDBGrid.ValueItem
         val.Value = GDeclaration.EReportCriteria.ERCCashDesk
-        val.DisplayValue = GGlobal.MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCCashDesk)
+        val.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCCashDesk)
         valItems.Values.Add(val)
 
 		 'Four Criteria
 		 val = New C1.Win.C1TrueDBGrid.ValueItem
 		 val.Value = GDeclaration.EReportCriteria.ERCPaper
-		 val.DisplayValue = GGlobal.MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCPaper)
+		 val.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCPaper)
 		 valItems.Values.Add(val)
 
 		 'Five Criteria
 		 val = New C1.Win.C1TrueDBGrid.ValueItem
 		 val.Value = GDeclaration.EReportCriteria.ERCShift
-		 val.DisplayValue = GGlobal.MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCShift)
+		 val.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCShift)
 		 valItems.Values.Add(val)
 
 		 ' Translate makes the grid show DisplayValue in place of the stored number. Labels come
-		 ' from message groups 15 and 21.
+		 ' from message groups EUIADReportCriteria and EUIADEgalCriteria.
 		 valItems.Translate = True
 
 		 valItems = List.Columns(CEGAL).ValueItems
@@ -435,13 +435,13 @@ suite:
 		 'First egality
 		 val = New C1.Win.C1TrueDBGrid.ValueItem
 		 val.Value = GDeclaration.EEgalCriteria.EEgal
-		 val.DisplayValue = GGlobal.MMessage.FindMessage(21, GDeclaration.EEgalCriteria.EEgal)
+		 val.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, GDeclaration.EEgalCriteria.EEgal)
 		 valItems.Values.Add(val)
 
 		 'Second Egality
 		 val = New C1.Win.C1TrueDBGrid.ValueItem
 		 val.Value = GDeclaration.EEgalCriteria.ENoEgal
-		 val.DisplayValue = GGlobal.MMessage.FindMessage(21, GDeclaration.EEgalCriteria.ENoEgal)
+		 val.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, GDeclaration.EEgalCriteria.ENoEgal)
 		 valItems.Values.Add(val)
 
 		 valItems.Translate = True
@@ -721,7 +721,7 @@ suite:
 
         'Change Form Caption & Code
         If ret Then
-            Me.Text = GGlobal.MMessage.FindMessage(44, ELabel.ETitle)
+            Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBook, ELabel.ETitle)
             Me.Text = Me.Text & " - " & Report.Code.Value
 
             Create = False

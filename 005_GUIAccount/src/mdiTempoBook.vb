@@ -7,7 +7,7 @@ Friend Class mdiTempoBook
     Private Report As New GUIReport
 
     ''' <summary>
-    ''' These values are message indexes within EMNGBReportBook. Index 0, the window title, is read
+    ''' These values are message indexes within EUIADTempoBook. Index 0, the window title, is read
     ''' directly in LoadMessage.
     ''' </summary>
     Private Enum ELabel
@@ -245,25 +245,25 @@ L0:
         GGlobal.mdiMainForm.MDIs.Remove(MDIKey)
     End Sub
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, 0)
-        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.ELClose)
-        Me.lblexp.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.Elblexp)
-        Me.SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.ETab1)
-        Me.SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.ETab2)
-        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EcmdReport)
-        Me.CmdSave.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EcmdSave)
-        Me.fraDate.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EFraDates)
-        Me.lblDeb.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EDateDeb)
-        Me.lblEnd.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EDateFin)
-        se1 = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.E1)
-        se2 = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.E2)
-        Me.List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EColCrit)
-        Me.List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EColvalue)
-        Me.List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EColName)
-        Me.chkDetail.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EchkDetail)
-        Me.cmdNew.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EcmdNew)
-        Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EcmdSup)
-        Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, ELabel.EcmdSaveTo)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 0)
+        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.ELClose)
+        Me.lblexp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.Elblexp)
+        Me.SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.ETab1)
+        Me.SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.ETab2)
+        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EcmdReport)
+        Me.CmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EcmdSave)
+        Me.fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EFraDates)
+        Me.lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EDateDeb)
+        Me.lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EDateFin)
+        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.E1)
+        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.E2)
+        Me.List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EColCrit)
+        Me.List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EColvalue)
+        Me.List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EColName)
+        Me.chkDetail.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EchkDetail)
+        Me.cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EcmdNew)
+        Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EcmdSup)
+        Me.CmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EcmdSaveTo)
         Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
 	
@@ -344,15 +344,15 @@ L0:
     Private Sub LoadGRPList()
         lstgrp.DatabaseName = UI.MDataBaseName
         lstgrp.Language = GBasicGBGlobal_definst.GB.Language
-        lstgrp.Domain = ELanguageDomain.EldSaleStudy
+        lstgrp.Domain = EUIAccountDomain.EUIADTempoBookGrpCriteria
         lstgrp.BoundText = 0
         lstgrp2.DatabaseName = UI.MDataBaseName
         lstgrp2.Language = GBasicGBGlobal_definst.GB.Language
-        lstgrp2.Domain = ELanguageDomain.EldSaleStudy
+        lstgrp2.Domain = EUIAccountDomain.EUIADTempoBookGrpCriteria
         lstgrp2.BoundText = 0
         lstgrp3.DatabaseName = UI.MDataBaseName
         lstgrp3.Language = GBasicGBGlobal_definst.GB.Language
-        lstgrp3.Domain = ELanguageDomain.EldSaleStudy
+        lstgrp3.Domain = EUIAccountDomain.EUIADTempoBookGrpCriteria
         lstgrp3.BoundText = 0
     End Sub
 	
@@ -490,27 +490,27 @@ L0:
 		
 		vitem = New C1.Win.C1TrueDBGrid.ValueItem
 		vitem.Value = EReportCriteria.ERCUser
-        vitem.DisplayValue = GGlobal.MMessage.FindMessage(GGlobal.MNEmplacement.EMNGBAccount, 1)
+        vitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 1)
 		vitm.Values.Add(vitem)
 		
 		vitem = New C1.Win.C1TrueDBGrid.ValueItem
 		vitem.Value = EReportCriteria.ERCCashDeskModel
-        vitem.DisplayValue = GGlobal.MMessage.FindMessage(GGlobal.MNEmplacement.EMNGBAccount, 2)
+        vitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 2)
 		vitm.Values.Add(vitem)
 		
 		vitem = New C1.Win.C1TrueDBGrid.ValueItem
 		vitem.Value = EReportCriteria.ERCCashDesk
-        vitem.DisplayValue = GGlobal.MMessage.FindMessage(GGlobal.MNEmplacement.EMNGBAccount, 3)
+        vitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 3)
 		vitm.Values.Add(vitem)
 		
 		vitem = New C1.Win.C1TrueDBGrid.ValueItem
 		vitem.Value = EReportCriteria.ERCCardCompany
-        vitem.DisplayValue = GGlobal.MMessage.FindMessage(GGlobal.MNEmplacement.EMNGBAccount, 20) ' cardCompany
+        vitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 20) ' cardCompany
 		vitm.Values.Add(vitem)
 		
 		vitem = New C1.Win.C1TrueDBGrid.ValueItem
 		vitem.Value = EReportCriteria.ERCCardNumber
-        vitem.DisplayValue = GGlobal.MMessage.FindMessage(GGlobal.MNEmplacement.EMNGBAccount, 21)
+        vitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, 21)
 		vitm.Values.Add(vitem)
 
 		vitm.Translate = True
@@ -519,12 +519,12 @@ L0:
 		
 		vitem = New C1.Win.C1TrueDBGrid.ValueItem
 		vitem.Value = EEgalCriteria.EEgal
-        vitem.DisplayValue = GGlobal.MMessage.FindMessage(GGlobal.MNEmplacement.EMNGB, 0)
+        vitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 0)
 		vitm.Values.Add(vitem)
 		
 		vitem = New C1.Win.C1TrueDBGrid.ValueItem
 		vitem.Value = EEgalCriteria.ENoEgal
-        vitem.DisplayValue = GGlobal.MMessage.FindMessage(GGlobal.MNEmplacement.EMNGB, 1)
+        vitem.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 1)
 		vitm.Values.Add(vitem)
 		vitm.Translate = True
 	End Sub
@@ -689,7 +689,7 @@ L0:
 			UI.StartDate.Value = CDate(mskDateDeb.Text)
 			UI.EndDate.Value = CDate(mskDateEnd.Text)
 		End If
-		Me.Text = GGlobal.MMessage.FindMessage(MNEmplacement.EMNGBReportBook, 0)
+		Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 0)
 		Me.Text = Me.Text & " - " & Report.Code.Value
 		GGlobal.mdiMainForm.Cursor = Windows.Forms.Cursors.Default
 	End Sub

@@ -108,17 +108,17 @@ Partial Friend Class mdiTempoDoublon
 	End Sub
 	
 	Private Sub LoadMessage()
-        Text = MMessage.FindMessage(48, 0)
-        cmdClose.Text = MMessage.FindMessage(48, 1)
-        lblexp.Text = MMessage.FindMessage(48, 6)
-        cmdReport.Text = MMessage.FindMessage(48, 12)
-        fraDate.Text = MMessage.FindMessage(48, 13)
-        lblDeb.Text = MMessage.FindMessage(48, 14)
-        lblEnd.Text = MMessage.FindMessage(48, 15)
+        Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 0)
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 1)
+        lblexp.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 6)
+        cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 12)
+        fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 13)
+        lblDeb.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 14)
+        lblEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 15)
         ' se1 and se2 hold the error texts for the period checks in cmdReport_Click.
-        se1 = MMessage.FindMessage(48, 16)
-        se2 = MMessage.FindMessage(48, 17)
-        chkDetail.Text = MMessage.FindMessage(48, 19)
+        se1 = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 16)
+        se2 = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 17)
+        chkDetail.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 19)
 	End Sub
 	
 	Private Sub mskDateDeb_Change(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mskDateDeb.Change

@@ -18,7 +18,7 @@ Friend Class mdiTermBook
     Inherits GGlobal.AbstractMDIForm
 #Region "Declaration"
     ''' <summary>
-    ''' Each value is a message number looked up in module ETerminalBook by FindMessage, so changing
+    ''' Each value is a message number looked up in group EUIADTermBook by FindMessage, so changing
     ''' a value changes the text a control gets. The numbers jump from 7 to 10 at ETab1.
     ''' </summary>
     Private Enum ELabel
@@ -341,32 +341,32 @@ ErrorHandler: 'Traitement sur erreur
 #Region "Chargement des données du formulaire"
     Private Sub LoadMessage()
 
-        Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.ETitle))
-        cmdClose.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.ELClose))
-        lblexp.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.Elblexp))
+        Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.ETitle))
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.ELClose))
+        lblexp.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.Elblexp))
 
-        cmdReport.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EcmdReport))
-        cmdSave.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EcmdSave))
-        fraDate.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EFraDates))
-        lblDeb.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EDateDeb))
-        lblEnd.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EDateFin))
-        se1 = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.E1))
-        se2 = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.E2))
+        cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EcmdReport))
+        cmdSave.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EcmdSave))
+        fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EFraDates))
+        lblDeb.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EDateDeb))
+        lblEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EDateFin))
+        se1 = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.E1))
+        se2 = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.E2))
 
-        List.Columns(0).Caption = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EColCrit))
-        List.Columns(2).Caption = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EColvalue))
-        List.Columns(3).Caption = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EColName))
-        chkCmd.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.echkcmd))
+        List.Columns(0).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EColCrit))
+        List.Columns(2).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EColvalue))
+        List.Columns(3).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EColName))
+        chkCmd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.echkcmd))
 
-        cmdNew.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EcmdNew))
-        cmdDelete.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EcmdSup))
+        cmdNew.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EcmdNew))
+        cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EcmdSup))
 
-        lblCalendar.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.ElblCalendar))
-        chkDetailGroup.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EchkDetailGroup))
-        CmdSaveTo.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EcmdSaveTo))
+        lblCalendar.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.ElblCalendar))
+        chkDetailGroup.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EchkDetailGroup))
+        CmdSaveTo.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EcmdSaveTo))
         cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
-        cmdGraphic.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.EcmdGraphic))
-        FraLim.Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.efralim))
+        cmdGraphic.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.EcmdGraphic))
+        FraLim.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.efralim))
 
     End Sub
 
@@ -695,82 +695,82 @@ ErrorHandler: 'Traitement sur erreur
         With List.Columns(0).ValueItems
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCStatGroup)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCStatGroup)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCStatGroup)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCShift)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCShift)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCShift)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCUser)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCUser)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCUser)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCCashDeskModel)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCCashDeskModel)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCCashDeskModel)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCCashDesk)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCCashDesk)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCCashDesk)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCTicket)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCTicket)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCTicket)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCUnit)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCUnit)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCUnit)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCProductType)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCProductType)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCProductType)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCCustomerType)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCCustomerType)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCCustomerType)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCValidity)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCValidity)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCValidity)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCGRPTicketType)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCGRPTicketType)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCGRPTicketType)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCGRPTicketAcc)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCGRPTicketAcc)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCGRPTicketAcc)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCContractCustomer)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCContractCustomer)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCContractCustomer)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCContractCustomerType)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCContractCustomerType)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCContractCustomerType)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCContractType)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCContractType)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCContractType)
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EReportCriteria.ERCContract)
-            item.DisplayValue = MMessage.FindMessage(EModule.EModuleReport, EReportCriteria.ERCContract)
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, EReportCriteria.ERCContract)
             .Values.Add(item)
 
             .Translate = True
@@ -780,12 +780,12 @@ ErrorHandler: 'Traitement sur erreur
         With List.Columns(1).ValueItems
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EEgalCriteria.EEgal)
-            item.DisplayValue = MMessage.FindMessage(EModule.ETermBookCol, CInt(EEgalCriteria.EEgal))
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, CInt(EEgalCriteria.EEgal))
             .Values.Add(item)
 
             item = New C1.Win.C1TrueDBGrid.ValueItem
             item.Value = CStr(EEgalCriteria.ENoEgal)
-            item.DisplayValue = MMessage.FindMessage(EModule.ETermBookCol, CInt(EEgalCriteria.ENoEgal))
+            item.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, CInt(EEgalCriteria.ENoEgal))
             .Values.Add(item)
             .Translate = True
         End With
@@ -1170,7 +1170,7 @@ ErrorHandler: 'Traitement sur erreur
             UI.StartDate.VALUE = CDate(mskDateDeb.Text)
             UI.EndDate.VALUE = CDate(mskDateEnd.Text)
         End If
-        Text = MMessage.FindMessage(EModule.ETerminalBook, CInt(ELabel.ETitle))
+        Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermBook, CInt(ELabel.ETitle))
         Text = Text & " - " & Report.Code.Value
 
         mdiMainForm.Cursor = Cursors.Default

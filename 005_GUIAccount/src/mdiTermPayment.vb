@@ -10,7 +10,7 @@ Friend Class mdiTermPayment
 	Inherits GGlobal.AbstractMDIForm
 	
 	''' <summary>
-	''' Each member's ordinal is the message index looked up in group 22, so inserting or reordering
+	''' Each member's ordinal is the message index looked up in group EUIADtermPayment, so inserting or reordering
 	''' members shifts every later caption.
 	''' </summary>
 	Private Enum ELabel
@@ -185,29 +185,29 @@ Friend Class mdiTermPayment
     End Sub
 	
 	Private Sub LoadMessage()
-        cmdNew.Text = GGlobal.MMessage.FindMessage(22, ELabel.EcmdNew)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(22, ELabel.EcmdDelete)
-        lblCalendar.Text = GGlobal.MMessage.FindMessage(22, ELabel.ElblCalendar)
-        chkDetailGroup.Text = GGlobal.MMessage.FindMessage(22, ELabel.EchkDetailGroup)
+        cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EcmdDelete)
+        lblCalendar.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.ElblCalendar)
+        chkDetailGroup.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EchkDetailGroup)
 
-        Me.Text = GGlobal.MMessage.FindMessage(22, ELabel.ETitle)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(22, ELabel.ELClose)
-        Me.SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(22, ELabel.ETab1)
-        Me.SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(22, ELabel.ETab2)
-        cmdReport.Text = GGlobal.MMessage.FindMessage(22, ELabel.EcmdReport)
-        cmdGraphic.Text = GGlobal.MMessage.FindMessage(22, ELabel.EcmdGraphic)
-        fraDate.Text = GGlobal.MMessage.FindMessage(22, ELabel.EFraDates)
-        lblDeb.Text = GGlobal.MMessage.FindMessage(22, ELabel.EDateDeb)
-        lblEnd.Text = GGlobal.MMessage.FindMessage(22, ELabel.EDateFin)
-        se1 = GGlobal.MMessage.FindMessage(22, ELabel.E1)
-        se2 = GGlobal.MMessage.FindMessage(22, ELabel.E2)
-        cmdSave.Text = GGlobal.MMessage.FindMessage(22, ELabel.esave)
-        chkDetail.Text = GGlobal.MMessage.FindMessage(22, ELabel.EchkDetail)
-        List.Columns(0).Caption = GGlobal.MMessage.FindMessage(22, ELabel.EColCrit)
-        List.Columns(2).Caption = GGlobal.MMessage.FindMessage(22, ELabel.EColval)
-        List.Columns(3).Caption = GGlobal.MMessage.FindMessage(22, ELabel.EColName)
-        lblexp.Text = GGlobal.MMessage.FindMessage(22, ELabel.Elblexp)
-        CmdSaveTo.Text = GGlobal.MMessage.FindMessage(22, ELabel.EcmdSaveTo)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.ETitle)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.ELClose)
+        Me.SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.ETab1)
+        Me.SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.ETab2)
+        cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EcmdReport)
+        cmdGraphic.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EcmdGraphic)
+        fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EFraDates)
+        lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EDateDeb)
+        lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EDateFin)
+        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.E1)
+        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.E2)
+        cmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.esave)
+        chkDetail.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EchkDetail)
+        List.Columns(0).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EColCrit)
+        List.Columns(2).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EColval)
+        List.Columns(3).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EColName)
+        lblexp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.Elblexp)
+        CmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.EcmdSaveTo)
         cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
 
@@ -272,7 +272,7 @@ Friend Class mdiTermPayment
 	Private Sub LoadGRPList()
         lstGrp.DatabaseName = GGlobal.UI.MDataBaseName
         lstGrp.Language = UpgradeSupport.GBasicGBGlobal_definst.GB.Language
-        lstGrp.Domain = CStr(42)
+        lstGrp.Domain = CStr(EUIAccountDomain.EUIADTermPaymentGrpCriteria)
         lstGrp.BoundText = CStr(0)
     End Sub
 
@@ -295,27 +295,27 @@ Friend Class mdiTermPayment
         Dim VI As C1.Win.C1TrueDBGrid.ValueItem
 
         ' Criterion codes are stored as strings of the enum value; the grid shows the translated
-        ' text from message group 15.
+        ' text from message group EUIADReportCriteria.
         With List.Columns(CCRIT).ValueItems
             VI = New C1.Win.C1TrueDBGrid.ValueItem
             VI.Value = CStr(GReport.GDeclaration.Critere.ECTermCode)
-            VI.DisplayValue = GGlobal.MMessage.FindMessage(15, GReport.GDeclaration.Critere.ECTermCode)
+            VI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.Critere.ECTermCode)
             .Values.Add(VI)
             VI = New C1.Win.C1TrueDBGrid.ValueItem
             VI.Value = CStr(GReport.GDeclaration.Critere.ECUserCode)
-            VI.DisplayValue = GGlobal.MMessage.FindMessage(15, GReport.GDeclaration.Critere.ECUserCode)
+            VI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.Critere.ECUserCode)
             .Values.Add(VI)
             VI = New C1.Win.C1TrueDBGrid.ValueItem
             VI.Value = CStr(GReport.GDeclaration.Critere.ECCashDeskModel)
-            VI.DisplayValue = GGlobal.MMessage.FindMessage(15, GReport.GDeclaration.Critere.ECCashDeskModel)
+            VI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.Critere.ECCashDeskModel)
             .Values.Add(VI)
             VI = New C1.Win.C1TrueDBGrid.ValueItem
             VI.Value = CStr(GReport.GDeclaration.Critere.ECCashDeskCode)
-            VI.DisplayValue = GGlobal.MMessage.FindMessage(15, GReport.GDeclaration.Critere.ECCashDeskCode)
+            VI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.Critere.ECCashDeskCode)
             .Values.Add(VI)
             VI = New C1.Win.C1TrueDBGrid.ValueItem
             VI.Value = CStr(GReport.GDeclaration.Critere.ECContractCustomer)
-            VI.DisplayValue = GGlobal.MMessage.FindMessage(15, GReport.GDeclaration.Critere.ECContractCustomer)
+            VI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GReport.GDeclaration.Critere.ECContractCustomer)
             .Values.Add(VI)
             .Translate = True
         End With
@@ -324,11 +324,11 @@ Friend Class mdiTermPayment
         With List.Columns(CEGAL).ValueItems
             VI = New C1.Win.C1TrueDBGrid.ValueItem
             VI.Value = CStr(0)
-            VI.DisplayValue = GGlobal.MMessage.FindMessage(21, 0)
+            VI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 0)
             .Values.Add(VI)
             VI = New C1.Win.C1TrueDBGrid.ValueItem
             VI.Value = CStr(1)
-            VI.DisplayValue = GGlobal.MMessage.FindMessage(21, 1)
+            VI.DisplayValue = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 1)
             .Values.Add(VI)
             .Translate = True
         End With
@@ -765,7 +765,7 @@ L0:
             GGlobal.UI.EndDate.Value = CDate(mskDateEnd.Text)
         End If
 		
-		Me.Text = GGlobal.MMessage.FindMessage(22, ELabel.ETitle)
+		Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADtermPayment, ELabel.ETitle)
 		Me.Text = Me.Text & " - " & Report.Code.Value
 		GGlobal.mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default
 	End Sub

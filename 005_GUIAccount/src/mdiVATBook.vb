@@ -6,7 +6,7 @@ Inherits GGlobal.AbstractMDIForm
 	'---------------------------------------------------------
     Private Enum ELabel
         ''' <summary>
-        ''' Each value is a message number in group 66 passed to MMessage.FindMessage in LoadMessage
+        ''' Each value is a message number in group EUIADVATBook passed to MMessage.FindMessage in LoadMessage
         ''' and SaveData, not a position, so values may skip and must match the message table.
         ''' </summary>
         ETitle = 0
@@ -338,40 +338,40 @@ eError:
     End Sub
     Private Sub LoadMessage()
         ' on affiche le libellé de la langue dans les boutons d'option
-        Me.Text = MMessage.FindMessage(66, ELabel.ETitle) ' "Livre de TVA et annexe"
-        cmdClose.Text = MMessage.FindMessage(66, ELabel.ELClose)  ' "&Fermer"
-        lblexp.Text = MMessage.FindMessage(66, ELabel.Elblexp) ' "Compte de"
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.ETitle) ' "Livre de TVA et annexe"
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.ELClose)  ' "&Fermer"
+        lblexp.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.Elblexp) ' "Compte de"
 
         ' SSTab1.
-        SSTab1.TabPages(0).Text = MMessage.FindMessage(66, ELabel.ETab1) ' "&Critères de sélection"
-        SSTab1.TabPages(1).Text = MMessage.FindMessage(66, ELabel.ETab2) ' "Critères de re&groupement"
+        SSTab1.TabPages(0).Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.ETab1) ' "&Critères de sélection"
+        SSTab1.TabPages(1).Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.ETab2) ' "Critères de re&groupement"
 
-        cmdReport.Text = MMessage.FindMessage(66, ELabel.EcmdReport) ' "E&xécuter"
-        CmdSave.Text = MMessage.FindMessage(66, ELabel.EcmdSave) ' "&Editer la table"
+        cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EcmdReport) ' "E&xécuter"
+        CmdSave.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EcmdSave) ' "&Editer la table"
 
-        fraDate.Text = MMessage.FindMessage(66, ELabel.EFraDates) '"Dates d'application"
-        lblDeb.Text = MMessage.FindMessage(66, ELabel.EDateDeb) ' "Début :"
-        lblEnd.Text = MMessage.FindMessage(66, ELabel.EDateFin) ' "Fin :"
+        fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EFraDates) '"Dates d'application"
+        lblDeb.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EDateDeb) ' "Début :"
+        lblEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EDateFin) ' "Fin :"
         ' Error texts kept for DisplayReport (out-of-range dates and a start after the end).
-        se1 = MMessage.FindMessage(66, ELabel.E1)
-        se2 = MMessage.FindMessage(66, ELabel.E2)
+        se1 = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.E1)
+        se2 = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.E2)
 
         'Headers of list
-        List.Columns(CCRIT).Caption = MMessage.FindMessage(66, ELabel.EColCrit)
-        List.Columns(CVALUE).Caption = MMessage.FindMessage(66, ELabel.EColvalue)
-        List.Columns(CNAME).Caption = MMessage.FindMessage(66, ELabel.EColName)
-        chkDetail.Text = MMessage.FindMessage(66, ELabel.EchkDetail) ' "&Détailler les pièces"
+        List.Columns(CCRIT).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EColCrit)
+        List.Columns(CVALUE).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EColvalue)
+        List.Columns(CNAME).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EColName)
+        chkDetail.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EchkDetail) ' "&Détailler les pièces"
 
-        cmdNew.Text = MMessage.FindMessage(66, ELabel.EcmdNew) '"Critères"
-        cmdDelete.Text = MMessage.FindMessage(66, ELabel.EcmdSup) '"Supprimer"
+        cmdNew.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EcmdNew) '"Critères"
+        cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EcmdSup) '"Supprimer"
 
-        lblCalendar.Text = MMessage.FindMessage(66, ELabel.ElblCalendar) ' calendrier
-        chkDetailGroup.Text = MMessage.FindMessage(66, ELabel.EchkDetailGroup) ' Detailler par groupe
-        CmdSaveTo.Text = MMessage.FindMessage(66, ELabel.EcmdSaveTo) ' Enregistrer sous
+        lblCalendar.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.ElblCalendar) ' calendrier
+        chkDetailGroup.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EchkDetailGroup) ' Detailler par groupe
+        CmdSaveTo.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EcmdSaveTo) ' Enregistrer sous
         ' Unlike the other captions, this one comes from the global message table.
         cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
-        cmdGraphic.Text = MMessage.FindMessage(66, ELabel.EcmdGraphic)
+        cmdGraphic.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.EcmdGraphic)
 
     End Sub
     Private Sub LoadList()
@@ -596,17 +596,17 @@ eError:
         ' replaces these values in Load.
         lstGrp1.DatabaseName = UI.MDataBaseName
         lstGrp1.Language = GBasicGBGlobal_definst.GB.Language
-        lstGrp1.Domain = GData.EDomain.EDRptVATBook
+        lstGrp1.Domain = EUIAccountDomain.EUIADVATBookGrpCriteria
         lstGrp1.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone  ' default value
 
         lstGrp2.DatabaseName = UI.MDataBaseName
         lstGrp2.Language = GBasicGBGlobal_definst.GB.Language
-        lstGrp2.Domain = GData.EDomain.EDRptVATBook
+        lstGrp2.Domain = EUIAccountDomain.EUIADVATBookGrpCriteria
         lstGrp2.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone ' default value
 
         lstGrp3.DatabaseName = UI.MDataBaseName
         lstGrp3.Language = GBasicGBGlobal_definst.GB.Language
-        lstGrp3.Domain = GData.EDomain.EDRptVATBook
+        lstGrp3.Domain = EUIAccountDomain.EUIADVATBookGrpCriteria
         lstGrp3.BoundText = GReport.GDeclaration.ESaleBookGrpCriteria.ESBGNone ' default value
 
     End Sub
@@ -880,25 +880,25 @@ eError:
         With List.Columns(0).ValueItems
             ' Column 0 lists every criterion kind this report accepts. This same list is handed to
             ' frmCriteria in InitFrmCriteriaForDate.
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCStatGroup), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCStatGroup)})    ' "By stat group"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCUser), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCUser)})    ' "By user"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCShift), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCShift)})    ' "By user status"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCCashDeskModel), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCCashDeskModel)})    ' "By point of sale"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCCashDesk), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCCashDesk)})    ' "By cash desk"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCTicket), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCTicket)})    ' "By thinket name"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCUnit), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCUnit)})    ' '01/06/07
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCProductType), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCProductType)})    ' "By group type"       '01/06/07
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCCustomerType), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCCustomerType)})    ' "By group type"       '01/06/07
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCValidity), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCValidity)})    ' "By valid"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCGRPTicketType), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCGRPTicketType)})    ' "By package type"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCGRPTicketAcc), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCGRPTicketAcc)})    ' "By accounting folder"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCPriceGroup), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCPriceGroup)})    ' "By price group"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCContractCustomer), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCContractCustomer)})    ' "By contract customer"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCContractCustomerType), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCContractCustomerType)})    ' "By ContractCustomer type"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCContractType), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCContractType)})  '11/09/09
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCContract), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCContract)})    ' "By contract"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCOperationType), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCOperationType)})    ' "By operation type"
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCVATRate), .DisplayValue = MMessage.FindMessage(15, GDeclaration.EReportCriteria.ERCVATRate)})    ' "By VAT"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCStatGroup), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCStatGroup)})    ' "By stat group"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCUser), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCUser)})    ' "By user"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCShift), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCShift)})    ' "By user status"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCCashDeskModel), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCCashDeskModel)})    ' "By point of sale"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCCashDesk), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCCashDesk)})    ' "By cash desk"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCTicket), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCTicket)})    ' "By thinket name"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCUnit), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCUnit)})    ' '01/06/07
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCProductType), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCProductType)})    ' "By group type"       '01/06/07
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCCustomerType), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCCustomerType)})    ' "By group type"       '01/06/07
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCValidity), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCValidity)})    ' "By valid"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCGRPTicketType), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCGRPTicketType)})    ' "By package type"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCGRPTicketAcc), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCGRPTicketAcc)})    ' "By accounting folder"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCPriceGroup), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCPriceGroup)})    ' "By price group"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCContractCustomer), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCContractCustomer)})    ' "By contract customer"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCContractCustomerType), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCContractCustomerType)})    ' "By ContractCustomer type"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCContractType), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCContractType)})  '11/09/09
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCContract), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCContract)})    ' "By contract"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCOperationType), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCOperationType)})    ' "By operation type"
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(GDeclaration.EReportCriteria.ERCVATRate), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADReportCriteria, GDeclaration.EReportCriteria.ERCVATRate)})    ' "By VAT"
             .Translate = True
         End With
 
@@ -906,8 +906,8 @@ eError:
         With List.Columns(1).ValueItems
             ' 0 is "equal" and 1 is "different", the values written to column 1 everywhere in this
             ' form.
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(0), .DisplayValue = MMessage.FindMessage(21, 0)})
-            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(1), .DisplayValue = MMessage.FindMessage(21, 1)})
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(0), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 0)})
+            .Values.Add(New C1.Win.C1TrueDBGrid.ValueItem With {.Value = CStr(1), .DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, 1)})
             ' "Different"
             .Translate = True
         End With
@@ -1367,7 +1367,7 @@ eError:
         End If
 
         ' The title is rebuilt with the model code, as in Load for an existing model.
-        Me.Text = MMessage.FindMessage(66, ELabel.ETitle)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADVATBook, ELabel.ETitle)
         Me.Text = Me.Text & " - " & Report.Code.Value
         mdiMainForm.Cursor = Cursors.Default
 
