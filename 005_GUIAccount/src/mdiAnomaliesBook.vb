@@ -656,7 +656,7 @@ L0:
         End If
         mdiMainForm.Cursor = Cursors.Default
         Me.Create = False
-        Me.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, 0) & " - " & Report.Code.Value
+        Me.Text = FindMessage(EUIAccountDomain.EUIADAnomaliesBook, ELabel.ETitle) & " - " & Report.Code.Value
 	End Sub
 	
     ''' <summary>

@@ -303,29 +303,29 @@ L0:
     End Sub
 
     Private Sub LoadMessage()
-        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 0)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.ETitle)
         ' The title is built from three message parts, and the middle part depends on CardType.
         ' For example, CardType 3 reads message 33.
         Me.Text = Me.Text & " " & MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 30 + CardType)
-        Me.Text = Me.Text & " " & MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 7)
-        Me.cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 1)
-        Me.lblexp.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 6)
-        Me.SSTab1.TabPages(0).Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 10)
-        Me.SSTab1.TabPages(1).Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 11)
-        Me.cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 12)
-        Me.CmdSave.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 18)
-        Me.fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 13)
-        Me.lblDeb.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 14)
-        Me.lblEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 15)
-        se1 = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 16)
-        se2 = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 17)
-        Me.List.Columns(CCRIT).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 2)
-        Me.List.Columns(CVALUE).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 3)
-        Me.List.Columns(CNAME).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 21)
-        Me.chkDetail.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 19)
-        Me.cmdNew.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 4)
-        Me.cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 5)
-        Me.CmdSaveTo.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 20)
+        Me.Text = Me.Text & " " & MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.Etitle2)
+        Me.cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.ELClose)
+        Me.lblexp.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.Elblexp)
+        Me.SSTab1.TabPages(0).Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.ETab1)
+        Me.SSTab1.TabPages(1).Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.ETab2)
+        Me.cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.EcmdReport)
+        Me.CmdSave.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.EcmdSave)
+        Me.fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.EFraDates)
+        Me.lblDeb.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.EDateDeb)
+        Me.lblEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.EDateFin)
+        se1 = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.E1)
+        se2 = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.E2)
+        Me.List.Columns(CCRIT).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.EColCrit)
+        Me.List.Columns(CVALUE).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.EColvalue)
+        Me.List.Columns(CNAME).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.EColName)
+        Me.chkDetail.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.EchkDetail)
+        Me.cmdNew.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.EcmdNew)
+        Me.cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.EcmdSup)
+        Me.CmdSaveTo.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.EcmdSaveTo)
         Me.cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(EGGUIDglobalMessages.EEdit)
     End Sub
 
@@ -950,9 +950,9 @@ NextCrit:
         ' From here on, the window works on the saved model, so a later Save updates it instead of
         ' asking for a name.
         Me.Create = False
-        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 0)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.ETitle)
         Me.Text = Me.Text & " " & MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 30 + CardType)
-        Me.Text = Me.Text & " " & MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, 7)
+        Me.Text = Me.Text & " " & MMessage.FindMessage(EUIAccountDomain.EUIADCardBook, ELabel.Etitle2)
         Me.Text = Me.Text & " - " & Report.Code.Value
         mdiMainForm.Cursor = Cursors.Default
     End Sub

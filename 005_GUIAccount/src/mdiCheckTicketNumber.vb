@@ -43,8 +43,8 @@ Friend Class mdiCheckTicketNumber
 
 
     ''' <summary>
-    ''' The values are message indexes within EUIADCheckTicketNumber. Some are also passed as literal
-    ''' numbers in LoadMessage, so renumbering them changes the captions.
+    ''' The values are message indexes within EUIADCheckTicketNumber, so renumbering them changes the
+    ''' captions.
     ''' </summary>
     Private Enum ELabel
 		ETitle = 0
@@ -136,10 +136,10 @@ Friend Class mdiCheckTicketNumber
     End Sub
 	
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 0)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 1)
-        lblexp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 6)
-        cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 12)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.ETitle)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.ELClose)
+        lblexp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.Elblexp)
+        cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.EcmdReport)
         fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.EFraDates)
         lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.EDateDeb)
         lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.EDateFin)
@@ -147,11 +147,11 @@ Friend Class mdiCheckTicketNumber
         se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.E2)
         SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.ETab1)
         SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.ETab2)
-        List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 2)
-        List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 3)
-        List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 7)
-        cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 4)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, 5)
+        List.Columns(CCRIT).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.EColCrit)
+        List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.EColvalue)
+        List.Columns(CNAME).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.EColName)
+        cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCheckTicketNumber, ELabel.EcmdSup)
         cmdEdit.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
     End Sub
 

@@ -91,11 +91,11 @@ Friend Class mdiDTAOrder
     Private Sub LoadMessage()
 
         If ForDeletionOfMoreInfo = True Then
-            Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADDTAOrder, 1)
+            Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADDTAOrder, ELabel.ETitleForDeletion)
             Me.Icon = Nothing
             PictureBox1.Visible = False
         Else
-            Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADDTAOrder, 0)
+            Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADDTAOrder, ELabel.ETitle)
         End If
 
         cmdClose.Text = GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EClose)
@@ -143,13 +143,13 @@ Friend Class mdiDTAOrder
                 End If
             Next MoreInfo
             mdiMainForm.Cursor = Cursors.Default
-            Dim MsgBoxText As String = MMessage.FindMessage(EUIAccountDomain.EUIADDTAOrder, 2)
+            Dim MsgBoxText As String = MMessage.FindMessage(EUIAccountDomain.EUIADDTAOrder, ELabel.EEndOfTreatment)
             Dim MsgBoxStyle As MsgBoxStyle = MsgBoxStyle.Information
             If DeletionOK = False Then
                 MsgBoxStyle = MsgBoxStyle.Exclamation
-                MsgBoxText = MMessage.FindMessage(EUIAccountDomain.EUIADDTAOrder, 3)
+                MsgBoxText = MMessage.FindMessage(EUIAccountDomain.EUIADDTAOrder, ELabel.ETreatmentAborted)
             End If
-            MsgBox(MsgBoxText, MsgBoxStyle, MMessage.FindMessage(EUIAccountDomain.EUIADDTAOrder, 1))
+            MsgBox(MsgBoxText, MsgBoxStyle, MMessage.FindMessage(EUIAccountDomain.EUIADDTAOrder, ELabel.ETitleForDeletion))
             Me.Close()
         Else
             Dim ReportDTAOrder As New GReport.GReportDTAOrder()

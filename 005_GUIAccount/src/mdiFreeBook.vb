@@ -1258,7 +1258,7 @@ L0:
             UI.StartDate.Value = mskDateDeb.Text
             UI.EndDate.Value = mskDateEnd.Text
         End If
-        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, 0)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADFreeBook, ELabel.ETitle)
         Text = Text & " - " & Report.Code.Value
         GGlobal.mdiMainForm.Cursor = Cursors.Default
 

@@ -85,28 +85,28 @@ Friend Class mdiRecycledKeycardBook
     End Sub
 
     Private Sub LoadMessage()
-        Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 1)
-        fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 17)
-        lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 2)
-        lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 3)
-        lblCalendar.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 4)
-        cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 5)
-        cmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 7)
-        CmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 8)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 9)
-        SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 10)
-        SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 11)
-        cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 13)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 14)
+        Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.ETitle)
+        fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EDate)
+        lblDeb.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EStartDate)
+        lblEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EEndDate)
+        lblCalendar.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.ECalendar)
+        cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EReport)
+        cmdSave.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.esave)
+        CmdSaveTo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EcmdSaveTo)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EClose)
+        SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.ETab1)
+        SSTab1.TabPages(1).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.ETab2)
+        cmdNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EcmdDelete)
 
-        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 15)
-        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 16)
+        se1 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EError1)
+        se2 = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EError2)
 
         cmdEdit.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEdit)
 
-        List.Columns(0).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 18)
-        List.Columns(2).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 19)
-        List.Columns(3).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 20)
+        List.Columns(0).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EColCrit)
+        List.Columns(2).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EColValue)
+        List.Columns(3).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.EColName)
     End Sub
 
     Private Sub cmdClose_Click( _
@@ -776,7 +776,7 @@ L0:
         ' After a save, later saves update this model instead of adding a new one.
         Create = False
 
-        Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, 1) & " - " & Report.Code.Value
+        Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIAdRecycledKeycardBook, ELabel.ETitle) & " - " & Report.Code.Value
     End Sub
 
     Private Sub mskDateDeb_Change( _

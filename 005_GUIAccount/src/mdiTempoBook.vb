@@ -7,8 +7,7 @@ Friend Class mdiTempoBook
     Private Report As New GUIReport
 
     ''' <summary>
-    ''' These values are message indexes within EUIADTempoBook. Index 0, the window title, is read
-    ''' directly in LoadMessage.
+    ''' These values are message indexes within EUIADTempoBook.
     ''' </summary>
     Private Enum ELabel
         ETitle = 0
@@ -245,7 +244,7 @@ L0:
         GGlobal.mdiMainForm.MDIs.Remove(MDIKey)
     End Sub
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 0)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.ETitle)
         Me.cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.ELClose)
         Me.lblexp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.Elblexp)
         Me.SSTab1.TabPages(0).Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.ETab1)
@@ -689,7 +688,7 @@ L0:
 			UI.StartDate.Value = CDate(mskDateDeb.Text)
 			UI.EndDate.Value = CDate(mskDateEnd.Text)
 		End If
-		Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 0)
+		Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.ETitle)
 		Me.Text = Me.Text & " - " & Report.Code.Value
 		GGlobal.mdiMainForm.Cursor = Windows.Forms.Cursors.Default
 	End Sub

@@ -108,17 +108,17 @@ Partial Friend Class mdiTempoDoublon
 	End Sub
 	
 	Private Sub LoadMessage()
-        Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 0)
-        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 1)
-        lblexp.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 6)
-        cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 12)
-        fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 13)
-        lblDeb.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 14)
-        lblEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 15)
+        Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.ETitle)
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.ELClose)
+        lblexp.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.Elblexp)
+        cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EcmdReport)
+        fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EFraDates)
+        lblDeb.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EDateDeb)
+        lblEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EDateFin)
         ' se1 and se2 hold the error texts for the period checks in cmdReport_Click.
-        se1 = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 16)
-        se2 = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 17)
-        chkDetail.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, 19)
+        se1 = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.E1)
+        se2 = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.E2)
+        chkDetail.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBook, ELabel.EchkDetail)
 	End Sub
 	
 	Private Sub mskDateDeb_Change(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mskDateDeb.Change
