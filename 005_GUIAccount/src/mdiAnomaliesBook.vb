@@ -404,7 +404,7 @@ L0:
             If (Report.Label.Value <> String.Empty) And ReportNameFromModel Then
                 TemplateLabel.Value = Report.Label.Value & " (" & Report.Code.Value & ")"
             End If
-            MReport.Edit(0, Grp1, Grp2, Grp3, TemplateLabel, TCalendarcode)
+            MReport.Edit(GUI.GReportViewer.DestinationEnum.EWindow, Grp1, Grp2, Grp3, TemplateLabel, TCalendarcode)
             UI.StartDate.Value = TDate.Value
             UI.EndDate.Value = FDate.Value
         End If

@@ -1027,7 +1027,7 @@ L0:
 
             ' Title stays empty unless the model has a label and UI.ReportNameFromModel is set. In
             ' that case it reads "label (code)".
-            RepCanBook.Edit(0, CollectionGrp1, CollectionGrp2, CollectionGrp3, DetailByDay, Check, Title, Calendar, GType)
+            RepCanBook.Edit(GUI.GReportViewer.DestinationEnum.EWindow, CollectionGrp1, CollectionGrp2, CollectionGrp3, DetailByDay, Check, Title, Calendar, GType)
 
             'Saving DateE and DateD
             GGlobal.UI.StartDate.Value = DateD.Value

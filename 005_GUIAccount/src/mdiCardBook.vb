@@ -536,7 +536,7 @@ L0:
                 TitleDate.Value = Report.Label.Value & " (" & Report.Code.Value & ")"
             End If
 
-            rjr.Edit(0, grp, grp3, grp2, CardType, opt, TitleDate)
+            rjr.Edit(GUI.GReportViewer.DestinationEnum.EWindow, grp, grp3, grp2, CardType, opt, TitleDate)
             ' The period is remembered for other windows only after a successful run.
             UI.StartDate.Value = DateDeb.Value
             UI.EndDate.Value = DateEnd.Value

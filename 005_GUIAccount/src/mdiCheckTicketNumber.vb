@@ -213,7 +213,7 @@ Friend Class mdiCheckTicketNumber
             ' day itself, not 23:59:59.
             d2.Value = CDate(mskDateEnd.Text)
             MySaleReport.Header(GGlobal.UI.company, SCompanys, Users, PVs, CDs, d1, d2)
-            MySaleReport.Edit(0, CC, EditParam)
+            MySaleReport.Edit(GUI.GReportViewer.DestinationEnum.EWindow, CC, EditParam)
             d2.Value = CDate(mskDateEnd.Text)
             ' Saves the period to the session, which the next window loads as its default dates.
             GGlobal.UI.StartDate.Value = d1.Value

@@ -786,7 +786,7 @@ Err_CmdDeleteTvaCode:
             If Not Report.Label.Value = "" And UI.ReportNameFromModel Then
                 title.Value = Report.Label.Value & " (" & Report.Code.Value & ")"
             End If
-            r.Edit(0, Grp1, Grp2, Grp3, DetailRequired, GroupRequired, title, PeriodLabel, GType, mskFrqEchantillon.Text, GComboUniteEchantillon.BoundText)
+            r.Edit(GUI.GReportViewer.DestinationEnum.EWindow, Grp1, Grp2, Grp3, DetailRequired, GroupRequired, title, PeriodLabel, GType, mskFrqEchantillon.Text, GComboUniteEchantillon.BoundText)
 
             ' The global default period is updated only when the report was built.
             UI.StartDate.Value = StartDate.Value

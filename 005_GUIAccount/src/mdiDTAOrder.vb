@@ -155,8 +155,7 @@ Friend Class mdiDTAOrder
             Dim ReportDTAOrder As New GReport.GReportDTAOrder()
             ReportDTAOrder.Make(UI.company.Code, StartDate, EndDate)
             ReportDTAOrder.Header(UI.company, StartDate, EndDate)
-            Dim GReportViewerDestination As GUI.GReportViewer.DestinationEnum = GUI.GReportViewer.DestinationEnum.EWindow
-            ReportDTAOrder.Edit(GReportViewerDestination)
+            ReportDTAOrder.Edit(GUI.GReportViewer.DestinationEnum.EWindow)
             ' Only report mode saves the period back to UI; the next load shows it as the default.
             UI.StartDate.Value = StartDate.Value
             UI.EndDate.Value = EndDate.Value

@@ -977,7 +977,7 @@ L0:
 
 		End If
 
-            ReportFreeBook.Edit(UI.company, 0, Grp1, Grp2, Grp3, companys, DetailFree, DetailFreeGroup, RTitle, CalendarCode, GType)
+            ReportFreeBook.Edit(UI.company, GUI.GReportViewer.DestinationEnum.EWindow, Grp1, Grp2, Grp3, companys, DetailFree, DetailFreeGroup, RTitle, CalendarCode, GType)
 
 		' The period used is remembered in UI. mdiFreeBook_Load reads it back when this screen
 		' opens.

@@ -792,7 +792,7 @@ NextRow:
             End If
             ' GType 0 produces the plain report, as passed by cmdReport. Any other value comes
             ' from the graphic dialog.
-            ReportListPayment.Edit(0, cumul, cumul2, cumul3, detail, detailGroup, title, calendarCode, GType)
+            ReportListPayment.Edit(GUI.GReportViewer.DestinationEnum.EWindow, cumul, cumul2, cumul3, detail, detailGroup, title, calendarCode, GType)
             UI.StartDate.Value = StartDate.Value
             UI.EndDate.Value = EndDate.Value
         End If

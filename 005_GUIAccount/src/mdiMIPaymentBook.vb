@@ -1094,7 +1094,7 @@ Partial Friend Class mdiMIPaymentBook
 			End If
 			
 			' Edition dans table commune et ecran
-			Call MIPaymentBook.Edit(0, ESumType, ESumType2, detail, titleLabel, s)
+			Call MIPaymentBook.Edit(GUI.GReportViewer.DestinationEnum.EWindow, ESumType, ESumType2, detail, titleLabel, s)
 			
 		End If
 		

@@ -287,7 +287,7 @@ Partial Friend Class mdiMoreInfoBook
             If Report.Label.Value <> String.Empty And UI.ReportNameFromModel Then
                 reportName.Value = Report.Label.Value & " (" & Report.Code.Value & ")"
             End If
-            rep.Edit(0, GrpCriteres1, GrpCriteres2, GrpCriteres3, detail, RefUnit, reportName, CalendarCode)
+            rep.Edit(GUI.GReportViewer.DestinationEnum.EWindow, GrpCriteres1, GrpCriteres2, GrpCriteres3, detail, RefUnit, reportName, CalendarCode)
             ' The period used is kept in UI so the next screen opens with it.
             UI.StartDate.Value = StartDate.Value
             UI.EndDate.Value = EndDate.Value

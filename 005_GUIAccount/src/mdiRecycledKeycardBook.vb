@@ -294,7 +294,7 @@ L0:
             End If
 
             Call lSaleReport.Edit( _
-                        0, _
+                        GUI.GReportViewer.DestinationEnum.EWindow, _
                         lGrp1, _
                         lGrp2, _
                         lGrp3, _

@@ -722,7 +722,7 @@ L0:
             If Me.Report.Label.Value <> String.Empty And GGlobal.UI.ReportNameFromModel Then
                 Reportname.Value = Me.Report.Label.Value & " (" & Me.Report.Code.Value & ")"
             End If
-            RDc.Edit(CShort(GDeclaration.EDirection.EDScreen), SupCum, InfCum, InfInfCum, Detail, GrpDetail, Reportname, calendarCode)
+            RDc.Edit(GUI.GReportViewer.DestinationEnum.EWindow, SupCum, InfCum, InfInfCum, Detail, GrpDetail, Reportname, calendarCode)
 
             ' The period is remembered for later windows only after a successful run.
             GGlobal.UI.StartDate.Value = DateDeb.Value

@@ -705,7 +705,7 @@ L0:
             If Report.Label.Value <> String.Empty And GGlobal.UI.ReportNameFromModel Then
                 Title.Value = Report.Label.Value & " (" & Report.Code.Value & ")"
             End If
-            SaleBook.Edit(0, Grp1, Grp2, Grp3, Detail, DetailGroup, Title, CalendarCode, GType)
+            SaleBook.Edit(GUI.GReportViewer.DestinationEnum.EWindow, Grp1, Grp2, Grp3, Detail, DetailGroup, Title, CalendarCode, GType)
             ' Remembered for the next window, whose Load starts from these dates.
             GGlobal.UI.StartDate.Value = StartDate.Value
             GGlobal.UI.EndDate.Value = EndDate.Value

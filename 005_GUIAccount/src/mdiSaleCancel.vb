@@ -113,7 +113,7 @@ Friend Class mdiSaleCancel
 			dtEnd.Value = CDate(mskDateEnd.Text)
 			SaleCancel.Header(UI.company, Nothing, Nothing, Nothing, Nothing, dtStart, dtEnd)
 			If Report.Label.Value <> "" And UI.ReportNameFromModel Then sTitle.Value = Report.Label.Value & " (" & Report.Code.Value & ")"
-			SaleCancel.Edit(0, sTitle)
+			SaleCancel.Edit(GUI.GReportViewer.DestinationEnum.EWindow, sTitle)
 			UI.StartDate.Value = dtStart.Value
 			UI.EndDate.Value = dtEnd.Value
 		End If

@@ -526,7 +526,7 @@ L0:
             If Report.Label.Value <> String.Empty And UI.ReportNameFromModel Then
                 ReportName.Value = Report.Label.Value & " (" & Report.Code.Value & ")"
             End If
-            Call SkiBook.Edit(ETVReports.EPreview, Grp1, Grp2, bAMPM, ReportName)
+            Call SkiBook.Edit(GUI.GReportViewer.DestinationEnum.EWindow, Grp1, Grp2, bAMPM, ReportName)
         End If
 
         mdiMainForm.Cursor = System.Windows.Forms.Cursors.Default

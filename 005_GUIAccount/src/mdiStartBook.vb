@@ -302,7 +302,7 @@ L0:
 			dtEnd.Value = CDate(mskDateEnd.Text)
 			rStartBook.Header(UI.company, SCompanys, Users, PVs, CDs, dtStart, dtEnd)
 			If Report.Label.Value <> "" And UI.ReportNameFromModel Then sTitle.Value = Report.Label.Value & " (" & Report.Code.Value & ")"
-			rStartBook.Edit(0, True, sTitle)
+			rStartBook.Edit(GUI.GReportViewer.DestinationEnum.EWindow, True, sTitle)
 			UI.StartDate.Value = dtStart.Value
 			UI.EndDate.Value = dtEnd.Value
 		End If

@@ -221,7 +221,7 @@ Friend Class mdiStockControlBook
                 If GGlobal.UI.ReportNameFromModel Then caption.Value = Report.Label.Value & " (" & Report.Code.Value & ")"
             End If
 
-            cal = obj.Edit(0, CCumType1, CCumType2, bDetail, bRange, caption)
+            cal = obj.Edit(GUI.GReportViewer.DestinationEnum.EWindow, CCumType1, CCumType2, bDetail, bRange, caption)
 
         End If
         'We change cursor state

@@ -424,7 +424,7 @@ L0:
             ' A title such as "Label (CODE)" is used only when the model has a label and
             ' UI.ReportNameFromModel is set.
             If Report.Label.Value <> vbNullString And UI.ReportNameFromModel Then TitleR.Value = Report.Label.Value & " (" & Report.Code.Value & ")"
-            gr.Edit(0, gpreselect1, gpreselect2, gpreselect3, detail, TitleR)
+            gr.Edit(GUI.GReportViewer.DestinationEnum.EWindow, gpreselect1, gpreselect2, gpreselect3, detail, TitleR)
             ' The period is remembered only after a successful report.
             UI.StartDate.Value = Bdebhour.Value
             UI.EndDate.Value = Bendhour.Value

@@ -184,7 +184,7 @@ Partial Friend Class mdiTempoDoublon
         GReport.Header(UI.company, SCompanys, BDateD, BDateF, DetailMode)
 
         'affichage de l'État
-        GReport.Edit(0, DetailMode)
+        GReport.Edit(GUI.GReportViewer.DestinationEnum.EWindow, DetailMode)
 
 		'Sauvegarde des paramètres généraux
 

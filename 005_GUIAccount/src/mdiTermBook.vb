@@ -963,7 +963,7 @@ ErrorHandler: 'Traitement sur erreur
             If Report.Label.VALUE <> "" And UI.ReportNameFromModel Then
                 ModelLabel.VALUE = Report.Label.VALUE & " (" & Report.Code.VALUE & ")"
             End If
-            TermBook.Edit(UI.company, 0, bDetail, DetailGroup, ModelLabel, CalendarCode, Graph)
+            TermBook.Edit(UI.company, GUI.GReportViewer.DestinationEnum.EWindow, bDetail, DetailGroup, ModelLabel, CalendarCode, Graph)
             ' The period is kept only after a report that succeeded.
             UI.StartDate.VALUE = StartDate.VALUE
             UI.EndDate.VALUE = EndDate.VALUE

@@ -654,7 +654,7 @@ L0:
                 GStitle.Value = CStr(Report.Label.Value) & " " & "(" & Report.Code.Value & ")"
             End If
 
-            R.Edit((0), ListGrp, cutEx, detailgroup, GStitle, CalendarCode, GType)
+            R.Edit(GUI.GReportViewer.DestinationEnum.EWindow, ListGrp, cutEx, detailgroup, GStitle, CalendarCode, GType)
             GGlobal.UI.StartDate.Value = GD1.Value
             GGlobal.UI.EndDate.Value = GD2.Value
         End If

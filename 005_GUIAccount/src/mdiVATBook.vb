@@ -1090,7 +1090,7 @@ eError:
                 reportName.Value = Report.Label.Value & " (" & Report.Code.Value & ")"
             End If
             ' Affichage du livre des ventes
-            SaleBook.Edit(0, Grp1, _
+            SaleBook.Edit(GUI.GReportViewer.DestinationEnum.EWindow, Grp1, _
                             Grp2, _
                                     Grp3, bDetail, bDetailGroup, reportName, pCalendarCode, GType)
             ' The dates used are kept in UI, where the next window opens with them in Load.
