@@ -157,7 +157,7 @@ Friend Class mdiSkiBook
         sWhere = " SELECT ltrim(rtrim(Code)) AS CodeUnit, Code+' '+Label AS CodeLabel"
         sWhere = sWhere & " FROM Unit "
         sWhere = sWhere & " WHERE CompanyCode" & UI.company.Code.VBtoSQLEgal()
-        sWhere = sWhere & " AND RefUnit=" & CType(enumRefUnit.Year, String)
+        sWhere = sWhere & " AND RefUnit=" & CType(GData.GDeclaration.ERefUnit.year, String)
         sWhere = sWhere & " AND NumberOfRefUnit <> 0 "
         sWhere = sWhere & " ORDER BY Code,Label"
 
@@ -357,11 +357,11 @@ L0:
         vi = List.Columns(CEGAL).ValueItems
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EEgalCriteria.EEgal, String)
-        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EGuideContexteNumMessage.EEqual)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EEgalCriteria.EEgal)
         vi.Values.Add(vitem)
         vitem = New C1.Win.C1TrueDBGrid.ValueItem
         vitem.Value = CType(EEgalCriteria.ENoEgal, String)
-        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EGuideContexteNumMessage.ENotEqual)
+        vitem.DisplayValue = MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EEgalCriteria.ENoEgal)
         vi.Values.Add(vitem)
         vi.Translate = True
     End Sub
