@@ -147,7 +147,7 @@ Friend Class mdiCancelBook
         GT = frmGraphic.GType
         'if a type of graphic is selected we display the graphic
         If GT <> GReport.GDeclaration.EGraphicType.EGTNone Then
-            ' EGTNoGraphic from the dialog runs nothing.
+            ' EGTNone from the dialog runs nothing.
             DisplayReport(GT)
         End If
         Me.Cursor = Cursors.Default

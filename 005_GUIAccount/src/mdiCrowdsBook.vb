@@ -85,7 +85,7 @@ Partial Friend Class mdiCrowdsBook
         Dim FrequencyChecked As Boolean
 
         ' The graph limits on frequency and unit apply here. Cancelling the graph type dialog
-        ' returns EGraNone, and nothing is built.
+        ' returns EGTNone, and nothing is built.
         FrequencyChecked = ChkFrequency(criterite)
 
         If FrequencyChecked Then

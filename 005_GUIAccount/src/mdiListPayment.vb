@@ -147,7 +147,7 @@ Friend Class mdiListPayment
         frm.ShowDialog()
         GType = frm.GType
 	
-        ' EGTNotChoiced means the dialog was closed without choosing a chart, so no report is
+        ' EGTNone means the dialog was closed without choosing a chart, so no report is
         ' built.
         If GType <> GReport.GDeclaration.EGraphicType.EGTNone Then
             DisplayReport(GType)

@@ -118,7 +118,7 @@ Friend Class mdiTermBook
         F.ShowDialog()
         Value = F.GType
 
-        ' ENone means no chart type was chosen, and nothing is shown.
+        ' EGTNone means no chart type was chosen, and nothing is shown.
         If Value <> GReport.GDeclaration.EGraphicType.EGTNone Then
             DisplayReport(Value)
         End If

@@ -592,7 +592,7 @@ eError:
 
     End Sub
     Private Sub LoadGRPList()
-        ' All three lists use the same VAT book domain and start on EGrp1None. A saved model
+        ' All three lists use the same VAT book domain and start on ESBGNone. A saved model
         ' replaces these values in Load.
         lstGrp1.DatabaseName = UI.MDataBaseName
         lstGrp1.Language = GBasicGBGlobal_definst.GB.Language
