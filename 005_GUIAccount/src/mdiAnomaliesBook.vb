@@ -87,7 +87,7 @@ Friend Class mdiAnomaliesBook
             If nbList <> 1 Then
                 ' Commits any pending grid edit into X before a row is inserted behind it.
                 Me.List.UpdateData()
-                X.Insert(1, CInt(nbList - 1))
+                X.Insert(1, nbList - 1)
             Else
                 X.Redim(0, nbList - 1, 0, 3)
             End If
@@ -598,9 +598,8 @@ L0:
             End If
             If result Then
                 If Not (PVs Is Nothing) Then
-                    Dim CNT As Short = PVs.Count
                     ' Criteria collections are 1-based.
-                    For l = 1 To CShort(CNT)
+                    For l = 1 To PVs.Count
                         result = Report.AddLinkCriteria(GDeclaration.EReportCriteria.ERCCashDeskModel, PVs.Item(l), GDeclaration.ECriteriaType.ECTGeneral, False)
                         If Not result Then Exit For
                     Next l
@@ -608,8 +607,7 @@ L0:
             End If
             If result Then
                 If Not (Users Is Nothing) Then
-                    Dim CNT As Short = Users.Count
-                    For l = 1 To CShort(CNT)
+                    For l = 1 To Users.Count
                         result = Report.AddLinkCriteria(GDeclaration.EReportCriteria.ERCUser, Users.Item(l), GDeclaration.ECriteriaType.ECTGeneral, False)
                         If Not result Then Exit For
                     Next l
@@ -617,8 +615,7 @@ L0:
             End If
             If result Then
                 If Not (CDs Is Nothing) Then
-                    Dim CNT As Short = CDs.Count
-                    For l = 1 To CShort(CNT)
+                    For l = 1 To CDs.Count
                         result = Report.AddLinkCriteria(GDeclaration.EReportCriteria.ERCCashDesk, CDs.Item(l), GDeclaration.ECriteriaType.ECTGeneral, False)
                         If Not result Then Exit For
                     Next l
@@ -626,8 +623,7 @@ L0:
             End If
             If result Then
                 If Not (TNs Is Nothing) Then
-                    Dim CNT As Short = TNs.Count
-                    For l = 1 To CShort(CNT)
+                    For l = 1 To TNs.Count
                         result = Report.AddLinkCriteria(GDeclaration.EReportCriteria.ERCTicketNumber, TNs.Item(l), GDeclaration.ECriteriaType.ECTGeneral, False)
                         If Not result Then Exit For
                     Next l
@@ -635,8 +631,7 @@ L0:
             End If
             If result Then
                 If Not (Errs Is Nothing) Then
-                    Dim CNT As Short = Errs.Count
-                    For l = 1 To CShort(CNT)
+                    For l = 1 To Errs.Count
                         result = Report.AddLinkCriteria(GDeclaration.EReportCriteria.ECRAnomalieCode, Errs.Item(l), GDeclaration.ECriteriaType.ECTGeneral, False)
                         If Not result Then Exit For
                     Next l

@@ -81,12 +81,11 @@ Partial Friend Class mdiCrowdsBook
     Private Sub cmdGraphic_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdGraphic.Click
         Dim frmGraph As New frmGraphic ' Variable de graphisme
         Dim Rep As GReport.GDeclaration.EGraphicType
-        Dim criterite As Boolean = True
         Dim FrequencyChecked As Boolean
 
         ' The graph limits on frequency and unit apply here. Cancelling the graph type dialog
         ' returns EGTNone, and nothing is built.
-        FrequencyChecked = ChkFrequency(criterite)
+        FrequencyChecked = ChkFrequency(True)
 
         If FrequencyChecked Then
 
@@ -224,8 +223,6 @@ Partial Friend Class mdiCrowdsBook
     End Sub
 
     Private Sub LoadList()
-        Dim ba As New GBasic.GBString
-
         'UPGRADE_WARNING: Couldn't resolve default property of object Users. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
         Users = New GReport.GCollectionGCriteria
         'UPGRADE_WARNING: Couldn't resolve default property of object CDs. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'

@@ -71,7 +71,7 @@ Friend Class mdiSaleCancel
 	End Sub
 
 	Private Sub mskDate_Change(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mskDateDeb.Change, mskDateEnd.Change
-		cmdReport.Enabled = GUIGUIGlobal_definst.GU.IsPeriodFieldValid(CStr(mskDateDeb.Text), CStr(mskDateEnd.Text), lblDeb, lblEnd)
+		cmdReport.Enabled = GUIGUIGlobal_definst.GU.IsPeriodFieldValid(mskDateDeb.Text, mskDateEnd.Text, lblDeb, lblEnd)
 	End Sub
 
 	Private Sub cmdPeriod_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPeriod.Click

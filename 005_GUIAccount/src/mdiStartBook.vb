@@ -257,7 +257,7 @@ L0:
 	Private Sub UpdateContext()
 		' Report is enabled only for a valid period. Edit is enabled only when at least one
 		' criterion row exists.
-		cmdReport.Enabled = GUIGUIGlobal_definst.GU.IsPeriodFieldValid(CStr(mskDateDeb.Text), CStr(mskDateEnd.Text), lblDeb, lblEnd)
+		cmdReport.Enabled = GUIGUIGlobal_definst.GU.IsPeriodFieldValid(mskDateDeb.Text, mskDateEnd.Text, lblDeb, lblEnd)
 		cmdEdit.Enabled = nbList > 0
 	End Sub
 	
