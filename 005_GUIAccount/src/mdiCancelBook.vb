@@ -385,7 +385,6 @@ L0:
         Dim SCondi As String
         Dim RS As GBasic.GMDBResultSet = Nothing
         Dim NbRec As Integer
-        Dim ComList As New GBString
 
         'Criteria value for all different kind of criteria
         company = New GBasic.GBString  'String with all companies

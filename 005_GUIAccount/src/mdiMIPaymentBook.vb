@@ -370,7 +370,6 @@ Partial Friend Class mdiMIPaymentBook
         Dim SQLInfos As String
         Dim rs As GBasic.GMDBResultSet
         Dim iRows As Integer
-        Dim LabelInfo As New GBasic.GBString
         Dim item As ValueItem
 
         Dim IsVisible As New GBasic.GBBoolean

@@ -269,7 +269,6 @@ L0:
 	Private Sub LoadList()
 		Dim SQL As String
 		Dim RC As GBasic.GMDBResultSet = Nothing
-		Dim GBStr As New GBasic.GBString
 		Dim NumLine As Integer
 		companys = New GBasic.GBString
 		companys.Value = vbNullString

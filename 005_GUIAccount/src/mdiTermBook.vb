@@ -374,11 +374,7 @@ ErrorHandler: 'Traitement sur erreur
         Dim sSelect As String
         Dim rs As GBasic.GMDBResultSet = Nothing
         Dim i As Short
-        Dim tmpCode As GBasic.GBString
-        Dim tmp As GReport.GCriteria
-        Dim GBuffer As GBasic.GBLong, IBuffer As Integer
 
-        tmpCode = New GBasic.GBString
         companys = New GBasic.GBString
         companys.VALUE = ""
 

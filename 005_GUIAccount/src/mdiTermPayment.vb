@@ -216,8 +216,6 @@ Friend Class mdiTermPayment
         Dim R As GBasic.GMDBResultSet
         R = Nothing
 
-        Dim stmp As GBasic.GBString
-        stmp = New GBasic.GBString
         companys = New GBasic.GBString
         shifts = New GReport.GCollectionGCriteria
         Users = New GReport.GCollectionGCriteria

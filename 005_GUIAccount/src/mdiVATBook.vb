@@ -377,11 +377,9 @@ eError:
     Private Sub LoadList()
 
         Dim lstcmd As String
-        Dim Nomstats As GBasic.GBString
 
         Dim rs As GBasic.GMDBResultSet = Nothing
 
-        Nomstats = New GBasic.GBString
         ' En attendant de pouvoir libeller une exp dans plusieurs langues, on deroute
         ' le libelle du compte a exp vers le label compte
         ' Libellé du compte Exp
