@@ -581,11 +581,6 @@ L0:
     ''' save call this, so they use the same criteria.
     ''' </summary>
     Private Sub InitCollections()
-        Dim T1 As Integer
-        Dim T2 As Integer
-        Dim T6 As String
-        Dim T7 As String
-
         'Initializing all the different collections.
 
         company.Value = String.Empty
@@ -645,13 +640,9 @@ L0:
             If Not (Trim(X.Value(I, 2)) = String.Empty Or Trim(X.Value(I, 2)) = "*") Then
                 ' Rows whose value column is empty or only "*" add nothing to any collection. Such
                 ' rows are neither used by the report nor saved with the model.
-                T1 = X.Value(I, 0)
-                T2 = X.Value(I, 1)
-                T6 = X.Value(I, 2)
-                T7 = X.Value(I, 3)
                 ' Every row is handed to each FillColCrit call, together with the criterion kind
                 ' that call covers and that kind's collection and text.
-                FillColCrit(CType(T1, GReport.GDeclaration.EReportCriteria), CType(T2, GReport.GDeclaration.EEgalCriteria), T6, T7, GReport.GDeclaration.EReportCriteria.ERCStatGroup, Stats, SStats, False)
+                FillColCrit(CType(X.Value(I, 0), GReport.GDeclaration.EReportCriteria), CType(X.Value(I, 1), GReport.GDeclaration.EEgalCriteria), X.Value(I, 2), X.Value(I, 3), GReport.GDeclaration.EReportCriteria.ERCStatGroup, Stats, SStats, False)
                 FillColCrit(CType(X.Value(I, 0), GReport.GDeclaration.EReportCriteria), CType(X.Value(I, 1), GReport.GDeclaration.EEgalCriteria), X.Value(I, 2), X.Value(I, 3), GReport.GDeclaration.EReportCriteria.ERCShift, shifts, sShifts, False)
                 FillColCrit(CType(X.Value(I, 0), GReport.GDeclaration.EReportCriteria), CType(X.Value(I, 1), GReport.GDeclaration.EEgalCriteria), X.Value(I, 2), X.Value(I, 3), GReport.GDeclaration.EReportCriteria.ERCUser, Users, SUsers, False)
                 FillColCrit(CType(X.Value(I, 0), GReport.GDeclaration.EReportCriteria), CType(X.Value(I, 1), GReport.GDeclaration.EEgalCriteria), X.Value(I, 2), X.Value(I, 3), GReport.GDeclaration.EReportCriteria.ERCCashDeskModel, PVs, SPVs, False)
