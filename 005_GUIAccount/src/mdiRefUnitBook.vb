@@ -881,14 +881,14 @@ L0:
 
     Private Sub LoadReport()
         Dim retval As Boolean = True
-        Dim retcholix As GReport.GCollectionGCriteria
+        Dim companyCriteria As GReport.GCollectionGCriteria
 
         If retval Then
-            retcholix = New GReport.GCollectionGCriteria
+            companyCriteria = New GReport.GCollectionGCriteria
             ' Only the first company criterion is used, and the collections are indexed from 1.
-            retval = Me.Report.LoadCriteria(GDeclaration.EReportCriteria.ERCCompany, retcholix)
-            If retval AndAlso retcholix.Count <> 0 Then
-                company.Value = retcholix.Item(1).Value.Value
+            retval = Me.Report.LoadCriteria(GDeclaration.EReportCriteria.ERCCompany, companyCriteria)
+            If retval AndAlso companyCriteria.Count <> 0 Then
+                company.Value = companyCriteria.Item(1).Value.Value
             End If
         End If
 

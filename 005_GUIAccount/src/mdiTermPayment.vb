@@ -592,7 +592,7 @@ L0:
         Dim ListGrp As GReport.GDeclaration.EListPayGrpCriteria
         Dim GD1 As New GBasic.GBDate
         Dim GD2 As New GBasic.GBDate
-        Dim cutEx As Boolean
+        Dim detail As Boolean
         Dim GStitle As New GBasic.GBString
         Dim detailgroup As Boolean
         Dim CalendarCode As GBasic.GBString = Nothing
@@ -629,7 +629,7 @@ L0:
         ' The bound text is converted implicitly to the grouping enum under Option Strict Off.
         ListGrp = lstGrp.BoundText
         detailgroup = (chkDetailGroup.CheckState = System.Windows.Forms.CheckState.Checked)
-        cutEx = chkDetail.CheckState = System.Windows.Forms.CheckState.Checked
+        detail = chkDetail.CheckState = System.Windows.Forms.CheckState.Checked
 
 
         ' CalendarCode stays Nothing when no calendar is chosen, and is passed that way to Make,
@@ -638,7 +638,7 @@ L0:
             CalendarCode = New GBasic.GBString
             CalendarCode.Value = GcmbCalendar.BoundText
         End If
-        Result = R.Make(companys, CCS, shifts, Users, PVs, CDs, GD1, GD2, CalendarCode, ListGrp, cutEx, detailgroup, GGlobal.mdiMainForm.MyStatusBar)
+        Result = R.Make(companys, CCS, shifts, Users, PVs, CDs, GD1, GD2, CalendarCode, ListGrp, detail, detailgroup, GGlobal.mdiMainForm.MyStatusBar)
 
         If Result Then
             ' GD2 is set back to the typed end day so the header, and the StartDate/EndDate kept
@@ -652,7 +652,7 @@ L0:
                 GStitle.Value = CStr(Report.Label.Value) & " " & "(" & Report.Code.Value & ")"
             End If
 
-            R.Edit(GUI.GReportViewer.DestinationEnum.EWindow, ListGrp, cutEx, detailgroup, GStitle, CalendarCode, GType)
+            R.Edit(GUI.GReportViewer.DestinationEnum.EWindow, ListGrp, detail, detailgroup, GStitle, CalendarCode, GType)
             GGlobal.UI.StartDate.Value = GD1.Value
             GGlobal.UI.EndDate.Value = GD2.Value
         End If
