@@ -12,13 +12,13 @@ Imports GData.GDGlobal
 
 ''' <summary>
 ''' MDI window that sets up, saves and runs the card-sales report. The saved model is chosen by
-''' Create and RCode, and the report type is ESaleJournal offset by CardType.
+''' Create and RCode, and the report type is ERTCardBook offset by CardType.
 ''' </summary>
 Friend Class mdiCardBook
     Inherits AbstractMDIForm
 
     ''' <summary>
-    ''' Offset added to ESaleJournal to pick the report type, and to 30 to pick the title message in
+    ''' Offset added to ERTCardBook to pick the report type, and to 30 to pick the title message in
     ''' group EUIADCardBook.
     ''' </summary>
     Public CardType As Short
@@ -214,7 +214,7 @@ L0:
         With New frmNewModel
             If Create Then
                 .Report = Report
-                .RType = CType(EReportType.ESaleJournal + CardType, EReportType)
+                .RType = CType(EReportType.ERTCardBook + CardType, EReportType)
                 .ShowDialog()
                 If .cal Then Exit Sub
             End If
@@ -227,7 +227,7 @@ L0:
         ' decides whether a new model is added or an existing one is updated.
         With New frmNewModel
             .Report = Report
-            .RType = CType(EReportType.ESaleJournal + CardType, EReportType)
+            .RType = CType(EReportType.ERTCardBook + CardType, EReportType)
             .RDefaultCode = Me.RCode.Value
             .RDefaultLabel = Me.RLabel.Value
             .ShowDialog()
@@ -270,7 +270,7 @@ L0:
         If Not Create Then
             ' The model must be found before LoadList, because LoadList reads its saved criteria
             ' through LoadReport.
-            MGUIAccount.FindReport(UI.company.Code, CType(EReportType.ESaleJournal + CardType, EReportType), RCode, Report)
+            MGUIAccount.FindReport(UI.company.Code, CType(EReportType.ERTCardBook + CardType, EReportType), RCode, Report)
             If Not Report.detail.Value Then
                 Me.chkDetail.CheckState = System.Windows.Forms.CheckState.Unchecked
             Else
