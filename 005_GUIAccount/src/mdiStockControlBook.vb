@@ -329,7 +329,7 @@ Friend Class mdiStockControlBook
         Dim frmCriteria As frmCriteria
 
         criteria = New GReport.GCriteria
-        criteria.Criteria.Value = GReport.GDeclaration.EReportCriteria.ERCvaluedate
+        criteria.Criteria.Value = GReport.GDeclaration.EReportCriteria.ERCValidityDate
         criteria.Egality.Value = True
         criteria.Value.Value = String.Empty
         criteria.Name.Value = String.Empty
