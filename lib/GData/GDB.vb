@@ -95,7 +95,7 @@ Friend Module GDB
             Return CType(V, GBDouble).Value
         End If
         If TypeOf V Is GBBoolean Then Return CType(V, GBBoolean).Value
-        If TypeOf V Is GBLong Then Return CInt(CType(V, GBLong).Value)
+        If TypeOf V Is GBLong Then Return CType(V, GBLong).Value
         If TypeOf V Is GDevice.MediaKind Then Return CInt(CType(V, GDevice.MediaKind).Value)
         If V.GetType().IsEnum Then Return CInt(V)
         If TypeOf V Is Short OrElse TypeOf V Is Byte Then Return CInt(V)

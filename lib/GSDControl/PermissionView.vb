@@ -143,7 +143,7 @@ Public Class PermissionView
         Dim price As New GBasic.GBDouble
         If Not PriceGroup.FindPriceWithDate(account, account.MinUnit, GD.MainCurrency.Code, New GBasic.GBDate(Now), price, True) Then Return Nothing
         Return New PaylaterView With {.TicketCodeUsage = New GBasic.GTicketCodeUsage(account.CompanyCode.Value, account.Code.Value, account.MinUnit),
-            .Amount = CDec(price.Value), .PermissionNumberOfUnits = CInt(account.PermissionNumberOfUnits.Value)}
+            .Amount = CDec(price.Value), .PermissionNumberOfUnits = account.PermissionNumberOfUnits.Value}
     End Function
 
     ''' <summary>

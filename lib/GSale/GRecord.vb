@@ -15,7 +15,7 @@ Friend Module GRecord
                 Return .Value
             End With
         ElseIf TypeOf Field Is GBString OrElse TypeOf Field Is GBDouble OrElse TypeOf Field Is GBBoolean Then
-            Return CObj(Field).Value
+            Return Field.Value
         ElseIf TypeOf Field Is [Enum] Then
             Return CInt(Field)
         End If
