@@ -1,6 +1,3 @@
-Imports System.Globalization
-Imports System.IO
-
 ' Stand-in for the contractor's remote DTA sales services (sales, payment configuration, sales
 ' messages, identification validation), which can't be had here. It works on local data: the
 ' catalogue file of the inventory stand-in (the service address) for products and prices, and
