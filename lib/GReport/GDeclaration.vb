@@ -185,7 +185,7 @@ Public Module GDeclaration
         ECUserCode = EReportCriteria.ERCUser
         ECCashDeskModel = EReportCriteria.ERCCashDeskModel
         ECCashDeskCode = EReportCriteria.ERCCashDesk
-        ECTermCode = EReportCriteria.ERCPaymentType
+        ECTermCode = EReportCriteria.ERCShift
         ECContractCustomer = EReportCriteria.ERCContractCustomer
     End Enum
 

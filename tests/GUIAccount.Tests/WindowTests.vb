@@ -178,30 +178,39 @@ Public Class WindowTests
     End Sub
 
     <Fact>
-    Public Sub AVATBookModelKeepsItsShiftCriterionWhenOpenedAndSavedAgain()
+    Public Sub ABookModelKeepsItsShiftCriterionWhenOpenedAndSavedAgain()
         Dim Models As New GMDB, RS As GMDBResultSet = Nothing
         Assert.True(Models.Init("GUIAccount"))
         Dim Shift As Integer = GUIAccount.GDeclaration.EReportCriteria.ERCShift
         Run(Sub()
                 Dim Main As frmAccount = MainWindow()
-                Main.mnuVATBookNew.PerformClick()
-                Dim Book As mdiVATBook = Application.OpenForms.OfType(Of mdiVATBook)().Last()
-                SaveAsNewModel(Sub() Book.cmdSave.PerformClick(), "ASHFT", "By shift")
-                Book.Close()
-                Assert.True(Models.ExecuteQuery("INSERT INTO ReportCriteria (Report_CompanyCode, Report_Type, Report_Code, InternalRef, Criteria, Egality, CValue, CriteriaType) VALUES (?, ?, 'ASHFT', '1', ?, true, 'T1', 0)",
-                                                Company, CInt(GUIAccount.GDeclaration.EReportType.ERTVATBook), Shift))
+                Dim OpenVATBook As Action = Sub() OnDialog(Of frmVATBookList)(Sub(List)
+                                                                                 Activated(List)
+                                                                                 List.cmdOpen.PerformClick()
+                                                                             End Sub, Sub() Main.mnuModelVATBook.PerformClick())
+                Dim OpenTermPayment As Action = Sub() OnDialog(Of frmTermPaymentList)(Sub(List)
+                                                                                         Activated(List)
+                                                                                         List.cmdOpen.PerformClick()
+                                                                                     End Sub, Sub() Main.mnuModelTermPayment.PerformClick())
+                For Each Book As (NewMenu As MenuItem, OpenModel As Action, Type As GUIAccount.GDeclaration.EReportType, Code As String) In
+                        {(Main.mnuVATBookNew, OpenVATBook, GUIAccount.GDeclaration.EReportType.ERTVATBook, "ASHFT"),
+                         (Main.mnuTermPaymentNew, OpenTermPayment, GUIAccount.GDeclaration.EReportType.ERTTermPayment, "TSHFT")}
+                    Book.NewMenu.PerformClick()
+                    Dim Window As Form = Main.MdiChildren.Last()
+                    SaveAsNewModel(Sub() CType(Window.Controls.Find("cmdSave", True).Single(), Button).PerformClick(), Book.Code, "By shift")
+                    Window.Close()
+                    Assert.True(Models.ExecuteQuery("INSERT INTO ReportCriteria (Report_CompanyCode, Report_Type, Report_Code, InternalRef, Criteria, Egality, CValue, CriteriaType) VALUES (?, ?, ?, '1', ?, true, 'T1', 0)",
+                                                    Company, CInt(Book.Type), Book.Code, Shift))
 
-                OnDialog(Of frmVATBookList)(Sub(List)
-                                                Activated(List)
-                                                List.cmdOpen.PerformClick()
-                                            End Sub, Sub() Main.mnuModelVATBook.PerformClick())
-                Dim Model As mdiVATBook = Application.OpenForms.OfType(Of mdiVATBook)().Last()
-                Assert.EndsWith(" - ASHFT", Model.Text)
-                Model.cmdSave.PerformClick()
-                Model.Close()
+                    Book.OpenModel()
+                    Dim Model As Form = Main.MdiChildren.Last()
+                    Assert.EndsWith(" - " & Book.Code, Model.Text)
+                    CType(Model.Controls.Find("cmdSave", True).Single(), Button).PerformClick()
+                    Model.Close()
+                    Assert.True(Models.ExecuteQueryWithResult("SELECT Criteria FROM ReportCriteria WHERE Report_CompanyCode=? AND Report_Code=? AND CValue='T1'", RS, 0, Company, Book.Code))
+                    Assert.Equal(Shift, CInt(RS.rdoColumns("Criteria").Value))
+                Next
             End Sub)
-        Assert.True(Models.ExecuteQueryWithResult("SELECT Criteria FROM ReportCriteria WHERE Report_CompanyCode=? AND Report_Code='ASHFT' AND CValue='T1'", RS, 0, Company))
-        Assert.Equal(Shift, CInt(RS.rdoColumns("Criteria").Value))
     End Sub
 
     <Fact>
