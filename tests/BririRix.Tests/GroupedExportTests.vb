@@ -1,5 +1,5 @@
 ''' <summary>
-''' A grouped export (issue 20): its table exports' lines go through the Sort work table and are
+''' A grouped export: its table exports' lines go through the Sort work table and are
 ''' written interleaved in the order of their sorted columns, whatever the columns' types.
 ''' </summary>
 Public Class GroupedExportTests
