@@ -110,7 +110,7 @@ Friend Class frmBatch
 	Private Sub LoadMessage()
 		
 		'title
-		Me.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ETitle) & " - " & IIf(Batch.Code.Value = "", GGlobal.MMessage.FindMessage(15, EfrmBatch.ENew), Batch.Code.Value)
+		Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ETitle) & " - " & IIf(Batch.Code.Value = "", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ENew), Batch.Code.Value)
 		
 		'batch file messages
 		BatchFileMessage = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDFileType, GDeclaration.EFileType.EFTBatch)
@@ -119,76 +119,76 @@ Friend Class frmBatch
 		
 		'************************** Tabs : Tab0 *************
 		
-		fraIdentification.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.EfraIdentification)
+		fraIdentification.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EfraIdentification)
 		'Identification
-		lblCode.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblCode)
-		lblLabel.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblLabel)
+		lblCode.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblCode)
+		lblLabel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblLabel)
 		
-		lblMove.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblMove)
+		lblMove.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblMove)
 		
-		cmdAdd.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.EcmdAdd)
-		cmdDelete.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.EcmdDelete)
+		cmdAdd.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EcmdAdd)
+		cmdDelete.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EcmdDelete)
 		
-		TabPage0.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.Etab0)
-		TabPage1.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.Etab1)
-		TabPage2.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.Etab2)
-		TabPage3.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.Etab3)
-		TabPage4.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.Etab4)
+		TabPage0.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.Etab0)
+		TabPage1.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.Etab1)
+		TabPage2.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.Etab2)
+		TabPage3.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.Etab3)
+		TabPage4.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.Etab4)
 		
         'init grid columns
-        List.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(15, EfrmBatch.ECCode)
-        List.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(15, EfrmBatch.ECLabel)
+        List.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ECCode)
+        List.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ECLabel)
 
         'cmdOK
-        cmdOK.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.EcmdOK)
-        cmdCancel.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.EcmdCancel)
-        cmdRun.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.EcmdRun)
+        cmdOK.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EcmdOK)
+        cmdCancel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EcmdCancel)
+        cmdRun.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EcmdRun)
 
         'Fichiers traces
-        lblTraceLevel.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblTraceLevel)
-        lblAppendFile.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblAppendFile) '"lblAppendFile :"
+        lblTraceLevel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblTraceLevel)
+        lblAppendFile.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblAppendFile) '"lblAppendFile :"
 
         'Ligne
-        lblBatchPath.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblBatchPath)
+        lblBatchPath.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblBatchPath)
 
 
 		'************************** Tabs : Tab1 *************
 		'Default running Dates
-		fraDefaultRunnigDates.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.EfraDefaultRunnigDates)
-		lblDefaultStartDate.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblDefaultStartDate)
-		lblDefaultEndDate.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblDefaultEndDate)
+		fraDefaultRunnigDates.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EfraDefaultRunnigDates)
+		lblDefaultStartDate.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblDefaultStartDate)
+		lblDefaultEndDate.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblDefaultEndDate)
 		
 		'************************** Tabs : Tab3 *************
-		lblCulture.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblCulture)
-        lblEncodingMode.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblEncodingMode) 'Encoding
+		lblCulture.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblCulture)
+        lblEncodingMode.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblEncodingMode) 'Encoding
         'Configuration execution
-        cmbBatchPath.Items.Add(UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetCleanMessage(GGlobal.MMessage.FindMessage(15, EfrmBatch.EoptBatchPathFixed)))
-        cmbBatchPath.Items.Add(UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetCleanMessage(GGlobal.MMessage.FindMessage(15, EfrmBatch.EoptBatchPathLine)))
+        cmbBatchPath.Items.Add(UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetCleanMessage(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EoptBatchPathFixed)))
+        cmbBatchPath.Items.Add(UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetCleanMessage(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EoptBatchPathLine)))
 
         'Archivage
-        cmbAppenFile.Items.Add(UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetCleanMessage(GGlobal.MMessage.FindMessage(15, EfrmBatch.EoptFileAppend)))
-        cmbAppenFile.Items.Add(UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetCleanMessage(GGlobal.MMessage.FindMessage(15, EfrmBatch.EoptFileReplace)))
+        cmbAppenFile.Items.Add(UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetCleanMessage(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EoptFileAppend)))
+        cmbAppenFile.Items.Add(UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetCleanMessage(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EoptFileReplace)))
 
 
-		chkAllowAutomatic.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.EchkAllowAutomatic)
-		chkMailAlert.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.EchkMailAlert)
-        lblShellCmd.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblShellCmd)
+		chkAllowAutomatic.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EchkAllowAutomatic)
+		chkMailAlert.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EchkMailAlert)
+        lblShellCmd.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblShellCmd)
 
         '************************** Tabs : Archive *************
-        lblArchivePath.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblArchivePath)
-        lblHistory.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblHistory)
-        lblFiles.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblFiles)
-        cmdView.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.EcmdView)
-        cmdClear.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.EcmdClear)
+        lblArchivePath.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblArchivePath)
+        lblHistory.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblHistory)
+        lblFiles.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblFiles)
+        cmdView.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EcmdView)
+        cmdClear.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EcmdClear)
 
         '************************** Tabs : E-Mail advert *************
-        lblBatchPathLine.Text = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblBatchPathLine)
+        lblBatchPathLine.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblBatchPathLine)
 		lblBatchLine.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDObjectNames, GDeclaration.EObjectName.EONLine) & " :"
 
         TDBGrid1.Columns(CMCODE).Caption = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGGUILLine)
-        TDBGrid1.Columns(CMNAME).Caption = GGlobal.MMessage.FindMessage(15, EfrmBatch.EColName)
-        TDBGrid1.Columns(CMAIL).Caption = GGlobal.MMessage.FindMessage(15, EfrmBatch.EColMail)
-		TDBGrid1.Columns(CMRESULT).Caption = GGlobal.MMessage.FindMessage(15, EfrmBatch.EColResult)
+        TDBGrid1.Columns(CMNAME).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EColName)
+        TDBGrid1.Columns(CMAIL).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EColMail)
+		TDBGrid1.Columns(CMRESULT).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EColResult)
 
 	End Sub
 	
@@ -200,7 +200,7 @@ Friend Class frmBatch
 	Private Sub cmdClear_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClear.Click
 		Dim ReturnValue As MsgBoxResult
 		
-		ReturnValue = MsgBox(GGlobal.MMessage.FindMessage(15, EfrmBatch.EClearMsg1) & vbCrLf & GGlobal.MMessage.FindMessage(15, EfrmBatch.EClearMsg2), MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, GGlobal.MMessage.FindMessage(15, EfrmBatch.EClearTitle))
+		ReturnValue = MsgBox(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EClearMsg1) & vbCrLf & GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EClearMsg2), MsgBoxStyle.YesNo + MsgBoxStyle.Question + MsgBoxStyle.DefaultButton2, GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.EClearTitle))
 		
 		If ReturnValue = MsgBoxResult.Yes Then
 			Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
@@ -700,7 +700,7 @@ Friend Class frmBatch
 					' Never, Error, OK and All follow each other in the messages, as the kinds above.
 					Item = New C1.Win.C1TrueDBGrid.ValueItem
 					Item.Value = CInt(AlertType)
-					Item.DisplayValue = GGlobal.MMessage.FindMessage(15, EfrmBatch.ElblNever + .Values.Count)
+					Item.DisplayValue = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatch, EfrmBatch.ElblNever + .Values.Count)
 					.Values.Add(Item)
 				Next
 			End With

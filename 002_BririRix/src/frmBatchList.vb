@@ -61,17 +61,17 @@ Friend Class frmBatchList
 		Private Sub LoadMessage()
 			
 			
-			Me.Text = GGlobal.MMessage.FindMessage(12, EfrmBatchList.ETitle)
-			cmdOpen.Text = GGlobal.MMessage.FindMessage(12, EfrmBatchList.EcmdOpen)
-			cmdNew.Text = GGlobal.MMessage.FindMessage(12, EfrmBatchList.EcmdNew)
-			cmdRun.Text = GGlobal.MMessage.FindMessage(12, EfrmBatchList.EcmdRun)
-			cmdDelete.Text = GGlobal.MMessage.FindMessage(12, EfrmBatchList.EcmdDelete)
-			cmdClose.Text = GGlobal.MMessage.FindMessage(12, EfrmBatchList.EcmdClose)
+			Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatchList, EfrmBatchList.ETitle)
+			cmdOpen.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatchList, EfrmBatchList.EcmdOpen)
+			cmdNew.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatchList, EfrmBatchList.EcmdNew)
+			cmdRun.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatchList, EfrmBatchList.EcmdRun)
+			cmdDelete.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatchList, EfrmBatchList.EcmdDelete)
+			cmdClose.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatchList, EfrmBatchList.EcmdClose)
 			
 			cmdPrint.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EcmdPrint)
 			
-			TDBGrid1.Columns.Item(CCODE).Caption = GGlobal.MMessage.FindMessage(12, EfrmBatchList.ECCode)
-			TDBGrid1.Columns.Item(CLABEL).Caption = GGlobal.MMessage.FindMessage(12, EfrmBatchList.ECLabel)
+			TDBGrid1.Columns.Item(CCODE).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatchList, EfrmBatchList.ECCode)
+			TDBGrid1.Columns.Item(CLABEL).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmBatchList, EfrmBatchList.ECLabel)
 			
 		End Sub
 		

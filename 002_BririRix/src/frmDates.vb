@@ -17,11 +17,11 @@ Friend Class frmDates
 	
 	Private Sub LoadMessage()
 		
-		Text = GGlobal.MMessage.FindMessage(28, EfrmDates.ETitle)
-		cmdOK.Text = GGlobal.MMessage.FindMessage(28, EfrmDates.EcmdOK)
-		cmdCancel.Text = GGlobal.MMessage.FindMessage(28, EfrmDates.EcmdCancel)
-		lblStartDate.Text = GGlobal.MMessage.FindMessage(28, EfrmDates.ElblStartDate)
-		lblEndDate.Text = GGlobal.MMessage.FindMessage(28, EfrmDates.ElblEndDate)
+		Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmDates, EfrmDates.ETitle)
+		cmdOK.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmDates, EfrmDates.EcmdOK)
+		cmdCancel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmDates, EfrmDates.EcmdCancel)
+		lblStartDate.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmDates, EfrmDates.ElblStartDate)
+		lblEndDate.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmDates, EfrmDates.ElblEndDate)
 	End Sub
 	
 	Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click

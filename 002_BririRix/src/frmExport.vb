@@ -31,19 +31,19 @@ Friend Class frmExport
     '          ============
     Private Sub LoadMessage()
         ' A new export has no code yet, so the title shows the new-item text instead.
-        Me.Text = GGlobal.MMessage.FindMessage(21, EfrmExport.ETitle) & " - " & IIf(Export.Code.Value = "", GGlobal.MMessage.FindMessage(21, EfrmExport.ENew), Export.Code.Value)
-        fraIdentification.Text = GGlobal.MMessage.FindMessage(21, EfrmExport.EfraIdentification)
-        lblCode.Text = GGlobal.MMessage.FindMessage(21, EfrmExport.ElblCode)
-        lblLabel.Text = GGlobal.MMessage.FindMessage(21, EfrmExport.ElblLabel)
-        lblMove.Text = GGlobal.MMessage.FindMessage(21, EfrmExport.ElblMove)
-        cmdAdd.Text = GGlobal.MMessage.FindMessage(21, EfrmExport.EcmdAdd)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(21, EfrmExport.EcmdDelete)
-        chkGroupTableExp.Text = GGlobal.MMessage.FindMessage(21, EfrmExport.EchkGroupTableExp)
-        fraTableExp.Text = GGlobal.MMessage.FindMessage(21, EfrmExport.EfraTableExp)
-        List.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(21, EfrmExport.ECCode)
-        List.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(21, EfrmExport.ECLabel)
-        cmdOK.Text = GGlobal.MMessage.FindMessage(21, EfrmExport.EcmdOK)
-        cmdCancel.Text = GGlobal.MMessage.FindMessage(21, EfrmExport.EcmdCancel)
+        Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.ETitle) & " - " & IIf(Export.Code.Value = "", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.ENew), Export.Code.Value)
+        fraIdentification.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.EfraIdentification)
+        lblCode.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.ElblCode)
+        lblLabel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.ElblLabel)
+        lblMove.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.ElblMove)
+        cmdAdd.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.EcmdAdd)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.EcmdDelete)
+        chkGroupTableExp.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.EchkGroupTableExp)
+        fraTableExp.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.EfraTableExp)
+        List.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.ECCode)
+        List.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.ECLabel)
+        cmdOK.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.EcmdOK)
+        cmdCancel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, EfrmExport.EcmdCancel)
     End Sub
     '          CONTROLS
     '          ========

@@ -44,13 +44,13 @@ Friend Class frmExportList
 	Private AllowUpd As Boolean
 	
 	Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(16, EfrmExportList.ETitle)
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(16, CInt(IIf(GSelect, EfrmExportList.EcmdSelect, EfrmExportList.EcmdOpen)))
-        cmdNew.Text = GGlobal.MMessage.FindMessage(16, EfrmExportList.EcmdNew)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(16, EfrmExportList.EcmdDelete)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(16, EfrmExportList.EcmdClose)
-        TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(16, EfrmExportList.ECCode)
-        TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(16, EfrmExportList.ECLabel)
+        Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExportList, EfrmExportList.ETitle)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExportList, CInt(IIf(GSelect, EfrmExportList.EcmdSelect, EfrmExportList.EcmdOpen)))
+        cmdNew.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExportList, EfrmExportList.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExportList, EfrmExportList.EcmdDelete)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExportList, EfrmExportList.EcmdClose)
+        TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExportList, EfrmExportList.ECCode)
+        TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExportList, EfrmExportList.ECLabel)
     End Sub
 	
 	Private Sub cmdClose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClose.Click

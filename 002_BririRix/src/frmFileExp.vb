@@ -22,9 +22,9 @@ Friend Class frmFileExp
     Private Sub LoadMessage()
         'Title
         Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDFileType, CShort(FileType)) & IIf(AdditionalTitle = "", "", " - " & AdditionalTitle)
-        cmdOK.Text = GGlobal.MMessage.FindMessage(29, EfrmFileExp.EcmdOK)
-        cmdPrint.Text = GGlobal.MMessage.FindMessage(29, EfrmFileExp.EcmdPrint)
-        cmdSaveAs.Text = GGlobal.MMessage.FindMessage(29, EfrmFileExp.EcmdSaveAs) & "..."
+        cmdOK.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmFileExp, EfrmFileExp.EcmdOK)
+        cmdPrint.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmFileExp, EfrmFileExp.EcmdPrint)
+        cmdSaveAs.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmFileExp, EfrmFileExp.EcmdSaveAs) & "..."
     End Sub
 #End Region
 
@@ -49,7 +49,7 @@ Friend Class frmFileExp
         Dim cdlFile As New SaveFileDialog
 
         With cdlFile
-            .Filter = GGlobal.MMessage.FindMessage(29, EfrmFileExp.EfileFilter) & " (*.txt)|*.txt"
+            .Filter = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmFileExp, EfrmFileExp.EfileFilter) & " (*.txt)|*.txt"
             .CheckPathExists = True
             .OverwritePrompt = True
 
@@ -96,7 +96,7 @@ Friend Class frmFileExp
             ' The box is still empty here only when a non-empty file reached the 32000-character
             ' limit, so the notice replaces the text and the file opens in Write instead.
             If (lLength > 0) And (Me.txtFileExp.Text = vbNullString) Then
-                Me.txtFileExp.Text = GGlobal.MMessage.FindMessage(29, EfrmFileExp.EmsgFileTooLong)
+                Me.txtFileExp.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmFileExp, EfrmFileExp.EmsgFileTooLong)
                 Shell("Write.exe """ & Me.FilePath & """", AppWinStyle.MaximizedFocus)
             End If
         Catch ex As Exception

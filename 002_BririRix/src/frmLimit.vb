@@ -56,23 +56,23 @@ Friend Class frmLimit
 	Private Sub LoadMessage()
         ' Titre de la page
 
-        Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.ETitle) & " - " & IIf(Limit.Code.Value = "", GGlobal.MMessage.FindMessage(24, EfrmLimit.ENew), Limit.Code.Value)
-        fraIdentification.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EfraIdentification)
-        lblCode.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.ElblCode)
-        lblLabel.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.ElblLabel)
+        Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.ETitle) & " - " & IIf(Limit.Code.Value = "", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.ENew), Limit.Code.Value)
+        fraIdentification.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.EfraIdentification)
+        lblCode.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.ElblCode)
+        lblLabel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.ElblLabel)
 
-        cmdAdd.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EcmdAdd)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EcmdDelete)
+        cmdAdd.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.EcmdAdd)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.EcmdDelete)
 
-        List.Columns(CCRITERIA).Caption = GGlobal.MMessage.FindMessage(24, EfrmLimit.ECCriteria)
-        List.Columns(CVAL).Caption = GGlobal.MMessage.FindMessage(24, EfrmLimit.ECVal)
+        List.Columns(CCRITERIA).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.ECCriteria)
+        List.Columns(CVAL).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.ECVal)
 
-        SSTab1.TabPages.Item(TABCOMMENT).Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EtabComment)
-        SSTab1.TabPages.Item(TABPARAM).Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EtabParam)
+        SSTab1.TabPages.Item(TABCOMMENT).Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.EtabComment)
+        SSTab1.TabPages.Item(TABPARAM).Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.EtabParam)
 
-        cmdOK.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EcmdOK)
-        cmdCancel.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EcmdCancel)
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(24, EfrmLimit.EcmdOpen)
+        cmdOK.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.EcmdOK)
+        cmdCancel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.EcmdCancel)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimit, EfrmLimit.EcmdOpen)
 
         lblComment.Text = GGlobal.MMsg.GetGlobalMessage(GDeclaration.EGlobalMessage.EGMComment, False)
     End Sub

@@ -47,12 +47,12 @@ Friend Class frmLimitCriteria
 	
 	Private Sub LoadMessage()
 		
-		Text = GGlobal.MMessage.FindMessage(42, EfrmLimitCriteria.ETitle)
-		cmdOK.Text = GGlobal.MMessage.FindMessage(42, EfrmLimitCriteria.EcmdOK)
-		cmdCancel.Text = GGlobal.MMessage.FindMessage(42, EfrmLimitCriteria.EcmdCancel)
-		lblCriteria.Text = GGlobal.MMessage.FindMessage(42, EfrmLimitCriteria.ElblCriteria)
-		lblComparison.Text = GGlobal.MMessage.FindMessage(42, EfrmLimitCriteria.ElblComparison)
-		lblVal.Text = GGlobal.MMessage.FindMessage(42, EfrmLimitCriteria.ElblVal)
+		Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitCriteria, EfrmLimitCriteria.ETitle)
+		cmdOK.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitCriteria, EfrmLimitCriteria.EcmdOK)
+		cmdCancel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitCriteria, EfrmLimitCriteria.EcmdCancel)
+		lblCriteria.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitCriteria, EfrmLimitCriteria.ElblCriteria)
+		lblComparison.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitCriteria, EfrmLimitCriteria.ElblComparison)
+		lblVal.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitCriteria, EfrmLimitCriteria.ElblVal)
 		
 	End Sub
 	

@@ -44,16 +44,16 @@ Friend Class frmLimitList
 
 	Private Sub LoadMessage()
 
-		Me.Text = GGlobal.MMessage.FindMessage(20, EfrmLimitList.ETitle)
+		Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitList, EfrmLimitList.ETitle)
 
 		' Message numbers in group 20 are the enum values, e.g. 5 for Select and 1 for Open.
-		cmdOpen.Text = GGlobal.MMessage.FindMessage(20, CInt(IIf(GSelect, EfrmLimitList.EcmdSelect, EfrmLimitList.EcmdOpen))) ' Open; Select
-		cmdNew.Text = GGlobal.MMessage.FindMessage(20, EfrmLimitList.EcmdNew) ' New
-		cmdDelete.Text = GGlobal.MMessage.FindMessage(20, EfrmLimitList.EcmdDelete) ' Delete
-		cmdClose.Text = GGlobal.MMessage.FindMessage(20, EfrmLimitList.EcmdClose) ' Close
+		cmdOpen.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitList, CInt(IIf(GSelect, EfrmLimitList.EcmdSelect, EfrmLimitList.EcmdOpen))) ' Open; Select
+		cmdNew.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitList, EfrmLimitList.EcmdNew) ' New
+		cmdDelete.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitList, EfrmLimitList.EcmdDelete) ' Delete
+		cmdClose.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitList, EfrmLimitList.EcmdClose) ' Close
 
-		TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(20, EfrmLimitList.ECCode)
-		TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(20, EfrmLimitList.ECLabel)
+		TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitList, EfrmLimitList.ECCode)
+		TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLimitList, EfrmLimitList.ECLabel)
 
 	End Sub
 

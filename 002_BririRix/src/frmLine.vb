@@ -75,36 +75,36 @@ Friend Class frmLine
     End Enum
 	
     Private Sub LoadMessage()
-        Text = GGlobal.MMessage.FindMessage(10, EfrmLine.ETitle) & " - " & IIf(LineExp.Code.Value = "", GGlobal.MMessage.FindMessage(21, GDeclaration.EMessage.EMCode), LineExp.Code.Value)
-        fraIdentification.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.EfraIdentification)
-        lblCode.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.ElblCode)
-        lblLabel.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.ElblLabel)
-        lblMove.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.ElblMove)
-        lblTypeExp.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.ElblTypeExp)
+        Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ETitle) & " - " & IIf(LineExp.Code.Value = "", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmExport, GDeclaration.EMessage.EMCode), LineExp.Code.Value)
+        fraIdentification.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.EfraIdentification)
+        lblCode.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ElblCode)
+        lblLabel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ElblLabel)
+        lblMove.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ElblMove)
+        lblTypeExp.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ElblTypeExp)
 
-        cmdEdit.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdEdit)
-        cmdOK.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdOK)
-        cmdPrint.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdPrint)
-        cmdAdd.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdAdd)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdDelete)
-        cmdCancel.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdCancel)
-        cmdAddSep.Text = GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdAddSep)
-        ToolTip1.SetToolTip(cmdAddSep, GGlobal.MMessage.FindMessage(10, EfrmLine.EcmdAddSepToolTip))
+        cmdEdit.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.EcmdEdit)
+        cmdOK.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.EcmdOK)
+        cmdPrint.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.EcmdPrint)
+        cmdAdd.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.EcmdAdd)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.EcmdDelete)
+        cmdCancel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.EcmdCancel)
+        cmdAddSep.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.EcmdAddSep)
+        ToolTip1.SetToolTip(cmdAddSep, GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.EcmdAddSepToolTip))
 		
         ' Order number, late function and early function columns have no caption.
         List.Columns(CNUMORDER).Caption = ""
         List.Columns(CLATEFUNCTION).Caption = ""
         List.Columns(CEARLYFUNCTION).Caption = ""
 		
-        List.Columns(CREFINFO).Caption = GGlobal.MMessage.FindMessage(10, EfrmLine.ECRefInfo)
-        List.Columns(CTRANSLATION).Caption = GGlobal.MMessage.FindMessage(10, EfrmLine.ECTranslation)
-        List.Columns(COPERATION).Caption = GGlobal.MMessage.FindMessage(10, EfrmLine.ECOperation)
-        List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(10, EfrmLine.ECValue)
-        List.Columns(CSIZEMIN).Caption = GGlobal.MMessage.FindMessage(10, EfrmLine.ECSizeMin)
-        List.Columns(CSIZEMAX).Caption = GGlobal.MMessage.FindMessage(10, EfrmLine.ECSizeMax)
-        List.Columns(CFORMATCOL).Caption = GGlobal.MMessage.FindMessage(10, EfrmLine.ECFormatCol)
-        List.Columns(CSORT).Caption = GGlobal.MMessage.FindMessage(10, EfrmLine.ECSort)
-        List.Columns(CCOMMENT).Caption = GGlobal.MMessage.FindMessage(10, EfrmLine.ECComment)
+        List.Columns(CREFINFO).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ECRefInfo)
+        List.Columns(CTRANSLATION).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ECTranslation)
+        List.Columns(COPERATION).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ECOperation)
+        List.Columns(CVALUE).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ECValue)
+        List.Columns(CSIZEMIN).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ECSizeMin)
+        List.Columns(CSIZEMAX).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ECSizeMax)
+        List.Columns(CFORMATCOL).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ECFormatCol)
+        List.Columns(CSORT).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ECSort)
+        List.Columns(CCOMMENT).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ECComment)
     End Sub
 	
     Private Sub cmdAdd_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdAdd.Click
@@ -690,7 +690,7 @@ L0:
                 ' After column 1, firstCol is True only when column 1 had an operation and valid
                 ' only when it had none. A mismatch in any later column fails.
                 If nbCol > 1 And ((firstCol And Not group) Or (valid And group)) Then
-                    GUI.GMessageBox.Exclamation(GGlobal.MMessage.FindMessage(10, EfrmLine.EOperationsNotValid), GGlobal.MMessage.FindMessage(10, EfrmLine.ELineNotValidTitle))
+                    GUI.GMessageBox.Exclamation(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.EOperationsNotValid), GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLine, EfrmLine.ELineNotValidTitle))
                     LineIsValid = False
                     Exit Function
                 Else

@@ -36,15 +36,15 @@ Friend Class frmLineList
     Private AllowUpd As Boolean
 
     Private Sub LoadMessage()
-        Text = GGlobal.MMessage.FindMessage(18, EfrmLineList.ETitle)
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(18, CInt(IIf(GSelect, EfrmLineList.EcmdSelect, EfrmLineList.EcmdOpen)))
-        cmdNew.Text = GGlobal.MMessage.FindMessage(18, EfrmLineList.EcmdNew)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(18, EfrmLineList.EcmdDelete)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(18, EfrmLineList.EcmdClose)
-        cmdCreateFrom.Text = GGlobal.MMessage.FindMessage(18, EfrmLineList.EcmdCreateFrom)
-        TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(18, EfrmLineList.ECCode)
-        TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(18, EfrmLineList.ECLabel)
-        TDBGrid1.Columns(CTYPEEXP).Caption = GGlobal.MMessage.FindMessage(18, EfrmLineList.ECTypeExp)
+        Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLineList, EfrmLineList.ETitle)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLineList, CInt(IIf(GSelect, EfrmLineList.EcmdSelect, EfrmLineList.EcmdOpen)))
+        cmdNew.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLineList, EfrmLineList.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLineList, EfrmLineList.EcmdDelete)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLineList, EfrmLineList.EcmdClose)
+        cmdCreateFrom.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLineList, EfrmLineList.EcmdCreateFrom)
+        TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLineList, EfrmLineList.ECCode)
+        TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLineList, EfrmLineList.ECLabel)
+        TDBGrid1.Columns(CTYPEEXP).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmLineList, EfrmLineList.ECTypeExp)
     End Sub
     Private Sub cmdClose_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdClose.Click
         Close()

@@ -36,19 +36,19 @@ Friend Class frmNumCounter
 
 	Private Sub LoadMessage()
 		
-		Me.Text = GGlobal.MMessage.FindMessage(47, CInt(EfrmNumCounter.ETitle)) & " - " & IIf(NumCounter.Code.Value = "", GGlobal.MMessage.FindMessage(47, EfrmNumCounter.ENew), NumCounter.Code.Value)
+		Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounter, CInt(EfrmNumCounter.ETitle)) & " - " & IIf(NumCounter.Code.Value = "", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounter, EfrmNumCounter.ENew), NumCounter.Code.Value)
 		
-		cmdOK.Text = GGlobal.MMessage.FindMessage(47, EfrmNumCounter.EcmdOK)
-		cmdCancel.Text = GGlobal.MMessage.FindMessage(47, EfrmNumCounter.EcmdCancel)
-		lblLabel.Text = GGlobal.MMessage.FindMessage(47, EfrmNumCounter.ElblLabel)
-		lblCode.Text = GGlobal.MMessage.FindMessage(47, EfrmNumCounter.ElblCode)
+		cmdOK.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounter, EfrmNumCounter.EcmdOK)
+		cmdCancel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounter, EfrmNumCounter.EcmdCancel)
+		lblLabel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounter, EfrmNumCounter.ElblLabel)
+		lblCode.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounter, EfrmNumCounter.ElblCode)
 		
-		lblCurrentValue.Text = GGlobal.MMessage.FindMessage(47, EfrmNumCounter.ElblCurrentValue)
-		lblEndValue.Text = GGlobal.MMessage.FindMessage(47, EfrmNumCounter.ElblEndValue)
-		lblStepValue.Text = GGlobal.MMessage.FindMessage(47, EfrmNumCounter.ElblStepValue)
-		fraIdentification.Text = GGlobal.MMessage.FindMessage(47, EfrmNumCounter.EfraIdentification)
+		lblCurrentValue.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounter, EfrmNumCounter.ElblCurrentValue)
+		lblEndValue.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounter, EfrmNumCounter.ElblEndValue)
+		lblStepValue.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounter, EfrmNumCounter.ElblStepValue)
+		fraIdentification.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounter, EfrmNumCounter.EfraIdentification)
 		
-		lblExceeding.Text = GGlobal.MMessage.FindMessage(47, EfrmNumCounter.ElblExceeding)
+		lblExceeding.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounter, EfrmNumCounter.ElblExceeding)
 		lblComment.Text = GGlobal.MMsg.GetGlobalMessage(GDeclaration.EGlobalMessage.EGMComment, False)
 	End Sub
 

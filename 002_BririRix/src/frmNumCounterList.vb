@@ -116,14 +116,14 @@ Friend Class frmNumCounterList
 	End Sub
 	
 	Private Sub LoadMessage()
-		Me.Text = GGlobal.MMessage.FindMessage(46, frmNumCounterList.EfrmNumCounterList.ETitle)
-		cmdOpen.Text = GGlobal.MMessage.FindMessage(46, CInt(IIf(GSelect, frmNumCounterList.EfrmNumCounterList.EcmdSelect, frmNumCounterList.EfrmNumCounterList.EcmdOpen)))
-		cmdNew.Text = GGlobal.MMessage.FindMessage(46, frmNumCounterList.EfrmNumCounterList.EcmdNew)
-		cmdDelete.Text = GGlobal.MMessage.FindMessage(46, frmNumCounterList.EfrmNumCounterList.EcmdDelete)
-		cmdClose.Text = GGlobal.MMessage.FindMessage(46, frmNumCounterList.EfrmNumCounterList.EcmdClose)
+		Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounterList, frmNumCounterList.EfrmNumCounterList.ETitle)
+		cmdOpen.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounterList, CInt(IIf(GSelect, frmNumCounterList.EfrmNumCounterList.EcmdSelect, frmNumCounterList.EfrmNumCounterList.EcmdOpen)))
+		cmdNew.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounterList, frmNumCounterList.EfrmNumCounterList.EcmdNew)
+		cmdDelete.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounterList, frmNumCounterList.EfrmNumCounterList.EcmdDelete)
+		cmdClose.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounterList, frmNumCounterList.EfrmNumCounterList.EcmdClose)
 		
-		TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(46, frmNumCounterList.EfrmNumCounterList.ECCode)
-		TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(46, frmNumCounterList.EfrmNumCounterList.ECLabel)
+		TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounterList, frmNumCounterList.EfrmNumCounterList.ECCode)
+		TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmNumCounterList, frmNumCounterList.EfrmNumCounterList.ECLabel)
 		
 	End Sub
 	

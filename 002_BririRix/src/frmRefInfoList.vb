@@ -29,14 +29,14 @@ Friend Class frmRefInfoList
     Private frmLoaded As Boolean
 
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(39, EfrmRefInfoList.ETitle)
-        Me.SSTab.TabPages.Item(TABALPHA).Text = GGlobal.MMessage.FindMessage(39, EfrmRefInfoList.EtabAlpha)
-        Me.SSTab.TabPages.Item(TABTYPES).Text = GGlobal.MMessage.FindMessage(39, EfrmRefInfoList.EtabTypes)
-        Me.SSTab.TabPages.Item(TABDOMAINS).Text = GGlobal.MMessage.FindMessage(39, EfrmRefInfoList.EtabDomains)
-        Me.cmdOK.Text = GGlobal.MMessage.FindMessage(39, EfrmRefInfoList.EcmdOK)
-        Me.cmdCancel.Text = GGlobal.MMessage.FindMessage(39, EfrmRefInfoList.EcmdCancel)
-        Me.cmdSearch.Text = GGlobal.MMessage.FindMessage(39, EfrmRefInfoList.EcmdSearch)
-        Me.lblSearch.Text = GGlobal.MMessage.FindMessage(39, EfrmRefInfoList.ElblSearch)
+        Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmRefInfoList, EfrmRefInfoList.ETitle)
+        Me.SSTab.TabPages.Item(TABALPHA).Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmRefInfoList, EfrmRefInfoList.EtabAlpha)
+        Me.SSTab.TabPages.Item(TABTYPES).Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmRefInfoList, EfrmRefInfoList.EtabTypes)
+        Me.SSTab.TabPages.Item(TABDOMAINS).Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmRefInfoList, EfrmRefInfoList.EtabDomains)
+        Me.cmdOK.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmRefInfoList, EfrmRefInfoList.EcmdOK)
+        Me.cmdCancel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmRefInfoList, EfrmRefInfoList.EcmdCancel)
+        Me.cmdSearch.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmRefInfoList, EfrmRefInfoList.EcmdSearch)
+        Me.lblSearch.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmRefInfoList, EfrmRefInfoList.ElblSearch)
     End Sub
 
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click
@@ -100,7 +100,7 @@ Friend Class frmRefInfoList
         Me.DomainsRefInfos = New GCollectionGRefInfo
         Me.lstDomains.Items.Clear()
         'No Domain
-        Me.lstDomains.Items.Add(GGlobal.MMessage.FindMessage(39, EfrmRefInfoList.ENoDomain))
+        Me.lstDomains.Items.Add(GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmRefInfoList, EfrmRefInfoList.ENoDomain))
         For i = 1 To Me.AlphaRefInfos.Count
             Domain = Me.GetDomain(Me.AlphaRefInfos.Item(i).Label)
             ' A domain is merged only with the entry just before it, so labels sharing a domain

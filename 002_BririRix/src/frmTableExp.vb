@@ -51,27 +51,27 @@ Friend Class frmTableExp
     Private Sub LoadMessage()
 
         'Form caption
-        Me.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ETitle) & " - " & IIf(TableExp.Code.Value = "", GGlobal.MMessage.FindMessage(22, EfrmTableExp.ENew), TableExp.Code.Value)
+        Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ETitle) & " - " & IIf(TableExp.Code.Value = "", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ENew), TableExp.Code.Value)
 
         'Centre's identification
-        Me.fraIdentification.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.EfraIdentification)
-        Me.lblCode.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblCode)
-        Me.lblLabel.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblLabel)
+        Me.fraIdentification.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.EfraIdentification)
+        Me.lblCode.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ElblCode)
+        Me.lblLabel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ElblLabel)
 
         'CommandButtons
-        Me.cmdOK.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.EcmdOK)
-        Me.cmdCancel.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.EcmdCancel)
+        Me.cmdOK.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.EcmdOK)
+        Me.cmdCancel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.EcmdCancel)
 
         'frame parameters
-        Me.lblTypeExp.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblTypeExp)
-        Me.lblLimit.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblLimit)
-        Me.lblLine.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblLine)
-        Me.lblWorkingDate.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblWorkingDate)
-        Me.lblOffset.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblOffset)
-        Me.lblDays.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblDays)
-        Me.lblStartSectionTag.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblStartSectionTag)
-        Me.lblEndSectionTag.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblEndSectionTag)
-        Me.lblHeadLineType.Text = GGlobal.MMessage.FindMessage(22, EfrmTableExp.ElblHeadLineType)
+        Me.lblTypeExp.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ElblTypeExp)
+        Me.lblLimit.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ElblLimit)
+        Me.lblLine.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ElblLine)
+        Me.lblWorkingDate.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ElblWorkingDate)
+        Me.lblOffset.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ElblOffset)
+        Me.lblDays.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ElblDays)
+        Me.lblStartSectionTag.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ElblStartSectionTag)
+        Me.lblEndSectionTag.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ElblEndSectionTag)
+        Me.lblHeadLineType.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExp, EfrmTableExp.ElblHeadLineType)
 
     End Sub
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click

@@ -55,15 +55,15 @@ Friend Class frmTableExpList
     End Sub
 
     Private Sub LoadMessage()
-        Text = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.ETitle)
+        Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExpList, EfrmTableExpList.ETitle)
         ' GSelect must be set before Load for the button to show the select caption.
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(17, IIf(GSelect, EfrmTableExpList.EcmdSelect, EfrmTableExpList.EcmdOpen))
-        cmdNew.Text = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.EcmdNew)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.EcmdDelete)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.EcmdClose)
-        TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.ECCode)
-        TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.ECLabel)
-        TDBGrid1.Columns(CTYPEEXP).Caption = GGlobal.MMessage.FindMessage(17, EfrmTableExpList.ECTypeExp)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExpList, IIf(GSelect, EfrmTableExpList.EcmdSelect, EfrmTableExpList.EcmdOpen))
+        cmdNew.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExpList, EfrmTableExpList.EcmdNew)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExpList, EfrmTableExpList.EcmdDelete)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExpList, EfrmTableExpList.EcmdClose)
+        TDBGrid1.Columns(CCODE).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExpList, EfrmTableExpList.ECCode)
+        TDBGrid1.Columns(CLABEL).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExpList, EfrmTableExpList.ECLabel)
+        TDBGrid1.Columns(CTYPEEXP).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTableExpList, EfrmTableExpList.ECTypeExp)
     End Sub
 
     Public Function MakeReq() As String

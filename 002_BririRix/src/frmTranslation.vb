@@ -54,16 +54,16 @@ Friend Class frmTranslation
 	
 	Private Sub LoadMessage()
 		' Shows the "new" message as the title suffix while no code exists.
-		Me.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.ETitle) & " - " & IIf(Translation.Code.Value = "", GGlobal.MMessage.FindMessage(5, EfrmTranslation.ENew), Translation.Code.Value)
-		fraIdentification.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.EfraIdentification)
-		lblCode.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.ElblCode)
-		lblLabel.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.ElblLabel)
-		lblRefInfo.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.ElblRefInfo)
-		List.Columns(CVAL).Caption = GGlobal.MMessage.FindMessage(5, EfrmTranslation.ECVal)
-		List.Columns(CVALTRANS).Caption = GGlobal.MMessage.FindMessage(5, EfrmTranslation.ECValTrans)
-		cmdOK.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.EcmdOK)
-		cmdCancel.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.EcmdCancel)
-		cmdPrint.Text = GGlobal.MMessage.FindMessage(5, EfrmTranslation.EcmdPrint)
+		Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTranslation, EfrmTranslation.ETitle) & " - " & IIf(Translation.Code.Value = "", GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTranslation, EfrmTranslation.ENew), Translation.Code.Value)
+		fraIdentification.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTranslation, EfrmTranslation.EfraIdentification)
+		lblCode.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTranslation, EfrmTranslation.ElblCode)
+		lblLabel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTranslation, EfrmTranslation.ElblLabel)
+		lblRefInfo.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTranslation, EfrmTranslation.ElblRefInfo)
+		List.Columns(CVAL).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTranslation, EfrmTranslation.ECVal)
+		List.Columns(CVALTRANS).Caption = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTranslation, EfrmTranslation.ECValTrans)
+		cmdOK.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTranslation, EfrmTranslation.EcmdOK)
+		cmdCancel.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTranslation, EfrmTranslation.EcmdCancel)
+		cmdPrint.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmTranslation, EfrmTranslation.EcmdPrint)
 	End Sub
 	
 	Private Sub cmdPrint_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdPrint.Click

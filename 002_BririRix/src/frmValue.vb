@@ -27,10 +27,10 @@ Friend Class frmValue
     End Enum
 
     Private Sub LoadMessage()
-        cmdOK.Text = MMessage.FindMessage(25, EfrmValue.EcmdOK)
-        cmdCancel.Text = MMessage.FindMessage(25, EfrmValue.EcmdCancel)
-        cmdSearch.Text = MMessage.FindMessage(25, EfrmValue.EcmdSearch)
-        lblSearch.Text = MMessage.FindMessage(25, EfrmValue.ElblSearch)
+        cmdOK.Text = MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmValue, EfrmValue.EcmdOK)
+        cmdCancel.Text = MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmValue, EfrmValue.EcmdCancel)
+        cmdSearch.Text = MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmValue, EfrmValue.EcmdSearch)
+        lblSearch.Text = MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmValue, EfrmValue.ElblSearch)
     End Sub
 
     Private Sub cmdCancel_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdCancel.Click

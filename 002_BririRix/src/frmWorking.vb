@@ -61,10 +61,10 @@ Partial Friend Class frmWorking
 #End Region 
 	
 	Private Sub LoadMessage()
-		Me.Text = GGlobal.MMessage.FindMessage(26, EfrmWorking.ETitle) & " " & Batch.Code.Value
-		cmdOK.Text = GGlobal.MMessage.FindMessage(26, EfrmWorking.EcmdOK)
-		cmdDisplay.Text = GGlobal.MMessage.FindMessage(26, EfrmWorking.EcmdDisplay)
-		lblTitle.Text = GGlobal.MMessage.FindMessage(26, EfrmWorking.EWorking) & "..."
+		Me.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmWorking, EfrmWorking.ETitle) & " " & Batch.Code.Value
+		cmdOK.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmWorking, EfrmWorking.EcmdOK)
+		cmdDisplay.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmWorking, EfrmWorking.EcmdDisplay)
+		lblTitle.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmWorking, EfrmWorking.EWorking) & "..."
 	End Sub
 	
 	Private Sub frmWorking_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Closed
@@ -110,11 +110,11 @@ Partial Friend Class frmWorking
 			' the middle of the run.
 			Me.Enabled = False
 			If Batch.Run Then
-				lblTitle.Text = GGlobal.MMessage.FindMessage(26, EfrmWorking.ESuccess)
+				lblTitle.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmWorking, EfrmWorking.ESuccess)
 				picWorking.Image = My.Resources.ImageInfo
 				cmdDisplay.Enabled = True
 			Else
-				lblTitle.Text = GGlobal.MMessage.FindMessage(26, EfrmWorking.EFail)
+				lblTitle.Text = GGlobal.MMessage.FindMessage(GDeclaration.EGGEXPDomain.EGGEXPDfrmWorking, EfrmWorking.EFail)
 				picWorking.Image = My.Resources.ImageError
 			End If
 			Me.Enabled = True
