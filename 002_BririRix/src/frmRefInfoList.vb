@@ -69,12 +69,10 @@ Friend Class frmRefInfoList
 
     ''' <summary>
     ''' Cancel and the close box leave RefInfo untouched, so the caller's object keeps its previous
-    ''' value.
+    ''' value. The lists keep their collections: a list raises the selection of the double-click
+    ''' that closed the window after the close.
     ''' </summary>
     Private Sub frmRefInfoList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Closed
-        Me.AlphaRefInfos = Nothing
-        Me.TypesRefInfos = Nothing
-        Me.DomainsRefInfos = Nothing
         Me.RefInfo = Nothing
         Me.RI = Nothing
     End Sub

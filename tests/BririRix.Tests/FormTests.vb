@@ -152,4 +152,24 @@ Public Class FormTests
                 Assert.False(Form.cmdOK.Enabled)
             End Sub)
     End Sub
+
+    ''' <summary>A field picked in the picker is the one a new translation table keeps, though the list raises its selection again after the picker closed, as a double-click on it does.</summary>
+    <Fact>
+    Public Sub Translation_keeps_the_field_picked_when_the_list_raises_its_selection_after_the_picker_closed()
+        Dim T As New GTranslation
+        Dim Late As Exception = Nothing
+        InWindow(Of frmTranslation)(AddressOf T.Show,
+            Sub(Form)
+                Form.mskCode.Text = Library.Code("T").Value
+                InWindow(Of frmRefInfoList)(AddressOf Form.cmdSelectRefInfo.PerformClick,
+                    Sub(Picker)
+                        Picker.lstRefInfoDomains.SelectedIndex = Picker.lstRefInfoDomains.FindStringExact(GGlobal.MMessage.FindMessage(EGGEXPDomain.EGGEXPDRefInfo, ERefInfoCode.ERISign))
+                        Picker.cmdOK.PerformClick()
+                        Late = Record.Exception(Sub() Picker.lstRefInfoDomains.SelectedIndex = 0)
+                    End Sub)
+                Form.cmdOK.PerformClick()
+            End Sub)
+        Assert.Null(Late)
+        Assert.Equal(ERefInfoCode.ERISign, T.RefInfo_Code)
+    End Sub
 End Class
