@@ -1,5 +1,6 @@
 -- 002_BririRix's texts (GGEXPI.MMessage, DSN GMBririRix, schema gmbriririx). Domains are those of
 -- GDeclaration.EGGEXPDomain: 0 the fields, 3 the criteria, 4 the comparisons, 14 the export types,
+-- 31 the sale operation types (SaleOperation.OperationType, GSale's EOperation and EOperationType),
 -- 32 the object names, 33 the trace, 34 the summary, one domain a form (its private enum the codes),
 -- 61 the default running dates and 62 the trace levels (GData.EMessageDomain).
 SELECT message_source('gmbriririx');
@@ -183,7 +184,10 @@ INSERT INTO gmbriririx.Message (Domain, Code, Message) VALUES
   (28, 4, 'To'), (29, 0, 'File'), (29, 1, '&OK'), (29, 2, '&Print'),
   (29, 3, 'The file is too long to be shown whole'), (29, 4, '&Save as'),
   (29, 5, 'Text files'), (30, 0, 'None'), (30, 1, 'Ascending'),
-  (30, 2, 'Descending'), (32, 0, 'Batch'), (32, 1, 'Export'), (32, 2, 'Table export'), (32, 3, 'Line'),
+  (30, 2, 'Descending'), (31, 1, 'Sale'), (31, 2, 'Sale cancel'), (31, 3, 'Sale link'),
+  (31, 4, 'Voucher'), (31, 5, 'Voucher link'), (31, 6, 'Cash inflow'), (31, 7, 'Cash outflow'),
+  (31, 8, 'Rebate'), (31, 9, 'Reservation sold'), (31, 10, 'To hold'),
+  (32, 0, 'Batch'), (32, 1, 'Export'), (32, 2, 'Table export'), (32, 3, 'Line'),
   (32, 4, 'Column'), (32, 5, 'Limit'), (32, 6, 'Translation table'), (32, 7, 'Number counter'),
   (33, 0, 'Creating the archive folder'), (33, 1, 'Start'), (33, 2, 'Looking for the existing file'),
   (33, 3, 'Copying the existing file'), (33, 4, 'Copying the file to its destination'), (33, 5, 'End'),
