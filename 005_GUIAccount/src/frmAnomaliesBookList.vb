@@ -74,17 +74,12 @@ Friend Class frmAnomaliesBookList
 		Dim Key As GBasic.GBString
 		Dim Res As Boolean
 		
-		Dim ETypeMessageBox As GUI.GDeclaration.ETypeMessageBox
-		
 		
 		MyReport = New GUIAccount.GUIReport
 		Key = New GBasic.GBString
 		
 		Res = True
-		'UPGRADE_WARNING: Couldn't resolve default property of object ETypeMessageBox. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-		ETypeMessageBox = GUI.GDeclaration.ETypeMessageBox.ETMBClassicQuestion
-		'UPGRADE_WARNING: Couldn't resolve default property of object ETypeMessageBox. Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-		If GUI.GMessageBox.Display(ETypeMessageBox) = MsgBoxResult.Yes Then 
+		If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then 
             Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 			
 			Key.Value = TL.Columns(CInt(ELabel.EcolCode)).Text

@@ -88,7 +88,7 @@ Partial Friend Class frmCancelBookList
 		Ret = True
 		
 		' Nothing is deleted unless the user answers Yes.
-		If GUI.GMessageBox.Display(0) = MsgBoxResult.Yes Then
+		If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
 			Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 			
 			Code.Value = TL.Columns(ELabel.EColCode).Text

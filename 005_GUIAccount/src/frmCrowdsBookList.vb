@@ -96,7 +96,7 @@ Friend Class frmCrowdsBookList
 		Dim MyReference As New GBasic.GBString
 		
 		Found = True
-		If GUI.GMessageBox.Display(0) = MsgBoxResult.Yes Then
+		If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
 			
 			Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 			' Column 0 holds Code, which identifies the report to find and delete.

@@ -79,7 +79,7 @@ Partial Friend Class frmFreeBookList
         Dim Code As New GBasic.GBString
         Dim Status As Boolean = True
 
-        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDeleteRecord) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
 
             Me.Cursor = Cursors.WaitCursor
 

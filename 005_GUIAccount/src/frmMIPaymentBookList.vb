@@ -75,7 +75,7 @@ Friend Class frmMIPaymentBookList
         Dim RepCode As New GBasic.GBString
         Dim FindOK As Boolean
         FindOK = True
-        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EEmpty) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             Cursor = System.Windows.Forms.Cursors.WaitCursor
             RepCode.Value = TL.Columns(0).Text
             FindOK = GGlobal.MGUIAccount.FindReport(UI.company.Code, GDeclaration.EReportType.ERTMIPaymentBook, RepCode, MyRep)

@@ -61,7 +61,7 @@ Friend Class frmMoreInfoBookList
         Dim ok As Boolean
         Dim Code As GBasic.GBString = New GBasic.GBString
         ok = True
-        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.ETMBQuestion) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             Me.Cursor = Cursors.WaitCursor
             ' Column 0 is bound to Code, so this is the selected book's code.
             Code.Value = TL.Columns(0).Text

@@ -84,7 +84,7 @@ Partial Friend Class frmRecyledKeycardBookList
 		MyReport = New GUIReport
 		Code = New GBasic.GBString
 		Status = True
-		If MsgBoxResult.Yes = GUI.GMessageBox.Display((ETypeMessageBox.EDeleteWarning)) Then
+		If MsgBoxResult.Yes = GUI.GMessageBox.Display((ETypeMessageBox.EDelete)) Then
 			Cursor = System.Windows.Forms.Cursors.WaitCursor
 			Code.Value = TL.Columns(0).Text
 			Status = MGUIAccount.FindReport(UI.company.Code, GDeclaration.EReportType.ERTRecycledKeycardBook, Code, MyReport)

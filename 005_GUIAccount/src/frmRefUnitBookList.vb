@@ -83,7 +83,7 @@ Friend Class frmRefUnitBookList
 
         RetBoolean = True
         CErr.Number = 0
-        If GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EConfirmDelete) = MsgBoxResult.Yes Then
+        If GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             Cursor = Cursors.WaitCursor
             Code.Value = TL.Columns(ELabel.EColCode).Text
             ' If the report cannot be found, Delete is skipped and the error is shown instead.

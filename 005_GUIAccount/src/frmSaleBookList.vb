@@ -86,7 +86,7 @@ Partial Friend Class frmSaleBookList
 		
 		Cret = True
 		
-		If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.ETBDelete) = MsgBoxResult.Yes Then
+		If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 
             ' Column 0 is bound to the Code field in Load, so this is the selected report's code.

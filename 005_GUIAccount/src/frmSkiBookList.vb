@@ -52,7 +52,6 @@ Friend Class frmSkiBookList
 	End Sub
 	
 	Private Sub cmdDelete_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdDelete.Click
-		Dim msg As GUI.GDeclaration.ETypeMessageBox
 		Dim MyReport As New GUIReport
 		Dim Report As GBasic.GBString
 		Dim result As Boolean
@@ -61,8 +60,7 @@ Friend Class frmSkiBookList
 		Report = New GBasic.GBString
 		result = True
 		
-		msg = GUI.GDeclaration.ETypeMessageBox.EMessageDelete
-		answer = GUI.GMessageBox.Display(msg)
+		answer = GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete)
 		If answer = MsgBoxResult.Yes Then
 			
 			Me.Cursor = System.Windows.Forms.Cursors.WaitCursor

@@ -61,12 +61,10 @@ Friend Class frmStockControlBookList
 		Dim MyReport As New GUIReport
         Dim FoundIt As Boolean
 		Dim lCode As New GBasic.GBString
-		Dim MessageButton As GUI.GDeclaration.ETypeMessageBox
 		
 		FoundIt = True
 		
-		MessageButton = GUI.GDeclaration.ETypeMessageBox.EDeleteMessageBox
-		If GUI.GMessageBox.Display(MessageButton) = MsgBoxResult.Yes Then
+		If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
 			Cursor = System.Windows.Forms.Cursors.WaitCursor
 			lCode.Value = TL.Columns(0).Text
             FoundIt = GGlobal.MGUIAccount.FindReport(GGlobal.UI.company.Code, GDeclaration.EReportType.ERTStockControlBook, lCode, MyReport)

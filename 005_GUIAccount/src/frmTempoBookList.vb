@@ -69,14 +69,11 @@ Friend Class frmTempoBookList
         Dim MyReport As New GUIReport
         Dim MyCode As GBasic.GBString
         Dim boolResult As Boolean
-        Dim MyMessage As GUI.GDeclaration.ETypeMessageBox
 
 		MyCode = New GBasic.GBString
 		boolResult = True
 
-        MyMessage = GUI.GDeclaration.ETypeMessageBox.EBoolQuestion
-
-        If GUI.GMessageBox.Display(MyMessage) = MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
             Me.Cursor = Cursors.WaitCursor
             'recupere le code
             MyCode.Value = TL.Columns(0).Text

@@ -75,7 +75,7 @@ Friend Class frmTermBookList
         Dim Code As New GBasic.GBString
 
         Test = True
-        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.ETMBDelete) = VB.MsgBoxResult.Yes Then
+        If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = VB.MsgBoxResult.Yes Then
             Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 
             ' The Code column of the current row is the key used to look up the report.

@@ -71,13 +71,10 @@ Friend Class frmTermPaymentList
 		Dim Report As New GUIReport
 		Dim Res As Boolean
 		Dim TermPayment As New GBasic.GBString
-		Dim Answer As GUI.GDeclaration.ETypeMessageBox
 		
 		Res = True
 		
-		Answer = GUI.GDeclaration.ETypeMessageBox.ETMBYesNo
-		
-		If GUI.GMessageBox.Display(Answer) = MsgBoxResult.Yes Then
+		If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
 			
 			Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
 			

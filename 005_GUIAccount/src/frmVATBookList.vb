@@ -105,7 +105,7 @@ Partial Friend Class frmVATBookList
 		bRet = True
 		
 		'Question: Etes vous sûr de vouloir supprimer ce VATBook
-		If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EMBDelete) = MsgBoxResult.Yes Then
+		If GUI.GMessageBox.Display(GUI.GDeclaration.ETypeMessageBox.EDelete) = MsgBoxResult.Yes Then
 			Me.Cursor = Windows.Forms.Cursors.WaitCursor
 
 			' The Code column, not the Label column, is the key FindReport searches by.
