@@ -1407,7 +1407,7 @@ Friend Class frmAccount
             ret = CancelBookReport.Test(UI.company.Code, StartDate, EndDate, Col, LogFile, MyStatusBar)
         End If
         ' Clears the status bar whatever the outcome, before the result box is shown.
-        MyStatusBar.State(1, String.Empty)
+        MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         Cursor = Cursors.Default
         If ret = True Then
             MsgBox("Test OK", MsgBoxStyle.Information)

@@ -144,7 +144,7 @@ Friend Class frmAnomaliesBookList
 			MyList.RowCount = CountReq
 		End If
 		
-		mdiMainForm.MyStatusBar.State(1, CStr(MyList.RowCount) & " " & StatusMessage)
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CStr(MyList.RowCount) & " " & StatusMessage)
 		
 		
 		If MyList.RowCount > 0 Then
@@ -182,7 +182,7 @@ L0:
 	Private Sub frmAnomaliesBookList_Deactivate(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
 		' Saving the position here and on closing lets the next refresh return to the same row.
 		SaveCurRows(CStr(EMessageFile.EAnomaliesBook), CShort(MyList.RowCount), CStr(TL.Bookmark))
-		mdiMainForm.MyStatusBar.State(1, "")
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
 	Private Sub frmAnomaliesBookList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -268,7 +268,7 @@ L0:
 	End Sub
 	
 	Private Sub frmAnomaliesBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
-		mdiMainForm.MyStatusBar.State(1, "")
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
 	Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

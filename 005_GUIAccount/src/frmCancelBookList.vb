@@ -138,7 +138,7 @@ Partial Friend Class frmCancelBookList
 		MyList.Refresh()
 		' -1 means the row count is not yet known, so it is fetched with CountReq.
 		If MyList.RowCount = -1 Then MyList.RowCount = CountReq()
-		mdiMainForm.MyStatusBar.State(1, CStr(MyList.RowCount) & " " & StatusMessage)
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CStr(MyList.RowCount) & " " & StatusMessage)
 		
 		If MyList.RowCount > 0 Then
 			If GetCurRows(ECancelBook) = "" Then
@@ -172,7 +172,7 @@ Err:
 	Private Sub frmCancelBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
 		' Row count and bookmark are saved so the next visit can restore the position.
 		SaveCurRows(ECancelBook, CShort(MyList.RowCount), CStr(TL.Bookmark))
-		mdiMainForm.MyStatusBar.State(1, "")
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
 	Private Sub frmCancelBookList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -251,7 +251,7 @@ Err:
 	End Sub
 	
 	Private Sub frmCancelBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
-		mdiMainForm.MyStatusBar.State(1, "")
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
 	Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

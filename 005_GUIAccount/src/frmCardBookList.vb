@@ -115,7 +115,7 @@ Friend Class frmCardBookList
             MyList.RowCount = CountReq()
         End If
 
-        GGlobal.mdiMainForm.MyStatusBar.State(GGlobal.EStateProgram.EEtat_Stable, CStr(MyList.RowCount) & " " & StatusMessage)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CStr(MyList.RowCount) & " " & StatusMessage)
 
         'ligne selectionnée
         If MyList.RowCount > 0 Then
@@ -151,7 +151,7 @@ L0:
     Private Sub frmCardBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Deactivate
         ' Saves the position on leaving so that Activated can restore it through RefreshList.
         GGlobal.SaveCurRows(EUIAccountDomain.EUIADCardBookList, MyList.RowCount, TL.Bookmark)
-        GGlobal.mdiMainForm.MyStatusBar.State(GGlobal.EStateProgram.EEtat_Stable, "")
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
     End Sub
 
     Private Sub frmCardBookList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Load
@@ -232,7 +232,7 @@ L0:
     End Sub
 
     Private Sub frmCardBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Closed
-        GGlobal.mdiMainForm.MyStatusBar.State(GGlobal.EStateProgram.EEtat_Stable, "")
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
     End Sub
 
     Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

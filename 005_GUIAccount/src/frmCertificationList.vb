@@ -192,7 +192,7 @@ Friend Class frmCertificationList
     Private Sub cmdList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdList.Click
         Me.Cursor = Cursors.WaitCursor
 
-        GGlobal.mdiMainForm.MyStatusBar.State(1, GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarConsultingDB) & "...")
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarConsultingDB) & "...")
 
         'Charger la liste des sessions de caisse répondant au critère.
         UpdateCashStates()
@@ -201,7 +201,7 @@ Friend Class frmCertificationList
         UpdateList()
 
         'Afficher le nombre de sessions de caisse chargées.
-        GGlobal.mdiMainForm.MyStatusBar.State(1, List.RowCount & " " & GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarFinalCashStates))
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, List.RowCount & " " & GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarFinalCashStates))
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -294,7 +294,7 @@ Friend Class frmCertificationList
     End Sub
 
     Private Sub frmCertificationList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
-        GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
     End Sub
 
     Private Sub List_DoubleClick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles List.DoubleClick
@@ -483,7 +483,7 @@ Friend Class frmCertificationList
                 If (stateItem.CertificationStatus = ECertificationStatus.Invalid OrElse Not chkNotCertified.Checked) AndAlso Not foundItems.ContainsKey(oldInternalRef) Then
                     foundItems(oldInternalRef) = stateItem
 
-                    GGlobal.mdiMainForm.MyStatusBar.State(1, String.Format("{0} ({1})", GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarLoadingCashStates), foundItems.Count))
+                    GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Format("{0} ({1})", GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarLoadingCashStates), foundItems.Count))
                 End If
 
                 'Prépare le traitement du SignCashState suivant.
@@ -494,7 +494,7 @@ Friend Class frmCertificationList
         Loop
 
         'Charger les incidents des sessions de caisse retenues.
-        GGlobal.mdiMainForm.MyStatusBar.State(1, GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarUpdatingCashStateIncidents) & "...")
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarUpdatingCashStateIncidents) & "...")
         ' Incidents are attached before the dictionary is published, so the first display already
         ' shows them.
         UpdateCashStateIncident(foundItems)
@@ -680,7 +680,7 @@ Friend Class frmCertificationList
         End If
 
         'Réinitialisez la status bar du MDIMain.
-        GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 
         GGlobal.mdiMainForm.Cursor = Cursors.Default
 

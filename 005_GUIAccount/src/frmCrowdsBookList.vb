@@ -159,7 +159,7 @@ Friend Class frmCrowdsBookList
 			MyList.RowCount = CountReq()
 		End If
 		
-		mdiMainForm.MyStatusBar.State((GGlobal.EStatusBarConstant.ESecondState), MyList.RowCount & " " & StatusMessage)
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & " " & StatusMessage)
 		
 		If MyList.RowCount > 0 Then
 			
@@ -214,7 +214,7 @@ Error_Renamed:
 		' switching windows.
 		SaveCurRows((eMsg.ECrowdsBook), MyList.RowCount, CStr(TL.Bookmark))
 		
-		mdiMainForm.MyStatusBar.State((GGlobal.EStatusBarConstant.ESecondState), String.Empty)
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 		
 	End Sub
 	
@@ -303,7 +303,7 @@ Error_Renamed:
 	
 	Private Sub frmCrowdsBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Closed
 		
-		mdiMainForm.MyStatusBar.State((GGlobal.EStatusBarConstant.ESecondState), String.Empty)
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 		
 	End Sub
 	

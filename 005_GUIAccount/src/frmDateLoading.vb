@@ -161,7 +161,7 @@ Friend Class frmDateLoading
         End If
         MsgBox(T, MsgStyle, STitleLoad)
         LoadList()
-        GGlobal.mdiMainForm.MyStatusBar.State(1, CStr(CCashStates.Count) & " " & StatusMessage & " " & CStr(CCashStates.Count + CSCashStates.Count))
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CStr(CCashStates.Count) & " " & StatusMessage & " " & CStr(CCashStates.Count + CSCashStates.Count))
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -186,7 +186,7 @@ Friend Class frmDateLoading
         End If
         MsgBox(MMessage.FindMessage(6, Label.ENbUnLoadedCashStates) & " " & Trim(Failure) & "/" & Trim(CCashStates.Count), MsgBoxStyle.Information, STitleUnload)
         LoadList()
-        GGlobal.mdiMainForm.MyStatusBar.State(1, CStr(CCashStates.Count) & " " & StatusMessage & " " & CStr(CCashStates.Count + CSCashStates.Count))
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CStr(CCashStates.Count) & " " & StatusMessage & " " & CStr(CCashStates.Count + CSCashStates.Count))
         Me.Cursor = Cursors.Default
     End Sub
 
@@ -337,7 +337,7 @@ Friend Class frmDateLoading
         LoadList()
 
         Text = Day.Value.ToString("dddd d MMM yyyy") & IIf(DayIsValidated, " (" & MMessage.FindMessage(6, Label.EValidate) & ")", String.Empty)
-        GGlobal.mdiMainForm.MyStatusBar.State(1, CCashStates.Count & " " & StatusMessage & " " & CStr(CCashStates.Count + CSCashStates.Count))
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CCashStates.Count & " " & StatusMessage & " " & CStr(CCashStates.Count + CSCashStates.Count))
         GGlobal.mdiMainForm.Cursor = Cursors.Default
 
     End Sub
@@ -372,7 +372,7 @@ Friend Class frmDateLoading
 
     Private Sub frmDateLoading_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
 
-        GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 
     End Sub
 

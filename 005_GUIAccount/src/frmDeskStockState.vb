@@ -65,7 +65,7 @@ Friend Class frmDeskStockState
 
         report.Edit(0)
 
-        GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         Me.Cursor = System.Windows.Forms.Cursors.Default
     End Sub
 

@@ -139,7 +139,7 @@ Partial Friend Class frmFreeBookList
         ' CountReq instead. The status bar then shows that number.
         If MyList.RowCount = -1 Then MyList.RowCount = CountReq()
 
-        mdiMainForm.MyStatusBar.State(StatusBar.EPanel.EListApp, CStr(MyList.RowCount) & " " & StatusMessage)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CStr(MyList.RowCount) & " " & StatusMessage)
 
         If MyList.RowCount > 0 Then
 
@@ -191,7 +191,7 @@ MoveList:
         ' The position and count are saved here as well as on Closing, so switching windows keeps
         ' the selection.
         GGlobal.SaveCurRows(GLApplication.EProMDI.ECFBLIST, CShort(MyList.RowCount), CStr(TL.Bookmark))
-        mdiMainForm.MyStatusBar.State(StatusBar.EPanel.EListApp, String.Empty)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 
     End Sub
 
@@ -274,7 +274,7 @@ MoveList:
     End Sub
     Private Sub frmFreeBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
 
-        mdiMainForm.MyStatusBar.State(StatusBar.EPanel.EListApp, String.Empty)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 
     End Sub
     Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

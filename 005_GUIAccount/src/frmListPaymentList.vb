@@ -115,7 +115,7 @@ Partial Class frmListPaymentList
 		If MyList.RowCount = - 1 Then
 			MyList.RowCount = CountReq
 		End If
-		mdiMainForm.MyStatusBar.State(1, CStr(MyList.RowCount) & " " & StatusMessage)
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CStr(MyList.RowCount) & " " & StatusMessage)
 		If MyList.RowCount > 0 Then
 			' The same key is used by GetCurRows, SaveCurRows and ChangeCurRows, so the saved
 			' position is found only if all calls keep it.
@@ -150,7 +150,7 @@ RefreshList_Err:
 	Private Sub frmListPaymentList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
 		SaveCurRows(EUIAccountDomain.EUIADListPaymentList, CShort(MyList.RowCount), CStr(TL.Bookmark))
 		
-		mdiMainForm.MyStatusBar.State(1, String.Empty)
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 	End Sub
 	
 	Private Sub frmListPaymentList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -223,7 +223,7 @@ RefreshList_Err:
 	End Sub
 	
 	Private Sub frmListPaymentList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
-		mdiMainForm.MyStatusBar.State(1, String.Empty)
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 	End Sub
 	
 	Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

@@ -117,7 +117,7 @@ Friend Class frmMIPaymentBookList
         ' A RowCount of -1 is replaced by the COUNT query, so the status bar and the checks below
         ' always get a number.
         MyList.Refresh() : If MyList.RowCount = -1 Then MyList.RowCount = CountReq()
-        mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & " " & StatusMessage)
         If MyList.RowCount > 0 Then
             If GetCurRows(CStr(EUIAccountDomain.EUIADMIPaymentBookList)) = String.Empty Then
                 TL.MoveFirst()
@@ -147,7 +147,7 @@ L0:
     Private Sub frmMIPaymentBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
         SaveCurRows(CStr(EUIAccountDomain.EUIADMIPaymentBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
         ' Clears the row count text so it is not left showing while another form is active.
-        mdiMainForm.MyStatusBar.State(1, String.Empty)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
     End Sub
 
     Private Sub frmMIPaymentBookList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -202,7 +202,7 @@ L0:
     End Sub
 
     Private Sub frmMIPaymentBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
-        mdiMainForm.MyStatusBar.State(1, String.Empty)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
     End Sub
 
     Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

@@ -59,7 +59,7 @@ Friend Class frmModelStockState
         lo_DateE.Value = CDate(mskDateEnd.Text)
         lo_Report.Header(UI.company, lstExp.defText, lo_DateE)
         lo_Report.Edit()
-        mdiMainForm.MyStatusBar.State(GBasic.GStatusBar.EGState.gsl_END)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady)
         Cursor = System.Windows.Forms.Cursors.Default
 
     End Sub

@@ -105,7 +105,7 @@ Friend Class frmMoreInfoBookList
         ' A count of -1 means the grid has no count yet; CountReq must keep the same WHERE clause
         ' as MakeReq.
         If MyList.RowCount = -1 Then MyList.RowCount = CountReq()
-        GGlobal.mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & " " & StatusMessage)
         If MyList.RowCount > 0 Then
             If GetCurRows(EUIAccountDomain.EUIADMoreInfoBookList) = String.Empty Then
                 TL.MoveFirst()
@@ -137,7 +137,7 @@ L0:
 
     Private Sub frmMoreInfoBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Deactivate
         Call SaveCurRows(EUIAccountDomain.EUIADMoreInfoBookList, CShort(MyList.RowCount), CStr(TL.Bookmark))
-        GGlobal.mdiMainForm.MyStatusBar.State(1, "")
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
     End Sub
 	
 	Private Sub frmMoreInfoBookList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -197,7 +197,7 @@ L0:
     End Sub
 	
 	Private Sub frmMoreInfoBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Closed
-		GGlobal.mdiMainForm.MyStatusBar.State(1, "")
+		GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
     Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

@@ -62,7 +62,7 @@ Friend Class frmPrintedOnDesk
         myEndDate.Value = CType(Me.mskDateEnd.Text, Date)
         myReport.Header(GGlobal.UI.company, Me.lstExp.defText, myEndDate)
         myReport.Edit()
-        GGlobal.MDIMainForm.MyStatusBar.State(GXState.Ready, System.String.Empty)
+        GGlobal.MDIMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, System.String.Empty)
 		Me.Cursor = System.Windows.Forms.Cursors.Default
 	End Sub
 	

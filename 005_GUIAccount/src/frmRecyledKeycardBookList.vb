@@ -125,7 +125,7 @@ Partial Friend Class frmRecyledKeycardBookList
 			MyList.RowCount = CountReq
 		End If
 		
-		Call mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
+		Call mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & " " & StatusMessage)
 		
 		If MyList.RowCount > 0 Then
 			If GetCurRows(CStr(EUIAccountDomain.EUIADRecycledKeycardBookList)) = vbNullString Then
@@ -159,7 +159,7 @@ L0:
 	Private Sub frmRecyledKeycardBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Deactivate
 		' The row count and bookmark are saved so the next activation can return to the same row.
 		Call SaveCurRows(CStr(EUIAccountDomain.EUIADRecycledKeycardBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
-		Call mdiMainForm.MyStatusBar.State(1, "")
+		Call mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
 	Private Sub frmRecyledKeycardBookList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Load
@@ -237,7 +237,7 @@ L0:
 	End Sub
 	
 	Private Sub frmRecyledKeycardBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Closed
-		Call mdiMainForm.MyStatusBar.State(1, "")
+		Call mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
 	Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

@@ -137,7 +137,7 @@ Friend Class frmRefUnitBookList
         If MyList.RowCount = -1 Then
             MyList.RowCount = CountReq()
         End If
-        mdiMainForm.MyStatusBar.State(1, CStr(MyList.RowCount) & " " & StatusMessage)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CStr(MyList.RowCount) & " " & StatusMessage)
         If MyList.RowCount > 0 Then
 
             ' An empty saved value means nothing was stored for this list, so the grid starts on
@@ -187,7 +187,7 @@ MovePrevious:
         SaveCurRows(CStr(EUnitBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
         ' Status bar slot 1 is cleared so that the count does not stay visible while another form
         ' is active.
-        mdiMainForm.MyStatusBar.State(1, "")
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 
     End Sub
 
@@ -300,7 +300,7 @@ MovePrevious:
     '---------------------------------------------------------------------------------------
     Private Sub frmRefUnitBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
 
-        mdiMainForm.MyStatusBar.State(1, "")
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 
     End Sub
 

@@ -146,7 +146,7 @@ Partial Friend Class frmSaleBookList
             MyList.RowCount = CountReq()
         End If
 		
-        GGlobal.mdiMainForm.MyStatusBar.State(1, CStr(MyList.RowCount) & " " & StatusMessage)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CStr(MyList.RowCount) & " " & StatusMessage)
 
         If MyList.RowCount > 0 Then
             ' With no saved position the list starts on its first row.
@@ -188,7 +188,7 @@ L0:
 		' The key must match the one used by GetCurRows and ChangeCurRows for this list.
 		Call GGlobal.SaveCurRows(EUIAccountDomain.EUIADSaleBookList, CShort(Me.MyList.RowCount), CStr(Me.TL.Bookmark))
 		
-		Call GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+		Call GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 		
 	End Sub
 	
@@ -274,7 +274,7 @@ L0:
 	
 	Private Sub frmSaleBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles Me.Closed
 		
-		Call GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+		Call GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 		
 	End Sub
 	

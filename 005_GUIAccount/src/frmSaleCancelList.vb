@@ -156,7 +156,7 @@ Partial Friend Class frmSaleCancelList
 			
 		End If
 		
-        GGlobal.mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & " " & StatusMessage)
 		
 		If MyList.RowCount > 0 Then
 			
@@ -210,7 +210,7 @@ err_dowm:
         ' the same row.
         GGlobal.SaveCurRows(EUIAccountDomain.EUIADSaleCancelList, CShort(MyList.RowCount), CStr(TL.Bookmark))
 
-        GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 
 	End Sub
 	
@@ -298,7 +298,7 @@ err_dowm:
 	End Sub
 	
 	Private Sub frmSaleCancelList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
-		GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+		GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 	End Sub
 	
 	Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

@@ -70,7 +70,7 @@ Partial Friend Class frmSendOnDesk
         mDateEnd.Value = CDate(mskDateEnd.Text)
         mSOD.Header(UI.company, lstExp.defText, mDateEnd)
         mSOD.Edit(0)
-        mdiMainForm.MyStatusBar.State(1, String.Empty)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         Me.Cursor = Cursors.Default
     End Sub
 

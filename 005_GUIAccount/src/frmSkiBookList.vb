@@ -127,7 +127,7 @@ Friend Class frmSkiBookList
             MyList.RowCount = CountReq()
         End If
 
-        Call GGlobal.mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
+        Call GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & " " & StatusMessage)
 
         If MyList.RowCount > 0 Then
             CurRow = GGlobal.GetCurRows(CStr(EUIAccountDomain.EUIADSkiBookList))
@@ -164,7 +164,7 @@ Err1:
         ' Saving on Deactivate as well as Closing keeps the position when the user switches forms.
         Call GGlobal.SaveCurRows(CStr(EUIAccountDomain.EUIADSkiBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 
-        Call GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+        Call GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 	End Sub
 	
 	Private Sub frmSkiBookList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -239,7 +239,7 @@ Err1:
 	End Sub
 	
 	Private Sub frmSkiBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
-		Call GGlobal.mdiMainForm.MyStatusBar.State(1, String.Empty)
+		Call GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 	End Sub
 	
 	Private Sub TDBGrid1_DblClick(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

@@ -121,7 +121,7 @@ Partial Friend Class frmStartCashList
 			MyList.RowCount = CountReq()
 		End If
 
-		GGlobal.mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
+		GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & " " & StatusMessage)
 
 		If MyList.RowCount > 0 Then
 			If GGlobal.GetCurRows(EUIAccountDomain.EUIADStartCashList) = "" Then
@@ -155,7 +155,7 @@ Cur:
 
 	Private Sub frmStartCashList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
 		GGlobal.SaveCurRows(EUIAccountDomain.EUIADStartCashList, MyList.RowCount, TL.Bookmark)
-		GGlobal.mdiMainForm.MyStatusBar.State(1, "")
+		GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 
 	Private Sub frmStartCashList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -236,7 +236,7 @@ Cur:
 	End Sub
 
 	Private Sub frmStartCashList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
-		GGlobal.mdiMainForm.MyStatusBar.State(1, "")
+		GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 
 	Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

@@ -116,7 +116,7 @@ Friend Class frmStockControlBookList
             MyList.RowCount = CountReq()
         End If
 
-        GGlobal.mdiMainForm.MyStatusBar.State(GGlobal.mdiMain.EPanel.EPanelMsgListEntr, MyList.RowCount & " " & StatusMessage)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & " " & StatusMessage)
 
         If MyList.RowCount > 0 Then
             lBook = GGlobal.GetCurRows(GUIGlobal.ECur.ECurStockControlBookList)
@@ -158,7 +158,7 @@ ErrorHandler:
 		GGlobal.SaveCurRows(CStr(GUIGlobal.ECur.ECurStockControlBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 		' The status panel belongs to the main window, so it is cleared when this list loses
 		' focus.
-		GGlobal.mdiMainForm.MyStatusBar.State(mdiMain.EPanel.EPanelMsgListEntr, "")
+		GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
 	
@@ -232,7 +232,7 @@ ErrorHandler:
 	End Sub
 	
 	Private Sub frmStockControlBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
-		GGlobal.mdiMainForm.MyStatusBar.State(mdiMain.EPanel.EPanelMsgListEntr, "")
+		GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 
     Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

@@ -56,7 +56,7 @@ Friend Class frmStockState
             mEndDate.Value = CDate(Me.mskDateEnd.Text)
             mReport.Header(GGlobal.UI.company, Me.lstExp.defText, mEndDate)
             Call mReport.Edit()
-            GGlobal.mdiMainForm.MyStatusBar.State(EInfoItem.EReady)
+            GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady)
             Me.Cursor = Cursors.Default
         End If
     End Sub

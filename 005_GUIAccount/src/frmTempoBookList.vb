@@ -118,7 +118,7 @@ Friend Class frmTempoBookList
         End If
 
         ' Update status bar
-        mdiMainForm.MyStatusBar.State(1, MyList.RowCount & " " & StatusMessage)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & " " & StatusMessage)
 
         If MyList.RowCount > 0 Then
             If GetCurRows(EUIAccountDomain.EUIADTempoBookList) = "" Then
@@ -158,7 +158,7 @@ L0:
         ' Save current row
         SaveCurRows(EUIAccountDomain.EUIADTempoBookList, MyList.RowCount, TL.Bookmark)
         ' Update status bar
-        mdiMainForm.MyStatusBar.State(1, String.Empty)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
     End Sub
 
     Private Sub frmTempoBookList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -246,7 +246,7 @@ L0:
 
     Private Sub frmTempoBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
         ' Update status bar
-        mdiMainForm.MyStatusBar.State(1, String.Empty)
+        mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
     End Sub
 
     ''' <summary>

@@ -138,7 +138,7 @@ Friend Class frmTermBookList
 
         ' Shows the count, a space and the status text, e.g. 12 rows gives "12 " followed by
         ' StatusMessage.
-        GGlobal.mdiMainForm.MyStatusBar.State(1, MyList.RowCount & Chr(32) & StatusMessage)
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & Chr(32) & StatusMessage)
 
         If MyList.RowCount > 0 Then
             If GGlobal.GetCurRows(AccountMsg.EFormTermBookList) = "" Then
@@ -174,7 +174,7 @@ L0:
         ' The row position is saved here and on closing, so it can be restored later.
         GGlobal.SaveCurRows(AccountMsg.EFormTermBookList, MyList.RowCount, TL.Bookmark)
 
-        GGlobal.mdiMainForm.MyStatusBar.State(1, "")
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 
     End Sub
 
@@ -261,7 +261,7 @@ L0:
 
     Private Sub frmTermBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
 
-        GGlobal.mdiMainForm.MyStatusBar.State(1, "")
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 
     End Sub
 

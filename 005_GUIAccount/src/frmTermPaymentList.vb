@@ -134,7 +134,7 @@ Friend Class frmTermPaymentList
 			MyList.RowCount = CountReq()
 		End If
 
-		mdiMainForm.MyStatusBar.State(EStatusBarPanel.ECurState, MyList.RowCount & " " & StatusMessage)
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & " " & StatusMessage)
 
 		If MyList.RowCount > 0 Then
 
@@ -175,7 +175,7 @@ L0:
 		SaveCurRows(CStr(EUIAccountDomain.EUIADTermPaymentList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 		
 		' The status bar is cleared so other windows do not show this list's count.
-		mdiMainForm.MyStatusBar.State(EStatusBarPanel.ECurState, "")
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
 	Private Sub frmTermPaymentList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -245,7 +245,7 @@ L0:
 	End Sub
 	
 	Private Sub frmTermPaymentList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
-		mdiMainForm.MyStatusBar.State(EStatusBarPanel.ECurState, "")
+		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
 	Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick

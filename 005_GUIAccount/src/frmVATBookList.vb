@@ -179,7 +179,7 @@ Partial Friend Class frmVATBookList
 		If Me.MyList.RowCount = -1 Then Me.MyList.RowCount = Me.CountReq
 		
 		'RowCount = 0 si il n'y a pas d'enregistrement
-		Call GGlobal.mdiMainForm.MyStatusBar.State(1, Me.MyList.RowCount & Space(1) & Me.StatusMessage)
+		Call GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, Me.MyList.RowCount & Space(1) & Me.StatusMessage)
 		
 		If Me.MyList.RowCount > 0 Then
 			If GGlobal.GetCurRows(EUIAccountDomain.EUIADVATBookList) = vbNullString Then
@@ -219,7 +219,7 @@ ErrPosition:
 		Call GGlobal.SaveCurRows(EUIAccountDomain.EUIADVATBookList, Me.MyList.RowCount, TL.Bookmark)
 		
 		' The count belongs to this list only, so it is cleared when another window takes focus.
-		Call GGlobal.mdiMainForm.MyStatusBar.State(1, "")
+		Call GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
 	Private Sub frmVATBookList_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
@@ -323,7 +323,7 @@ ErrPosition:
 	
 	Private Sub frmVATBookList_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed
 		'A mettre systématiquement
-		Call GGlobal.mdiMainForm.MyStatusBar.State(1, "")
+		Call GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
 	Private Sub TDBGrid1_DblClick(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles TDBGrid1.DoubleClick
