@@ -255,8 +255,8 @@ Module GGlobal
         Dim scashState As GSale.GSCashState
         Dim strDateLoaded As GBDate = New GBDate()
 
-        strDate = MMessage.FindMessage(4, 13)
-        Dim strCurDate As String = MMessage.FindMessage(4, 15)
+        strDate = MMessage.FindMessage(EUIAccountDomain.EUIADLoading, 13)
+        Dim strCurDate As String = MMessage.FindMessage(EUIAccountDomain.EUIADLoading, 15)
         strDateLoaded.Value = StartDate.Value
 
         ' Seconds are fixed at 00, so runs started in the same minute write to the same folder.
@@ -267,7 +267,7 @@ Module GGlobal
         IsAutoOK = GBasicGBGlobal_definst.GB.IsSeasonCurrent
 
         If (Not IsAutoOK) Then
-            Log.Log(MMessage.FindMessage(86, Elabel.ERRNotCurrent), True, True)
+            Log.Log(MMessage.FindMessage(EUIAccountDomain.EUIADGGlobal, Elabel.ERRNotCurrent), True, True)
             Exit Sub
         End If
 
@@ -292,7 +292,7 @@ Module GGlobal
                 For Each Act As GCashState In cl
 
                     If ((Act.Status And 64) = 64) Then
-                        Log.Log(MMessage.FindMessage(4, 14) & strDateLoaded.DateFormatString, True, True)
+                        Log.Log(MMessage.FindMessage(EUIAccountDomain.EUIADLoading, 14) & strDateLoaded.DateFormatString, True, True)
                         Log.Log("Journée validée", True, True)
                         Log.CloseLog()
                         IsAutoOK = False
@@ -325,7 +325,7 @@ Module GGlobal
             If Not OK Then
                 GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error)
 
-                Log.Log(MMessage.FindMessage(4, 14) & strDateLoaded.DateFormatString, True, True)
+                Log.Log(MMessage.FindMessage(EUIAccountDomain.EUIADLoading, 14) & strDateLoaded.DateFormatString, True, True)
                 Log.Log(GAccountGAGlobal_definst.GA.Error.message.Message, True, True)
                 IsAutoOK = False
             End If
@@ -340,7 +340,7 @@ Module GGlobal
         If (TotalRowWritten = 0) Then
             IsAutoOK = False
         Else
-            strDate = MMessage.FindMessage(4, 16)
+            strDate = MMessage.FindMessage(EUIAccountDomain.EUIADLoading, 16)
             Log.Log(strDate, True, True)
         End If
 
@@ -360,19 +360,19 @@ Module GGlobal
         Param.MSMail_From = UI.company.Mail.Value
 
         If String.IsNullOrEmpty(Param.MSMail_From) Then
-            Log.Log(MMessage.FindMessage(86, Elabel.ERRNoSender), True, True)
+            Log.Log(MMessage.FindMessage(EUIAccountDomain.EUIADGGlobal, Elabel.ERRNoSender), True, True)
             Return Nothing
         End If
 
         ' The same text serves as both subject and body.
-        Dim sMessage As String = MMessage.FindMessage(86, Elabel.ESubject) & " " & Now.ToShortDateString & " " & Now.ToShortTimeString
+        Dim sMessage As String = MMessage.FindMessage(EUIAccountDomain.EUIADGGlobal, Elabel.ESubject) & " " & Now.ToShortDateString & " " & Now.ToShortTimeString
 
         Param.MSMail_Message = sMessage
         Param.MSMail_Password = UI.company.MailServerPwd.Value
         Param.MSMail_Port = UI.company.MailServerPort
         Param.MSMail_Server = UI.company.MailServerName.Value
         If String.IsNullOrEmpty(Param.MSMail_Server) Then
-            Log.Log(MMessage.FindMessage(86, Elabel.ERRNoServer), True, True)
+            Log.Log(MMessage.FindMessage(EUIAccountDomain.EUIADGGlobal, Elabel.ERRNoServer), True, True)
             Return Nothing
         End If
 
@@ -380,7 +380,7 @@ Module GGlobal
         Param.MSMail_Subject = sMessage
         Param.MSMail_ToList = GetMailToList(AllIsOK)
         If String.IsNullOrEmpty(Param.MSMail_ToList) Then
-            Log.Log(MMessage.FindMessage(86, Elabel.ERRNoReceiver), True, True)
+            Log.Log(MMessage.FindMessage(EUIAccountDomain.EUIADGGlobal, Elabel.ERRNoReceiver), True, True)
             Return Nothing
         End If
 
@@ -391,7 +391,7 @@ Module GGlobal
     End Function
 
     ''' <summary>
-    ''' These values are message numbers within message group 86.
+    ''' These values are message numbers within message group EUIADGGlobal.
     ''' </summary>
     Private Enum Elabel
         ERRNotCurrent = 1

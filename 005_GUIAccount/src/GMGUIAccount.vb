@@ -218,7 +218,7 @@ Friend Class GMGUIAccount
 
         If OK Then
             If numberret <> 1 Then
-                UpgradeSupport.GDataGDGlobal_definst.GD.Error.Init(GGlobal.MMessage, 11, Error_Renamed.EFindReport, GBasic.GDeclaration.EErrorLevel.ELError, "GMTicketReport", "FindReport", CompanyCode.Value & " " & Code.Value, String.Empty, 0, "")
+                UpgradeSupport.GDataGDGlobal_definst.GD.Error.Init(GGlobal.MMessage, EUIAccountDomain.EUIADGMGUIAccount, Error_Renamed.EFindReport, GBasic.GDeclaration.EErrorLevel.ELError, "GMTicketReport", "FindReport", CompanyCode.Value & " " & Code.Value, String.Empty, 0, "")
                 OK = False
             Else
                 Report.CompanyCode.SQLToVB(MDBResultSet.rdoColumns("CompanyCode").Value)

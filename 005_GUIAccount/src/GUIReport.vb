@@ -256,15 +256,15 @@ Friend Class GUIReport
         Dim OK As Boolean
         OK = True
         If mvarCompanyCode.Value = "" Then
-            UpgradeSupport.GDataGDGlobal_definst.GD.Error.Init(GGlobal.MMessage, 12, Error_Renamed.EMandatoryCompanyCode, GBasic.GDeclaration.EErrorLevel.ELError, "GAccount", "Mandatory", "", "", 0, "")
+            UpgradeSupport.GDataGDGlobal_definst.GD.Error.Init(GGlobal.MMessage, EUIAccountDomain.EUIADGUIREport, Error_Renamed.EMandatoryCompanyCode, GBasic.GDeclaration.EErrorLevel.ELError, "GAccount", "Mandatory", "", "", 0, "")
             OK = False
         End If
         If OK And mvarCode.Value = "" Then
-            UpgradeSupport.GDataGDGlobal_definst.GD.Error.Init(GGlobal.MMessage, 12, Error_Renamed.EMandatoryCode, GBasic.GDeclaration.EErrorLevel.ELError, "GAccount", "Mandatory", "", "", 0, "")
+            UpgradeSupport.GDataGDGlobal_definst.GD.Error.Init(GGlobal.MMessage, EUIAccountDomain.EUIADGUIREport, Error_Renamed.EMandatoryCode, GBasic.GDeclaration.EErrorLevel.ELError, "GAccount", "Mandatory", "", "", 0, "")
             OK = False
         End If
         If OK And mvarLabel.Value = "" Then
-            UpgradeSupport.GDataGDGlobal_definst.GD.Error.Init(GGlobal.MMessage, 12, Error_Renamed.EMandatoryLabel, GBasic.GDeclaration.EErrorLevel.ELError, "GAccount", "Mandatory", "", "", 0, "")
+            UpgradeSupport.GDataGDGlobal_definst.GD.Error.Init(GGlobal.MMessage, EUIAccountDomain.EUIADGUIREport, Error_Renamed.EMandatoryLabel, GBasic.GDeclaration.EErrorLevel.ELError, "GAccount", "Mandatory", "", "", 0, "")
             OK = False
         End If
 

@@ -46,8 +46,8 @@ Friend Class frmAccount
     '---------------------------------------------------------------
     Private Enum ELabel
         ''' <summary>
-        ''' Each value is a text index passed to FindMessage(1, ...) in LoadMessage. The number must
-        ''' match message list 1, not the position in this enum. 54 is not used.
+        ''' Each value is a text index passed to FindMessage(EUIAccountDomain.EUIADAccount, ...) in LoadMessage. The number must
+        ''' match message list EUIADAccount, not the position in this enum. 54 is not used.
         ''' </summary>
         EmnuAccount = 0
         EmnuLoading = 1
@@ -579,129 +579,129 @@ Friend Class frmAccount
     '---------------------------------------------------------------
     Private Sub LoadMessage()
         ' Menu
-        mnuAccount.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuAccount)
+        mnuAccount.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuAccount)
         ' These texts replace the captions set in the designer, so designer text shows only on
         ' items this method does not touch.
-        mnuLoading.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuLoading)
-        mnuCertification.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuCertification)
-        mnuExit.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuExit)
-        mnuReport.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuReport)
-        mnuStatReport.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuStatReport)
-        mnuStockReport.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuStockReport)
-        mnuHelp.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuHelp)
-        mnuConfig.Text = GGlobal.MMessage.FindMessage(1, ELabel.Emnuconfig)
-        mnuCard.Text = GGlobal.MMessage.FindMessage(1, ELabel.emnuCard)
-        mnuControl.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuCheckData)
-        mnuSaleBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuSaleBook)
-        mnuVATBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuVATBook)
-        mnuTermBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnutermBook)
-        mnuPayment.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuPayment)
-        mnuTermPayment.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnutermPayment)
-        mnuCancel.Text = GGlobal.MMessage.FindMessage(1, ELabel.Emnucancel)
-        mnuFree.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuFree)
-        mnuUpdateMoreInfo.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuUpdateMoreInfo)
-        mnuMoreInfoBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuMoreInfoBook)
-        mnuRefUnitBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuRefUnitBook)
-        mnuStockControlBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuStockControlBook)
-        mnuStockStateBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuStockStateBook)
-        mnuGlobalStockState.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuStockGlobal)
-        mnuModelStockState.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuStockModel)
-        mnuDeskStockState.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuStockDesk)
-        mnuStockOnDesk.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuStockOnDesk)
-        mnuSendOnDesk.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuSendOnDesk)
-        mnuPrintedOnDesk.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuPrintedOnDesk)
-        mnuSaleCancel.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuSaleCancel)
-        mnuSkiBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuSkiBook)
-        mnuCrowdsBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuCrowdsBook)
-        mnuTempo.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuTempo)
-        mnuTempoDoublon.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuTempoDoublon)
-        mnuCmq.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuCMQ)
-        mnuClub.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuClub)
-        mnuAction.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuAction)
-        mnuStartCashList.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuStart)
-        mnuCheckTicketNumber.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuCheckTicketNumber)
-        mnuMIPaymentBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuMIPaymentBook)
-        mnuHobbies.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuHobbies)
+        mnuLoading.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuLoading)
+        mnuCertification.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuCertification)
+        mnuExit.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuExit)
+        mnuReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuReport)
+        mnuStatReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuStatReport)
+        mnuStockReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuStockReport)
+        mnuHelp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuHelp)
+        mnuConfig.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.Emnuconfig)
+        mnuCard.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.emnuCard)
+        mnuControl.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuCheckData)
+        mnuSaleBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuSaleBook)
+        mnuVATBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuVATBook)
+        mnuTermBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnutermBook)
+        mnuPayment.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuPayment)
+        mnuTermPayment.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnutermPayment)
+        mnuCancel.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.Emnucancel)
+        mnuFree.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuFree)
+        mnuUpdateMoreInfo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuUpdateMoreInfo)
+        mnuMoreInfoBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuMoreInfoBook)
+        mnuRefUnitBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuRefUnitBook)
+        mnuStockControlBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuStockControlBook)
+        mnuStockStateBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuStockStateBook)
+        mnuGlobalStockState.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuStockGlobal)
+        mnuModelStockState.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuStockModel)
+        mnuDeskStockState.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuStockDesk)
+        mnuStockOnDesk.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuStockOnDesk)
+        mnuSendOnDesk.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuSendOnDesk)
+        mnuPrintedOnDesk.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuPrintedOnDesk)
+        mnuSaleCancel.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuSaleCancel)
+        mnuSkiBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuSkiBook)
+        mnuCrowdsBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuCrowdsBook)
+        mnuTempo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuTempo)
+        mnuTempoDoublon.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuTempoDoublon)
+        mnuCmq.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuCMQ)
+        mnuClub.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuClub)
+        mnuAction.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuAction)
+        mnuStartCashList.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuStart)
+        mnuCheckTicketNumber.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuCheckTicketNumber)
+        mnuMIPaymentBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuMIPaymentBook)
+        mnuHobbies.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuHobbies)
         '---------------------------------------------------------------
         ' Nouveau
         '---------------------------------------------------------------
-        mnuFreeNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuCancelNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuPaymentNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuTermBookNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuSaleBookNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuTermPaymentNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuMoreInfoBookNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuRefUnitBookNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuStockControlNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuSkiBookNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuTempoNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuCmqNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuClubNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuActionNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuStartCashNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuMIPaymentBookNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuSaleCancelNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuCrowdsBookNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
-        mnuHobbiesNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
+        mnuFreeNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuCancelNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuPaymentNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuTermBookNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuSaleBookNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuTermPaymentNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuMoreInfoBookNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuRefUnitBookNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuStockControlNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuSkiBookNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuTempoNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuCmqNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuClubNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuActionNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuStartCashNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuMIPaymentBookNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuSaleCancelNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuCrowdsBookNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
+        mnuHobbiesNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
         '---------------------------------------------------------------
         ' A partir d'un modèle
         '---------------------------------------------------------------
-        mnuModelSaleBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelPayment.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelCancel.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelFree.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelTermPayment.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelTermBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelMoreInfoBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelRefUnitBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelStockControl.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelSkiBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelTempo.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelCmq.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelClub.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelAction.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuStartCashModel.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelMIPaymentBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelSaleCancel.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelCrowdsBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuModelHobbies.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
-        mnuWindow.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuWindow)
-        mnuWindowCascade.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuWindowCascade)
-        mnuWindowCloseAll.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuWindowCloseAll)
-        mnuAbout.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuAbout)
-        mnuHelpSom.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuHelpSom)
+        mnuModelSaleBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelPayment.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelCancel.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelFree.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelTermPayment.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelTermBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelMoreInfoBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelRefUnitBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelStockControl.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelSkiBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelTempo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelCmq.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelClub.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelAction.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuStartCashModel.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelMIPaymentBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelSaleCancel.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelCrowdsBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuModelHobbies.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
+        mnuWindow.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuWindow)
+        mnuWindowCascade.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuWindowCascade)
+        mnuWindowCloseAll.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuWindowCloseAll)
+        mnuAbout.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuAbout)
+        mnuHelpSom.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuHelpSom)
         '---------------------------------------------------------------
         ' Libellés des boutons toolbar
         '---------------------------------------------------------------
-        ToolStripButtonLoadUnload.ToolTipText = GGlobal.MMessage.FindMessage(1, ELabel.ETTLoadUnLoad)
-        ToolStripButtonSaleBook.ToolTipText = GGlobal.MMessage.FindMessage(1, ELabel.ETTSaleBook)
-        ToolStripButtonTermBook.ToolTipText = GGlobal.MMessage.FindMessage(1, ELabel.ETTTermBook)
-        ToolStripButtonPaymentList.ToolTipText = GGlobal.MMessage.FindMessage(1, ELabel.ETTPaymentType)
-        ToolStripButtonMoreInfoBook.ToolTipText = GGlobal.MMessage.FindMessage(1, ELabel.ETTMoreInfoBook)
+        ToolStripButtonLoadUnload.ToolTipText = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.ETTLoadUnLoad)
+        ToolStripButtonSaleBook.ToolTipText = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.ETTSaleBook)
+        ToolStripButtonTermBook.ToolTipText = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.ETTTermBook)
+        ToolStripButtonPaymentList.ToolTipText = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.ETTPaymentType)
+        ToolStripButtonMoreInfoBook.ToolTipText = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.ETTMoreInfoBook)
 
-        mnuVATBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuVATBook)
+        mnuVATBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuVATBook)
         ' A partir d'un modèle
-        mnuModelVATBook.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel) & " ..."
+        mnuModelVATBook.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel) & " ..."
         ' nouveau
-        mnuVATBookNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
+        mnuVATBookNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
         'RecycledKeycardBook
-        mnuRecycledKeycard.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuRecycledKeycard)
+        mnuRecycledKeycard.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuRecycledKeycard)
         ' nouveau
-        mnuRecycledKeycardNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
+        mnuRecycledKeycardNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
         ' A partir d'un modèle
-        mnuRecycledKeycardModel.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel)
+        mnuRecycledKeycardModel.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel)
         ' Anomalies book
-        mnuAnomalies.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuAnomalies)
+        mnuAnomalies.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuAnomalies)
         ' nouveau
-        mnuAnomaliesNew.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuNew)
+        mnuAnomaliesNew.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuNew)
         ' A partir d'un modèle
-        mnuAnomaliesModel.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuModel)
+        mnuAnomaliesModel.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuModel)
 
-        ' Both values must exist in the enum and in message list 1, as the enum's own note
+        ' Both values must exist in the enum and in message list EUIADAccount, as the enum's own note
         ' requires.
-        mnuDTACheck.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuDTACheck)
-        mnuSupressMoreInfo.Text = GGlobal.MMessage.FindMessage(1, ELabel.EmnuSupressMoreInfo)
+        mnuDTACheck.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuDTACheck)
+        mnuSupressMoreInfo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADAccount, ELabel.EmnuSupressMoreInfo)
     End Sub
     
     Public Sub mnuHelpSom_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles mnuHelpSom.Click

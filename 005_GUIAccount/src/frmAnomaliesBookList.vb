@@ -97,7 +97,7 @@ Friend Class frmAnomaliesBookList
 			Else
 				' Stores the current bookmark before RefreshList, which reads it back to
 				' reposition the list after the deletion.
-				ChangeCurRows(CStr(EMessageFile.EAnomaliesBook), CStr(TL.Bookmark))
+				ChangeCurRows(CStr(EUIAccountDomain.EUIADAnomaliesBookList), CStr(TL.Bookmark))
 				RefreshList()
 			End If
             ' The cursor is only changed inside the confirmed branch, so it is reset inside it
@@ -150,13 +150,13 @@ Friend Class frmAnomaliesBookList
 		If MyList.RowCount > 0 Then
 			' With a saved bookmark the grid jumps to it. If that move fails, the error branch
 			' moves one row back instead.
-			If GetCurRows(CStr(EMessageFile.EAnomaliesBook)) = vbNullString Then
+			If GetCurRows(CStr(EUIAccountDomain.EUIADAnomaliesBookList)) = vbNullString Then
 				TL.MoveFirst()
 			Else 
 				'Curseur
 				On Error GoTo L0
 				'UPGRADE_WARNING: Couldn't resolve default property of object GetCurRows(). Click for more: 'ms-help://MS.VSCC.v90/dv_commoner/local/redirect.htm?keyword="6A50421D-15FE-4896-8A1B-2EC21E9037B2"'
-				TL.MoveRelative(0, GetCurRows(CStr(EMessageFile.EAnomaliesBook)))
+				TL.MoveRelative(0, GetCurRows(CStr(EUIAccountDomain.EUIADAnomaliesBookList)))
 				' Leaves before L0 so that a successful move is not followed by MovePrevious.
 				Exit Sub
 L0: 
@@ -181,7 +181,7 @@ L0:
 	
 	Private Sub frmAnomaliesBookList_Deactivate(ByVal eventSender As Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
 		' Saving the position here and on closing lets the next refresh return to the same row.
-		SaveCurRows(CStr(EMessageFile.EAnomaliesBook), CShort(MyList.RowCount), CStr(TL.Bookmark))
+		SaveCurRows(CStr(EUIAccountDomain.EUIADAnomaliesBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
@@ -206,17 +206,17 @@ L0:
 	End Sub
 	
 	Private Sub LoadMessage()
-		TL.Columns(CInt(ELabel.EcolCode)).Caption = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.EcolCode)
-		TL.Columns(CInt(ELabel.EcolLabel)).Caption = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.EcolLabel)
-        Me.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.ETitle)
-        StatusMessage = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.EStatus)
+		TL.Columns(CInt(ELabel.EcolCode)).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADAnomaliesBookList, ELabel.EcolCode)
+		TL.Columns(CInt(ELabel.EcolLabel)).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADAnomaliesBookList, ELabel.EcolLabel)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADAnomaliesBookList, ELabel.ETitle)
+        StatusMessage = MMessage.FindMessage(EUIAccountDomain.EUIADAnomaliesBookList, ELabel.EStatus)
 		
-		CMDOpen.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.ELOpen)
-		CMDDelete.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.ELDelete)
+		CMDOpen.Text = MMessage.FindMessage(EUIAccountDomain.EUIADAnomaliesBookList, ELabel.ELOpen)
+		CMDDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADAnomaliesBookList, ELabel.ELDelete)
 		'Word=Fermer
-		CMDClose.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.ELClose)
-		CMDAfficher.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.EcmdAfficher)
-		CMDGraphic.Text = MMessage.FindMessage(EMessageFile.EAnomaliesBook, ELabel.EcmdGraphic)
+		CMDClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADAnomaliesBookList, ELabel.ELClose)
+		CMDAfficher.Text = MMessage.FindMessage(EUIAccountDomain.EUIADAnomaliesBookList, ELabel.EcmdAfficher)
+		CMDGraphic.Text = MMessage.FindMessage(EUIAccountDomain.EUIADAnomaliesBookList, ELabel.EcmdGraphic)
 		
 	End Sub
 	
@@ -263,7 +263,7 @@ L0:
 		' Cancel is captured and written back unchanged, so saving the position never vetoes
 		' closing.
 		Dim Cancel As Boolean = eventArgs.Cancel
-		SaveCurRows(CStr(EMessageFile.EAnomaliesBook), CShort(MyList.RowCount), CStr(TL.Bookmark))
+		SaveCurRows(CStr(EUIAccountDomain.EUIADAnomaliesBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 		eventArgs.Cancel = Cancel
 	End Sub
 	

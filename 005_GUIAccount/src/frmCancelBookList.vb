@@ -102,7 +102,7 @@ Partial Friend Class frmCancelBookList
 			Else
 				' The current bookmark is stored first so that RefreshList can reposition near the
 				' deleted row.
-				ChangeCurRows(ECancelBook, CStr(TL.Bookmark))
+				ChangeCurRows(EUIAccountDomain.EUIADCancelBookList, CStr(TL.Bookmark))
 				RefreshList()
 			End If
 			
@@ -141,13 +141,13 @@ Partial Friend Class frmCancelBookList
 		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CStr(MyList.RowCount) & " " & StatusMessage)
 		
 		If MyList.RowCount > 0 Then
-			If GetCurRows(ECancelBook) = "" Then
+			If GetCurRows(EUIAccountDomain.EUIADCancelBookList) = "" Then
 				TL.MoveFirst()
 			Else
 				' If the saved position cannot be reached, the error jumps to Err and the grid
 				' steps one row back instead.
 				On Error GoTo Err
-				TL.MoveRelative(0, CInt(GetCurRows(ECancelBook)))
+				TL.MoveRelative(0, CInt(GetCurRows(EUIAccountDomain.EUIADCancelBookList)))
 				Exit Sub
 Err: 
 				TL.MovePrevious()
@@ -171,7 +171,7 @@ Err:
 	
 	Private Sub frmCancelBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
 		' Row count and bookmark are saved so the next visit can restore the position.
-		SaveCurRows(ECancelBook, CShort(MyList.RowCount), CStr(TL.Bookmark))
+		SaveCurRows(EUIAccountDomain.EUIADCancelBookList, CShort(MyList.RowCount), CStr(TL.Bookmark))
 		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 	End Sub
 	
@@ -200,17 +200,17 @@ Err:
 	End Sub
 	
 	Private Sub LoadMessage()
-		TL.Columns(ELabel.EColCode).Caption = MMessage.FindMessage(EcCancelBookList, ELabel.EColCode)
-		TL.Columns(ELabel.EColLabel).Caption = MMessage.FindMessage(EcCancelBookList, ELabel.EColLabel)
+		TL.Columns(ELabel.EColCode).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCancelBookList, ELabel.EColCode)
+		TL.Columns(ELabel.EColLabel).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCancelBookList, ELabel.EColLabel)
 		
-		Me.Text = MMessage.FindMessage(EcCancelBookList, ELabel.ETitle)
-		StatusMessage = MMessage.FindMessage(EcCancelBookList, ELabel.EStatus)
+		Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCancelBookList, ELabel.ETitle)
+		StatusMessage = MMessage.FindMessage(EUIAccountDomain.EUIADCancelBookList, ELabel.EStatus)
 		
-		cmdOpen.Text = MMessage.FindMessage(EcCancelBookList, ELabel.ELOpen)
-		cmdDelete.Text = MMessage.FindMessage(EcCancelBookList, ELabel.ELDelete)
-		cmdClose.Text = MMessage.FindMessage(EcCancelBookList, ELabel.ELClose)
-		cmdAfficher.Text = MMessage.FindMessage(EcCancelBookList, ELabel.EcmdAfficher)
-		cmdGraphic.Text = MMessage.FindMessage(EcCancelBookList, ELabel.EcmdGraphic)
+		cmdOpen.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCancelBookList, ELabel.ELOpen)
+		cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCancelBookList, ELabel.ELDelete)
+		cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCancelBookList, ELabel.ELClose)
+		cmdAfficher.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCancelBookList, ELabel.EcmdAfficher)
+		cmdGraphic.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCancelBookList, ELabel.EcmdGraphic)
 		
 	End Sub
 	
@@ -245,7 +245,7 @@ Err:
 	Private Sub frmCancelBookList_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 		Dim Cancel As Short = CShort(eventArgs.Cancel)
 		
-		SaveCurRows(ECancelBook, CShort(MyList.RowCount), CStr(TL.Bookmark))
+		SaveCurRows(EUIAccountDomain.EUIADCancelBookList, CShort(MyList.RowCount), CStr(TL.Bookmark))
 		
 		eventArgs.Cancel = Cancel
 	End Sub

@@ -5,7 +5,7 @@ Friend Class frmCardBookList
     Inherits GGlobal.GAbstractFormList
 
     ''' <summary>
-    ''' Values serve both as grid column indexes (0 and 1) and as message numbers within group 53; 9
+    ''' Values serve both as grid column indexes (0 and 1) and as message numbers within group EUIADCardBookList; 9
     ''' is unused, so Etitle2 is 10.
     ''' </summary>
     Private Enum ELabel
@@ -69,7 +69,7 @@ Friend Class frmCardBookList
         OK = True
         ' Only Yes deletes; DefaultButton2 makes No the default so Enter does not confirm.
         If MsgBox(
-            GGlobal.MMessage.FindMessage(53, 11) & EOL & GGlobal.MMessage.FindMessage(53, 12),
+            GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCardBookList, 11) & EOL & GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCardBookList, 12),
             MsgBoxStyle.YesNoCancel + MsgBoxStyle.DefaultButton2 + MsgBoxStyle.Exclamation
             ) = MsgBoxResult.Yes Then
 
@@ -176,20 +176,20 @@ L0:
 
     Private Sub LoadMessage()
 
-        Me.Text = GGlobal.MMessage.FindMessage(53, CInt(ELabel.ETitle))
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCardBookList, CInt(ELabel.ETitle))
         ' The card type picks the middle word of the title; CardType 3 reads message 23.
-        Me.Text = Me.Text & " " & GGlobal.MMessage.FindMessage(53, 20 + CardType)
-        Me.Text = Me.Text & " " & GGlobal.MMessage.FindMessage(53, CInt(ELabel.Etitle2))
+        Me.Text = Me.Text & " " & GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCardBookList, 20 + CardType)
+        Me.Text = Me.Text & " " & GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCardBookList, CInt(ELabel.Etitle2))
 
-        TL.Columns(ELabel.EColCode).Caption = GGlobal.MMessage.FindMessage(53, CInt(ELabel.EColCode))
-        TL.Columns(ELabel.EColLabel).Caption = GGlobal.MMessage.FindMessage(53, CInt(ELabel.EColLabel))
+        TL.Columns(ELabel.EColCode).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCardBookList, CInt(ELabel.EColCode))
+        TL.Columns(ELabel.EColLabel).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCardBookList, CInt(ELabel.EColLabel))
 
-        StatusMessage = GGlobal.MMessage.FindMessage(53, ELabel.EStatus)
+        StatusMessage = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCardBookList, ELabel.EStatus)
 
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(53, ELabel.ELOpen)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(53, ELabel.ELDelete)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(53, ELabel.ELClose)
-        cmdafficher.Text = GGlobal.MMessage.FindMessage(53, ELabel.EcmdAfficher)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCardBookList, ELabel.ELOpen)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCardBookList, ELabel.ELDelete)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCardBookList, ELabel.ELClose)
+        cmdafficher.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCardBookList, ELabel.EcmdAfficher)
 
     End Sub
 

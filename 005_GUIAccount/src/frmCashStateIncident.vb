@@ -6,7 +6,7 @@ Imports GBasic.GBDeclaration
 Friend Class frmCashStateIncident
 
     ''' <summary>
-    ''' Each value is a message index within message group 89.
+    ''' Each value is a message index within message group EUIADCashStateIncident.
     ''' </summary>
     Private Enum ELabel
         ETitle = 0
@@ -43,12 +43,12 @@ Friend Class frmCashStateIncident
         Me.mIsCashStateCertified = isCashStateCertified
 
         If isCashStateCertified = True Then
-            Me.labelCertificationValue.Text = GGlobal.MMessage.FindMessage(89, ELabel.EValid)
+            Me.labelCertificationValue.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCashStateIncident, ELabel.EValid)
         Else
             If isSignatureExist = True Then
-                Me.labelCertificationValue.Text = GGlobal.MMessage.FindMessage(89, ELabel.EInvalid)
+                Me.labelCertificationValue.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCashStateIncident, ELabel.EInvalid)
             Else
-                Me.labelCertificationValue.Text = GGlobal.MMessage.FindMessage(89, ELabel.EInvalid) & " (" & GGlobal.MMessage.FindMessage(89, ELabel.EMissingSignature) & ")"
+                Me.labelCertificationValue.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCashStateIncident, ELabel.EInvalid) & " (" & GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCashStateIncident, ELabel.EMissingSignature) & ")"
             End If
         End If
 
@@ -122,7 +122,7 @@ Friend Class frmCashStateIncident
             Me.SCashStateIncident = New GAccount.GCashStateIncident()
             If UpgradeSupport.GAccountGAGlobal_definst.GA.FindCertifiedCashStateIncident(GGlobal.UI.company.Code, Me.mSCashState_InternalRef, Me.SCashStateIncident) Then
                 ' Reads as the incident label, its creation date in brackets, then the colon.
-                Me.labelIncident.Text = GGlobal.MMessage.FindMessage(89, ELabel.EIncidentWithoutColon) & " (" & Me.SCashStateIncident.CreationDate.DateTimeFormatString() & ")" & GGlobal.MMessage.FindMessage(89, ELabel.EColon)
+                Me.labelIncident.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCashStateIncident, ELabel.EIncidentWithoutColon) & " (" & Me.SCashStateIncident.CreationDate.DateTimeFormatString() & ")" & GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCashStateIncident, ELabel.EColon)
                 Me.textBoxIncident.Text = Me.SCashStateIncident.Label.Value
             Else
                 ' Left Nothing so that OK adds a new incident instead of updating one.
@@ -154,14 +154,14 @@ Friend Class frmCashStateIncident
 
     Private Sub LoadMessage()
 
-        Me.labelCertification.Text = GGlobal.MMessage.FindMessage(89, ELabel.ECertification)
-        Me.labelAccountingDate.Text = GGlobal.MMessage.FindMessage(89, ELabel.EAccountingDate)
+        Me.labelCertification.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCashStateIncident, ELabel.ECertification)
+        Me.labelAccountingDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCashStateIncident, ELabel.EAccountingDate)
 
-        Me.labelCashState.Text = GGlobal.MMessage.FindMessage(89, ELabel.ECashState)
+        Me.labelCashState.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCashStateIncident, ELabel.ECashState)
 
-        Me.labelIncident.Text = GGlobal.MMessage.FindMessage(89, ELabel.EIncidentWithColon)
+        Me.labelIncident.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCashStateIncident, ELabel.EIncidentWithColon)
 
-        Me.Text = GGlobal.MMessage.FindMessage(89, ELabel.ETitle)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCashStateIncident, ELabel.ETitle)
 
         Me.cmdCancel.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EDGMCancel)
         Me.cmdOk.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EDGMOK)

@@ -22,7 +22,7 @@ Friend Class frmCertificationList
     ''' </summary>
     Private Enum ELabel
         ''' <summary>
-        ''' Each value is a message number in message group 88, used with MMessage.FindMessage. The
+        ''' Each value is a message number in message group EUIADCertificationList, used with MMessage.FindMessage. The
         ''' numbers must stay aligned with that group.
         ''' </summary>
         EFrmTitle = 0
@@ -192,7 +192,7 @@ Friend Class frmCertificationList
     Private Sub cmdList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdList.Click
         Me.Cursor = Cursors.WaitCursor
 
-        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarConsultingDB) & "...")
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EStatusBarConsultingDB) & "...")
 
         'Charger la liste des sessions de caisse répondant au critère.
         UpdateCashStates()
@@ -201,7 +201,7 @@ Friend Class frmCertificationList
         UpdateList()
 
         'Afficher le nombre de sessions de caisse chargées.
-        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, List.RowCount & " " & GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarFinalCashStates))
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, List.RowCount & " " & GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EStatusBarFinalCashStates))
 
         Me.Cursor = Cursors.Default
     End Sub
@@ -364,21 +364,21 @@ Friend Class frmCertificationList
     ''' Charge les libellés de la forme :
     ''' </summary>
     Private Sub LoadMessage()
-        gpBoxFilters.Text = GGlobal.MMessage.FindMessage(88, ELabel.EFilterGroup)
+        gpBoxFilters.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EFilterGroup)
         lblDeb.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPeriodFromBeginDate)
         lblEnd.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPeriodFromEndDate)
-        chkNotCertified.Text = GGlobal.MMessage.FindMessage(88, ELabel.EFilterNotCertified)
+        chkNotCertified.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EFilterNotCertified)
 
         cmdList.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGList)
 
         List.Columns(CSTATUS).Caption = String.Empty
-        List.Columns(CACCOUNTINGDATE).Caption = GGlobal.MMessage.FindMessage(88, ELabel.EColAccountingDate)
-        List.Columns(CSHIFT).Caption = GGlobal.MMessage.FindMessage(88, ELabel.EColShift)
-        List.Columns(CINCIDENT).Caption = GGlobal.MMessage.FindMessage(88, ELabel.EColIncident)
+        List.Columns(CACCOUNTINGDATE).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EColAccountingDate)
+        List.Columns(CSHIFT).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EColShift)
+        List.Columns(CINCIDENT).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EColIncident)
 
         cmdOpen.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGOpen)
 
-        Me.Text = GGlobal.MMessage.FindMessage(88, ELabel.EFrmTitle)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EFrmTitle)
 
         cmdPrint.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPrint)
         cmdClose.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGClose)
@@ -483,7 +483,7 @@ Friend Class frmCertificationList
                 If (stateItem.CertificationStatus = ECertificationStatus.Invalid OrElse Not chkNotCertified.Checked) AndAlso Not foundItems.ContainsKey(oldInternalRef) Then
                     foundItems(oldInternalRef) = stateItem
 
-                    GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Format("{0} ({1})", GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarLoadingCashStates), foundItems.Count))
+                    GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Format("{0} ({1})", GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EStatusBarLoadingCashStates), foundItems.Count))
                 End If
 
                 'Prépare le traitement du SignCashState suivant.
@@ -494,7 +494,7 @@ Friend Class frmCertificationList
         Loop
 
         'Charger les incidents des sessions de caisse retenues.
-        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, GGlobal.MMessage.FindMessage(88, ELabel.EStatusBarUpdatingCashStateIncidents) & "...")
+        GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EStatusBarUpdatingCashStateIncidents) & "...")
         ' Incidents are attached before the dictionary is published, so the first display already
         ' shows them.
         UpdateCashStateIncident(foundItems)
@@ -633,23 +633,23 @@ Friend Class frmCertificationList
                     certification.IncidentCreationDateTimeString.Value = stateItem.IncidentDate.DateTimeFormatString()
                 End If
                 If stateItem.CertificationStatus = ECertificationStatus.Invalid Then
-                    certification.Status.Value = GGlobal.MMessage.FindMessage(88, ELabel.EReportCertificationInvalid)
+                    certification.Status.Value = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EReportCertificationInvalid)
                 Else
-                    certification.Status.Value = GGlobal.MMessage.FindMessage(88, ELabel.EReportCertificationValid)
+                    certification.Status.Value = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EReportCertificationValid)
                 End If
                 certifications.Add(certification)
             Next
         End If
 
         'Ensuite, charger les informations d'entête du rapport.
-        Dim title As String = GB.VBtoCR(GGlobal.MMessage.FindMessage(88, ELabel.EReportTitle))
+        Dim title As String = GB.VBtoCR(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EReportTitle))
 
         Dim criterions = New List(Of String)
 
         ' Each criterion is a report field assignment whose text is enclosed in single quotes,
         ' with values passed through VBtoCR first.
         criterions.Add("FGH1Company='" & GGlobal.UI.company.Name.VBtoCR() & " (" & GGlobal.UI.company.Code.VBtoCR() & ")'")
-        criterions.Add("FRHNow='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(88, ELabel.EReportEditionDate)) & " " & Now & " - " & GB.VBtoCR(GB.ActiveSeasonLabel) & "'")
+        criterions.Add("FRHNow='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EReportEditionDate)) & " " & Now & " - " & GB.VBtoCR(GB.ActiveSeasonLabel) & "'")
 
         Dim startDate As New GBDate(CDate(mskDateDeb.Text))
         Dim EndDate As New GBDate(CDate(mskDateEnd.Text))
@@ -657,15 +657,15 @@ Friend Class frmCertificationList
         criterions.Add("FRHBeginDate='" & GB.VBtoCR(GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPeriodFromBeginDate)) & " " & startDate.DateFormatString() & "'")
         criterions.Add("FRHEndDate='" & GB.VBtoCR(GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPeriodFromEndDate)) & " " & EndDate.DateFormatString() & "'")
         If chkNotCertified.Checked Then
-            criterions.Add("FRHNotCertified='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(88, ELabel.EReportFilterOnlyNotCertifiedShift)) & "'")
+            criterions.Add("FRHNotCertified='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EReportFilterOnlyNotCertifiedShift)) & "'")
         Else
             criterions.Add("FRHNotCertified=''")
         End If
 
-        criterions.Add("FGH2Status='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(88, ELabel.EReportColCertification)) & "'")
-        criterions.Add("FGH2AccountingDate='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(88, ELabel.EReportColAccountingDate)) & "'")
-        criterions.Add("FGH2Shift='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(88, ELabel.EReportColShift)) & "'")
-        criterions.Add("FGH2Incident='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(88, ELabel.EReportColIncident)) & "'")
+        criterions.Add("FGH2Status='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EReportColCertification)) & "'")
+        criterions.Add("FGH2AccountingDate='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EReportColAccountingDate)) & "'")
+        criterions.Add("FGH2Shift='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EReportColShift)) & "'")
+        criterions.Add("FGH2Incident='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EReportColIncident)) & "'")
 
         'Créer le rapport prêt à être visualisé.
         Dim report As New GReportCertification()

@@ -166,20 +166,20 @@ Friend Class frmConfig
 
     Private Sub loadMessage()
 
-        Me.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ETitle)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADConfig, ELabel.ETitle)
 
-        cmdCancel.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ELCancel)
-        cmdOK.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ELOK)
-        cmdSearch.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.EcmdSearch) & " ..."
-        lblLogo.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.Elbllogo)
-        cmdHelp.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.EcmdHelp)
+        cmdCancel.Text = MMessage.FindMessage(EUIAccountDomain.EUIADConfig, ELabel.ELCancel)
+        cmdOK.Text = MMessage.FindMessage(EUIAccountDomain.EUIADConfig, ELabel.ELOK)
+        cmdSearch.Text = MMessage.FindMessage(EUIAccountDomain.EUIADConfig, ELabel.EcmdSearch) & " ..."
+        lblLogo.Text = MMessage.FindMessage(EUIAccountDomain.EUIADConfig, ELabel.Elbllogo)
+        cmdHelp.Text = MMessage.FindMessage(EUIAccountDomain.EUIADConfig, ELabel.EcmdHelp)
 
-        dt = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.Edt) & " ..."
+        dt = MMessage.FindMessage(EUIAccountDomain.EUIADConfig, ELabel.Edt) & " ..."
 
-        SSTab1.TabPages(0).Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ETab1)
-        SSTab1.TabPages(1).Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.ETab2)
+        SSTab1.TabPages(0).Text = MMessage.FindMessage(EUIAccountDomain.EUIADConfig, ELabel.ETab1)
+        SSTab1.TabPages(1).Text = MMessage.FindMessage(EUIAccountDomain.EUIADConfig, ELabel.ETab2)
 
-        chkReportName.Text = MMessage.FindMessage(EFormID.EfrmAccountOptions, ELabel.EchkReportName)
+        chkReportName.Text = MMessage.FindMessage(EUIAccountDomain.EUIADConfig, ELabel.EchkReportName)
 
     End Sub
     Private Sub UpdateContext()

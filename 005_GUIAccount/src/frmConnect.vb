@@ -117,15 +117,15 @@ Friend Class frmConnect
     Private Sub LoadMessage()
 
         'cmdOK
-        cmdOK.Text = GGlobal.MMessage.FindMessage(2, ELabel.ELOK)
+        cmdOK.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADConnect, ELabel.ELOK)
         'cmdCancel
-        cmdCancel.Text = GGlobal.MMessage.FindMessage(2, ELabel.ELCancel)
+        cmdCancel.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADConnect, ELabel.ELCancel)
         'lblPassword
-        lblPassword.Text = GGlobal.MMessage.FindMessage(2, ELabel.ELlblPassword)
+        lblPassword.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADConnect, ELabel.ELlblPassword)
         'lblUserCode
-        lblUserCode.Text = GGlobal.MMessage.FindMessage(2, ELabel.ELlblUserCode)
-        lblCompanyCode.Text = GGlobal.MMessage.FindMessage(2, ELabel.ELlblCompanyCode)
-        fraUser.Text = GGlobal.MMessage.FindMessage(2, ELabel.ELFraUser)
+        lblUserCode.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADConnect, ELabel.ELlblUserCode)
+        lblCompanyCode.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADConnect, ELabel.ELlblCompanyCode)
+        fraUser.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADConnect, ELabel.ELFraUser)
 
     End Sub
     Private Sub LoadCombo()

@@ -220,16 +220,16 @@ Friend Class frmCriteria
 		cmdOK.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EAC)
 		cmdCancel.Text = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EAN)
 		
-		Text = GGlobal.MMessage.FindMessage(EMessageLib.ELCriteriaCaption, EfrmCriteria.ETitle)
+		Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADfrmCriteria, EfrmCriteria.ETitle)
 		
-		LabelName.Text = GGlobal.MMessage.FindMessage(EMessageLib.ELCriteriaCaption, EfrmCriteria.ElblName)
-		LabelValue.Text = GGlobal.MMessage.FindMessage(EMessageLib.ELCriteriaCaption, EfrmCriteria.ElblVal)
-		LabelCriteria.Text = GGlobal.MMessage.FindMessage(EMessageLib.ELCriteriaCaption, EfrmCriteria.ElblCriteria)
+		LabelName.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADfrmCriteria, EfrmCriteria.ElblName)
+		LabelValue.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADfrmCriteria, EfrmCriteria.ElblVal)
+		LabelCriteria.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADfrmCriteria, EfrmCriteria.ElblCriteria)
 		
 		_trueMessage = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetCleanMessage(UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.ETrueMess))
 		_falseMessage = UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetCleanMessage(UpgradeSupport.GUIGUIGlobal_definst.GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EFalseMess))
-		_colCodeMessage = GGlobal.MMessage.FindMessage(EMessageLib.ELCriteriaCaption, EfrmCriteria.EColCode)
-		_colNameMessage = GGlobal.MMessage.FindMessage(EMessageLib.ELCriteriaCaption, EfrmCriteria.EColName)
+		_colCodeMessage = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADfrmCriteria, EfrmCriteria.EColCode)
+		_colNameMessage = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADfrmCriteria, EfrmCriteria.EColName)
 	End Sub
 	
 	
@@ -244,9 +244,9 @@ Friend Class frmCriteria
 	
 	Private Sub LoadcmbEgality()
 		cmbEgality.Items.Clear()
-		Dim oneToOneRelationStruct As New OneToOneRelationStruct(EEgalCriteria.EEgal, GGlobal.MMessage.FindMessage(EMessageLib.ELEqualCriteria, EGEqualCriteria.EEgal))
+		Dim oneToOneRelationStruct As New OneToOneRelationStruct(EEgalCriteria.EEgal, GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EGEqualCriteria.EEgal))
 		cmbEgality.Items.Add(oneToOneRelationStruct)
-		oneToOneRelationStruct = New OneToOneRelationStruct(EEgalCriteria.ENoEgal, GGlobal.MMessage.FindMessage(EMessageLib.ELEqualCriteria, EGEqualCriteria.ENoEgal))
+		oneToOneRelationStruct = New OneToOneRelationStruct(EEgalCriteria.ENoEgal, GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EGEqualCriteria.ENoEgal))
 		cmbEgality.Items.Add(oneToOneRelationStruct)
 	End Sub
 	

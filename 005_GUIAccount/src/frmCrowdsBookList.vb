@@ -113,7 +113,7 @@ Friend Class frmCrowdsBookList
 				
 				' The current bookmark is recorded before reloading, so RefreshList can reposition
 				' near the deleted row.
-				ChangeCurRows((eMsg.ECrowdsBook), CStr(TL.Bookmark))
+				ChangeCurRows(EUIAccountDomain.EUIADCrowdsBookList, CStr(TL.Bookmark))
 				RefreshList()
 				
 			End If
@@ -163,7 +163,7 @@ Friend Class frmCrowdsBookList
 		
 		If MyList.RowCount > 0 Then
 			
-			If GetCurRows((eMsg.ECrowdsBook)) = String.Empty Then
+			If GetCurRows(EUIAccountDomain.EUIADCrowdsBookList) = String.Empty Then
 				
 				TL.MoveFirst()
 				
@@ -173,7 +173,7 @@ Friend Class frmCrowdsBookList
 				' previous row instead.
 				On Error GoTo Error_Renamed
 				
-				TL.MoveRelative(0, CInt(GetCurRows((eMsg.ECrowdsBook))))
+				TL.MoveRelative(0, CInt(GetCurRows(EUIAccountDomain.EUIADCrowdsBookList)))
 				
 				Exit Sub
 				
@@ -212,7 +212,7 @@ Error_Renamed:
 		
 		' The position is saved on every deactivation as well as on closing, so it survives
 		' switching windows.
-		SaveCurRows((eMsg.ECrowdsBook), MyList.RowCount, CStr(TL.Bookmark))
+		SaveCurRows(EUIAccountDomain.EUIADCrowdsBookList, MyList.RowCount, CStr(TL.Bookmark))
 		
 		mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 		
@@ -240,16 +240,16 @@ Error_Renamed:
 	
 	Private Sub LoadMessage()
 		
-		TL.Columns.Item((ELabel.EColCode)).Caption = MMessage.FindMessage(eMsg.ECrowdsBook, ELabel.EColCode)
-		TL.Columns.Item((ELabel.EColLabel)).Caption = MMessage.FindMessage(eMsg.ECrowdsBook, ELabel.EColLabel)
-		Me.Text = MMessage.FindMessage(eMsg.ECrowdsBook, ELabel.ETitle)
-		StatusMessage = MMessage.FindMessage(eMsg.ECrowdsBook, ELabel.EStatus)
-		cmdOpen.Text = MMessage.FindMessage(eMsg.ECrowdsBook, ELabel.ELOpen)
-		cmdDelete.Text = MMessage.FindMessage(eMsg.ECrowdsBook, ELabel.ELDelete)
-		cmdClose.Text = MMessage.FindMessage(eMsg.ECrowdsBook, ELabel.ELClose)
+		TL.Columns.Item((ELabel.EColCode)).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBookList, ELabel.EColCode)
+		TL.Columns.Item((ELabel.EColLabel)).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBookList, ELabel.EColLabel)
+		Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBookList, ELabel.ETitle)
+		StatusMessage = MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBookList, ELabel.EStatus)
+		cmdOpen.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBookList, ELabel.ELOpen)
+		cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBookList, ELabel.ELDelete)
+		cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBookList, ELabel.ELClose)
 		
-		cmdAfficher.Text = MMessage.FindMessage(eMsg.ECrowdsBook, ELabel.EcmdAfficher)
-		cmdGraphic.Text = MMessage.FindMessage(eMsg.ECrowdsBook, ELabel.EcmdGraphic)
+		cmdAfficher.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBookList, ELabel.EcmdAfficher)
+		cmdGraphic.Text = MMessage.FindMessage(EUIAccountDomain.EUIADCrowdsBookList, ELabel.EcmdGraphic)
 		
 	End Sub
 	
@@ -296,7 +296,7 @@ Error_Renamed:
 		' Cancel is written back unchanged, so closing is never cancelled here.
 		Dim Cancel As Short = eventArgs.Cancel
 		
-		SaveCurRows((eMsg.ECrowdsBook), MyList.RowCount, CStr(TL.Bookmark))
+		SaveCurRows(EUIAccountDomain.EUIADCrowdsBookList, MyList.RowCount, CStr(TL.Bookmark))
 		
 		eventArgs.Cancel = Cancel
 	End Sub

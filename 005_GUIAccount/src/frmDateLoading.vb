@@ -152,12 +152,12 @@ Friend Class frmDateLoading
 
         End If
 
-        T = MMessage.FindMessage(6, Label.ENbLoadedCashStates) & " " & Success & "/" & Trim(CSCashStates.Count) & vbCrLf & SDont & vbCrLf & Trim(NoOp) & " " & SSaleOp & " ; " & Trim(SkipInsert) & " " & SOrderOp & " ; " & Trim(SkipUpdate) & " " & SPayOp
+        T = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ENbLoadedCashStates) & " " & Success & "/" & Trim(CSCashStates.Count) & vbCrLf & SDont & vbCrLf & Trim(NoOp) & " " & SSaleOp & " ; " & Trim(SkipInsert) & " " & SOrderOp & " ; " & Trim(SkipUpdate) & " " & SPayOp
 
         MsgStyle = vbInformation
         If Success > Failure AndAlso GDataGDGlobal_definst.GD.GDConfig.FrenchFiscalRule Then
             MsgStyle = vbExclamation
-            T = T & vbNewLine & vbNewLine & MMessage.FindMessage(6, Label.ECertificationWarning)
+            T = T & vbNewLine & vbNewLine & MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ECertificationWarning)
         End If
         MsgBox(T, MsgStyle, STitleLoad)
         LoadList()
@@ -184,7 +184,7 @@ Friend Class frmDateLoading
             GUI.GErrorMessage.Display(GAccountGAGlobal_definst.GA.Error, True, "", "", Nothing)
 
         End If
-        MsgBox(MMessage.FindMessage(6, Label.ENbUnLoadedCashStates) & " " & Trim(Failure) & "/" & Trim(CCashStates.Count), MsgBoxStyle.Information, STitleUnload)
+        MsgBox(MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ENbUnLoadedCashStates) & " " & Trim(Failure) & "/" & Trim(CCashStates.Count), MsgBoxStyle.Information, STitleUnload)
         LoadList()
         GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CStr(CCashStates.Count) & " " & StatusMessage & " " & CStr(CCashStates.Count + CSCashStates.Count))
         Me.Cursor = Cursors.Default
@@ -227,7 +227,7 @@ Friend Class frmDateLoading
         List.Update()
 
         If GBasic.GGBasic.ExistInstance("GUISale") OrElse GBasic.GGBasic.ExistInstance("GUICashDesk") Then
-            GUI.GErrorMessage.DisplaySingleMessage(MMessage.FindMessage(6, Label.ESaleAlreadyActive))
+            GUI.GErrorMessage.DisplaySingleMessage(MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ESaleAlreadyActive))
             Exit Sub
         End If
 
@@ -279,7 +279,7 @@ Friend Class frmDateLoading
             pro = System.Diagnostics.Process.Start(cmd, parm)
         Catch ex As Exception
             Me.Cursor = Cursors.Default
-            GUI.GErrorMessage.DisplaySingleMessage(MMessage.FindMessage(6, Label.EErrorGuiSale) & vbNewLine & ex.Message)
+            GUI.GErrorMessage.DisplaySingleMessage(MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.EErrorGuiSale) & vbNewLine & ex.Message)
             Exit Sub
         End Try
 
@@ -316,7 +316,7 @@ Friend Class frmDateLoading
             LoadList()
             Me.Cursor = Cursors.Default
             Me.Refresh()
-            MsgBox(MMessage.FindMessage(6, Label.EAdjustOK), MsgBoxStyle.Information, MMessage.FindMessage(6, Label.ETitleAdjust))
+            MsgBox(MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.EAdjustOK), MsgBoxStyle.Information, MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ETitleAdjust))
         End If
 
         Me.Cursor = Cursors.Default
@@ -336,7 +336,7 @@ Friend Class frmDateLoading
 
         LoadList()
 
-        Text = Day.Value.ToString("dddd d MMM yyyy") & IIf(DayIsValidated, " (" & MMessage.FindMessage(6, Label.EValidate) & ")", String.Empty)
+        Text = Day.Value.ToString("dddd d MMM yyyy") & IIf(DayIsValidated, " (" & MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.EValidate) & ")", String.Empty)
         GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, CCashStates.Count & " " & StatusMessage & " " & CStr(CCashStates.Count + CSCashStates.Count))
         GGlobal.mdiMainForm.Cursor = Cursors.Default
 
@@ -345,29 +345,29 @@ Friend Class frmDateLoading
     Private Sub LoadMessage()
 
         List.Columns.Item(CCASE).Caption = String.Empty
-        List.Columns.Item(CCASHDESK).Caption = MMessage.FindMessage(6, Label.ECCASHDESK)
-        List.Columns.Item(CCASHDESKMODEL).Caption = MMessage.FindMessage(6, Label.ECCASHDESKMODEL)
-        List.Columns.Item(CCASHIER).Caption = MMessage.FindMessage(6, Label.ECCASHIER)
-        List.Columns.Item(CPOSITION).Caption = MMessage.FindMessage(6, Label.ECPOSITION)
-        List.Columns.Item(CSTATUS).Caption = MMessage.FindMessage(6, Label.ECSTATUS)
-        cmdClose.Text = MMessage.FindMessage(6, Label.EcmdClose)
-        SLoad = MMessage.FindMessage(6, Label.ELoad)
-        SUnLoad = MMessage.FindMessage(6, Label.EunLoad)
-        SState = MMessage.FindMessage(6, Label.eState)
-        SSaleOp = MMessage.FindMessage(6, Label.eSaleOp)
-        SOrderOp = MMessage.FindMessage(6, Label.eOrderOp)
-        SPayOp = MMessage.FindMessage(6, Label.ePayOp)
-        SDont = MMessage.FindMessage(6, Label.eDont)
-        SResLoad = MMessage.FindMessage(6, Label.eResLoad)
-        SResUnload = MMessage.FindMessage(6, Label.eResUnload)
-        STitleLoad = MMessage.FindMessage(6, Label.etitleload)
-        STitleUnload = MMessage.FindMessage(6, Label.etitleunload)
-        FraPos.Text = MMessage.FindMessage(6, Label.efrapos)
-        cmdLoad.Text = MMessage.FindMessage(6, Label.ecmdload)
-        cmdUnload.Text = MMessage.FindMessage(6, Label.ecmdunload)
-        StatusMessage = MMessage.FindMessage(6, Label.eStatusmessage)
-        cmdAdjust.Text = MMessage.FindMessage(6, Label.EcmdAdjust)
-        cmdConsult.Text = MMessage.FindMessage(6, Label.EcmdConsult)
+        List.Columns.Item(CCASHDESK).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ECCASHDESK)
+        List.Columns.Item(CCASHDESKMODEL).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ECCASHDESKMODEL)
+        List.Columns.Item(CCASHIER).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ECCASHIER)
+        List.Columns.Item(CPOSITION).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ECPOSITION)
+        List.Columns.Item(CSTATUS).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ECSTATUS)
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.EcmdClose)
+        SLoad = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ELoad)
+        SUnLoad = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.EunLoad)
+        SState = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.eState)
+        SSaleOp = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.eSaleOp)
+        SOrderOp = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.eOrderOp)
+        SPayOp = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ePayOp)
+        SDont = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.eDont)
+        SResLoad = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.eResLoad)
+        SResUnload = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.eResUnload)
+        STitleLoad = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.etitleload)
+        STitleUnload = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.etitleunload)
+        FraPos.Text = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.efrapos)
+        cmdLoad.Text = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ecmdload)
+        cmdUnload.Text = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.ecmdunload)
+        StatusMessage = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.eStatusmessage)
+        cmdAdjust.Text = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.EcmdAdjust)
+        cmdConsult.Text = MMessage.FindMessage(EUIAccountDomain.EUIADDateLoading, Label.EcmdConsult)
     End Sub
 
     Private Sub frmDateLoading_Closed(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Closed

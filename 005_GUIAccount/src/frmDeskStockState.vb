@@ -25,13 +25,13 @@ Friend Class frmDeskStockState
     End Sub
 
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(63, ELabel.Etitle)
-        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(63, ELabel.EcmdCancel)
-        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(63, ELabel.ECmdReport)
-        Me.lblDateEnd.Text = GGlobal.MMessage.FindMessage(63, ELabel.ElblDateEnd)
-        Me.fraDate.Text = GGlobal.MMessage.FindMessage(63, ELabel.EfraDate)
-        SErrDate = GGlobal.MMessage.FindMessage(63, ELabel.EerrDate)
-        Me.lblexp.Text = GGlobal.MMessage.FindMessage(63, ELabel.elblexp)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADDeskStockStateBook, ELabel.Etitle)
+        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADDeskStockStateBook, ELabel.EcmdCancel)
+        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADDeskStockStateBook, ELabel.ECmdReport)
+        Me.lblDateEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADDeskStockStateBook, ELabel.ElblDateEnd)
+        Me.fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADDeskStockStateBook, ELabel.EfraDate)
+        SErrDate = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADDeskStockStateBook, ELabel.EerrDate)
+        Me.lblexp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADDeskStockStateBook, ELabel.elblexp)
     End Sub
 
     Private Sub cmdReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReport.Click

@@ -97,7 +97,7 @@ Partial Friend Class frmFreeBookList
 
                 ' The current bookmark is saved before RefreshList so the refreshed list reopens
                 ' near the deleted row.
-                GGlobal.ChangeCurRows(GLApplication.EProMDI.ECFBLIST, CStr(TL.Bookmark))
+                GGlobal.ChangeCurRows(EUIAccountDomain.EUIADFreeBookList, CStr(TL.Bookmark))
                 RefreshList()
 
             End If
@@ -143,7 +143,7 @@ Partial Friend Class frmFreeBookList
 
         If MyList.RowCount > 0 Then
 
-            If GGlobal.GetCurRows(GLApplication.EProMDI.ECFBLIST) = String.Empty Then
+            If GGlobal.GetCurRows(EUIAccountDomain.EUIADFreeBookList) = String.Empty Then
                 TL.MoveFirst()
             Else
                 On Error GoTo MoveList
@@ -152,7 +152,7 @@ Partial Friend Class frmFreeBookList
                     ' This jumps to the bookmark saved on Deactivate, Closing or delete. If the
                     ' move raises an error, control goes to MoveList and steps back one row
                     ' instead.
-                    .MoveRelative(0, CInt(GGlobal.GetCurRows(GLApplication.EProMDI.ECFBLIST)))
+                    .MoveRelative(0, CInt(GGlobal.GetCurRows(EUIAccountDomain.EUIADFreeBookList)))
                 End With
 
                 ' Exit Sub keeps a successful move from falling through into the MovePrevious
@@ -190,7 +190,7 @@ MoveList:
 
         ' The position and count are saved here as well as on Closing, so switching windows keeps
         ' the selection.
-        GGlobal.SaveCurRows(GLApplication.EProMDI.ECFBLIST, CShort(MyList.RowCount), CStr(TL.Bookmark))
+        GGlobal.SaveCurRows(EUIAccountDomain.EUIADFreeBookList, CShort(MyList.RowCount), CStr(TL.Bookmark))
         mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
 
     End Sub
@@ -222,18 +222,18 @@ MoveList:
     End Sub
     Private Sub LoadMessage()
 
-        TL.Columns(ELabel.EColCode).Caption = MMessage.FindMessage(GLApplication.EProMDI.ECFBLIST, ELabel.EColCode)
-        TL.Columns(ELabel.EColLabel).Caption = MMessage.FindMessage(GLApplication.EProMDI.ECFBLIST, ELabel.EColLabel)
+        TL.Columns(ELabel.EColCode).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADFreeBookList, ELabel.EColCode)
+        TL.Columns(ELabel.EColLabel).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADFreeBookList, ELabel.EColLabel)
 
-        Me.Text = MMessage.FindMessage(GLApplication.EProMDI.ECFBLIST, ELabel.ETitle)
-        StatusMessage = MMessage.FindMessage(GLApplication.EProMDI.ECFBLIST, ELabel.EStatus)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADFreeBookList, ELabel.ETitle)
+        StatusMessage = MMessage.FindMessage(EUIAccountDomain.EUIADFreeBookList, ELabel.EStatus)
 
-        cmdOpen.Text = MMessage.FindMessage(GLApplication.EProMDI.ECFBLIST, ELabel.ELOpen)
-        cmdDelete.Text = MMessage.FindMessage(GLApplication.EProMDI.ECFBLIST, ELabel.ELDelete)
-        cmdClose.Text = MMessage.FindMessage(GLApplication.EProMDI.ECFBLIST, ELabel.ELClose)
+        cmdOpen.Text = MMessage.FindMessage(EUIAccountDomain.EUIADFreeBookList, ELabel.ELOpen)
+        cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADFreeBookList, ELabel.ELDelete)
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADFreeBookList, ELabel.ELClose)
 
-        cmdAfficher.Text = MMessage.FindMessage(GLApplication.EProMDI.ECFBLIST, ELabel.EcmdAfficher)
-        cmdGraphic.Text = MMessage.FindMessage(GLApplication.EProMDI.ECFBLIST, ELabel.EcmdGraphic)
+        cmdAfficher.Text = MMessage.FindMessage(EUIAccountDomain.EUIADFreeBookList, ELabel.EcmdAfficher)
+        cmdGraphic.Text = MMessage.FindMessage(EUIAccountDomain.EUIADFreeBookList, ELabel.EcmdGraphic)
 
     End Sub
     Private Function MakeReq() As String
@@ -268,7 +268,7 @@ MoveList:
     Private Sub frmFreeBookList_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Dim Cancel As Short = eventArgs.Cancel
 
-        GGlobal.SaveCurRows(GLApplication.EProMDI.ECFBLIST, CShort(MyList.RowCount), CStr(TL.Bookmark))
+        GGlobal.SaveCurRows(EUIAccountDomain.EUIADFreeBookList, CShort(MyList.RowCount), CStr(TL.Bookmark))
 
         eventArgs.Cancel = Cancel
     End Sub

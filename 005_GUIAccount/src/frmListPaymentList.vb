@@ -177,15 +177,15 @@ RefreshList_Err:
 	End Sub
 	
 	Private Sub LoadMessage()
-		TL.Columns(0).Caption = MMessage.FindMessage(18, ELabel.EColCode)
-		TL.Columns(1).Caption = MMessage.FindMessage(18, ELabel.EColLabel)
-		Text = MMessage.FindMessage(18, ELabel.ETitle)
-		StatusMessage = MMessage.FindMessage(18, ELabel.EStatus)
-		cmdOpen.Text = MMessage.FindMessage(18, ELabel.ELOpen)
-		cmdDelete.Text = MMessage.FindMessage(18, ELabel.ELDelete)
-		cmdClose.Text = MMessage.FindMessage(18, ELabel.ELClose)
-		cmdAfficher.Text = MMessage.FindMessage(18, ELabel.EcmdAfficher)
-		cmdGraphic.Text = MMessage.FindMessage(18, ELabel.EcmdGraphic)
+		TL.Columns(0).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADListPaymentList, ELabel.EColCode)
+		TL.Columns(1).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADListPaymentList, ELabel.EColLabel)
+		Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPaymentList, ELabel.ETitle)
+		StatusMessage = MMessage.FindMessage(EUIAccountDomain.EUIADListPaymentList, ELabel.EStatus)
+		cmdOpen.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPaymentList, ELabel.ELOpen)
+		cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPaymentList, ELabel.ELDelete)
+		cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPaymentList, ELabel.ELClose)
+		cmdAfficher.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPaymentList, ELabel.EcmdAfficher)
+		cmdGraphic.Text = MMessage.FindMessage(EUIAccountDomain.EUIADListPaymentList, ELabel.EcmdGraphic)
 	
 	End Sub
 	

@@ -9,7 +9,7 @@ Friend Class frmMIPaymentBookList
     Inherits GGlobal.GAbstractFormList
 
     ''' <summary>
-    ''' Each value is a message index within message group 61, so the order must match that group's
+    ''' Each value is a message index within message group EUIADMIPaymentBookList, so the order must match that group's
     ''' message table.
     ''' </summary>
     Private Enum EMIPaymentBookList
@@ -43,14 +43,14 @@ Friend Class frmMIPaymentBookList
     End Sub
 
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(61, EMIPaymentBookList.ETitle)
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(61, EMIPaymentBookList.EcmdOpen)
-        cmdDisplay.Text = GGlobal.MMessage.FindMessage(61, EMIPaymentBookList.EcmdDisplay)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(61, EMIPaymentBookList.EcmdDelete)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(61, EMIPaymentBookList.EcmdClose)
-        TL.Columns.Item(0).Caption = GGlobal.MMessage.FindMessage(61, EMIPaymentBookList.EColCode)
-        TL.Columns.Item(1).Caption = GGlobal.MMessage.FindMessage(61, EMIPaymentBookList.EColLabel)
-        StatusMessage = GGlobal.MMessage.FindMessage(61, EMIPaymentBookList.EStatus)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBookList, EMIPaymentBookList.ETitle)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBookList, EMIPaymentBookList.EcmdOpen)
+        cmdDisplay.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBookList, EMIPaymentBookList.EcmdDisplay)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBookList, EMIPaymentBookList.EcmdDelete)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBookList, EMIPaymentBookList.EcmdClose)
+        TL.Columns.Item(0).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBookList, EMIPaymentBookList.EColCode)
+        TL.Columns.Item(1).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBookList, EMIPaymentBookList.EColLabel)
+        StatusMessage = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADMIPaymentBookList, EMIPaymentBookList.EStatus)
     End Sub
 
     Private Sub UpdateContext()

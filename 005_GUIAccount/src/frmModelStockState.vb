@@ -7,7 +7,7 @@ Friend Class frmModelStockState
 	
 	
 	''' <summary>
-	''' Values are message indexes within message group 62, so each number must keep matching its
+	''' Values are message indexes within message group EUIADModelStockStateBook, so each number must keep matching its
 	''' text there.
 	''' </summary>
 	Private Enum ELabel
@@ -24,13 +24,13 @@ Friend Class frmModelStockState
         Me.Close()
     End Sub
     Private Sub LoadMessage()
-        Me.Text = MMessage.FindMessage(62, ELabel.ETitle)
-        cmdClose.Text = MMessage.FindMessage(62, ELabel.EcmdCancel)
-        cmdReport.Text = MMessage.FindMessage(62, ELabel.EcmdReport)
-        lblDateEnd.Text = MMessage.FindMessage(62, ELabel.ElblDateEnd)
-        Me.fraDate.Text = MMessage.FindMessage(62, ELabel.EfraDate)
-        SErrDate = MMessage.FindMessage(62, ELabel.EerrDate)
-        lblexp.Text = MMessage.FindMessage(62, ELabel.Elblexp)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADModelStockStateBook, ELabel.ETitle)
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADModelStockStateBook, ELabel.EcmdCancel)
+        cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADModelStockStateBook, ELabel.EcmdReport)
+        lblDateEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADModelStockStateBook, ELabel.ElblDateEnd)
+        Me.fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADModelStockStateBook, ELabel.EfraDate)
+        SErrDate = MMessage.FindMessage(EUIAccountDomain.EUIADModelStockStateBook, ELabel.EerrDate)
+        lblexp.Text = MMessage.FindMessage(EUIAccountDomain.EUIADModelStockStateBook, ELabel.Elblexp)
     End Sub
     Private Sub cmdReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReport.Click
         Dim lo_Report As New GReport.GReportModelStockStateBook

@@ -3,14 +3,14 @@ Option Explicit On
 Imports GUI.GGrid
 
 ''' <summary>
-''' Lists the current company's additional-information report books; message group 31 supplies its
+''' Lists the current company's additional-information report books; message group EUIADMoreInfoBookList supplies its
 ''' texts and also keys the saved row position.
 ''' </summary>
 Friend Class frmMoreInfoBookList
 	Inherits GGlobal.GAbstractFormList
 	
 	''' <summary>
-	''' Values are message indexes in group 31; the first two also serve as grid column indexes.
+	''' Values are message indexes in group EUIADMoreInfoBookList; the first two also serve as grid column indexes.
 	''' </summary>
 	Private Enum ELabel
 
@@ -156,14 +156,14 @@ L0:
     End Sub
 
     Private Sub LoadMessage()
-        TL.Columns(ELabel.EColCode).Caption = MMessage.FindMessage(31, ELabel.EColCode)
-		TL.Columns(ELabel.EColLabel).Caption = MMessage.FindMessage(31, ELabel.EColLabel)
-		Me.Text = MMessage.FindMessage(31, ELabel.ETitle)
-		StatusMessage = MMessage.FindMessage(31, ELabel.EStatus)
-		cmdOpen.Text = MMessage.FindMessage(31, ELabel.ELOpen) 
-		cmdDelete.Text = MMessage.FindMessage(31, ELabel.ELDelete) 
-		cmdClose.Text = MMessage.FindMessage(31, ELabel.ELClose) 
-        cmdAfficher.Text = MMessage.FindMessage(31, ELabel.EcmdAfficher)
+        TL.Columns(ELabel.EColCode).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookList, ELabel.EColCode)
+		TL.Columns(ELabel.EColLabel).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookList, ELabel.EColLabel)
+		Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookList, ELabel.ETitle)
+		StatusMessage = MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookList, ELabel.EStatus)
+		cmdOpen.Text = MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookList, ELabel.ELOpen) 
+		cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookList, ELabel.ELDelete) 
+		cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookList, ELabel.ELClose) 
+        cmdAfficher.Text = MMessage.FindMessage(EUIAccountDomain.EUIADMoreInfoBookList, ELabel.EcmdAfficher)
     End Sub
 
     Private Function MakeReq() As String

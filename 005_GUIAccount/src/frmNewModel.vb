@@ -50,7 +50,7 @@ Friend Class frmNewModel
 				Create = False
 				Me.Close()
 			Else
-                GUI.GErrorMessage.DisplaySingleMessage(GGlobal.MMessage.FindMessage(14, ELabel.EMessageErr))
+                GUI.GErrorMessage.DisplaySingleMessage(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADNewModel, ELabel.EMessageErr))
 				mskCode.Focus()
 				Me.Cursor = System.Windows.Forms.Cursors.Default
 			End If
@@ -73,12 +73,12 @@ Friend Class frmNewModel
     End Sub
 
 	Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(14, ELabel.ETitle) & " ..."
-        fraId.Text = GGlobal.MMessage.FindMessage(14, ELabel.ELFraId)
-        lblCode.Text = GGlobal.MMessage.FindMessage(14, ELabel.ELlblCode)
-        cmdCancel.Text = GGlobal.MMessage.FindMessage(14, ELabel.ELCancel)
-        cmdOK.Text = GGlobal.MMessage.FindMessage(14, ELabel.ELOK)
-        lblLabel.Text = GGlobal.MMessage.FindMessage(14, ELabel.ELlblLabel)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADNewModel, ELabel.ETitle) & " ..."
+        fraId.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADNewModel, ELabel.ELFraId)
+        lblCode.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADNewModel, ELabel.ELlblCode)
+        cmdCancel.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADNewModel, ELabel.ELCancel)
+        cmdOK.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADNewModel, ELabel.ELOK)
+        lblLabel.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADNewModel, ELabel.ELlblLabel)
         ' A preset code means an existing model is being edited.
         If Not String.IsNullOrWhiteSpace(RDefaultCode) Then
             Create = False

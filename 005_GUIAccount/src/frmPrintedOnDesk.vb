@@ -21,13 +21,13 @@ Friend Class frmPrintedOnDesk
 	End Sub
 
     Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(ModCom.EReferedMessage.EReportPrintedOnDesk, ELabel.ETitle)
-        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(ModCom.EReferedMessage.EReportPrintedOnDesk, ELabel.EcmdCancel)
-        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(ModCom.EReferedMessage.EReportPrintedOnDesk, ELabel.EcmdReport)
-        Me.lblDateEnd.Text = GGlobal.MMessage.FindMessage(ModCom.EReferedMessage.EReportPrintedOnDesk, ELabel.ElblDateEnd)
-        Me.fraDate.Text = GGlobal.MMessage.FindMessage(ModCom.EReferedMessage.EReportPrintedOnDesk, ELabel.EfraDate)
-        Me.SErrDate = GGlobal.MMessage.FindMessage(ModCom.EReferedMessage.EReportPrintedOnDesk, ELabel.EerrDate)
-		Me.lblexp.Text = GGlobal.MMessage.FindMessage(ModCom.EReferedMessage.EReportPrintedOnDesk, ELabel.Elblexp)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADPrintedOnDeskBook, ELabel.ETitle)
+        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADPrintedOnDeskBook, ELabel.EcmdCancel)
+        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADPrintedOnDeskBook, ELabel.EcmdReport)
+        Me.lblDateEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADPrintedOnDeskBook, ELabel.ElblDateEnd)
+        Me.fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADPrintedOnDeskBook, ELabel.EfraDate)
+        Me.SErrDate = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADPrintedOnDeskBook, ELabel.EerrDate)
+		Me.lblexp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADPrintedOnDeskBook, ELabel.Elblexp)
 	End Sub
 	
 	Private Sub cmdReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReport.Click

@@ -22,7 +22,7 @@ Partial Friend Class frmRecyledKeycardBookList
 		EStatus = 3
 		ELOpen = 4
 		''' <summary>
-		''' These values are message numbers within group 82 passed to FindMessage, so they must
+		''' These values are message numbers within group EUIADRecycledKeycardBookList passed to FindMessage, so they must
 		''' match the stored messages rather than run consecutively.
 		''' </summary>
 		ELDelete = 6
@@ -186,16 +186,16 @@ L0:
 	
 	
 	Private Sub LoadMessage()
-		TL.Columns(ELabel.EColCode).Caption = MMessage.FindMessage(82, ELabel.EColCode)
-		TL.Columns(ELabel.EColLabel).Caption = MMessage.FindMessage(82, ELabel.EColLabel)
+		TL.Columns(ELabel.EColCode).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADRecycledKeycardBookList, ELabel.EColCode)
+		TL.Columns(ELabel.EColLabel).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADRecycledKeycardBookList, ELabel.EColLabel)
 		
-		Me.Text = MMessage.FindMessage(82, ELabel.ETitle)
+		Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADRecycledKeycardBookList, ELabel.ETitle)
 		
-		StatusMessage = MMessage.FindMessage(82, ELabel.EStatus)
-		cmdOpen.Text = MMessage.FindMessage(82, ELabel.ELOpen)
-		cmdDelete.Text = MMessage.FindMessage(82, ELabel.ELDelete)
-		cmdClose.Text = MMessage.FindMessage(82, ELabel.ELClose)
-		cmdAfficher.Text = MMessage.FindMessage(82, ELabel.ELDisplay)
+		StatusMessage = MMessage.FindMessage(EUIAccountDomain.EUIADRecycledKeycardBookList, ELabel.EStatus)
+		cmdOpen.Text = MMessage.FindMessage(EUIAccountDomain.EUIADRecycledKeycardBookList, ELabel.ELOpen)
+		cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADRecycledKeycardBookList, ELabel.ELDelete)
+		cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADRecycledKeycardBookList, ELabel.ELClose)
+		cmdAfficher.Text = MMessage.FindMessage(EUIAccountDomain.EUIADRecycledKeycardBookList, ELabel.ELDisplay)
 	End Sub
 	
 	Private Function MakeReq() As String

@@ -96,7 +96,7 @@ Friend Class frmRefUnitBookList
             Else
                 ' The bookmark is saved before RefreshList so that the reload tries to come back
                 ' to the position of the deleted row.
-                ChangeCurRows(CStr(EUnitBookList), CStr(TL.Bookmark))
+                ChangeCurRows(CStr(EUIAccountDomain.EUIADRefUnitBookList), CStr(TL.Bookmark))
                 RefreshList()
             End If
             Cursor = Cursors.Default
@@ -142,13 +142,13 @@ Friend Class frmRefUnitBookList
 
             ' An empty saved value means nothing was stored for this list, so the grid starts on
             ' the first row.
-            If GetCurRows(CStr(EUnitBookList)) = String.Empty Then
+            If GetCurRows(CStr(EUIAccountDomain.EUIADRefUnitBookList)) = String.Empty Then
                 TL.MoveFirst()
             Else
                 ' If the saved bookmark no longer leads to a row, for example after the last row
                 ' was deleted, control jumps to MovePrevious instead of raising an error.
                 On Error GoTo MovePrevious
-                TL.MoveRelative(0, CInt(GetCurRows(CStr(EUnitBookList))))
+                TL.MoveRelative(0, CInt(GetCurRows(CStr(EUIAccountDomain.EUIADRefUnitBookList))))
             End If
         End If
         Exit Sub
@@ -184,7 +184,7 @@ MovePrevious:
 
         ' The row count and bookmark are stored so that the next activation can restore the
         ' selected row.
-        SaveCurRows(CStr(EUnitBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
+        SaveCurRows(CStr(EUIAccountDomain.EUIADRefUnitBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
         ' Status bar slot 1 is cleared so that the count does not stay visible while another form
         ' is active.
         mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
@@ -222,14 +222,14 @@ MovePrevious:
 
     Private Sub LoadMessage()
 
-        TL.Columns(0).Caption = MMessage.FindMessage(EUnitBookList, ELabel.EColCode)
-        TL.Columns(1).Caption = MMessage.FindMessage(EUnitBookList, ELabel.EColLabel)
-        Text = MMessage.FindMessage(EUnitBookList, ELabel.ETitle)
-        StatusMessage = MMessage.FindMessage(EUnitBookList, ELabel.EStatus)
-        cmdOpen.Text = MMessage.FindMessage(EUnitBookList, ELabel.ELOpen)
-        cmdDelete.Text = MMessage.FindMessage(EUnitBookList, ELabel.ELDelete)
-        cmdClose.Text = MMessage.FindMessage(EUnitBookList, ELabel.ELClose)
-        cmdAfficher.Text = MMessage.FindMessage(EUnitBookList, ELabel.EcmdAfficher)
+        TL.Columns(0).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBookList, ELabel.EColCode)
+        TL.Columns(1).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBookList, ELabel.EColLabel)
+        Text = MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBookList, ELabel.ETitle)
+        StatusMessage = MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBookList, ELabel.EStatus)
+        cmdOpen.Text = MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBookList, ELabel.ELOpen)
+        cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBookList, ELabel.ELDelete)
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBookList, ELabel.ELClose)
+        cmdAfficher.Text = MMessage.FindMessage(EUIAccountDomain.EUIADRefUnitBookList, ELabel.EcmdAfficher)
 
 	End Sub
 
@@ -289,7 +289,7 @@ MovePrevious:
 
         ' The same state is saved on closing as on deactivation, so the position survives either
         ' way of leaving.
-        SaveCurRows(CStr(EUnitBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
+        SaveCurRows(CStr(EUIAccountDomain.EUIADRefUnitBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 
         eventArgs.Cancel = Cancel
 

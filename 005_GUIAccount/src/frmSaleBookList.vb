@@ -220,16 +220,16 @@ L0:
 	
 	Private Sub LoadMessage()
 		
-		TL.Columns(0).Caption = GGlobal.MMessage.FindMessage(13, ELabel.EColCode)
-		TL.Columns(1).Caption = GGlobal.MMessage.FindMessage(13, ELabel.EColLabel)
+		TL.Columns(0).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBookList, ELabel.EColCode)
+		TL.Columns(1).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBookList, ELabel.EColLabel)
 		
-		Me.Text = GGlobal.MMessage.FindMessage(13, ELabel.ETitle)
-		StatusMessage = GGlobal.MMessage.FindMessage(13, ELabel.EStatus)
-		cmdOpen.Text = GGlobal.MMessage.FindMessage(13, ELabel.ELOpen)
-		cmdDelete.Text = GGlobal.MMessage.FindMessage(13, ELabel.ELDelete)
-		cmdClose.Text = GGlobal.MMessage.FindMessage(13, ELabel.ELClose)
-		cmdAfficher.Text = GGlobal.MMessage.FindMessage(13, ELabel.EcmdAfficher)
-		cmdGraphic.Text = GGlobal.MMessage.FindMessage(13, ELabel.EcmdGraphic)
+		Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBookList, ELabel.ETitle)
+		StatusMessage = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBookList, ELabel.EStatus)
+		cmdOpen.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBookList, ELabel.ELOpen)
+		cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBookList, ELabel.ELDelete)
+		cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBookList, ELabel.ELClose)
+		cmdAfficher.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBookList, ELabel.EcmdAfficher)
+		cmdGraphic.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleBookList, ELabel.EcmdGraphic)
 		
 	End Sub
 	

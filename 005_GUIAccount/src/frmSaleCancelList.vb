@@ -241,14 +241,14 @@ err_dowm:
 	End Sub
 	Private Sub LoadMessage()
 		
-        TL.Columns(0).Caption = GGlobal.MMessage.FindMessage(70, ELabel.EColCode)
-        TL.Columns(1).Caption = GGlobal.MMessage.FindMessage(70, ELabel.EColLabel)
-        Me.Text = GGlobal.MMessage.FindMessage(70, ELabel.ETitle)
-        StatusMessage = GGlobal.MMessage.FindMessage(70, ELabel.EStatus)
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(70, ELabel.ELOpen)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(70, ELabel.ELDelete)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(70, ELabel.ELClose)
-		cmdDisplay.Text = GGlobal.MMessage.FindMessage(70, ELabel.EcmdDisplay)
+        TL.Columns(0).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleCancelList, ELabel.EColCode)
+        TL.Columns(1).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleCancelList, ELabel.EColLabel)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleCancelList, ELabel.ETitle)
+        StatusMessage = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleCancelList, ELabel.EStatus)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleCancelList, ELabel.ELOpen)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleCancelList, ELabel.ELDelete)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleCancelList, ELabel.ELClose)
+		cmdDisplay.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSaleCancelList, ELabel.EcmdDisplay)
 		
 	End Sub
 	Private Function MakeReq() As String

@@ -28,14 +28,14 @@ Partial Friend Class frmSendOnDesk
     '   Load the translated messages
     ' ================================================================================================================================
     Private Sub LoadMessage()
-        Me.Text = MMessage.FindMessage(64, ELabel.ETitle)
-        cmdClose.Text = MMessage.FindMessage(64, ELabel.EcmdCancel)
-        cmdReport.Text = MMessage.FindMessage(64, ELabel.EcmdReport)
-        lblDateEnd.Text = MMessage.FindMessage(64, ELabel.ElblDateEnd)
-        fraDate.Text = MMessage.FindMessage(64, ELabel.EfraDate)
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSendOnDeskBook, ELabel.ETitle)
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSendOnDeskBook, ELabel.EcmdCancel)
+        cmdReport.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSendOnDeskBook, ELabel.EcmdReport)
+        lblDateEnd.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSendOnDeskBook, ELabel.ElblDateEnd)
+        fraDate.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSendOnDeskBook, ELabel.EfraDate)
         ' SErrDate must be loaded here before the report button can show it.
-        SErrDate = MMessage.FindMessage(64, ELabel.EerrDate)
-        lblexp.Text = MMessage.FindMessage(64, ELabel.Elblexp)
+        SErrDate = MMessage.FindMessage(EUIAccountDomain.EUIADSendOnDeskBook, ELabel.EerrDate)
+        lblexp.Text = MMessage.FindMessage(EUIAccountDomain.EUIADSendOnDeskBook, ELabel.Elblexp)
     End Sub
 
     ' ================================================================================================================================

@@ -191,15 +191,15 @@ Err1:
 	End Sub
 	
 	Private Sub LoadMessage()
-        TL.Columns(0).Caption = GGlobal.MMessage.FindMessage(40, ELabel.EColCode)
-        TL.Columns(1).Caption = GGlobal.MMessage.FindMessage(40, ELabel.EColLabel)
-        Me.Text = GGlobal.MMessage.FindMessage(40, ELabel.ETitle)
-        StatusMessage = GGlobal.MMessage.FindMessage(40, ELabel.EStatus)
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(40, ELabel.ELOpen)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(40, ELabel.ELDelete)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(40, ELabel.ELClose)
+        TL.Columns(0).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSkiBookList, ELabel.EColCode)
+        TL.Columns(1).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSkiBookList, ELabel.EColLabel)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSkiBookList, ELabel.ETitle)
+        StatusMessage = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSkiBookList, ELabel.EStatus)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSkiBookList, ELabel.ELOpen)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSkiBookList, ELabel.ELDelete)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSkiBookList, ELabel.ELClose)
 
-        cmdAfficher.Text = GGlobal.MMessage.FindMessage(40, ELabel.EcmdAfficher)
+        cmdAfficher.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADSkiBookList, ELabel.EcmdAfficher)
 	End Sub
 	
 	Private Function MakeReq() As String

@@ -182,14 +182,14 @@ Cur:
 	Private Sub LoadMessage()
 		With Me
 
-			TL.Columns(ELabel.EColCode).Caption = GGlobal.MMessage.FindMessage(55, ELabel.EColCode)
-			TL.Columns(ELabel.EColLabel).Caption = GGlobal.MMessage.FindMessage(55, ELabel.EColLabel)
-			.Text = GGlobal.MMessage.FindMessage(55, ELabel.ETitle)
-			StatusMessage = GGlobal.MMessage.FindMessage(55, ELabel.EStatus)
-			cmdOpen.Text = GGlobal.MMessage.FindMessage(55, ELabel.ELOpen)
-			cmdDelete.Text = GGlobal.MMessage.FindMessage(55, ELabel.ELDelete)
-			cmdClose.Text = GGlobal.MMessage.FindMessage(55, ELabel.ELClose)
-			cmdafficher.Text = GGlobal.MMessage.FindMessage(55, ELabel.EcmdAfficher)
+			TL.Columns(ELabel.EColCode).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStartCashList, ELabel.EColCode)
+			TL.Columns(ELabel.EColLabel).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStartCashList, ELabel.EColLabel)
+			.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStartCashList, ELabel.ETitle)
+			StatusMessage = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStartCashList, ELabel.EStatus)
+			cmdOpen.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStartCashList, ELabel.ELOpen)
+			cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStartCashList, ELabel.ELDelete)
+			cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStartCashList, ELabel.ELClose)
+			cmdafficher.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStartCashList, ELabel.EcmdAfficher)
 
 		End With
 	End Sub

@@ -182,15 +182,15 @@ ErrorHandler:
 	End Sub
 	
 	Private Sub LoadMessage()
-        TL.Columns(ELabel.EColCode).Caption = GGlobal.MMessage.FindMessage(MMessage.ESection.ESectionStockControlBookList, CInt(ELabel.EColCode))
-        TL.Columns(ELabel.EColLabel).Caption = GGlobal.MMessage.FindMessage(MMessage.ESection.ESectionStockControlBookList, CInt(ELabel.EColLabel))
-        Me.Text = GGlobal.MMessage.FindMessage(MMessage.ESection.ESectionStockControlBookList, CInt(ELabel.ETitle))
-        StatusMessage = GGlobal.MMessage.FindMessage(MMessage.ESection.ESectionStockControlBookList, CInt(ELabel.EStatus))
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(MMessage.ESection.ESectionStockControlBookList, CInt(ELabel.ELOpen))
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(MMessage.ESection.ESectionStockControlBookList, CInt(ELabel.ELDelete))
+        TL.Columns(ELabel.EColCode).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBookList, CInt(ELabel.EColCode))
+        TL.Columns(ELabel.EColLabel).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBookList, CInt(ELabel.EColLabel))
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBookList, CInt(ELabel.ETitle))
+        StatusMessage = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBookList, CInt(ELabel.EStatus))
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBookList, CInt(ELabel.ELOpen))
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBookList, CInt(ELabel.ELDelete))
 
-        cmdClose.Text = GGlobal.MMessage.FindMessage(MMessage.ESection.ESectionStockControlBookList, CInt(ELabel.ELClose))
-        cmdAfficher.Text = GGlobal.MMessage.FindMessage(MMessage.ESection.ESectionStockControlBookList, CInt(ELabel.EcmdAfficher))
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBookList, CInt(ELabel.ELClose))
+        cmdAfficher.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockControlBookList, CInt(ELabel.EcmdAfficher))
 
     End Sub
 	

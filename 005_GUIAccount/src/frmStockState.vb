@@ -21,13 +21,13 @@ Friend Class frmStockState
 		Me.Close()
 	End Sub
 	Private Sub LoadMessage()
-        Me.Text = GGlobal.MMessage.FindMessage(EMessageDbOLE.EstockState, ELabel.ETitle)
-        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(EMessageDbOLE.EstockState, ELabel.EcmdCancel)
-        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(EMessageDbOLE.EstockState, ELabel.EcmdReport)
-        Me.lblDateEnd.Text = GGlobal.MMessage.FindMessage(EMessageDbOLE.EstockState, ELabel.ElblDateEnd)
-        Me.fraDate.Text = GGlobal.MMessage.FindMessage(EMessageDbOLE.EstockState, ELabel.EfraDate)
-        SErrDate = GGlobal.MMessage.FindMessage(EMessageDbOLE.EstockState, ELabel.EerrDate)
-        Me.lblexp.Text = GGlobal.MMessage.FindMessage(EMessageDbOLE.EstockState, ELabel.Elblexp) 'Pour le compte de
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockStateBook, ELabel.ETitle)
+        Me.cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockStateBook, ELabel.EcmdCancel)
+        Me.cmdReport.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockStateBook, ELabel.EcmdReport)
+        Me.lblDateEnd.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockStateBook, ELabel.ElblDateEnd)
+        Me.fraDate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockStateBook, ELabel.EfraDate)
+        SErrDate = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockStateBook, ELabel.EerrDate)
+        Me.lblexp.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADStockStateBook, ELabel.Elblexp) 'Pour le compte de
     End Sub
 
     Private Sub cmdReport_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdReport.Click

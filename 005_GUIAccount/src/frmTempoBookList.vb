@@ -8,7 +8,7 @@ Friend Class frmTempoBookList
 	Private MyList As New GUI.GTDBGrid
 	
 	''' <summary>
-	''' These values match the FindMessage indexes in group 50 used by LoadMessage. ELNew (5) has no
+	''' These values match the FindMessage indexes in group EUIADTempoBookList used by LoadMessage. ELNew (5) has no
 	''' button on this form.
 	''' </summary>
 	Private Enum ELabel
@@ -188,23 +188,23 @@ L0:
 
     Private Sub LoadMessage()
 
-        TL.Columns(0).Caption = MMessage.FindMessage(50, ELabel.EColCode)
-        TL.Columns(1).Caption = MMessage.FindMessage(50, ELabel.EColLabel)
+        TL.Columns(0).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBookList, ELabel.EColCode)
+        TL.Columns(1).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBookList, ELabel.EColLabel)
 
-        Me.Text = MMessage.FindMessage(50, ELabel.ETitle) ' Form
-        StatusMessage = MMessage.FindMessage(50, ELabel.EStatus) ' Status message
+        Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBookList, ELabel.ETitle) ' Form
+        StatusMessage = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBookList, ELabel.EStatus) ' Status message
 
         'Open
-        cmdOpen.Text = MMessage.FindMessage(50, ELabel.ELOpen)
+        cmdOpen.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBookList, ELabel.ELOpen)
 
         ' Delete
-        cmdDelete.Text = MMessage.FindMessage(50, ELabel.ELDelete)
+        cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBookList, ELabel.ELDelete)
 
         ' Close
-        cmdClose.Text = MMessage.FindMessage(50, ELabel.ELClose)
+        cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBookList, ELabel.ELClose)
 
         ' Display
-        cmdafficher.Text = MMessage.FindMessage(50, ELabel.EcmdAfficher)
+        cmdafficher.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTempoBookList, ELabel.EcmdAfficher)
     End Sub
 
     Private Function MakeReq() As String

@@ -91,7 +91,7 @@ Friend Class frmTermBookList
             Else
                 ' The position is stored before RefreshList, which reads it back through
                 ' GetCurRows to reselect a row.
-                GGlobal.ChangeCurRows(AccountMsg.EFormTermBookList, TL.Bookmark)
+                GGlobal.ChangeCurRows(EUIAccountDomain.EUIADTermBookList, TL.Bookmark)
                 RefreshList()
             End If
 
@@ -141,13 +141,13 @@ Friend Class frmTermBookList
         GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & Chr(32) & StatusMessage)
 
         If MyList.RowCount > 0 Then
-            If GGlobal.GetCurRows(AccountMsg.EFormTermBookList) = "" Then
+            If GGlobal.GetCurRows(EUIAccountDomain.EUIADTermBookList) = "" Then
                 TL.MoveFirst()
             Else
                 ' If moving to the saved bookmark fails, the error jumps to L0 and the previous
                 ' row is selected.
                 On Error GoTo L0
-                TL.MoveRelative(0, GGlobal.GetCurRows(AccountMsg.EFormTermBookList))
+                TL.MoveRelative(0, GGlobal.GetCurRows(EUIAccountDomain.EUIADTermBookList))
                 ' Stops here so a successful move does not fall through into L0.
                 Exit Sub
 L0:
@@ -172,7 +172,7 @@ L0:
 
     Private Sub frmTermBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
         ' The row position is saved here and on closing, so it can be restored later.
-        GGlobal.SaveCurRows(AccountMsg.EFormTermBookList, MyList.RowCount, TL.Bookmark)
+        GGlobal.SaveCurRows(EUIAccountDomain.EUIADTermBookList, MyList.RowCount, TL.Bookmark)
 
         GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
 
@@ -205,17 +205,17 @@ L0:
 
     Private Sub LoadMessage()
 
-        TL.Columns(ELabel.EColCode).Caption = GGlobal.MMessage.FindMessage(AccountMsg.EFormTermBookList, ELabel.EColCode)
-        TL.Columns(ELabel.EColLabel).Caption = GGlobal.MMessage.FindMessage(AccountMsg.EFormTermBookList, ELabel.EColLabel)
+        TL.Columns(ELabel.EColCode).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTermBookList, ELabel.EColCode)
+        TL.Columns(ELabel.EColLabel).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTermBookList, ELabel.EColLabel)
 
-        Me.Text = GGlobal.MMessage.FindMessage(AccountMsg.EFormTermBookList, ELabel.ETitle)
-        StatusMessage = GGlobal.MMessage.FindMessage(AccountMsg.EFormTermBookList, ELabel.EStatus)
+        Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTermBookList, ELabel.ETitle)
+        StatusMessage = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTermBookList, ELabel.EStatus)
 
-        cmdOpen.Text = GGlobal.MMessage.FindMessage(AccountMsg.EFormTermBookList, ELabel.ELOpen)
-        cmdDelete.Text = GGlobal.MMessage.FindMessage(AccountMsg.EFormTermBookList, ELabel.ELDelete)
-        cmdClose.Text = GGlobal.MMessage.FindMessage(AccountMsg.EFormTermBookList, ELabel.ELClose)
-        cmdafficher.Text = GGlobal.MMessage.FindMessage(AccountMsg.EFormTermBookList, ELabel.EcmdAfficher)
-        cmdGraphic.Text = GGlobal.MMessage.FindMessage(AccountMsg.EFormTermBookList, ELabel.EcmdGraphic)
+        cmdOpen.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTermBookList, ELabel.ELOpen)
+        cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTermBookList, ELabel.ELDelete)
+        cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTermBookList, ELabel.ELClose)
+        cmdafficher.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTermBookList, ELabel.EcmdAfficher)
+        cmdGraphic.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADTermBookList, ELabel.EcmdGraphic)
 
     End Sub
 
@@ -253,7 +253,7 @@ L0:
         ' Cancel is read and written back unchanged, so closing is never cancelled here.
         Dim Cancel As Short = eventArgs.Cancel
 
-        GGlobal.SaveCurRows(AccountMsg.EFormTermBookList, MyList.RowCount, TL.Bookmark)
+        GGlobal.SaveCurRows(EUIAccountDomain.EUIADTermBookList, MyList.RowCount, TL.Bookmark)
 
         eventArgs.Cancel = Cancel
 

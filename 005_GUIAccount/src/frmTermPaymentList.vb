@@ -201,16 +201,16 @@ L0:
 	End Sub
 	
 	Private Sub LoadMessage()
-		TL.Columns(ELabel.EColCode).Caption = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.EColCode)
-		TL.Columns(ELabel.EColLabel).Caption = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.EColLabel)
+		TL.Columns(ELabel.EColCode).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADTermPaymentList, ELabel.EColCode)
+		TL.Columns(ELabel.EColLabel).Caption = MMessage.FindMessage(EUIAccountDomain.EUIADTermPaymentList, ELabel.EColLabel)
 
-		Me.Text = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.ETitle)
-		StatusMessage = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.EStatus)
-		cmdOpen.Text = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.ELOpen)
-		cmdDelete.Text = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.ELDelete)
-		cmdClose.Text = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.ELClose)
-		cmdAfficher.Text = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.EcmdAfficher)
-		cmdGraphic.Text = MMessage.FindMessage(ETypeMessage.EMNormalLabel, ELabel.EcmdGraphic)
+		Me.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermPaymentList, ELabel.ETitle)
+		StatusMessage = MMessage.FindMessage(EUIAccountDomain.EUIADTermPaymentList, ELabel.EStatus)
+		cmdOpen.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermPaymentList, ELabel.ELOpen)
+		cmdDelete.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermPaymentList, ELabel.ELDelete)
+		cmdClose.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermPaymentList, ELabel.ELClose)
+		cmdAfficher.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermPaymentList, ELabel.EcmdAfficher)
+		cmdGraphic.Text = MMessage.FindMessage(EUIAccountDomain.EUIADTermPaymentList, ELabel.EcmdGraphic)
 	End Sub
 	
 	Private Function MakeReq() As String

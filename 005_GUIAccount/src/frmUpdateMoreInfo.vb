@@ -5,7 +5,7 @@ Friend Class frmUpdateMoreInfo
 	
 	
 	''' <summary>
-	''' Message indexes within group 56, so the order must match that message table.
+	''' Message indexes within group EUIADUpdateMoreInfo, so the order must match that message table.
 	''' </summary>
 	Private Enum ELabel
 		ETitle = 0
@@ -78,7 +78,7 @@ Friend Class frmUpdateMoreInfo
 				Loop 
 			End If
 			
-			SelectedItems = UpgradeSupport.GUIGUIGlobal_definst.GU.AskItems(MoreInfoSetItems, Nothing, GGlobal.MMessage.FindMessage(16, 1),  _
+			SelectedItems = UpgradeSupport.GUIGUIGlobal_definst.GU.AskItems(MoreInfoSetItems, Nothing, GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADChooseItem, 1),  _
 			String.Empty, System.Windows.Forms.SelectionMode.One, True, False, Me.Icon)
 			' Cancelling or choosing nothing clears the value to replace. Through GMskValue_Change
 			' this disables cmdUpdate.
@@ -103,7 +103,7 @@ Friend Class frmUpdateMoreInfo
 		
 		' DefaultButton2 makes No the default, so pressing Enter through AcceptButton cannot
 		' confirm the bulk replace.
-		Rep = MsgBox(GGlobal.MMessage.FindMessage(56, ELabel.ELBeforeUpdate), MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, GGlobal.MMessage.FindMessage(56, ELabel.ELBeforeUpdateTitle))
+		Rep = MsgBox(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADUpdateMoreInfo, ELabel.ELBeforeUpdate), MsgBoxStyle.Question + MsgBoxStyle.YesNo + MsgBoxStyle.DefaultButton2, GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADUpdateMoreInfo, ELabel.ELBeforeUpdateTitle))
 		If Rep = MsgBoxResult.Yes Then
 			If CurrentMoreInfo.MIType = GData.GDeclaration.EMoreInfoType.EMIList OrElse CurrentMoreInfo.MIType = GData.GDeclaration.EMoreInfoType.EMICalendar Then
 				' List and calendar fields take the list selection as it is at confirmation time.
@@ -111,7 +111,7 @@ Friend Class frmUpdateMoreInfo
 			End If
 			'lancer la requete qui remplace l'ancienne valeur de MoreInfo par la nouvelle
 			If UpgradeSupport.GAccountGAGlobal_definst.GA.UpdateMoreInfo(CurrentMoreInfo, Cwp, Cip, True) Then 
-				Call GUI.GMessageBox.Information(GGlobal.MMessage.FindMessage(56, ELabel.ELUpdateOK), GGlobal.MMessage.FindMessage(56, ELabel.ELUpdateOKTitle)) 
+				Call GUI.GMessageBox.Information(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADUpdateMoreInfo, ELabel.ELUpdateOK), GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADUpdateMoreInfo, ELabel.ELUpdateOKTitle)) 
 			End If
 		End If
 		Cursor = System.Windows.Forms.Cursors.Default
@@ -229,12 +229,12 @@ Friend Class frmUpdateMoreInfo
 	End Sub
 	
 	Private Sub LoadMessage()
-		Text = GGlobal.MMessage.FindMessage(56, ELabel.ETitle)
-		lblMoreInfo.Text = GGlobal.MMessage.FindMessage(56, ELabel.ElblMoreInfo)
-		lblValue.Text = GGlobal.MMessage.FindMessage(56, ELabel.ElblValue)
-		lblUpdate.Text = GGlobal.MMessage.FindMessage(56, ELabel.ElblUpdate)
-		cmdUpdate.Text = GGlobal.MMessage.FindMessage(56, ELabel.EcmdUpdate)
-		cmdClose.Text = GGlobal.MMessage.FindMessage(56, ELabel.EcmdClose)
+		Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADUpdateMoreInfo, ELabel.ETitle)
+		lblMoreInfo.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADUpdateMoreInfo, ELabel.ElblMoreInfo)
+		lblValue.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADUpdateMoreInfo, ELabel.ElblValue)
+		lblUpdate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADUpdateMoreInfo, ELabel.ElblUpdate)
+		cmdUpdate.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADUpdateMoreInfo, ELabel.EcmdUpdate)
+		cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADUpdateMoreInfo, ELabel.EcmdClose)
 	End Sub
 	
 	Private Sub UpdateContext()

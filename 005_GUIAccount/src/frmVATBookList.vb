@@ -259,16 +259,16 @@ ErrPosition:
 		'Charge et affiche les messages
 		'***************************************************************************************************
 		
-		Me.TL.Columns(ELabel.EColCode).Caption = GGlobal.MMessage.FindMessage(68, ELabel.EColCode)
-		Me.TL.Columns(ELabel.EColLabel).Caption = GGlobal.MMessage.FindMessage(68, ELabel.EColLabel)
-		Me.Text = GGlobal.MMessage.FindMessage(68, ELabel.ETitle)
-		Me.StatusMessage = GGlobal.MMessage.FindMessage(68, ELabel.EStatus)
+		Me.TL.Columns(ELabel.EColCode).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADVATBookList, ELabel.EColCode)
+		Me.TL.Columns(ELabel.EColLabel).Caption = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADVATBookList, ELabel.EColLabel)
+		Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADVATBookList, ELabel.ETitle)
+		Me.StatusMessage = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADVATBookList, ELabel.EStatus)
 		
-		Me.cmdOpen.Text = GGlobal.MMessage.FindMessage(68, ELabel.ELOpen)
-		Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(68, ELabel.ELDelete)
-		Me.cmdClose.Text = GGlobal.MMessage.FindMessage(68, ELabel.ELClose)
-		Me.cmdafficher.Text = GGlobal.MMessage.FindMessage(68, ELabel.EcmdAfficher)
-		Me.cmdGraphic.Text = GGlobal.MMessage.FindMessage(68, ELabel.EcmdGraphic)
+		Me.cmdOpen.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADVATBookList, ELabel.ELOpen)
+		Me.cmdDelete.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADVATBookList, ELabel.ELDelete)
+		Me.cmdClose.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADVATBookList, ELabel.ELClose)
+		Me.cmdafficher.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADVATBookList, ELabel.EcmdAfficher)
+		Me.cmdGraphic.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADVATBookList, ELabel.EcmdGraphic)
 	End Sub
 	
 	Private Function MakeReq() As String
