@@ -79,7 +79,7 @@ Friend Class frmStockControlBookList
 			Else
 				' The current row is saved before the reload so RefreshList can return to the same
 				' position, or to the row before it once the last row is gone.
-				GGlobal.ChangeCurRows(CStr(GUIGlobal.ECur.ECurStockControlBookList), CStr(TL.Bookmark))
+				GGlobal.ChangeCurRows(CStr(EUIAccountDomain.EUIADStockControlBookList), CStr(TL.Bookmark))
 				RefreshList()
 			End If
 			Cursor = System.Windows.Forms.Cursors.Default
@@ -119,7 +119,7 @@ Friend Class frmStockControlBookList
         GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, MyList.RowCount & " " & StatusMessage)
 
         If MyList.RowCount > 0 Then
-            lBook = GGlobal.GetCurRows(GUIGlobal.ECur.ECurStockControlBookList)
+            lBook = GGlobal.GetCurRows(EUIAccountDomain.EUIADStockControlBookList)
             If lBook = String.Empty Then
                 TL.MoveFirst()
             Else
@@ -127,7 +127,7 @@ Friend Class frmStockControlBookList
 
                 ' Moves to the row saved for this list. If that row no longer exists, the error
                 ' handler steps back one row instead.
-                TL.MoveRelative(0, CInt(GGlobal.GetCurRows(GUIGlobal.ECur.ECurStockControlBookList)))
+                TL.MoveRelative(0, CInt(GGlobal.GetCurRows(EUIAccountDomain.EUIADStockControlBookList)))
                 ' Leaves before the handler label so a successful move is not followed by
                 ' MovePrevious.
                 Exit Sub
@@ -155,7 +155,7 @@ ErrorHandler:
 	Private Sub frmStockControlBookList_Deactivate(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Deactivate
 		' The row count and bookmark are saved here and when closing, so the selection is restored
 		' on the next visit.
-		GGlobal.SaveCurRows(CStr(GUIGlobal.ECur.ECurStockControlBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
+		GGlobal.SaveCurRows(CStr(EUIAccountDomain.EUIADStockControlBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 		' The status panel belongs to the main window, so it is cleared when this list loses
 		' focus.
 		GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, "")
@@ -227,7 +227,7 @@ ErrorHandler:
 	Private Sub frmStockControlBookList_Closing(ByVal eventSender As System.Object, ByVal eventArgs As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 		Dim Cancel As Short = CShort(eventArgs.Cancel)
 		
-		GGlobal.SaveCurRows(CStr(GUIGlobal.ECur.ECurStockControlBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
+		GGlobal.SaveCurRows(CStr(EUIAccountDomain.EUIADStockControlBookList), CShort(MyList.RowCount), CStr(TL.Bookmark))
 		eventArgs.Cancel = Cancel
 	End Sub
 	
