@@ -365,8 +365,8 @@ Friend Class frmCertificationList
     ''' </summary>
     Private Sub LoadMessage()
         gpBoxFilters.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EFilterGroup)
-        lblDeb.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPeriodFromBeginDate)
-        lblEnd.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPeriodFromEndDate)
+        lblDeb.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EBegin)
+        lblEnd.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEnd)
         chkNotCertified.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EFilterNotCertified)
 
         cmdList.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGList)
@@ -380,8 +380,8 @@ Friend Class frmCertificationList
 
         Me.Text = GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EFrmTitle)
 
-        cmdPrint.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPrint)
-        cmdClose.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGClose)
+        cmdPrint.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EcmdPrint)
+        cmdClose.Text = GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EClose)
     End Sub
 
     ''' <summary>
@@ -654,8 +654,8 @@ Friend Class frmCertificationList
         Dim startDate As New GBDate(CDate(mskDateDeb.Text))
         Dim EndDate As New GBDate(CDate(mskDateEnd.Text))
 
-        criterions.Add("FRHBeginDate='" & GB.VBtoCR(GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPeriodFromBeginDate)) & " " & startDate.DateFormatString() & "'")
-        criterions.Add("FRHEndDate='" & GB.VBtoCR(GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EGPeriodFromEndDate)) & " " & EndDate.DateFormatString() & "'")
+        criterions.Add("FRHBeginDate='" & GB.VBtoCR(GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EBegin)) & " " & startDate.DateFormatString() & "'")
+        criterions.Add("FRHEndDate='" & GB.VBtoCR(GU.Translator.GetGlobalMessage(GUI.GDeclaration.EGGUIDglobalMessages.EEnd)) & " " & EndDate.DateFormatString() & "'")
         If chkNotCertified.Checked Then
             criterions.Add("FRHNotCertified='" & GB.VBtoCR(GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADCertificationList, ELabel.EReportFilterOnlyNotCertifiedShift)) & "'")
         Else
