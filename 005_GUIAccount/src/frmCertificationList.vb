@@ -671,7 +671,7 @@ Friend Class frmCertificationList
         Dim report As New GReportCertification()
         Dim made As Boolean = report.Make(certifications, title, criterions)
         If made Then
-            report.Edit(GUI.GReportViewer.DestinationEnum.Preview)
+            report.Edit(GUI.GReportViewer.DestinationEnum.EWindow)
 
             ' The period is remembered only after a successful report. The next opening of the
             ' form starts from these dates.
