@@ -244,9 +244,9 @@ Friend Class frmCriteria
 	
 	Private Sub LoadcmbEgality()
 		cmbEgality.Items.Clear()
-		Dim oneToOneRelationStruct As New OneToOneRelationStruct(EEgalCriteria.EEgal, GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EGEqualCriteria.EEgal))
+		Dim oneToOneRelationStruct As New OneToOneRelationStruct(EEgalCriteria.EEgal, GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EEgalCriteria.EEgal))
 		cmbEgality.Items.Add(oneToOneRelationStruct)
-		oneToOneRelationStruct = New OneToOneRelationStruct(EEgalCriteria.ENoEgal, GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EGEqualCriteria.ENoEgal))
+		oneToOneRelationStruct = New OneToOneRelationStruct(EEgalCriteria.ENoEgal, GGlobal.MMessage.FindMessage(EUIAccountDomain.EUIADEgalCriteria, EEgalCriteria.ENoEgal))
 		cmbEgality.Items.Add(oneToOneRelationStruct)
 	End Sub
 	
