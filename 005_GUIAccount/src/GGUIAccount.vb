@@ -49,7 +49,7 @@ Friend Class GGUIAccount
         If OK Then
             OK = UpgradeSupport.GUIGUIGlobal_definst.GU.Init()
             ' The splash is shown only after GU.Init, because it is a GU call.
-            If WithSplash Then UpgradeSupport.GUIGUIGlobal_definst.GU.ShowSplash(GPLApplication.ApplicationEnum.GPLAccount)
+            If WithSplash Then UpgradeSupport.GUIGUIGlobal_definst.GU.ShowSplash(GPLApplication.ApplicationEnum.EApplicationAccount)
         End If
         If OK Then OK = UpgradeSupport.GUIGeskiGUIGlobal_definst.GUG.Init()
         If OK Then OK = UpgradeSupport.GDataGDGlobal_definst.GD.Init()
