@@ -63,7 +63,7 @@ Friend Class frmDeskStockState
         VDateEnd.Value = CDate(mskDateEnd.Text)
         report.Header(GGlobal.UI.company, lstExp.defText, VDateEnd)
 
-        report.Edit(0)
+        report.Edit(GUI.GReportViewer.DestinationEnum.EWindow)
 
         GGlobal.mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         Me.Cursor = System.Windows.Forms.Cursors.Default

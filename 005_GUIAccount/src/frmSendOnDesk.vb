@@ -69,7 +69,7 @@ Partial Friend Class frmSendOnDesk
         ' the 23:59:59 bound given to Make.
         mDateEnd.Value = CDate(mskDateEnd.Text)
         mSOD.Header(UI.company, lstExp.defText, mDateEnd)
-        mSOD.Edit(0)
+        mSOD.Edit(GUI.GReportViewer.DestinationEnum.EWindow)
         mdiMainForm.MyStatusBar.State(GUI.GDeclaration.SBStateErrors.SBSEReady, String.Empty)
         Me.Cursor = Cursors.Default
     End Sub
