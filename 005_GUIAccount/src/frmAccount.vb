@@ -1395,15 +1395,15 @@ Friend Class frmAccount
         LogFile.Reset()
         If ret Then
             ' Each test gets its own message list, and GetList refills Col before each call.
-            GGlobal.MMessage.GetList(8, Col)
+            GGlobal.MMessage.GetList(EUIAccountDomain.EUIADSaleBookGrpCriteria, Col)
             ret = SaleBookReport.Test(UI.company.Code, StartDate, EndDate, Col, LogFile, MyStatusBar)
         End If
         If ret Then
-            GGlobal.MMessage.GetList(10, Col)
+            GGlobal.MMessage.GetList(EUIAccountDomain.EUIADListPaymentGrpCriteria, Col)
             ret = ListPaymentReport.Test(UI.company.Code, StartDate, EndDate, Col, LogFile, MyStatusBar)
         End If
         If ret Then
-            GGlobal.MMessage.GetList(37, Col)
+            GGlobal.MMessage.GetList(EUIAccountDomain.EUIADCancelBookGrpCriteria, Col)
             ret = CancelBookReport.Test(UI.company.Code, StartDate, EndDate, Col, LogFile, MyStatusBar)
         End If
         ' Clears the status bar whatever the outcome, before the result box is shown.
