@@ -48,42 +48,6 @@ Module GGlobal
         EFocusMdi
     End Enum
 
-    ''' <summary>Message groups of the ticket-number check (values of EUIAccountDomain).</summary>
-    Public Enum EPHFMessages As Integer
-        EPHCheckTicketNumber = GDeclaration.EUIAccountDomain.EUIADCheckTicketNumber
-        EPHCriterias = GDeclaration.EUIAccountDomain.EUIADCheckTicketNumberGrpCriteria
-        EPHEGAL = GDeclaration.EUIAccountDomain.EUIADEgalCriteria
-    End Enum
-
-    ''' <summary>Message groups of the tempo book (values of EUIAccountDomain).</summary>
-    Public Enum MNEmplacement As Integer
-        EMNGBReportBook = GDeclaration.EUIAccountDomain.EUIADTempoBook
-        EMNGB = GDeclaration.EUIAccountDomain.EUIADEgalCriteria
-        EMNGBAccount = GDeclaration.EUIAccountDomain.EUIADReportCriteria
-    End Enum
-
-    ''' <summary>The status-bar state of an idle window (GStatusBar.State's first argument).</summary>
-    Public Enum EStateProgram As Integer
-        EEtat_Stable = 1
-    End Enum
-
-    Public Enum EStatusBarConstant As Integer
-        ESecondState = 1
-    End Enum
-
-    ''' <summary>The main window's status-bar panels, as the list windows name them.</summary>
-    Public Class mdiMain
-        Public Enum EPanel As Integer
-            EPanelMsgListEntr = 1
-        End Enum
-    End Class
-
-    Public Class StatusBar
-        Public Enum EPanel As Integer
-            EListApp = 1
-        End Enum
-    End Class
-
     Public Enum EShowMdiAction
         ENone
         EDisplayReport

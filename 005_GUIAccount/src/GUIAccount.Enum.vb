@@ -99,11 +99,6 @@ Module GDeclaration
         ERTRecycledKeycardBook = 33
         ERTAnomaliesBook = 34
         ERTDTAOrderCheck = 35
-        ''' <summary>
-        ''' The card books store their models under ESaleJournal + the card type
-        ''' (GReport.GCardBook.ECBCardTypeConst), which gives the ERTCardBook* type the list queries.
-        ''' </summary>
-        ESaleJournal = 12
     End Enum
     ''' <summary>
     ''' Explicit values restart the count. 10, 22 and 31 are skipped, and ERCExternalref ends at 44.
@@ -270,15 +265,6 @@ Module GDeclaration
         EUIADCashStateIncident
     End Enum
 
-    ''' <summary>Message groups under the names some windows give them (values of EUIAccountDomain).</summary>
-    Public Enum ENamesMessageClass As Integer
-        ENMCLoadingDay = EUIAccountDomain.EUIADLoading
-    End Enum
-
-    Public Enum EFormID As Integer
-        EfrmAccountOptions = EUIAccountDomain.EUIADConfig
-    End Enum
-
     ''' <summary>The months as the calendar control numbers them, from 1.</summary>
     Public Enum EMonth As Integer
         EMJanuary = 1
@@ -294,92 +280,15 @@ Module GDeclaration
         EMNovember
         EMDecember
     End Enum
-    ' The names below are the ones the windows give to the message groups, the current-row keys
-    ' and the status-bar states they use; each takes the value of the EUIAccountDomain group (or
-    ' the value) it stands for, as the sibling windows write it.
-    Public Enum EMessages As Integer
-        EClassReportMoreInfoBook = EUIAccountDomain.EUIADMoreInfoBook
-        EClassGRP = EUIAccountDomain.EUIADMoreInfoBookGrpCriteria
-        EClassEgalite = EUIAccountDomain.EUIADEgalCriteria
-    End Enum
-
-    Public Enum ENumMsg As Integer
-        enuCancelBook = EUIAccountDomain.EUIADCancelBook
-        enuReportCriteria = EUIAccountDomain.EUIADReportCriteria
-        enuEqual = EUIAccountDomain.EUIADEgalCriteria
-    End Enum
-
-    Public Enum EModule As Integer
-        ETerminalBook = EUIAccountDomain.EUIADTermBook
-        EModuleReport = EUIAccountDomain.EUIADReportCriteria
-        ETermBookCol = EUIAccountDomain.EUIADEgalCriteria
-    End Enum
-
-    Public Enum EModels As Integer
-        EReports = EUIAccountDomain.EUIADSkiBook
-        EReportCriteria = EUIAccountDomain.EUIADReportCriteria
-        EGuideContexte = EUIAccountDomain.EUIADEgalCriteria
-        ERefUnit = EUIAccountDomain.EUIADRefUnit
-    End Enum
-
-    Public Enum ERM As Integer
-        EReports = EModels.EReports
-    End Enum
-
-    Public Enum EGuideContexteNumMessage As Integer
-        EEqual = EEgalCriteria.EEgal
-        ENotEqual = EEgalCriteria.ENoEgal
-    End Enum
-
-    Public Enum EGEqualCriteria As Integer
-        EEgal = EEgalCriteria.EEgal
-        ENoEgal = EEgalCriteria.ENoEgal
-    End Enum
-
+    ' The names below are the ones single windows give to a text, a message group or a value;
+    ' each takes the value it stands for.
     Public Enum EReportsNumMessage As Integer
         EReportRefUnit = 0
     End Enum
 
-    Public Enum eMsg As Integer
-        ECrowdsBook = EUIAccountDomain.EUIADCrowdsBookList
-    End Enum
-
-    Public Enum EMessageFile As Integer
-        EAnomaliesBook = EUIAccountDomain.EUIADAnomaliesBookList
-    End Enum
-
-    Public Enum AccountMsg As Integer
-        EFormTermBookList = EUIAccountDomain.EUIADTermBookList
-    End Enum
-
-    Public Const EUnitBookList As Integer = EUIAccountDomain.EUIADRefUnitBookList
-    Public Const ECancelBook As Integer = EUIAccountDomain.EUIADCancelBookList
-    Public Const EcCancelBookList As Integer = EUIAccountDomain.EUIADCancelBookList
     Public Const EOL As String = vbCrLf
 
-    Public Class GLApplication
-        Public Enum EProMDI As Integer
-            ECFBLIST = EUIAccountDomain.EUIADFreeBookList
-        End Enum
-    End Class
-
-    Public Class ModCom
-        Public Enum EReferedMessage As Integer
-            EReportPrintedOnDesk = EUIAccountDomain.EUIADPrintedOnDeskBook
-        End Enum
-    End Class
-
-    Public Enum EMessageDbOLE As Integer
-        EstockState = EUIAccountDomain.EUIADStockStateBook
-    End Enum
-
-    Public Enum ETypeMessage As Integer
-        EMNormalLabel = EUIAccountDomain.EUIADTermPaymentList
-    End Enum
-
     Public Enum EMessageLib As Integer
-        ELCriteriaCaption = EUIAccountDomain.EUIADfrmCriteria
-        ELEqualCriteria = EUIAccountDomain.EUIADEgalCriteria
         ELError = EUIAccountDomain.EUIADAnomaliesBookGrpCriteria
         ' The contract types: GData's message group 60 (GGlobal.GetContractTypeLabels).
         EIContractType = 60
@@ -397,36 +306,6 @@ Module GDeclaration
         EValidity = EReportCriteria.ERCValidityDate
         EInvoiceEntries = EReportCriteria.ERCSaleDeposit
         EPrestationInvoice = EReportCriteria.ERCOperationType
-    End Enum
-
-    ''' <summary>Domains of the grouping lists (message groups).</summary>
-    Public Enum EDomain As Integer
-        EGRPCriteres = EUIAccountDomain.EUIADMoreInfoBookGrpCriteria
-        EDCumul = EUIAccountDomain.EUIADMIPaymentBookGrpCriteria
-    End Enum
-
-    Public Enum ELanguageDomain As Integer
-        EldSaleStudy = EUIAccountDomain.EUIADTempoBookGrpCriteria
-    End Enum
-
-    Public Enum ETables As Integer
-        ECountry = EUIAccountDomain.EUIADSkiBookGrpCriteria
-    End Enum
-
-    Public Enum EListDomains As Integer
-        ELCheckTicketNumberDomain = EUIAccountDomain.EUIADCheckTicketNumberGrpCriteria
-    End Enum
-
-    Public Enum ELanguage As Integer
-        EreportMsg = EUIAccountDomain.EUIADRefUnitBook
-        ECriteria = EUIAccountDomain.EUIADReportCriteria
-        EEgalCriteria = EUIAccountDomain.EUIADEgalCriteria
-        EDFFeature = EUIAccountDomain.EUIADRefUnit
-    End Enum
-
-    Public Enum EReferencesDomain As Integer
-        EDOMRefUnit = EUIAccountDomain.EUIADRefUnit
-        EDOMRefBookGRP = EUIAccountDomain.EUIADRefUnitBookGrpCriteria
     End Enum
 
     Public Enum EDefaultRefUnit As Integer
@@ -461,42 +340,8 @@ Module GDeclaration
         ECTDaySaturneHoliday = ECalendarType.ECTDaySaturneHoliday
     End Enum
 
-    Public Enum enumRefUnit As Integer
-        Year = GData.GDeclaration.ERefUnit.year
-    End Enum
-
     ''' <summary>Columns of the model lists: code and label.</summary>
     Public Enum eCol As Integer
         ELast = 2
-    End Enum
-
-    ''' <summary>Report destinations (0: the viewer window).</summary>
-    Public Enum EDirection As Integer
-        EDScreen = 0
-    End Enum
-
-    Public Enum ETVReports As Integer
-        EPreview = EDirection.EDScreen
-    End Enum
-
-    ''' <summary>The status-bar state of an idle window (GStatusBar.State's first argument).</summary>
-    Public Enum EStatusBarMessageIndex As Integer
-        EReadv = 1
-    End Enum
-
-    Public Enum EStatusBarPanel As Integer
-        ECurState = 1
-    End Enum
-
-    Public Enum EStatusBarState As Integer
-        Ready = 1
-    End Enum
-
-    Public Enum GXState As Integer
-        Ready = 1
-    End Enum
-
-    Public Enum EInfoItem As Integer
-        EReady = 1
     End Enum
 End Module
