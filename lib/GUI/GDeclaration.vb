@@ -11,30 +11,9 @@ Public Class GDeclaration
     Public Enum ETypeMessageBox
         ' Deleting the selected item or row.
         EDelete = 0
-        EConfirmDelete = 0
-        EDeleteMessageBox = 0
-        EDeleteRecord = 0
-        EDelLine = 0
-        EEmpty = 0
-        EMBConfirmation = 0
-        EMBDelete = 0
-        EMessageDelete = 0
-        EQuestion = 0
-        ETBDelete = 0
-        ETMBClassicQuestion = 0
-        ETMBConfirmDeletion = 0
-        ETMBDelete = 0
-        ETMBQuestion = 0
-        EBoolQuestion = 0
-        ETMBYesNo = 0
-        False_m = 0
-        MQuest = 0
-        Question = 0
         SuppressBatch = 0
         YESNO = 0
         EMBYesOrNo = 0
-        EContinue = 0
-        EDeleteWarning = 0
         ' Closing a window whose changes were not saved.
         EAllowCancel = 1
         ETValidation = 1
@@ -55,40 +34,19 @@ Public Class GDeclaration
     ''' </summary>
     Public Enum EGGUIDglobalMessages
         EDGMOK = 1
-        EAC = 1
         EDGMCancel = 2
-        EAN = 2
         EClose = 3
-        EGClose = 3
         EGOpen = 4
         EGList = 5
         EcmdPrint = 6
-        EGPrint = 6
         EExecute = 7
         EDateApply = 8
         EBegin = 9
-        EGPeriodFromBeginDate = 9
         EEnd = 10
-        EGPeriodFromEndDate = 10
         ETrueMess = 11
         EFalseMess = 12
         EGGUILLine = 13
         EEdit = 14
-        CMD_EDIT = 14
-        CNEditData = 14
-        EEditCommand = 14
-        EGGmdiMDIForm_mnuEdit = 14
-        EGGMEdit = 14
-        EGGUIDgmModi = 14
-        EGMBtEdit = 14
-        EGMEdit = 14
-        EGUIEdit = 14
-        EMGBCmdCriteria = 14
-        EAFormatDescription = 14
-        EcmdEdit = 14
-        EGuideDictModify = 14
-        Modify = 14
-        EGUICmdEdit = 14
         ' Captions of the library's own dialogs.
         EPeriod = 15
         EToday = 16
@@ -145,13 +103,6 @@ Public Enum EGUIDaylabel
     EDLSaturday
     EDLSunday
 End Enum
-
-''' <summary>The status bar's states, as GStatusBar.State takes them.</summary>
-Public Class Statusbar
-    Public Enum EStateConstant
-        EState_Ready = 1
-    End Enum
-End Class
 
 ''' <summary>
 ''' Calendar kinds (column Type of table Calendar) that the GUI windows list; the values follow
