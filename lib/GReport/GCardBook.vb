@@ -1,5 +1,5 @@
 ''' <summary>
-''' The card books: the card types, each giving its book's report type (ESaleJournal + the card
+''' The card books: the card types, each giving its book's report type (ERTCardBook + the card
 ''' type: 12, 15, 16, 20, as the model lists query) and the messages of its title (30 + type).
 ''' </summary>
 Public Class GCardBook

@@ -49,12 +49,6 @@ Public Module GDeclaration
         ECRAnomalieCode
         ERCSupervisorCode
         ERCExternalref
-        ''' <summary>The stock control book's first criterion of a new row: a date, as ERCValidityDate.</summary>
-        ERCvaluedate = ERCValidityDate
-        ''' <summary>The crowds book names its grouping list's message domain (its groupings) with this.</summary>
-        ERCGrpCrowd = 74
-        ''' <summary>The crowds book names its sample-unit list's message domain with this.</summary>
-        ERCCalendarUnite = 77
     End Enum
 
     Public Enum EEgalCriteria As Integer
@@ -67,7 +61,7 @@ Public Module GDeclaration
         ECTStatistic
     End Enum
 
-    ''' <summary>Report types of the models; ESaleJournal + a card type gives the card books'.</summary>
+    ''' <summary>Report types of the models; ERTCardBook + a card type gives the card books'.</summary>
     Public Enum EReportType As Integer
         ERTSaleBook = 0
         ERTListPayment
@@ -82,7 +76,6 @@ Public Module GDeclaration
         ERTTempoBook
         ERTTempoDoublon
         ERTCardBook = 12
-        ESaleJournal = 12
         ERTStartBook = 26
         ERTMIPaymentBook = 28
         ERTVATBook = 29
@@ -102,10 +95,6 @@ Public Module GDeclaration
     ''' <summary>The chart a report is drawn as; none for a plain table.</summary>
     Public Enum EGraphicType As Integer
         EGTNone = 0
-        EGTNoGraphic = 0
-        EGTNotChoiced = 0
-        EGraNone = 0
-        ENone = 0
         EGTBar = 1
         EGTLine = 2
         EGTPie = 3
@@ -117,7 +106,6 @@ Public Module GDeclaration
     ''' </summary>
     Public Enum ESaleBookGrpCriteria As Integer
         ESBGNone = 0
-        EGrp1None = 0
         ESBGUser = 1
         ESBGCashDeskModel = 2
         ESBGCashDesk = 3
@@ -189,15 +177,10 @@ Public Module GDeclaration
         ECContractCustomer = EReportCriteria.ERCContractCustomer
     End Enum
 
-    ''' <summary>Unit of the crowds book's sample frequency (codes of its list, message domain ERCCalendarUnite).</summary>
+    ''' <summary>Unit of the crowds book's sample frequency (codes of its list, message domain EUIADCrowdsBookEchantillon).</summary>
     Public Enum ECalendarUnite As Integer
         ECATMinutes = 16
         ECATHours = 17
-    End Enum
-
-    ''' <summary>Message domains of the accounting program's grouping lists that the books name here.</summary>
-    Public Enum EDomain As Integer
-        EDStockControlBookGrp = 45
     End Enum
 
     ''' <summary>Anomalies that the anomalies book finds in the accounting data (GR.MakeErrorItemList).</summary>

@@ -10,7 +10,7 @@ Public Class GReportCardBook
 
     Protected Overrides ReadOnly Property ReportType() As Integer
         Get
-            Return EReportType.ESaleJournal + mCardType
+            Return EReportType.ERTCardBook + mCardType
         End Get
     End Property
 
