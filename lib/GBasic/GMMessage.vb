@@ -4,12 +4,6 @@
 ''' GMDB.DSNName). Texts are read once and kept.
 ''' </summary>
 Public Class GMMessage
-    ''' <summary>Domains of the message database named by section.</summary>
-    Public Enum ESection
-        ''' <summary>The list of stock control book models (005's EUIADStockControlBookList).</summary>
-        ESectionStockControlBookList = 47
-    End Enum
-
     Private ReadOnly mDB As New GMDB
     Private ReadOnly mCache As New Dictionary(Of String, String)
     Private mList As List(Of GMessage)

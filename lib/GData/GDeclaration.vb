@@ -318,11 +318,6 @@ Public Module GDeclaration
         EMDTraceLevel = 62
     End Enum
 
-    ''' <summary>Domains of the report grouping lists in the accounting program's texts (the VAT book's: 67).</summary>
-    Public Enum EDomain
-        EDRptVATBook = 67
-    End Enum
-
     ''' <summary>
     ''' Languages, by the same numbers as the automat's own language list (its converters map by
     ''' number); NoLng is the text used when a language has none.

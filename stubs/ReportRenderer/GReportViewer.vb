@@ -10,7 +10,6 @@ Public Class GReportViewer
     ''' <summary>Where a report goes; each destination the callers name opens this viewer.</summary>
     Public Enum DestinationEnum
         EWindow = 0
-        Preview = 0
         RPTPreview = 0
         ToViewerMaximzed = 0
     End Enum
