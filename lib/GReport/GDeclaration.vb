@@ -1,8 +1,7 @@
 ''' <summary>
 ''' The report library's enums. EReportCriteria, EEgalCriteria, ECriteriaType and EReportType take
 ''' the values of the accounting program's own GDeclaration, as both are stored in the report
-''' models (Report.RType, ReportCriteria.Criteria). Where the callers name one member in several
-''' ways, the names share one value.
+''' models (Report.RType, ReportCriteria.Criteria).
 ''' </summary>
 Public Module GDeclaration
 
