@@ -44,17 +44,10 @@ Public Class WindowTests
                                          Book.lstGrp1.BoundText = CStr(GReport.GDeclaration.ESaleBookGrpCriteria.ESBGUser)
                                          Book.cmdReport.PerformClick()
                                          Assert.Equal(24.0, CDbl(Report().Select("RowType='G1' AND Group1='USR User'").Single()("SAmount")))
-                                         OnDialog(Of frmNewModel)(Sub(Dialog)
-                                                                      Dialog.mskCode.Text = "USERS"
-                                                                      Dialog.mskLabel.Text = "By user"
-                                                                      Dialog.cmdOK.PerformClick()
-                                                                  End Sub, Sub() Book.cmdSave.PerformClick())
+                                         SaveAsNewModel(Sub() Book.cmdSave.PerformClick(), "USERS", "By user")
                                          Book.Close()
 
-                                         OnDialog(Of frmSaleBookList)(Sub(List)
-                                                                          Activated(List)
-                                                                          List.cmdOpen.PerformClick()
-                                                                      End Sub, Sub() Main.mnuModelSaleBook.PerformClick())
+                                         OpenFromModelList(Of frmSaleBookList)(Main.mnuModelSaleBook)
                                          Dim Model As mdiSaleBook = Application.OpenForms.OfType(Of mdiSaleBook)().Last()
                                          Assert.EndsWith(" - USERS", Model.Text)
                                          Model.cmdReport.PerformClick()
@@ -142,6 +135,14 @@ Public Class WindowTests
                                  End Sub, Save)
     End Sub
 
+    ''' <summary>Opens the model list of Menu and opens its current model, as a user does.</summary>
+    Private Shared Sub OpenFromModelList(Of T As Form)(ByVal Menu As MenuItem)
+        OnDialog(Of T)(Sub(List)
+                           Activated(List)
+                           CType(List.Controls.Find("cmdOpen", True).Single(), Button).PerformClick()
+                       End Sub, AddressOf Menu.PerformClick)
+    End Sub
+
     <Fact>
     Public Sub ADoubleClickOnAnEmptyCriteriaGridOfABookEditsNothing()
         Run(Sub()
@@ -184,17 +185,9 @@ Public Class WindowTests
         Dim Shift As Integer = GUIAccount.GDeclaration.EReportCriteria.ERCShift
         Run(Sub()
                 Dim Main As frmAccount = MainWindow()
-                Dim OpenVATBook As Action = Sub() OnDialog(Of frmVATBookList)(Sub(List)
-                                                                                 Activated(List)
-                                                                                 List.cmdOpen.PerformClick()
-                                                                             End Sub, Sub() Main.mnuModelVATBook.PerformClick())
-                Dim OpenTermPayment As Action = Sub() OnDialog(Of frmTermPaymentList)(Sub(List)
-                                                                                         Activated(List)
-                                                                                         List.cmdOpen.PerformClick()
-                                                                                     End Sub, Sub() Main.mnuModelTermPayment.PerformClick())
                 For Each Book As (NewMenu As MenuItem, OpenModel As Action, Type As GUIAccount.GDeclaration.EReportType, Code As String) In
-                        {(Main.mnuVATBookNew, OpenVATBook, GUIAccount.GDeclaration.EReportType.ERTVATBook, "ASHFT"),
-                         (Main.mnuTermPaymentNew, OpenTermPayment, GUIAccount.GDeclaration.EReportType.ERTTermPayment, "TSHFT")}
+                        {(Main.mnuVATBookNew, Sub() OpenFromModelList(Of frmVATBookList)(Main.mnuModelVATBook), GUIAccount.GDeclaration.EReportType.ERTVATBook, "ASHFT"),
+                         (Main.mnuTermPaymentNew, Sub() OpenFromModelList(Of frmTermPaymentList)(Main.mnuModelTermPayment), GUIAccount.GDeclaration.EReportType.ERTTermPayment, "TSHFT")}
                     Book.NewMenu.PerformClick()
                     Dim Window As Form = Main.MdiChildren.Last()
                     SaveAsNewModel(Sub() CType(Window.Controls.Find("cmdSave", True).Single(), Button).PerformClick(), Book.Code, "By shift")
