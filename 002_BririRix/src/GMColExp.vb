@@ -901,7 +901,7 @@ L0:
         mySQL = "SELECT Count(*) as nbr FROM ColExp"
         mySQL = mySQL & " WHERE CompanyCode" & Line.CompanyCode.VBtoSQLEgal()
         mySQL = mySQL & " AND Line_Code" & Line.Code.VBtoSQLEgal()
-        mySQL = mySQL & " AND BalancingGroup = True"
+        mySQL = mySQL & " AND BalancingGroup = " & New GBasic.GBBoolean(True).VBtoSQL(MDB.BaseType)
         returnValue = MDB.ExecuteQueryWithResultNoNbr(mySQL, myResult)
         If returnValue Then
             nbr = myResult.rdoColumns("nbr").Value

@@ -695,10 +695,10 @@ SearchError:
         Status = GAccountGAGlobal_definst.GA.BeginTransaction
 
         For i = 1 To CSList.Count
-            Status = GAccountGAGlobal_definst.GA.FindCashState(UI.company.Code, CSList.Item(i), CS)
+            If Status Then Status = GAccountGAGlobal_definst.GA.FindCashState(UI.company.Code, CSList.Item(i), CS)
             ' Only the validate bit is cleared. Every other status bit is kept.
             CS.Status = CS.Status And Not GSale.GDeclaration.ECashStateStatus.EVSCashValidate
-            Status = CS.Update()
+            If Status Then Status = CS.Update()
         Next
 
         GAccountGAGlobal_definst.GA.EndTransaction(Status)
